@@ -1,0 +1,68 @@
+Option Strict On
+
+Imports System
+Imports System.Data.SqlClient
+Imports System.Runtime.Serialization
+Imports BaseClasses
+Imports BaseClasses.Data
+Imports BaseClasses.Data.SqlProvider
+
+''' <summary>
+''' The DepartmentsTable object represents the DEPARTMENTS table in the database and encloses all the
+''' records in the table.
+''' </summary>
+''' <remarks>
+''' It has members that return a Database object and the name of the table in the database.
+''' </remarks>
+''' <seealso cref="DepartmentsRecord"></seealso>
+
+<Serializable()> _
+Public Class DepartmentsTable
+    Inherits BaseDepartmentsTable
+    Implements ISerializable, ISingleton
+
+    ''' <summary>
+    ''' Shared table object that every deserialized reference resolves back to.
+    ''' </summary>
+    Public Shared ReadOnly Instance As DepartmentsTable = New DepartmentsTable()
+
+
+#Region "Constructors"
+
+    Public Sub New()
+    End Sub
+
+#End Region
+
+#Region "ISerializable Members"
+
+    ''' <summary>
+    ''' Only the helper type goes into the stream, never table state; an override that drops SetType
+    ''' breaks the restore to Instance.
+    ''' </summary>
+    Protected Overridable Sub GetObjectData(info As SerializationInfo, context As StreamingContext)
+        info.SetType(GetType(DepartmentsTable_SerializationHelper))
+    End Sub
+
+    ''' <summary>
+    ''' Forwards to the overridable method so subclasses can change what is written.
+    ''' </summary>
+    Private Sub ISerializable_GetObjectData(info As SerializationInfo, context As StreamingContext) Implements ISerializable.GetObjectData
+        Call GetObjectData(info, context)
+    End Sub
+
+    ' Required by the ISerializable interface.
+    <Serializable()> _
+    Private Class DepartmentsTable_SerializationHelper
+        Implements IObjectReference
+
+        Public Function GetRealObject(context As StreamingContext) As Object Implements IObjectReference.GetRealObject
+
+            ' The formatter swaps the restored helper for this object.
+            Return DepartmentsTable.Instance
+        End Function
+    End Class
+
+#End Region
+
+End Class

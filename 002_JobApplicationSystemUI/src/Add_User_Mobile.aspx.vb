@@ -1,0 +1,441 @@
+#Region "Imports statements"
+
+Option Strict On
+Imports Microsoft.VisualBasic
+Imports BaseClasses.Web.UI.WebControls
+Imports System
+Imports System.Collections
+Imports System.Collections.Generic
+Imports System.Data
+Imports System.Data.SqlClient
+Imports System.Web
+Imports System.Web.UI
+Imports System.Web.UI.WebControls
+Imports JobApplicationSystem.Business
+Imports JobApplicationSystem.Data
+Imports JobApplicationSystem.UI.Controls.Add_User_Mobile
+Imports BaseClasses
+Imports BaseClasses.Data
+Imports BaseClasses.Utils
+
+#End Region
+
+Public Class Add_User_Mobile
+  Inherits BaseApplicationPage
+
+#Region "Utility properties to get the correct values"
+
+    Public WithEvents CancelButton As ImageButton
+
+
+    Public WithEvents EmailLabel As Literal
+
+
+    Public WithEvents FirstnameLabel As Literal
+
+
+    Public WithEvents LastnameLabel As Literal
+
+
+    Public WithEvents PageTitle As Literal
+
+
+    Public WithEvents PasswordLabel As Literal
+
+
+    Public WithEvents PhoneLabel As Literal
+
+
+    Public WithEvents SaveButton As ImageButton
+
+
+    Public WithEvents UsernameLabel As Literal
+
+
+    Public WithEvents UserRecordControl As JobApplicationSystem.UI.Controls.Add_User_Mobile.UserRecordControl
+
+
+    Public WithEvents ValidationSummary1 As ValidationSummary
+
+    Public Sub SetPageFocus()
+        SetFocusOnLoad()
+    End Sub
+
+    Public Sub LoadData()
+    Me.LoadData_Base()
+  End Sub
+
+    Public EvaluateFormulaDelegate As DataSource.EvaluateFormulaDelegate = new DataSource.EvaluateFormulaDelegate(AddressOf Me.EvaluateFormula)
+
+    Private Function EvaluateFormula( _
+      ByVal formula As String, _
+      ByVal dataSourceForEvaluate As BaseRecord, _
+      ByVal format As String, _
+      ByVal variables As IDictionary(Of String, Object), _
+      ByVal includeDS As Boolean) As String
+    Return Me.EvaluateFormula_Base(formula, dataSourceForEvaluate, format, variables, includeDS)
+  End Function
+
+#End Region
+
+
+#Region "Handlers for Pre-Save, Post-Save, Pre-Load, Load events for each of the Tables and Custom Controls on the Page."
+
+#End Region
+
+  Public Sub Page_InitializeEventHandlers(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Init
+    Me.Page_InitializeEventHandlers_Base(sender, e)
+  End Sub
+ 
+#Region "Methods to handle State Management"
+
+  Protected Overrides Sub SaveControlsToSession()
+    Me.SaveControlsToSession_Base()
+  End Sub
+
+  Protected Overrides Sub ClearControlsFromSession()
+    Me.ClearControlsFromSession_Base()
+  End Sub
+
+  Protected Overrides Sub LoadViewState(ByVal savedState As Object)
+    Me.LoadViewState_Base(savedState)
+  End Sub
+
+  Protected Overrides Function SaveViewState() As Object
+    Return Me.SaveViewState_Base()
+
+  End Function
+
+#End Region
+Public Sub Page_PreRender(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.PreRender
+        Page_PreRender_Base(sender, e)
+    End Sub
+    Public Overrides Sub SaveData()
+        SaveData_Base()
+    End Sub
+    Public Overrides Sub SetControl(ByVal control As String)
+        SetControl_Base(control)
+    End Sub
+
+#Region "Helper Functions"
+
+    Public Sub Page_PreInit(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.PreInit
+        Try
+            Me.PreInit_Base()
+
+        Catch ex As Exception
+
+        End Try
+
+    End Sub
+
+#End Region
+
+#Region "Ajax functions for retrieving data"
+
+    <System.Web.Services.WebMethodAttribute()> _
+    Public Shared Function GetRecordFieldValue(ByVal tableName As String, ByVal recordID As String, ByVal columnName As String, ByVal fieldName As String, ByVal title As String, ByVal closeBtnText As String, ByVal persist As Boolean, ByVal popupWindowHeight As Integer, ByVal popupWindowWidth As Integer, ByVal popupWindowScrollBar As Boolean) As Object()
+        Return GetRecordFieldValue_Base(tableName, recordID, columnName, fieldName, title, closeBtnText, persist, popupWindowHeight, popupWindowWidth, popupWindowScrollBar)
+    End Function
+
+    <System.Web.Services.WebMethodAttribute()> _
+    Public Shared Function GetImage(ByVal tableName As String, ByVal recordID As String, ByVal columnName As String, ByVal title As String, ByVal closeBtnText As String, ByVal persist As Boolean, ByVal popupWindowHeight As Integer, ByVal popupWindowWidth As Integer, ByVal popupWindowScrollBar As Boolean) As Object()
+        Return GetImage_Base(tableName, recordID, columnName, title, closeBtnText, persist, popupWindowHeight, popupWindowWidth, popupWindowScrollBar)
+    End Function
+
+#End Region
+
+#Region "Page overrides"
+
+    Protected Overrides Sub BasePage_PreRender(ByVal sender As Object, ByVal e As System.EventArgs)
+        MyBase.BasePage_PreRender(sender, e)
+        Base_RegisterPostback()
+    End Sub
+#End Region
+
+    Public Sub SaveButton_Click(ByVal sender As Object, ByVal args As ImageClickEventArgs)
+        SaveButton_Click_Base(sender, args)
+    End Sub
+    Public Sub SetUserRecordControl()
+        SetUserRecordControl_Base()
+    End Sub
+    Public Sub SetSaveButton()
+        SetSaveButton_Base()
+    End Sub
+
+#Region "Base methods"
+
+    Protected Sub Page_InitializeEventHandlers_Base(ByVal sender As Object, ByVal e As System.EventArgs)
+        If Not String.IsNullOrEmpty(Me.Enctype) Then
+            Me.Page.Form.Enctype = Me.Enctype
+        End If
+
+        AddHandler Me.SaveButton.Click, AddressOf SaveButton_Click
+
+        Me.ClearControlsFromSession()
+
+        System.Web.HttpContext.Current.Session("isd_geo_location") = "<location><error>LOCATION_ERROR_DISABLED</error></location>"
+
+        Dim scriptControl As New System.Web.UI.HtmlControls.HtmlGenericControl("script")
+        scriptControl.Attributes.Add("type", "text/javascript")
+        scriptControl.InnerHtml = "var iframeName = """";var bolea = ""False"";if(window.frameElement != null){iframeName =window.frameElement.id;}if(iframeName.indexOf(""Infiniteframe"") == -1){bolea = ""True"";}if (bolea == ""False"") {window.alert = function() {};}"
+        scriptControl.ID = "InfiScript"
+        Me.Page.Header.Controls.Add(scriptControl)
+    End Sub
+
+    Private Sub Base_RegisterPostback()
+
+    End Sub
+
+    Protected Overridable Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        If Me.FindControlRecursively("Infiniteframe") Is Nothing Then
+            Dim scriptControl As Control = Me.FindControlRecursively("InfiScript")
+            Me.Page.Header.Controls.Remove(scriptControl)
+        End If
+
+        Me.Authorize("")
+
+        If Not Me.IsPostBack Then
+            Me.ValidationSummary1.HeaderText = GetResourceValue("ValidationSummaryHeaderText", "JobApplicationSystem")
+        End If
+
+        If Not Me.IsPostBack OrElse Me.Request("__EVENTTARGET") = "ChildWindowPostBack" OrElse Me.Request("__EVENTTARGET") = "isd_geo_location" Then
+            Me.LoadData()
+        End If
+
+        Me.Page.Title = ExpandResourceValue("{Title:Add} User")
+
+        If Not Me.IsPostBack Then
+            ScriptManager.RegisterStartupScript(Me, Me.GetType(), "PopupScript", "openPopupPage('QPageSize');", True)
+        End If
+    End Sub
+
+    Public Shared Function GetRecordFieldValue_Base(ByVal tableName As String, ByVal recordID As String, ByVal columnName As String, ByVal fieldName As String, ByVal title As String, ByVal closeBtnText As String, ByVal persist As Boolean, ByVal popupWindowHeight As Integer, ByVal popupWindowWidth As Integer, ByVal popupWindowScrollBar As Boolean) As Object()
+        If Not IsNothing(recordID) Then
+            recordID = System.Web.HttpUtility.UrlDecode(recordID)
+        End If
+        Dim content As String = MiscUtils.GetFieldData(tableName, recordID, columnName)
+        content = NetUtils.EncodeStringForHtmlDisplay(content)
+
+        Dim objs(6) As Object
+        objs(0) = title
+        objs(1) = closeBtnText
+        objs(2) = content
+        objs(3) = persist
+        objs(4) = popupWindowWidth
+        objs(5) = popupWindowHeight
+        objs(6) = popupWindowScrollBar
+        Return objs
+    End Function
+
+    Public Shared Function GetImage_Base(ByVal tableName As String, ByVal recordID As String, ByVal columnName As String, ByVal title As String, ByVal closeBtnText As String, ByVal persist As Boolean, ByVal popupWindowHeight As Integer, ByVal popupWindowWidth As Integer, ByVal popupWindowScrollBar As Boolean) As Object()
+        Dim content As String = "<IMG alt =""" & System.Web.HttpUtility.HtmlAttributeEncode(title) & """ src =""../Shared/ExportFieldValue.aspx?Table=" & System.Web.HttpUtility.HtmlAttributeEncode(tableName) & "&amp;Field=" & System.Web.HttpUtility.HtmlAttributeEncode(columnName) & "&amp;Record=" & System.Web.HttpUtility.HtmlAttributeEncode(recordID) & """/>"
+        Dim objs(7) As Object
+        objs(0) = title
+        objs(1) = closeBtnText
+        objs(2) = content
+        objs(3) = persist
+        objs(4) = popupWindowWidth
+        objs(5) = popupWindowHeight
+        objs(6) = popupWindowScrollBar
+        Return objs
+    End Function
+
+    Public Sub SetControl_Base(ByVal control As String)
+        Select Case control
+            Case "UserRecordControl"
+                SetUserRecordControl()
+        End Select
+    End Sub
+
+    Public Sub SaveData_Base()
+        Me.UserRecordControl.SaveData()
+    End Sub
+
+    Protected Sub SaveControlsToSession_Base()
+        MyBase.SaveControlsToSession()
+    End Sub
+
+    Protected Sub ClearControlsFromSession_Base()
+        MyBase.ClearControlsFromSession()
+    End Sub
+
+    Protected Sub LoadViewState_Base(ByVal savedState As Object)
+        MyBase.LoadViewState(savedState)
+    End Sub
+
+    Protected Function SaveViewState_Base() As Object
+        Return MyBase.SaveViewState()
+    End Function
+
+    Public Sub PreInit_Base()
+        Me.GetSelectedLanguage()
+    End Sub
+
+    Public Sub Page_PreRender_Base(ByVal sender As Object, ByVal e As System.EventArgs)
+        If CType(Me.Page, BaseApplicationPage).GetDecryptedURLParameter("RedirectStyle") = "Popup" Then
+            ScriptManager.RegisterStartupScript(Me, Me.GetType(), "QPopupCreateHeader", "QPopupCreateHeader();", True)
+        End If
+    End Sub
+
+    Public Sub LoadData_Base()
+        Try
+            If Not Me.IsPostBack OrElse Me.Request("__EVENTTARGET") = "ChildWindowPostBack" OrElse Me.Request("__EVENTTARGET") = "isd_geo_location" Then
+                DbUtils.StartTransaction()
+            End If
+
+            Me.DataBind()
+
+            SetUserRecordControl()
+            SetSaveButton()
+
+            Dim pageMaster As MasterPage = Me.Master
+            If pageMaster IsNot Nothing Then
+                Dim menuComponent As IMenuComponent = CType(Me.Master.FindControl("_MenuV"), IMenuComponent)
+                If menuComponent IsNot Nothing Then
+                    menuComponent.HiliteSettings = "UserMenuItem"
+                End If
+            End If
+
+        Catch ex As Exception
+            MiscUtils.RegisterJScriptAlert(Me, "Page_Load_Error_Message", ex.Message)
+        Finally
+            If Not Me.IsPostBack OrElse Me.Request("__EVENTTARGET") = "ChildWindowPostBack" OrElse Me.Request("__EVENTTARGET") = "isd_geo_location" Then
+                DbUtils.EndTransaction()
+            End If
+        End Try
+    End Sub
+
+    Public Overridable Function EvaluateFormula_Base(ByVal formula As String, ByVal dataSourceForEvaluate As BaseRecord, ByVal format As String, ByVal variables As IDictionary(Of String, Object), ByVal includeDS As Boolean) As String
+        Dim evaluator As FormulaEvaluator = New FormulaEvaluator(Nothing)
+
+        If variables IsNot Nothing Then
+            For Each kvp As KeyValuePair(Of String, Object) In variables
+                evaluator.Variables.Add(kvp.Key, kvp.Value)
+            Next
+        End If
+
+        evaluator.CallingControl = Me
+        evaluator.DataSource = dataSourceForEvaluate
+
+        Dim resultObj As Object = evaluator.Evaluate(formula)
+        If resultObj Is Nothing Then
+            Return ""
+        End If
+
+        If Not String.IsNullOrEmpty(format) AndAlso (String.IsNullOrEmpty(formula) OrElse formula.IndexOf("Format(") < 0) Then
+            Return BaseFormulaUtilsGEN.Format(resultObj, format)
+        Else
+            Return resultObj.ToString()
+        End If
+    End Function
+
+    Public Function EvaluateFormula(ByVal formula As String, ByVal dataSourceForEvaluate As BaseRecord, ByVal format As String, ByVal variables As IDictionary(Of String, Object)) As String
+        Return EvaluateFormula(formula, dataSourceForEvaluate, format, variables, True)
+    End Function
+
+    Private Function EvaluateFormula(ByVal formula As String, ByVal dataSourceForEvaluate As BaseRecord) As String
+        Return EvaluateFormula(formula, dataSourceForEvaluate, Nothing, Nothing, True)
+    End Function
+
+    Public Function EvaluateFormula(ByVal formula As String, ByVal includeDS As Boolean) As String
+        Return EvaluateFormula(formula, Nothing, Nothing, Nothing, includeDS)
+    End Function
+
+    Public Function EvaluateFormula(ByVal formula As String) As String
+        Return EvaluateFormula(formula, Nothing, Nothing, Nothing, True)
+    End Function
+
+    Public Sub SetUserRecordControl_Base()
+        If Me.UserRecordControl.Visible Then
+            Me.UserRecordControl.LoadData()
+            Me.UserRecordControl.DataBind()
+        End If
+    End Sub
+
+    Public Sub SetSaveButton_Base()
+        Me.SaveButton.Attributes.Add("onclick", "SubmitHRefOnce(this, """ & Me.GetResourceValue("Txt:SaveRecord", "JobApplicationSystem") & """);")
+    End Sub
+
+    Public Sub SaveButton_Click_Base(ByVal sender As Object, ByVal args As ImageClickEventArgs)
+        Dim shouldRedirect As Boolean = True
+        Dim target As String = ""
+
+        Try
+            DbUtils.StartTransaction()
+
+            If Not Me.IsPageRefresh Then
+                Me.UserRecordControl.SaveData()
+            End If
+
+            Me.CommitTransaction(sender)
+
+            Dim displayFieldName As String = ""
+            Dim field As String = ""
+            Dim formula As String = ""
+            Dim value As String = ""
+            Dim id As String = ""
+
+            If Not String.IsNullOrEmpty(Me.Page.Request("Target")) Then
+                target = CType(Me.Page, BaseApplicationPage).GetDecryptedURLParameter("Target")
+            End If
+            If Not String.IsNullOrEmpty(Me.Page.Request("IndexField")) Then
+                field = CType(Me.Page, BaseApplicationPage).GetDecryptedURLParameter("IndexField")
+            End If
+            If Not String.IsNullOrEmpty(Me.Page.Request("Formula")) Then
+                formula = CType(Me.Page, BaseApplicationPage).GetDecryptedURLParameter("Formula")
+            End If
+            If Not String.IsNullOrEmpty(Me.Page.Request("DFKA")) Then
+                displayFieldName = CType(Me.Page, BaseApplicationPage).GetDecryptedURLParameter("DFKA")
+            End If
+
+            If target <> "" AndAlso field <> "" Then
+                If Me.UserRecordControl IsNot Nothing AndAlso Me.UserRecordControl.DataSource IsNot Nothing Then
+                    id = Me.UserRecordControl.DataSource.GetValue(Me.UserRecordControl.DataSource.TableAccess.TableDefinition.ColumnList.GetByAnyName(field)).ToString()
+                    If formula <> "" Then
+                        Dim variables As IDictionary(Of String, Object) = New Dictionary(Of String, Object)
+                        variables.Add(Me.UserRecordControl.DataSource.TableAccess.TableDefinition.TableCodeName, Me.UserRecordControl.DataSource)
+                        value = EvaluateFormula(formula, Me.UserRecordControl.DataSource, Nothing, variables)
+                    ElseIf displayFieldName = "" Then
+                        value = id
+                    Else
+                        value = Me.UserRecordControl.DataSource.GetValue(Me.UserRecordControl.DataSource.TableAccess.TableDefinition.ColumnList.GetByAnyName(displayFieldName)).ToString()
+                    End If
+                End If
+                If value Is Nothing Then
+                    value = id
+                End If
+                MiscUtils.RegisterAddButtonScript(Me, target, id, value)
+                shouldRedirect = False
+            ElseIf target <> "" Then
+                MiscUtils.RegisterAddButtonScript(Me, target, Nothing, Nothing)
+                shouldRedirect = False
+            End If
+
+        Catch ex As Exception
+            Me.RollBackTransaction(sender)
+            shouldRedirect = False
+            Me.ErrorOnPage = True
+            MiscUtils.RegisterJScriptAlert(Me, "BUTTON_CLICK_MESSAGE", ex.Message)
+        Finally
+            DbUtils.EndTransaction()
+        End Try
+
+        If shouldRedirect Then
+            Me.ShouldSaveControlsToSession = True
+            Me.RedirectBack()
+        End If
+    End Sub
+
+#End Region
+
+End Class
+
+Namespace Controls.Add_User_Mobile
+
+  Public Class UserRecordControl
+    Inherits BaseUserRecordControl
+
+  End Class
+
+End Namespace

@@ -1,0 +1,27 @@
+#Region "Imports statements"
+
+Option Strict On
+Imports Microsoft.VisualBasic
+Imports BaseClasses.Web.UI.WebControls
+Imports System.Web
+Imports System.Web.UI
+Imports System.Web.UI.WebControls
+
+Imports BaseClasses
+Imports BaseClasses.Data
+Imports BaseClasses.Utils
+
+Imports JobApplicationSystem.Business
+
+#End Region
+
+
+Namespace Controls.Add_Departments_Mobile
+
+
+  Public Class DepartmentsRecordControl
+    Inherits BaseDepartmentsRecordControl
+    
+  End Class
+  
+End Namespace

@@ -1,0 +1,33 @@
+#Region "Imports statements"
+
+Imports System.Web
+Imports System.Web.UI
+Imports System.Web.UI.WebControls
+
+Imports BaseClasses
+Imports BaseClasses.Data
+Imports BaseClasses.Utils
+
+Imports JobApplicationSystem.Business
+Imports JobApplicationSystem.Data
+
+#End Region
+
+  
+Namespace Controls.Show_Departments_Table_Mobile 
+
+
+#Region "Control Class: DepartmentsTableControl"
+
+    '
+    ' Summary description for DepartmentsTableControl.
+    '
+    Public Class DepartmentsTableControl
+    Inherits BaseDepartmentsTableControl
+
+End Class
+  
+#End Region
+
+
+End Namespace

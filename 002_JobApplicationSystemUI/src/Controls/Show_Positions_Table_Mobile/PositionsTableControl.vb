@@ -1,0 +1,5 @@
+Namespace Controls.Show_Positions_Table_Mobile
+Public Class PositionsTableControl
+  Inherits BasePositionsTableControl
+End Class
+End Namespace

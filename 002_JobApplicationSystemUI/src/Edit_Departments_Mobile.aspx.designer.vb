@@ -1,0 +1,88 @@
+Option Strict On
+Option Explicit On
+
+Imports System.Web.UI
+
+Partial Public Class Edit_Departments_Mobile
+
+    '''<summary>
+    '''CancelButton control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Public WithEvents CancelButton As Global.System.Web.UI.WebControls.ImageButton
+
+    '''<summary>
+    '''DepartmentsRecordControl control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Public WithEvents DepartmentsRecordControl As Global.JobApplicationSystem.UI.Controls.Edit_Departments_Mobile.DepartmentsRecordControl
+
+    '''<summary>
+    '''ImageLabel control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Public WithEvents ImageLabel As Global.System.Web.UI.WebControls.Literal
+
+    '''<summary>
+    '''NameLabel control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Public WithEvents NameLabel As Global.System.Web.UI.WebControls.Literal
+
+    '''<summary>
+    '''PageTitle control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Public WithEvents PageTitle As Global.System.Web.UI.WebControls.Literal
+
+    '''<summary>
+    '''Photo control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Public WithEvents Photo As Global.System.Web.UI.WebControls.Image
+
+    '''<summary>
+    '''PhotoLabel control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Public WithEvents PhotoLabel As Global.System.Web.UI.WebControls.Literal
+
+    '''<summary>
+    '''SaveButton control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Public WithEvents SaveButton As Global.System.Web.UI.WebControls.ImageButton
+
+    '''<summary>
+    '''ValidationSummary1 control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Public WithEvents ValidationSummary1 As Global.System.Web.UI.WebControls.ValidationSummary
+End Class

@@ -1,0 +1,454 @@
+Imports System.ComponentModel
+Imports System.Web
+Imports System.Web.UI.WebControls
+Imports BaseClasses
+Imports BaseClasses.Utils
+Imports BaseClasses.Data
+
+Public Class Pagination
+  Inherits BaseApplicationUserControl
+
+  Implements IPagination
+
+#Region "Event Handlers"
+  Public EvaluateFormulaDelegate As DataSource.EvaluateFormulaDelegate = AddressOf Me.EvaluateFormula
+
+  Public Sub LoadData()
+
+    Me.LoadData_Base()
+
+  End Sub
+
+  Private Function EvaluateFormula(ByVal formula As String, ByVal dataSourceForEvaluate As BaseClasses.Data.BaseRecord, ByVal format As String, ByVal variables As IDictionary(Of String, Object), ByVal includeDS As Boolean) As String
+
+    Return Me.EvaluateFormula_Base(formula, dataSourceForEvaluate, format, variables, includeDS)
+
+  End Function
+
+
+  Public Sub Page_InitializeEventHandlers(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Init
+
+    Me.Page_InitializeEventHandlers_Base(sender, e)
+
+  End Sub
+
+  Protected Overrides Sub SaveControlsToSession()
+
+    Me.SaveControlsToSession_Base()
+
+  End Sub
+
+  Protected Overrides Sub ClearControlsFromSession()
+
+    Me.ClearControlsFromSession_Base()
+
+  End Sub
+
+  Protected Overrides Sub LoadViewState(ByVal savedState As Object)
+
+    Me.LoadViewState_Base(savedState)
+
+  End Sub
+
+  Protected Overrides Function SaveViewState() As Object
+
+    Return Me.SaveViewState_Base()
+
+  End Function
+
+  Public Sub Page_PreRender(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.PreRender
+
+    Me.Page_PreRender_Base(sender, e)
+
+  End Sub
+
+
+#End Region
+
+#Region "Methods"
+
+  '''<summary>
+  ''' To get current page size
+  ''' </summary>
+  Public Function GetCurrentPageSize() As Integer Implements IPagination.GetCurrentPageSize
+
+    Return Me.GetCurrentPageSize_Base()
+
+  End Function
+
+
+  Public Overrides Sub SetControl(ByVal control As String)
+
+    Me.SetControl_Base(control)
+
+  End Sub
+
+#Region "WebMethods"
+  <System.Web.Services.WebMethod()> _
+  Public Shared Function GetRecordFieldValue(ByVal tableName As String, ByVal recordID As String, _
+       ByVal columnName As String, ByVal fieldName As String, ByVal title As String, _
+       ByVal closeBtnText As String, ByVal persist As Boolean, ByVal popupWindowHeight As Integer, _
+       ByVal popupWindowWidth As Integer, ByVal popupWindowScrollBar As Boolean) As Object()
+
+
+    Return Pagination.GetRecordFieldValue_Base(tableName, recordID, _
+         columnName, fieldName, title, closeBtnText, persist, popupWindowHeight, _
+         popupWindowWidth, popupWindowScrollBar)
+
+  End Function
+  <System.Web.Services.WebMethod()> _
+  Public Shared Function GetImage(ByVal tableName As String, ByVal recordID As String, _
+       ByVal columnName As String, ByVal title As String, _
+       ByVal closeBtnText As String, ByVal persist As Boolean, ByVal popupWindowHeight As Integer, _
+       ByVal popupWindowWidth As Integer, ByVal popupWindowScrollBar As Boolean) As Object()
+
+
+    Return Pagination.GetImage_Base(tableName, recordID, _
+         columnName, title, closeBtnText, persist, popupWindowHeight, _
+         popupWindowWidth, popupWindowScrollBar)
+
+  End Function
+#End Region
+
+  Protected Overrides Sub BasePage_PreRender(ByVal sender As Object, ByVal e As System.EventArgs)
+
+    MyBase.BasePage_PreRender(sender, e)
+
+    Me.Base_RegisterPostback()
+
+  End Sub
+#End Region
+
+#Region "Helper Functions"
+
+  Protected Sub Page_InitializeEventHandlers_Base(ByVal sender As Object, ByVal e As System.EventArgs)
+
+    Me.ClearControlsFromSession()
+
+    'Here is where you set the location of this user
+    System.Web.HttpContext.Current.Session("isd_geo_location") = "<location><error>LOCATION_ERROR_DISABLED</error></location>"
+
+  End Sub
+
+
+  Private Sub Base_RegisterPostback()
+  End Sub
+
+
+  Protected Overridable Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    If Me.IsPostBack Then
+      Dim eventTarget As String
+      eventTarget = Me.Request("__EVENTTARGET")
+      If eventTarget <> "ChildWindowPostBack" AndAlso eventTarget <> "isd_geo_location" Then
+        Return
+      End If
+    End If
+
+    LoadData()
+  End Sub
+
+  Public Shared Function GetRecordFieldValue_Base(ByVal tableName As String, ByVal recordID As String, _
+       ByVal columnName As String, ByVal fieldName As String, ByVal title As String, _
+       ByVal closeBtnText As String, ByVal persist As Boolean, ByVal popupWindowHeight As Integer, _
+       ByVal popupWindowWidth As Integer, ByVal popupWindowScrollBar As Boolean) As Object()
+
+    If Not IsNothing(recordID) Then
+      recordID = HttpUtility.UrlDecode(recordID)
+    End If
+    ' Get the display string.
+    Dim displayFieldValue As String
+    displayFieldValue = MiscUtils.GetFieldData(tableName, recordID, columnName)
+
+    ' Encode for HTML display.
+    displayFieldValue = NetUtils.EncodeStringForHtmlDisplay(displayFieldValue)
+
+    Return New Object() {title, closeBtnText, displayFieldValue, persist, popupWindowWidth, popupWindowHeight, popupWindowScrollBar}
+  End Function
+
+  Public Shared Function GetImage_Base(ByVal tableName As String, ByVal recordID As String, _
+        ByVal columnName As String, ByVal title As String, _
+        ByVal closeBtnText As String, ByVal persist As Boolean, ByVal popupWindowHeight As Integer, _
+        ByVal popupWindowWidth As Integer, ByVal popupWindowScrollBar As Boolean) As Object()
+
+    Dim displayFieldValue As String = "<IMG alt ="""
+    displayFieldValue += HttpUtility.HtmlAttributeEncode(title)
+    displayFieldValue += """ src =""../Shared/ExportFieldValue.aspx?Table="
+    displayFieldValue += HttpUtility.HtmlAttributeEncode(tableName)
+    displayFieldValue += "&Field="
+    displayFieldValue += HttpUtility.HtmlAttributeEncode(columnName)
+    displayFieldValue += "&Record="
+    displayFieldValue += HttpUtility.HtmlAttributeEncode(recordID)
+    displayFieldValue += """/>"
+
+    Return New Object() {title, closeBtnText, displayFieldValue, persist, popupWindowWidth, popupWindowHeight, popupWindowScrollBar, Nothing}
+
+  End Function
+
+
+  Public Sub SetControl_Base(ByVal control As String)
+  End Sub
+
+  Protected Sub SaveControlsToSession_Base()
+    MyBase.SaveControlsToSession()
+  End Sub
+
+  Protected Sub ClearControlsFromSession_Base()
+    MyBase.ClearControlsFromSession()
+  End Sub
+
+  Protected Sub LoadViewState_Base(ByVal savedState As Object)
+    MyBase.LoadViewState(savedState)
+  End Sub
+
+  Protected Function SaveViewState_Base() As Object
+    Return MyBase.SaveViewState()
+  End Function
+
+  Public Sub Page_PreRender_Base(ByVal sender As Object, ByVal e As System.EventArgs)
+    ' Override the page size selector with the value from the page size textbox (which 
+    ' contains the value from the previous request)
+    Dim pagerSizeSelect As DropDownList = CType(MiscUtils.FindControlRecursively(Me, "_PageSizeSelector"), DropDownList)
+    Dim pageSizeTextBox As TextBox = CType(MiscUtils.FindControlRecursively(Me, "_PageSize"), TextBox)
+
+    If IsNothing(pagerSizeSelect) = False AndAlso IsNothing(pageSizeTextBox) = False AndAlso pageSizeTextBox.Text <> "" Then
+      If IsNothing(pagerSizeSelect.Items.FindByText(pageSizeTextBox.Text)) Then
+        ' Item is not in dropdown (search will display all records button may cause this)
+        ' Insert the value in dropdown at appropriate location so that dropdown list values (usually sorted) are preserved
+
+        Dim indexToInsertAt As Integer = 0
+        For Each listItem As ListItem In pagerSizeSelect.Items
+          If (listItem.Value > pageSizeTextBox.Text AndAlso listItem.Value.Length = pageSizeTextBox.Text.Length) OrElse listItem.Value.Length > pageSizeTextBox.Text.Length Then
+            Exit For
+          End If
+          indexToInsertAt = indexToInsertAt + 1
+        Next
+        pagerSizeSelect.Items.Insert(indexToInsertAt, pageSizeTextBox.Text)
+      End If
+      pagerSizeSelect.Text = pageSizeTextBox.Text
+    End If
+  End Sub
+
+  Public Function GetCurrentPageSize_Base() As Integer
+    Dim pagerSizeSelect As DropDownList = CType(MiscUtils.FindControlRecursively(Me, "_PageSizeSelector"), DropDownList)
+    Dim pageSizeTextBox As TextBox = CType(MiscUtils.FindControlRecursively(Me, "_PageSize"), TextBox)
+    If pagerSizeSelect IsNot Nothing Then
+      Return Integer.Parse(pagerSizeSelect.SelectedValue)
+    ElseIf pageSizeTextBox IsNot Nothing Then
+      Return Integer.Parse(pageSizeTextBox.Text)
+    Else
+      Return 1
+    End If
+  End Function
+
+  Public Sub LoadData_Base()
+
+    Try
+      If Not Me.IsPostBack OrElse Me.Request("__EVENTTARGET") = "ChildWindowPostBack" OrElse Me.Request("__EVENTTARGET") = "isd_geo_location" Then
+        DbUtils.StartTransaction()
+      End If
+
+      Me.DataBind()
+
+    Catch ex As Exception
+      MiscUtils.RegisterJScriptAlert(Me, "Page_Load_Error_Message", ex.Message)
+    Finally
+      If Not Me.IsPostBack OrElse Me.Request("__EVENTTARGET") = "ChildWindowPostBack" OrElse Me.Request("__EVENTTARGET") = "isd_geo_location" Then
+        DbUtils.EndTransaction()
+      End If
+    End Try
+
+  End Sub
+
+  Public Overridable Function EvaluateFormula_Base(ByVal formula As String, ByVal dataSourceForEvaluate As BaseClasses.Data.BaseRecord, _
+          ByVal format As String, ByVal variables As IDictionary(Of String, Object), ByVal includeDS As Boolean) As String
+    Dim e As FormulaEvaluator = New FormulaEvaluator(Nothing)
+    If Not variables Is Nothing Then
+      Dim entry As KeyValuePair(Of String, Object)
+      For Each entry In variables
+        e.Variables.Add(entry.Key, entry.Value)
+      Next
+    End If
+
+    e.CallingControl = Me
+    e.DataSource = dataSourceForEvaluate
+    Dim value As Object = e.Evaluate(formula)
+
+    If value Is Nothing Then
+      Return ""
+    End If
+    If Not String.IsNullOrEmpty(format) Then
+      If (String.IsNullOrEmpty(formula) OrElse formula.IndexOf("Format(") < 0) Then
+        Return JobApplicationSystem.Data.BaseFormulaUtilsGEN.Format(value, format)
+      End If
+    End If
+
+    Return value.ToString()
+  End Function
+
+  Public Function EvaluateFormula(ByVal formula As String, ByVal dataSourceForEvaluate As BaseClasses.Data.BaseRecord, ByVal format As String, ByVal variables As IDictionary(Of String, Object)) As String
+    Return EvaluateFormula(formula, dataSourceForEvaluate, format, variables, True)
+  End Function
+  Private Function EvaluateFormula(ByVal formula As String, ByVal dataSourceForEvaluate As BaseClasses.Data.BaseRecord) As String
+    Return EvaluateFormula(formula, dataSourceForEvaluate, Nothing, Nothing, True)
+  End Function
+
+  Public Function EvaluateFormula(ByVal formula As String, ByVal includeDS As Boolean) As String
+    Return EvaluateFormula(formula, Nothing, Nothing, Nothing, includeDS)
+  End Function
+
+  Public Function EvaluateFormula(ByVal formula As String) As String
+    Return EvaluateFormula(formula, Nothing, Nothing, Nothing, True)
+  End Function
+
+#End Region
+
+#Region "Control Properties"
+
+  '''<summary>
+  ''' CurrentPage control.
+  '''</summary>
+  '''<remarks>
+  '''Auto-generated property.
+  '''</remarks>
+  <Bindable(True), Category("Behavior"), DefaultValue(""), DesignerSerializationVisibility(DesignerSerializationVisibility.Content), NotifyParentProperty(True)> _
+  Public ReadOnly Property CurrentPage() As System.Web.UI.WebControls.TextBox Implements IPagination.CurrentPage
+    Get
+      Return CType(BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "_CurrentPage"), System.Web.UI.WebControls.TextBox)
+    End Get
+  End Property
+
+  '''<summary>
+  ''' Goes to the first page.
+  '''</summary>
+  '''<remarks>
+  '''Auto-generated property.
+  '''</remarks>
+  <Bindable(True), Category("Behavior"), DefaultValue(""), DesignerSerializationVisibility(DesignerSerializationVisibility.Content), NotifyParentProperty(True)> _
+  Public ReadOnly Property FirstPage() As System.Web.UI.WebControls.ImageButton Implements IPagination.FirstPage
+    Get
+      Return CType(BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "_FirstPage"), System.Web.UI.WebControls.ImageButton)
+    End Get
+  End Property
+
+  '''<summary>
+  ''' Jump to last page.
+  '''</summary>
+  '''<remarks>
+  '''Auto-generated property.
+  '''</remarks>
+  <Bindable(True), Category("Behavior"), DefaultValue(""), DesignerSerializationVisibility(DesignerSerializationVisibility.Content), NotifyParentProperty(True)> _
+  Public ReadOnly Property LastPage() As System.Web.UI.WebControls.ImageButton Implements IPagination.LastPage
+    Get
+      Return CType(BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "_LastPage"), System.Web.UI.WebControls.ImageButton)
+    End Get
+  End Property
+
+  '''<summary>
+  ''' Next page.
+  '''</summary>
+  '''<remarks>
+  '''Auto-generated property.
+  '''</remarks>
+  <Bindable(True), Category("Behavior"), DefaultValue(""), DesignerSerializationVisibility(DesignerSerializationVisibility.Content), NotifyParentProperty(True)> _
+  Public ReadOnly Property NextPage() As System.Web.UI.WebControls.ImageButton Implements IPagination.NextPage
+    Get
+      Return CType(BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "_NextPage"), System.Web.UI.WebControls.ImageButton)
+    End Get
+  End Property
+
+  '''<summary>
+  ''' Page size.
+  '''</summary>
+  '''<remarks>
+  '''Auto-generated property.
+  '''</remarks>
+  <Bindable(True), Category("Behavior"), DefaultValue(""), DesignerSerializationVisibility(DesignerSerializationVisibility.Content), NotifyParentProperty(True)> _
+  Public ReadOnly Property PageSize() As System.Web.UI.WebControls.TextBox Implements IPagination.PageSize
+    Get
+      Return CType(BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "_PageSize"), System.Web.UI.WebControls.TextBox)
+    End Get
+  End Property
+
+  '''<summary>
+  ''' Set page size.
+  '''</summary>
+  '''<remarks>
+  '''Auto-generated property.
+  '''</remarks>
+  <Bindable(True), Category("Behavior"), DefaultValue(""), DesignerSerializationVisibility(DesignerSerializationVisibility.Content), NotifyParentProperty(True)> _
+  Public ReadOnly Property PageSizeButton() As System.Web.UI.WebControls.LinkButton Implements IPagination.PageSizeButton
+    Get
+      Return CType(BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "_PageSizeButton"), System.Web.UI.WebControls.LinkButton)
+    End Get
+  End Property
+
+  '''<summary>
+  ''' Previous page.
+  '''</summary>
+  '''<remarks>
+  '''Auto-generated property.
+  '''</remarks>
+  <Bindable(True), Category("Behavior"), DefaultValue(""), DesignerSerializationVisibility(DesignerSerializationVisibility.Content), NotifyParentProperty(True)> _
+  Public ReadOnly Property PreviousPage() As System.Web.UI.WebControls.ImageButton Implements IPagination.PreviousPage
+    Get
+      Return CType(BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "_PreviousPage"), System.Web.UI.WebControls.ImageButton)
+    End Get
+  End Property
+
+  '''<summary>
+  ''' Total number of items.
+  '''</summary>
+  '''<remarks>
+  '''Auto-generated property.
+  '''</remarks>
+  <Bindable(True), Category("Behavior"), DefaultValue(""), DesignerSerializationVisibility(DesignerSerializationVisibility.Content), NotifyParentProperty(True)> _
+  Public ReadOnly Property TotalItems() As System.Web.UI.WebControls.Label Implements IPagination.TotalItems
+    Get
+      Return CType(BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "_TotalItems"), System.Web.UI.WebControls.Label)
+    End Get
+  End Property
+
+  '''<summary>
+  ''' Total number of pages.
+  '''</summary>
+  '''<remarks>
+  '''Auto-generated property.
+  '''</remarks>
+  <Bindable(True), Category("Behavior"), DefaultValue(""), DesignerSerializationVisibility(DesignerSerializationVisibility.Content), NotifyParentProperty(True)> _
+  Public ReadOnly Property TotalPages() As System.Web.UI.WebControls.Label Implements IPagination.TotalPages
+    Get
+      Return CType(BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "_TotalPages"), System.Web.UI.WebControls.Label)
+    End Get
+  End Property
+
+
+  '''<summary>
+  ''' Visible property.
+  '''</summary>
+  '''<remarks>
+  '''Auto-generated property.
+  '''</remarks>
+  Public Overrides Property Visible() As Boolean Implements IPagination.Visible
+    Get
+      Return MyBase.Visible
+    End Get
+    Set(ByVal value As Boolean)
+      MyBase.Visible = value
+    End Set
+  End Property
+
+  '''<summary>
+  ''' PageController property.
+  '''</summary>
+  '''<remarks>
+  '''Auto-generated property.
+  '''</remarks>
+  Public Shadows ReadOnly Property Page() As BaseApplicationPage
+    Get
+      Return CType(MyBase.Page, BaseApplicationPage)
+    End Get
+  End Property
+
+#End Region
+
+End Class

@@ -1,0 +1,409 @@
+#Region "Imports statements"
+
+Option Strict On
+Imports Microsoft.VisualBasic
+Imports BaseClasses.Web.UI.WebControls
+Imports System
+Imports System.Collections
+Imports System.Collections.Generic
+Imports System.ComponentModel
+Imports System.Drawing
+Imports System.Web
+Imports System.Web.Mail
+Imports System.Web.UI
+Imports System.Web.UI.WebControls
+Imports System.Web.UI.HtmlControls
+Imports JobApplicationSystem.Data
+Imports JobApplicationSystem
+Imports JobApplicationSystem.Business
+Imports JobApplicationSystem.UI.Controls.Show_Role_Table_Mobile
+
+#End Region
+
+  
+Public Class Show_Role_Table_Mobile
+        Inherits BaseApplicationPage
+
+#Region "Page event handlers and other methods"
+
+#End Region
+
+#Region "Methods to set the focus on controls"
+
+    Public Sub SetPageFocus()
+      Me.SetFocusOnLoad()
+    End Sub
+
+#End Region
+
+#Region "Methods to load the component tables"
+
+    Public Sub LoadData()
+      ' Load all the tables to initialize the control.
+      ' This will load all the table control data.
+      Me.LoadData_Base()
+    End Sub
+
+#End Region
+
+#Region "Component event handlers and other methods"
+
+
+    Public EvaluateFormulaDelegate As BaseClasses.Data.DataSource.EvaluateFormulaDelegate = New BaseClasses.Data.DataSource.EvaluateFormulaDelegate(AddressOf Me.EvaluateFormula)
+    Private Function EvaluateFormula(ByVal formula As String, ByVal dataSourceForEvaluate As BaseClasses.Data.BaseRecord, ByVal format As String, ByVal variables As System.Collections.Generic.IDictionary(Of String, Object), ByVal includeDS As Boolean) As String
+      Return Me.EvaluateFormula_Base(formula, dataSourceForEvaluate, format, variables, includeDS)
+    End Function
+
+    Public Sub Page_InitializeEventHandlers(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Init
+      Me.Page_InitializeEventHandlers_Base(sender, e)
+    End Sub
+
+#Region "Session State Methods"
+
+#Region "Control Persistence Methods"
+
+    Protected Overrides Sub SaveControlsToSession()
+      Me.SaveControlsToSession_Base()
+    End Sub
+
+
+    Protected Overrides Sub ClearControlsFromSession()
+      Me.ClearControlsFromSession_Base()
+    End Sub
+
+
+    Protected Overrides Sub LoadViewState(ByVal savedState As Object)
+      Me.LoadViewState_Base(savedState)
+    End Sub
+
+
+    Protected Overrides Function SaveViewState() As Object
+      Return Me.SaveViewState_Base()
+    End Function
+
+#End Region ' Control Persistence Methods
+
+#End Region ' Session State Methods
+
+    Public Sub Page_PreRender(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.PreRender
+      Me.Page_PreRender_Base(sender, e)
+    End Sub
+
+    Public Overrides Sub SaveData()
+      Me.SaveData_Base()
+    End Sub
+
+    Public Overrides Sub SetControl(ByVal control As String)
+      Me.SetControl_Base(control)
+    End Sub
+
+
+    Public Sub Page_PreInit(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.PreInit
+      Try
+        Me.PreInit_Base()
+      Catch ex As Exception
+      End Try
+    End Sub
+
+
+    <System.Web.Services.WebMethod()> _
+    Public Shared Function GetRecordFieldValue(ByVal tableName As String, ByVal recordID As String, ByVal columnName As String, ByVal fieldName As String, ByVal title As String, ByVal closeBtnText As String, ByVal persist As Boolean, ByVal popupWindowHeight As Integer, ByVal popupWindowWidth As Integer, ByVal popupWindowScrollBar As Boolean) As Object()
+      Return GetRecordFieldValue_Base(tableName, recordID, columnName, fieldName, title, closeBtnText, persist, popupWindowHeight, popupWindowWidth, popupWindowScrollBar)
+    End Function
+
+    <System.Web.Services.WebMethod()> _
+    Public Shared Function GetImage(ByVal tableName As String, ByVal recordID As String, ByVal columnName As String, ByVal title As String, ByVal closeBtnText As String, ByVal persist As Boolean, ByVal popupWindowHeight As Integer, ByVal popupWindowWidth As Integer, ByVal popupWindowScrollBar As Boolean) As Object()
+      Return GetImage_Base(tableName, recordID, columnName, title, closeBtnText, persist, popupWindowHeight, popupWindowWidth, popupWindowScrollBar)
+    End Function
+
+    <System.Web.Services.WebMethod()> _
+    Public Shared Function GetAutoCompletionList_SearchText(ByVal prefixText As String, ByVal count As Integer) As String()
+      Return GetAutoCompletionList_SearchText_Base(prefixText, count)
+    End Function
+
+    Protected Overrides Sub BasePage_PreRender(ByVal sender As Object, ByVal e As System.EventArgs)
+      MyBase.BasePage_PreRender(sender, e)
+      Base_RegisterPostback()
+    End Sub
+
+#End Region
+
+#Region "Methods declared in the .aspx file"
+    Public Sub SetRoleTableControl()
+      Me.SetRoleTableControl_Base()
+    End Sub
+
+#End Region
+
+#Region "Methods to get record data"
+
+
+#End Region
+
+
+#Region "Auto generated code. DO NOT EDIT THIS SECTION."
+
+
+    '================================================================================
+    '  This region includes code generated by WebGeneratorTool.  It is generated   
+    '  automatically. Do not modify this region.                                  
+    '================================================================================
+
+
+    Public WithEvents FilterButton As ThemeButtonMobile
+
+    Public WithEvents MenuButton As ThemeButtonMobile
+
+    Public WithEvents NewButton As System.Web.UI.WebControls.ImageButton
+
+    Public WithEvents PageTitle As System.Web.UI.WebControls.Literal
+
+    Public WithEvents Pagination As InfinitePaginationMobile
+
+    Public WithEvents RoleNameLabel As System.Web.UI.WebControls.Literal
+
+    Public WithEvents RoleTableControl As JobApplicationSystem.UI.Controls.Show_Role_Table_Mobile.RoleTableControl
+
+    Public WithEvents SearchButton As ThemeButtonMobile
+
+    Public WithEvents SearchText As System.Web.UI.WebControls.TextBox
+
+    Public WithEvents SortByLabel As System.Web.UI.WebControls.Label
+
+    Public WithEvents ValidationSummary1 As System.Web.UI.WebControls.ValidationSummary
+
+    Protected Sub Page_InitializeEventHandlers_Base(ByVal sender As Object, ByVal e As System.EventArgs)
+  ' Get the enctype of page for allow upload file
+  If Not String.IsNullOrEmpty(enctype) Then
+    Me.Page.Form.Enctype = enctype
+  End If
+
+  ' This code is added to clear all the controls' viewstate at the start of the page
+
+  Me.ClearControlsFromSession()
+
+  ' We have to set Session value for Geo location
+  System.Web.HttpContext.Current.Session("isd_geo_location") = "<location><error>LOCATION_ERROR_DISABLED</error></location>"
+  ' We have to create script process object for injection of UI Instrumentation script.
+  Dim script1 As New HtmlGenericControl("script")
+  script1.Attributes.Add("type", "text/javascript")
+  script1.InnerHtml = "var iframeName = """";var bolea = ""False"";if(window.frameElement != null){iframeName =window.frameElement.id;}if(iframeName.indexOf(""Infiniteframe"") == -1){bolea = ""True"";}if (bolea == ""False"") {window.alert = function() {};}"
+  script1.ID = "InfiScript"
+  Me.Page.Header.Controls.Add(script1)
+
+End Sub
+
+
+    ' Handler for the PostBack Event.
+    Private Sub Base_RegisterPostback()
+    End Sub
+
+
+    Protected Overridable Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    ' This event gets called each time your web page is served by the server, with the client postbacks.
+
+    'If we are not in the iframe then we should remove the script from the page otherwise it will cause error
+    If FindControlRecursively("Infiniteframe") Is Nothing Then
+      Dim script1 As Control = FindControlRecursively("InfiScript")
+      Me.Page.Header.Controls.Remove(script1)
+    End If
+    Me.Authorize("")
+
+    If Not IsPostBack Then
+      Me.ValidationSummary1.HeaderText = Me.GetResourceValue("ValidationSummaryHeaderText", "JobApplicationSystem")
+    End If
+
+    ' Load the data on the first request and on child window or geo location postbacks.
+    If Not Me.IsPostBack OrElse Me.Page.Request("__EVENTTARGET") = "ChildWindowPostBack" OrElse Me.Page.Request("__EVENTTARGET") = "isd_geo_location" Then
+      LoadData()
+    End If
+
+    ' Setting the title the of web page 
+    Me.Page.Title = "Role"
+    If Not Me.IsPostBack Then
+      ' To clear Popup information for previous window
+      System.Web.UI.ScriptManager.RegisterStartupScript(Me, Me.GetType(), "PopupScript", "openPopupPage('" & "QPageSize" & "');", True)
+    End If
+
+  End Sub
+
+
+    Public Shared Function GetRecordFieldValue_Base(ByVal tableName As String, ByVal recordID As String, ByVal columnName As String, ByVal fieldName As String, ByVal title As String, ByVal closeBtnText As String, ByVal persist As Boolean, ByVal popupWindowHeight As Integer, ByVal popupWindowWidth As Integer, ByVal popupWindowScrollBar As Boolean) As Object()
+
+      If Not IsNothing(recordID) Then
+        recordID = System.Web.HttpUtility.UrlDecode(recordID)
+      End If
+      Dim value As String = BaseClasses.Utils.MiscUtils.GetFieldData(tableName, recordID, columnName)
+      value = BaseClasses.Utils.NetUtils.EncodeStringForHtmlDisplay(value)
+
+      Dim ret As Object() = {title, closeBtnText, value, persist, popupWindowWidth, popupWindowHeight, popupWindowScrollBar}
+      Return ret
+    End Function
+
+
+    Public Shared Function GetImage_Base(ByVal tableName As String, ByVal recordID As String, ByVal columnName As String, ByVal title As String, ByVal closeBtnText As String, ByVal persist As Boolean, ByVal popupWindowHeight As Integer, ByVal popupWindowWidth As Integer, ByVal popupWindowScrollBar As Boolean) As Object()
+
+      Dim imageString As String = "<IMG alt =""" & title & """ src =""../Shared/ExportFieldValue.aspx?Table=" & tableName & "&Field=" & columnName & "&Record=" & recordID & """/>"
+
+      Dim ret As Object() = {title, closeBtnText, imageString, persist, popupWindowWidth, popupWindowHeight, popupWindowScrollBar, Nothing}
+      Return ret
+    End Function
+
+
+    Public Sub SetControl_Base(ByVal control As String)
+      Select Case control
+        Case "RoleTableControl"
+          SetRoleTableControl()
+      End Select
+
+    End Sub
+
+    Public Sub SaveData_Base()
+      Me.RoleTableControl.SaveData()
+
+    End Sub
+
+    Protected Sub SaveControlsToSession_Base()
+    MyBase.SaveControlsToSession()
+
+  End Sub
+
+
+    Protected Sub ClearControlsFromSession_Base()
+    MyBase.ClearControlsFromSession()
+
+  End Sub
+
+    Protected Sub LoadViewState_Base(ByVal savedState As Object)
+    MyBase.LoadViewState(savedState)
+
+  End Sub
+
+
+    Protected Function SaveViewState_Base() As Object
+    Return MyBase.SaveViewState()
+  End Function
+
+    Public Sub PreInit_Base()
+    Me.GetSelectedLanguage() ' setting the current language passed in query string.
+  End Sub
+
+    Public Sub Page_PreRender_Base(ByVal sender As Object, ByVal e As System.EventArgs)
+  ' This event gets called on each postback and page load.
+  ' Check if popup window is to be open then render java script for performing postback.
+  If CType(Me.Page, BaseApplicationPage).GetDecryptedURLParameter("RedirectStyle") = "Popup" Then
+    System.Web.UI.ScriptManager.RegisterStartupScript(Me, Me.GetType(), "QPopupCreateHeader", "QPopupCreateHeader();", True)
+  End If
+
+End Sub
+
+    Public Shared Function GetAutoCompletionList_SearchText_Base(ByVal prefixText As String, ByVal count As Integer) As String()
+    Dim table As New JobApplicationSystem.UI.Controls.Show_Role_Table_Mobile.RoleTableControl
+    Return table.GetAutoCompletionList_SearchText(prefixText, count)
+  End Function
+
+    Public Sub LoadData_Base()
+    ' Here datasource is set for the maintable as well as on Child table
+    ' Load data for each table and control.
+    ' This should load data for all the tables on the page.
+    ' Note: This function gets called after the page_init method and before control level events.  
+    '       However if any control event changes any values then this code just sets the controls
+    '       but does not change the database values. 
+    '       Any changes to the database should happen only in the control leval event handlers.
+
+    Try
+      ' Start the Transaction on page load event.
+      If Not Me.IsPostBack OrElse Me.Page.Request("__EVENTTARGET") = "ChildWindowPostBack" OrElse Me.Page.Request("__EVENTTARGET") = "isd_geo_location" Then
+        BaseClasses.Utils.DbUtils.StartTransaction()
+      End If
+
+      Me.DataBind()
+      Me.SetRoleTableControl()
+
+      Dim masterPage As System.Web.UI.MasterPage = Me.Page.Master
+      If masterPage IsNot Nothing Then
+        Dim myMenu As BaseClasses.IMenuComponent = CType(Me.Page.Master.FindControl("_MenuV"), BaseClasses.IMenuComponent)
+        If myMenu IsNot Nothing Then
+          myMenu.HiliteSettings = "RoleMenuItem"
+        End If
+      End If
+
+    Catch ex As Exception
+      BaseClasses.Utils.MiscUtils.RegisterJScriptAlert(Me, "Page_Load_Error_Message", ex.Message)
+    Finally
+
+      ' Commit all the changes to the database, reset the DataChanged Flag.
+      ' Note that everything done with the database (all control events) from the previous
+      ' postback/pageLoad all the way to this postback/pageLoad is committed at once.
+      ' This provides Transaction support for the entire page.
+      If Not Me.IsPostBack OrElse Me.Page.Request("__EVENTTARGET") = "ChildWindowPostBack" OrElse Me.Page.Request("__EVENTTARGET") = "isd_geo_location" Then
+        BaseClasses.Utils.DbUtils.EndTransaction()
+      End If
+    End Try
+
+  End Sub
+
+#Region "Methods to evaluate formula"
+
+    Public Overridable Function EvaluateFormula_Base(ByVal formula As String, ByVal dataSourceForEvaluate As BaseClasses.Data.BaseRecord, ByVal format As String, ByVal variables As System.Collections.Generic.IDictionary(Of String, Object), ByVal includeDS As Boolean) As String
+    Dim formulaEvaluator As New FormulaEvaluator(Nothing)
+    If variables IsNot Nothing Then
+      For Each pair As System.Collections.Generic.KeyValuePair(Of String, Object) In variables
+        formulaEvaluator.Variables.Add(pair.Key, pair.Value)
+      Next
+    End If
+    formulaEvaluator.CallingControl = Me
+
+    formulaEvaluator.DataSource = dataSourceForEvaluate
+
+    Dim result As Object = formulaEvaluator.Evaluate(formula)
+    If result Is Nothing Then
+      Return ""
+    End If
+
+    If Not String.IsNullOrEmpty(format) Then
+      If String.IsNullOrEmpty(formula) OrElse formula.IndexOf("Format(") < 0 Then
+        Return BaseFormulaUtilsGEN.Format(result, format)
+      End If
+    End If
+
+    Return result.ToString()
+  End Function
+
+
+    Public Function EvaluateFormula(ByVal formula As String, ByVal dataSourceForEvaluate As BaseClasses.Data.BaseRecord, ByVal format As String, ByVal variables As System.Collections.Generic.IDictionary(Of String, Object)) As String
+        Return EvaluateFormula(formula, dataSourceForEvaluate, format, variables, True)
+    End Function
+
+
+    Private Function EvaluateFormula(ByVal formula As String, ByVal dataSourceForEvaluate As BaseClasses.Data.BaseRecord) As String
+        Return EvaluateFormula(formula, CType(dataSourceForEvaluate, BaseClasses.Data.BaseRecord), Nothing, Nothing, True)
+    End Function
+
+    Public Function EvaluateFormula(ByVal formula As String, ByVal includeDS As Boolean) As String
+        Return EvaluateFormula(formula, Nothing, Nothing, Nothing, includeDS)
+    End Function
+
+    Public Function EvaluateFormula(ByVal formula As String) As String
+        Return EvaluateFormula(formula, Nothing, Nothing, Nothing, True)
+    End Function
+
+#End Region
+
+#Region "Setters for Header and Footer Labels"
+
+
+#End Region
+
+    Public Sub SetRoleTableControl_Base()
+    If Me.RoleTableControl.Visible Then
+      ' Setting the data source of the RoleTableControl control return roles on the basis of filters.
+      Me.RoleTableControl.LoadData()
+      Me.RoleTableControl.DataBind()
+    End If
+
+  End Sub
+
+#End Region
+
+End Class

@@ -1,0 +1,7 @@
+Option Strict On
+Option Explicit On
+Imports BaseClasses.Web.UI.WebControls
+
+Partial Public Class ThemeButtonMobile
+
+ End Class

@@ -1,0 +1,368 @@
+Imports System.Text
+
+Namespace Business
+''' <summary>
+''' Holds the XML that describes the EmploymentHistory table: its seven columns, the link to
+''' applicants and table settings.
+''' </summary>
+Public Class EmploymentHistoryDefinition
+	
+	Private Shared _DefinitionString As String = ""
+	
+	''' <summary>
+	''' Returns the same definition string on every call, so callers must not rely on getting a
+	''' fresh copy.
+	''' </summary>
+	Public Shared Function GetXMLString() As String
+       ' The field starts empty, so only the first call builds the XML; every later call returns
+       ' the stored string unchanged.
+       if _DefinitionString = ""
+			Dim sb As StringBuilder = New StringBuilder()
+			
+			sb.Append("<XMLDefinition Generator=""Iron Speed Designer"" Version=""12.0"" Type=""GENERIC"">")
+
+			
+			sb.Append("<ColumnDefinition>")
+			
+			' ID is the primary key and an identity, computed and read-only column, so its value
+			' comes from the database and is never supplied on insert.
+			sb.Append("<Column InternalName=""0"" Priority=""1"" ColumnNum=""0"">")
+			
+			sb.Append("<columnName>ID</columnName>")
+			sb.Append("<columnUIName>ID</columnUIName>")
+			sb.Append("<columnType>Number</columnType>")
+			sb.Append("<columnDBType>int</columnDBType>")
+			sb.Append("<columnLengthSet>10.0</columnLengthSet>")
+			sb.Append("<columnDefault></columnDefault>")
+			sb.Append("<columnDBDefault></columnDBDefault>")
+			sb.Append("<columnIndex>Y</columnIndex>")
+			sb.Append("<columnUnique>Y</columnUnique>")
+			sb.Append("<columnFunction></columnFunction>")
+			sb.Append("<columnDBFormat></columnDBFormat>")
+			sb.Append("<columnPK>Y</columnPK>")
+			sb.Append("<columnPermanent>N</columnPermanent>")
+			sb.Append("<columnComputed>Y</columnComputed>")
+			sb.Append("<columnIdentity>Y</columnIdentity>")
+			sb.Append("<columnReadOnly>Y</columnReadOnly>")
+			sb.Append("<columnRequired>N</columnRequired>")
+			sb.Append("<columnNotNull>Y</columnNotNull>")
+			sb.Append("<columnCaseSensitive>N</columnCaseSensitive>")
+			sb.Append("<columnCollation></columnCollation>")
+			sb.Append("<columnFullText>N</columnFullText>")
+			sb.Append("<columnVisibleWidth>%ISD_DEFAULT%</columnVisibleWidth>")
+			sb.Append("<columnTableAliasName></columnTableAliasName>")
+			sb.Append("<applyLabelText>Y</applyLabelText>")
+			sb.Append("<applyDFKA>N</applyDFKA>")
+			sb.Append("<applyInitializeInsertingRecord>N</applyInitializeInsertingRecord>")
+			sb.Append("<applyInitializeReadingRecord>N</applyInitializeReadingRecord>")
+			sb.Append("<applyInitializeUpdatingRecord>N</applyInitializeUpdatingRecord>")
+			sb.Append("<applyValidateInsertingRecord>N</applyValidateInsertingRecord>")
+			sb.Append("<applyValidateUpdatingRecord>N</applyValidateUpdatingRecord>")
+			sb.Append("<applyDefaultValue>N</applyDefaultValue>")
+			sb.Append("<insertingRecordFormula></insertingRecordFormula>")
+			sb.Append("<readingRecordFormula></readingRecordFormula>")
+			sb.Append("<updatingRecordFormula></updatingRecordFormula>")
+			sb.Append("<insertingFormula></insertingFormula>")
+			sb.Append("<updatingFormula></updatingFormula>")
+			sb.Append("</Column>")
+			
+			' InternalName, Priority and ColumnNum run together from 0 to 6 in column order; a new
+			' column should take the next value of each.
+			sb.Append("<Column InternalName=""1"" Priority=""2"" ColumnNum=""1"">")
+			
+			sb.Append("<columnName>ApplicantID</columnName>")
+			sb.Append("<columnUIName>Applicant</columnUIName>")
+			sb.Append("<columnType>Number</columnType>")
+			sb.Append("<columnDBType>int</columnDBType>")
+			sb.Append("<columnLengthSet>10.0</columnLengthSet>")
+			sb.Append("<columnDefault></columnDefault>")
+			sb.Append("<columnDBDefault></columnDBDefault>")
+			sb.Append("<columnIndex>N</columnIndex>")
+			sb.Append("<columnUnique>N</columnUnique>")
+			sb.Append("<columnFunction></columnFunction>")
+			sb.Append("<columnDBFormat></columnDBFormat>")
+			sb.Append("<columnPK>N</columnPK>")
+			sb.Append("<columnPermanent>N</columnPermanent>")
+			sb.Append("<columnComputed>N</columnComputed>")
+			sb.Append("<columnIdentity>N</columnIdentity>")
+			sb.Append("<columnReadOnly>N</columnReadOnly>")
+			sb.Append("<columnRequired>N</columnRequired>")
+			sb.Append("<columnNotNull>N</columnNotNull>")
+			sb.Append("<columnCaseSensitive>N</columnCaseSensitive>")
+			sb.Append("<columnCollation></columnCollation>")
+			sb.Append("<columnFullText>N</columnFullText>")
+			sb.Append("<columnVisibleWidth>%ISD_DEFAULT%</columnVisibleWidth>")
+			sb.Append("<columnTableAliasName></columnTableAliasName>")
+			sb.Append("<applyLabelText>Y</applyLabelText>")
+			' ApplicantID is not required and may be null, so this link alone does not force a
+			' history row to belong to an applicant.
+			sb.Append("<foreignKey>")
+				sb.Append("<columnFKName>ApplicationsEmploymentHistory</columnFKName>")
+				' The type is named in "Type, Assembly" form, so renaming ApplicationsTable, its
+				' namespace or its assembly breaks this link.
+				sb.Append("<columnFKTable>JobApplicationSystem.Business.ApplicationsTable, JobApplicationSystem.Business</columnFKTable>")
+				sb.Append("<columnFKOwner></columnFKOwner>")
+				sb.Append("<columnFKColumn>ID</columnFKColumn>")
+				' The display expression sits inside XML, so its quotes are written as &quot;. It
+				' shows the linked applicant as last name, a comma and space, then first name.
+				sb.Append("<columnFKColumnDisplay>= LastName + &quot;, &quot; + FirstName</columnFKColumnDisplay>")
+				sb.Append("<foreignKeyType>Explicit</foreignKeyType>")
+			sb.Append("</foreignKey>")
+			' Only the foreign key column turns applyDFKA on; every other column leaves it off.
+			sb.Append("<applyDFKA>Y</applyDFKA>")
+			sb.Append("<applyInitializeInsertingRecord>N</applyInitializeInsertingRecord>")
+			sb.Append("<applyInitializeReadingRecord>N</applyInitializeReadingRecord>")
+			sb.Append("<applyInitializeUpdatingRecord>N</applyInitializeUpdatingRecord>")
+			sb.Append("<applyValidateInsertingRecord>N</applyValidateInsertingRecord>")
+			sb.Append("<applyValidateUpdatingRecord>N</applyValidateUpdatingRecord>")
+			sb.Append("<applyDefaultValue>N</applyDefaultValue>")
+			sb.Append("<insertingRecordFormula></insertingRecordFormula>")
+			sb.Append("<readingRecordFormula></readingRecordFormula>")
+			sb.Append("<updatingRecordFormula></updatingRecordFormula>")
+			sb.Append("<insertingFormula></insertingFormula>")
+			sb.Append("<updatingFormula></updatingFormula>")
+			sb.Append("</Column>")
+			
+			sb.Append("<Column InternalName=""2"" Priority=""3"" ColumnNum=""2"">")
+			
+			sb.Append("<columnName>EmployerName</columnName>")
+			sb.Append("<columnUIName>Employer Name</columnUIName>")
+			sb.Append("<columnType>String</columnType>")
+			sb.Append("<columnDBType>nvarchar</columnDBType>")
+			' EmployerName holds up to 40 characters, so longer input will not fit the column.
+			sb.Append("<columnLengthSet>40</columnLengthSet>")
+			sb.Append("<columnDefault></columnDefault>")
+			sb.Append("<columnDBDefault></columnDBDefault>")
+			sb.Append("<columnIndex>N</columnIndex>")
+			sb.Append("<columnUnique>N</columnUnique>")
+			sb.Append("<columnFunction></columnFunction>")
+			sb.Append("<columnDBFormat></columnDBFormat>")
+			sb.Append("<columnPK>N</columnPK>")
+			sb.Append("<columnPermanent>N</columnPermanent>")
+			sb.Append("<columnComputed>N</columnComputed>")
+			sb.Append("<columnIdentity>N</columnIdentity>")
+			sb.Append("<columnReadOnly>N</columnReadOnly>")
+			sb.Append("<columnRequired>N</columnRequired>")
+			sb.Append("<columnNotNull>N</columnNotNull>")
+			' Text columns take case sensitivity from the database, while the number and date
+			' columns set it here.
+			sb.Append("<columnCaseSensitive Source=""Database"">N</columnCaseSensitive>")
+			sb.Append("<columnCollation></columnCollation>")
+			sb.Append("<columnFullText>N</columnFullText>")
+			sb.Append("<columnVisibleWidth>%ISD_DEFAULT%</columnVisibleWidth>")
+			sb.Append("<columnTableAliasName></columnTableAliasName>")
+			sb.Append("<applyLabelText>Y</applyLabelText>")
+			sb.Append("<applyDFKA>N</applyDFKA>")
+			sb.Append("<applyInitializeInsertingRecord>N</applyInitializeInsertingRecord>")
+			sb.Append("<applyInitializeReadingRecord>N</applyInitializeReadingRecord>")
+			sb.Append("<applyInitializeUpdatingRecord>N</applyInitializeUpdatingRecord>")
+			sb.Append("<applyValidateInsertingRecord>N</applyValidateInsertingRecord>")
+			sb.Append("<applyValidateUpdatingRecord>N</applyValidateUpdatingRecord>")
+			sb.Append("<applyDefaultValue>N</applyDefaultValue>")
+			sb.Append("<insertingRecordFormula></insertingRecordFormula>")
+			sb.Append("<readingRecordFormula></readingRecordFormula>")
+			sb.Append("<updatingRecordFormula></updatingRecordFormula>")
+			sb.Append("<insertingFormula></insertingFormula>")
+			sb.Append("<updatingFormula></updatingFormula>")
+			sb.Append("</Column>")
+			
+			sb.Append("<Column InternalName=""3"" Priority=""4"" ColumnNum=""3"">")
+			
+			sb.Append("<columnName>EmployerLocation</columnName>")
+			sb.Append("<columnUIName>Employer Location</columnUIName>")
+			sb.Append("<columnType>String</columnType>")
+			sb.Append("<columnDBType>nvarchar</columnDBType>")
+			' EmployerLocation allows 100 characters, more than the other text columns.
+			sb.Append("<columnLengthSet>100</columnLengthSet>")
+			sb.Append("<columnDefault></columnDefault>")
+			sb.Append("<columnDBDefault></columnDBDefault>")
+			sb.Append("<columnIndex>N</columnIndex>")
+			sb.Append("<columnUnique>N</columnUnique>")
+			sb.Append("<columnFunction></columnFunction>")
+			sb.Append("<columnDBFormat></columnDBFormat>")
+			sb.Append("<columnPK>N</columnPK>")
+			sb.Append("<columnPermanent>N</columnPermanent>")
+			sb.Append("<columnComputed>N</columnComputed>")
+			sb.Append("<columnIdentity>N</columnIdentity>")
+			sb.Append("<columnReadOnly>N</columnReadOnly>")
+			sb.Append("<columnRequired>N</columnRequired>")
+			sb.Append("<columnNotNull>N</columnNotNull>")
+			sb.Append("<columnCaseSensitive Source=""Database"">N</columnCaseSensitive>")
+			sb.Append("<columnCollation></columnCollation>")
+			sb.Append("<columnFullText>N</columnFullText>")
+			sb.Append("<columnVisibleWidth>%ISD_DEFAULT%</columnVisibleWidth>")
+			sb.Append("<columnTableAliasName></columnTableAliasName>")
+			sb.Append("<applyLabelText>Y</applyLabelText>")
+			sb.Append("<applyDFKA>N</applyDFKA>")
+			sb.Append("<applyInitializeInsertingRecord>N</applyInitializeInsertingRecord>")
+			sb.Append("<applyInitializeReadingRecord>N</applyInitializeReadingRecord>")
+			sb.Append("<applyInitializeUpdatingRecord>N</applyInitializeUpdatingRecord>")
+			sb.Append("<applyValidateInsertingRecord>N</applyValidateInsertingRecord>")
+			sb.Append("<applyValidateUpdatingRecord>N</applyValidateUpdatingRecord>")
+			sb.Append("<applyDefaultValue>N</applyDefaultValue>")
+			sb.Append("<insertingRecordFormula></insertingRecordFormula>")
+			sb.Append("<readingRecordFormula></readingRecordFormula>")
+			sb.Append("<updatingRecordFormula></updatingRecordFormula>")
+			sb.Append("<insertingFormula></insertingFormula>")
+			sb.Append("<updatingFormula></updatingFormula>")
+			sb.Append("</Column>")
+			
+			sb.Append("<Column InternalName=""4"" Priority=""5"" ColumnNum=""4"">")
+			
+			sb.Append("<columnName>DateStarted</columnName>")
+			sb.Append("<columnUIName>Date Started</columnUIName>")
+			' DateStarted and DateLeft are both nullable, and nothing in this definition makes
+			' DateLeft fall on or after DateStarted.
+			sb.Append("<columnType>Date</columnType>")
+			sb.Append("<columnDBType>datetime</columnDBType>")
+			sb.Append("<columnLengthSet></columnLengthSet>")
+			sb.Append("<columnDefault></columnDefault>")
+			sb.Append("<columnDBDefault></columnDBDefault>")
+			' DateStarted has an index and DateLeft does not, so queries that filter or sort on
+			' start date can use the index.
+			sb.Append("<columnIndex>Y</columnIndex>")
+			sb.Append("<columnUnique>N</columnUnique>")
+			sb.Append("<columnFunction></columnFunction>")
+			sb.Append("<columnFormat></columnFormat>")
+			sb.Append("<columnDBFormat></columnDBFormat>")
+			sb.Append("<columnPK>N</columnPK>")
+			sb.Append("<columnPermanent>N</columnPermanent>")
+			sb.Append("<columnComputed>N</columnComputed>")
+			sb.Append("<columnIdentity>N</columnIdentity>")
+			sb.Append("<columnReadOnly>N</columnReadOnly>")
+			sb.Append("<columnRequired>N</columnRequired>")
+			sb.Append("<columnNotNull>N</columnNotNull>")
+			sb.Append("<columnCaseSensitive>N</columnCaseSensitive>")
+			sb.Append("<columnCollation></columnCollation>")
+			sb.Append("<columnFullText>N</columnFullText>")
+			sb.Append("<columnVisibleWidth>%ISD_DEFAULT%</columnVisibleWidth>")
+			sb.Append("<columnTableAliasName></columnTableAliasName>")
+			sb.Append("<applyLabelText>Y</applyLabelText>")
+			sb.Append("<applyDFKA>N</applyDFKA>")
+			sb.Append("<applyInitializeInsertingRecord>N</applyInitializeInsertingRecord>")
+			sb.Append("<applyInitializeReadingRecord>N</applyInitializeReadingRecord>")
+			sb.Append("<applyInitializeUpdatingRecord>N</applyInitializeUpdatingRecord>")
+			sb.Append("<applyValidateInsertingRecord>N</applyValidateInsertingRecord>")
+			sb.Append("<applyValidateUpdatingRecord>N</applyValidateUpdatingRecord>")
+			sb.Append("<applyDefaultValue>N</applyDefaultValue>")
+			sb.Append("<insertingRecordFormula></insertingRecordFormula>")
+			sb.Append("<readingRecordFormula></readingRecordFormula>")
+			sb.Append("<updatingRecordFormula></updatingRecordFormula>")
+			sb.Append("<insertingFormula></insertingFormula>")
+			sb.Append("<updatingFormula></updatingFormula>")
+			sb.Append("</Column>")
+			
+			sb.Append("<Column InternalName=""5"" Priority=""6"" ColumnNum=""5"">")
+			
+			sb.Append("<columnName>DateLeft</columnName>")
+			sb.Append("<columnUIName>Date Left</columnUIName>")
+			sb.Append("<columnType>Date</columnType>")
+			sb.Append("<columnDBType>datetime</columnDBType>")
+			sb.Append("<columnLengthSet></columnLengthSet>")
+			sb.Append("<columnDefault></columnDefault>")
+			sb.Append("<columnDBDefault></columnDBDefault>")
+			sb.Append("<columnIndex>N</columnIndex>")
+			sb.Append("<columnUnique>N</columnUnique>")
+			sb.Append("<columnFunction></columnFunction>")
+			sb.Append("<columnFormat></columnFormat>")
+			sb.Append("<columnDBFormat></columnDBFormat>")
+			sb.Append("<columnPK>N</columnPK>")
+			sb.Append("<columnPermanent>N</columnPermanent>")
+			sb.Append("<columnComputed>N</columnComputed>")
+			sb.Append("<columnIdentity>N</columnIdentity>")
+			sb.Append("<columnReadOnly>N</columnReadOnly>")
+			sb.Append("<columnRequired>N</columnRequired>")
+			sb.Append("<columnNotNull>N</columnNotNull>")
+			sb.Append("<columnCaseSensitive>N</columnCaseSensitive>")
+			sb.Append("<columnCollation></columnCollation>")
+			sb.Append("<columnFullText>N</columnFullText>")
+			sb.Append("<columnVisibleWidth>%ISD_DEFAULT%</columnVisibleWidth>")
+			sb.Append("<columnTableAliasName></columnTableAliasName>")
+			sb.Append("<applyLabelText>Y</applyLabelText>")
+			sb.Append("<applyDFKA>N</applyDFKA>")
+			sb.Append("<applyInitializeInsertingRecord>N</applyInitializeInsertingRecord>")
+			sb.Append("<applyInitializeReadingRecord>N</applyInitializeReadingRecord>")
+			sb.Append("<applyInitializeUpdatingRecord>N</applyInitializeUpdatingRecord>")
+			sb.Append("<applyValidateInsertingRecord>N</applyValidateInsertingRecord>")
+			sb.Append("<applyValidateUpdatingRecord>N</applyValidateUpdatingRecord>")
+			sb.Append("<applyDefaultValue>N</applyDefaultValue>")
+			sb.Append("<insertingRecordFormula></insertingRecordFormula>")
+			sb.Append("<readingRecordFormula></readingRecordFormula>")
+			sb.Append("<updatingRecordFormula></updatingRecordFormula>")
+			sb.Append("<insertingFormula></insertingFormula>")
+			sb.Append("<updatingFormula></updatingFormula>")
+			sb.Append("</Column>")
+			
+			sb.Append("<Column InternalName=""6"" Priority=""7"" ColumnNum=""6"">")
+			
+			sb.Append("<columnName>JobTitle</columnName>")
+			sb.Append("<columnUIName>Job Title</columnUIName>")
+			sb.Append("<columnType>String</columnType>")
+			sb.Append("<columnDBType>nvarchar</columnDBType>")
+			' JobTitle holds up to 40 characters, the same as EmployerName.
+			sb.Append("<columnLengthSet>40</columnLengthSet>")
+			sb.Append("<columnDefault></columnDefault>")
+			sb.Append("<columnDBDefault></columnDBDefault>")
+			sb.Append("<columnIndex>N</columnIndex>")
+			sb.Append("<columnUnique>N</columnUnique>")
+			sb.Append("<columnFunction></columnFunction>")
+			sb.Append("<columnDBFormat></columnDBFormat>")
+			sb.Append("<columnPK>N</columnPK>")
+			sb.Append("<columnPermanent>N</columnPermanent>")
+			sb.Append("<columnComputed>N</columnComputed>")
+			sb.Append("<columnIdentity>N</columnIdentity>")
+			sb.Append("<columnReadOnly>N</columnReadOnly>")
+			sb.Append("<columnRequired>N</columnRequired>")
+			sb.Append("<columnNotNull>N</columnNotNull>")
+			sb.Append("<columnCaseSensitive Source=""Database"">N</columnCaseSensitive>")
+			sb.Append("<columnCollation></columnCollation>")
+			sb.Append("<columnFullText>N</columnFullText>")
+			sb.Append("<columnVisibleWidth>%ISD_DEFAULT%</columnVisibleWidth>")
+			sb.Append("<columnTableAliasName></columnTableAliasName>")
+			sb.Append("<applyLabelText>Y</applyLabelText>")
+			sb.Append("<applyDFKA>N</applyDFKA>")
+			sb.Append("<applyInitializeInsertingRecord>N</applyInitializeInsertingRecord>")
+			sb.Append("<applyInitializeReadingRecord>N</applyInitializeReadingRecord>")
+			sb.Append("<applyInitializeUpdatingRecord>N</applyInitializeUpdatingRecord>")
+			sb.Append("<applyValidateInsertingRecord>N</applyValidateInsertingRecord>")
+			sb.Append("<applyValidateUpdatingRecord>N</applyValidateUpdatingRecord>")
+			sb.Append("<applyDefaultValue>N</applyDefaultValue>")
+			sb.Append("<insertingRecordFormula></insertingRecordFormula>")
+			sb.Append("<readingRecordFormula></readingRecordFormula>")
+			sb.Append("<updatingRecordFormula></updatingRecordFormula>")
+			sb.Append("<insertingFormula></insertingFormula>")
+			sb.Append("<updatingFormula></updatingFormula>")
+			sb.Append("</Column>")
+			
+			sb.Append("</ColumnDefinition>")
+			
+			' TableName must match the table in the database, and TableCodeName and FolderName
+			' must match the generated class and folder names.
+			sb.Append("<TableName>EmploymentHistory</TableName>")
+			sb.Append("<Version>1</Version>")
+			sb.Append("<Owner></Owner>")
+			sb.Append("<TableAliasName>EmploymentHistory_</TableAliasName>")
+			' ConnectionName selects the database connection, so every query for this table goes
+			' through it.
+			sb.Append("<ConnectionName>DatabaseJobApplication.sdf</ConnectionName>")
+			' Create, edit, delete and view are all taken from the database and all allowed.
+			sb.Append("<canCreateRecords Source=""Database"">Y</canCreateRecords>")
+			sb.Append("<canEditRecords Source=""Database"">Y</canEditRecords>")
+			sb.Append("<canDeleteRecords Source=""Database"">Y</canDeleteRecords>")
+			sb.Append("<canViewRecords Source=""Database"">Y</canViewRecords>")
+			sb.Append("<AppShortName>JobApplicationSystem</AppShortName>")
+			sb.Append("<TableCodeName>EmploymentHistory</TableCodeName>")
+			sb.Append("<FolderName>EmploymentHistory</FolderName>")
+			sb.Append("<MenuName>Employment History</MenuName>")
+			' The quick selector path is relative to a page one folder deep, so moving either page
+			' breaks the link.
+			sb.Append("<QSPath>../EmploymentHistory/EmploymentHistory-QuickSelector.aspx</QSPath>")
+			sb.Append("<TableStoredProcPrefix></TableStoredProcPrefix>")
+			sb.Append("</XMLDefinition>")
+			' The finished text is stored in the field so the StringBuilder work runs only once.
+			_DefinitionString = sb.ToString
+		end if
+		return _DefinitionString
+	End Function
+End Class
+End Namespace

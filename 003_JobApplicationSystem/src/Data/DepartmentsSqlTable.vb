@@ -1,0 +1,11 @@
+Namespace Data
+
+  ''' <summary>
+  ''' Declares no constructors, so only the parameterless New exists. VB does not inherit the
+  ''' connectionName overload.
+  ''' </summary>
+  Public Class DepartmentsSqlTable
+      Inherits BaseDepartmentsSqlTable
+
+  End Class
+End Namespace

@@ -1,0 +1,16 @@
+Imports System
+
+Namespace Data
+
+''' <summary>
+''' This class adds nothing; all role table access comes from BaseRoleSqlTable.
+''' </summary>
+Public Class RoleSqlTable
+    Inherits BaseRoleSqlTable
+	
+End Class	' RoleSqlTable
+
+Public Class BaseFormulaUtils
+	Inherits BaseFormulaUtilsGEN
+End Class
+End Namespace
