@@ -1,0 +1,54 @@
+#!/bin/bash
+# Builds the site, lays it out under 002_JobApplicationSystemUI/src (assemblies in its bin/),
+# creates the SQLite database when it is absent, and serves it with fastcgi-mono-server4 behind
+# nginx on 127.0.0.1:$PORT (default 8080) until stopped (Ctrl-C or SIGTERM).
+set -e
+cd "$(dirname "$0")"
+ROOT=$PWD
+PORT=${PORT:-8080}
+FCGI_PORT=${FCGI_PORT:-$((PORT + 1000))}
+SITE=$ROOT/002_JobApplicationSystemUI/src
+RUN=$ROOT/.run/$PORT
+[ "$SKIP_BUILD" = 1 ] || dotnet build 002_JobApplicationSystemUI/src/JobApplicationSystemUI.vbproj -nologo -v q >/dev/null
+mkdir -p "$SITE/bin" "$RUN/tmp"
+cp 002_JobApplicationSystemUI/src/bin/Debug/net48/*.dll "$SITE/bin/"
+DB=$SITE/App_Data/JobApplication.db
+if [ ! -f "$DB" ]; then
+  sqlite3 "$DB" < "$SITE/App_Data/schema.sql"
+  sqlite3 "$DB" < "$SITE/App_Data/sample.sql"
+fi
+cat > "$RUN/nginx.conf" <<CONF
+daemon off;
+worker_processes 1;
+pid $RUN/nginx.pid;
+error_log $RUN/nginx-error.log;
+events { worker_connections 256; }
+http {
+  access_log off;
+  client_body_temp_path $RUN/tmp/body;
+  fastcgi_temp_path $RUN/tmp/fastcgi;
+  proxy_temp_path $RUN/tmp/proxy;
+  uwsgi_temp_path $RUN/tmp/uwsgi;
+  scgi_temp_path $RUN/tmp/scgi;
+  include /etc/nginx/mime.types;
+  server {
+    listen 127.0.0.1:$PORT;
+    root $SITE;
+    index "Menu Panels/StartMobile.aspx";
+    location / {
+      fastcgi_pass 127.0.0.1:$FCGI_PORT;
+      include /etc/nginx/fastcgi_params;
+      fastcgi_param PATH_INFO "";
+      fastcgi_param SCRIPT_FILENAME \$document_root\$fastcgi_script_name;
+    }
+  }
+}
+CONF
+export MONO_IOMAP=all
+fastcgi-mono-server4 /applications=/:"$SITE" /socket=tcp:127.0.0.1:$FCGI_PORT > "$RUN/fastcgi.log" 2>&1 &
+FCGI=$!
+nginx -c "$RUN/nginx.conf" &
+NGINX=$!
+trap 'kill $NGINX $FCGI 2>/dev/null; wait' EXIT INT TERM
+echo "Sign in at http://127.0.0.1:$PORT/Security/SignInMobile.aspx"
+wait $NGINX
