@@ -12,10 +12,23 @@ RUN=$ROOT/.run/$PORT
 [ "$SKIP_BUILD" = 1 ] || dotnet build 002_JobApplicationSystemUI/src/JobApplicationSystemUI.vbproj -nologo -v q >/dev/null
 mkdir -p "$SITE/bin" "$RUN/tmp"
 cp 002_JobApplicationSystemUI/src/bin/Debug/net48/*.dll "$SITE/bin/"
-DB=$SITE/App_Data/JobApplication.db
+# DATA_DIR (optional) names another App_Data folder, e.g. a scratch one for the tests: the site is then
+# served from $RUN/site, a view of the site root made of links, whose App_Data is that folder.
+DATA=${DATA_DIR:-$SITE/App_Data}
+DB=$DATA/JobApplication.db
 if [ ! -f "$DB" ]; then
+  mkdir -p "$DATA"
   sqlite3 "$DB" < "$SITE/App_Data/schema.sql"
   sqlite3 "$DB" < "$SITE/App_Data/sample.sql"
+fi
+if [ -n "$DATA_DIR" ]; then
+  rm -rf "$RUN/site"
+  mkdir -p "$RUN/site"
+  for f in "$SITE"/*; do
+    [ "$(basename "$f")" = App_Data ] || ln -s "$f" "$RUN/site/"
+  done
+  ln -s "$(cd "$DATA" && pwd)" "$RUN/site/App_Data"
+  SITE=$RUN/site
 fi
 cat > "$RUN/nginx.conf" <<CONF
 daemon off;
@@ -35,6 +48,11 @@ http {
     listen 127.0.0.1:$PORT;
     root $SITE;
     index "Menu Panels/StartMobile.aspx";
+    # The start page is the default document; it is sent by its address, so that its relative links
+    # and its form's action resolve from its own folder.
+    location = / {
+      return 302 "/Menu%20Panels/StartMobile.aspx";
+    }
     location / {
       fastcgi_pass 127.0.0.1:$FCGI_PORT;
       include /etc/nginx/fastcgi_params;

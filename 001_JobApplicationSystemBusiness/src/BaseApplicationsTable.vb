@@ -37,9 +37,9 @@ Imports BaseClasses.Data
 
            Me.DataAdapter = New JobApplicationSystem.Data.ApplicationsSqlTable()
 		
-           ' The adapter must be a MicrosoftDynamicSQLAdapter or this cast throws
+           ' The adapter must be a DynamicSQLServerAdapter or this cast throws
            ' InvalidCastException. ConnectionName has to be set above before it is copied here.
-           CType(Me.DataAdapter, BaseClasses.Data.SqlProvider.MicrosoftDynamicSQLAdapter).ConnectionName = Me.ConnectionName
+           CType(Me.DataAdapter, BaseClasses.Data.SqlProvider.DynamicSQLServerAdapter).ConnectionName = Me.ConnectionName
 		 
            Me.TableDefinition.AdapterMetaData = Me.DataAdapter.AdapterMetaData
 		
@@ -849,7 +849,7 @@ Imports BaseClasses.Data
                        ' Virtual tables key their elements by UniqueName and other tables by
                        ' InternalName; this must match how the same table type reads the key
                        ' back.
-                       If ApplicationsTable.Instance.TableDefinition.TableType = BaseClasses.Data.TableDefinition.TableTypes.Virtual Then
+                       If ApplicationsTable.Instance.TableDefinition.TableType = BaseClasses.Data.TableDefinition.TableTypes.VirtualTable Then
                            result.AddElement(c.UniqueName, val)
                        Else
                            result.AddElement(c.InternalName, val)

@@ -1125,10 +1125,10 @@ Public Class BaseEducationTable
 					' are ignored.
 					For Each bColumn As BaseClasses.Data.BaseColumn In columns
 						Dim value As String  = CType(values.GetValue(i), String)
-						' Imported tables key their KeyValue elements by UniqueName and all others
+						' Virtual tables key their KeyValue elements by UniqueName and all others
 						' by InternalName. Mixing the two would give a KeyValue the table cannot
 						' match.
-						If EducationTable.Instance.TableDefinition.TableType = BaseClasses.Data.TableDefinition.TableTypes.Imported Then
+						If EducationTable.Instance.TableDefinition.TableType = BaseClasses.Data.TableDefinition.TableTypes.VirtualTable Then
 							aKeyVal.AddElement(bColumn.UniqueName, value)
 						Else
 							aKeyVal.AddElement(bColumn.InternalName, value)

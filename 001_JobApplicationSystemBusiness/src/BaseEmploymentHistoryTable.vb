@@ -851,10 +851,10 @@ End Property
    ' and the array needs at least as many elements as there are key columns.
    For Each col As BaseColumn In cols
             Dim val As String = CType(keyValues.GetValue(pos), String)	     
-            ' XmlView tables name key parts by the column's unique name, and all other tables
+            ' Virtual tables name key parts by the column's unique name, and all other tables
             ' use the internal name. A KeyValue built with the wrong kind of name will not match
             ' the table's key.
-            If EmploymentHistoryTable.Instance.TableDefinition.TableType = TableDefinition.TableTypes.XmlView Then
+            If EmploymentHistoryTable.Instance.TableDefinition.TableType = TableDefinition.TableTypes.VirtualTable Then
               kv.AddElement(col.UniqueName, val)
             Else
               kv.AddElement(col.InternalName, val)
@@ -931,7 +931,7 @@ End If
       Dim tableCodeName As String = key.PrimaryKeyTableDefinition.TableCodeName 
       ' The table object is looked up by the referenced table's code name. When the lookup
       ' yields Nothing, no record is loaded and "" is returned below.
-      Dim keyTable As PrimaryKeyTable = CType(Global.DatabaseObjects.GetTableObject(tableCodeName), PrimaryKeyTable) 
+      Dim keyTable As PrimaryKeyTable = CType(Global.JobApplicationSystem.DatabaseObjects.GetTableObject(tableCodeName), PrimaryKeyTable) 
       Dim keyRecord As BaseRecord = Nothing
       If keyTable IsNot Nothing Then 
         ' Any exception while loading the referenced record is treated as "record not found", so

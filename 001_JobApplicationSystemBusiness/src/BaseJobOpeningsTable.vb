@@ -52,8 +52,8 @@ Public Class BaseJobOpeningsTable
         ApplicationName = "JobApplicationSystem"
         DataAdapter = New JobOpeningsSqlTable
         ' This copies the connection name read above, so it must stay after that assignment. The
-        ' cast throws InvalidCastException if the adapter is not a MicrosoftDynamicSQLAdapter.
-        CType(DataAdapter, SqlProvider.MicrosoftDynamicSQLAdapter).ConnectionName = Me.ConnectionName
+        ' cast throws InvalidCastException if the adapter is not a DynamicSQLServerAdapter.
+        CType(DataAdapter, SqlProvider.DynamicSQLServerAdapter).ConnectionName = Me.ConnectionName
 
         ' This takes metadata from the adapter created above, so it cannot move before that line.
         TableDefinition.AdapterMetaData = DataAdapter.AdapterMetaData
@@ -647,11 +647,11 @@ Public Class BaseJobOpeningsTable
     ''' <summary>
     ''' Shadows hides every inherited member named GetRecord, not only the one with this signature.
     ''' </summary>
-    Public Shared Shadows Function GetRecord(ByVal id As String, ByVal bMutable As Boolean) As JobOpeningsRecord
+    Public Shared Function GetRecord(ByVal id As String, ByVal bMutable As Boolean) As JobOpeningsRecord
         Return CType(JobOpeningsTable.Instance.GetRecordData(id, bMutable), JobOpeningsRecord)
     End Function
 
-    Public Shared Shadows Function GetRecord(ByVal id As KeyValue, ByVal bMutable As Boolean) As JobOpeningsRecord
+    Public Shared Function GetRecord(ByVal id As KeyValue, ByVal bMutable As Boolean) As JobOpeningsRecord
         Return CType(JobOpeningsTable.Instance.GetRecordData(id, bMutable), JobOpeningsRecord)
     End Function
 #End Region
@@ -822,7 +822,7 @@ Public Class BaseJobOpeningsTable
         Dim displayFormula As String = fk.PrimaryKeyDisplayColumns
         If displayFormula.Trim().StartsWith("=") Then
             Dim colName As String = fk.PrimaryKeyTableDefinition.TableCodeName
-            Dim table As PrimaryKeyTable = CType(GetTableObject(colName), PrimaryKeyTable)
+            Dim table As PrimaryKeyTable = CType(DatabaseObjects.GetTableObject(colName), PrimaryKeyTable)
             Dim record As BaseRecord = CType(Nothing, BaseRecord)
             If (Not table Is Nothing) Then
                 Try  'This way of getting primary key may not work for composite primary key, in that case, return Nothing

@@ -52,8 +52,8 @@ Public Class BasePositionsTable
 		Me.ApplicationName = "JobApplicationSystem"
 		Me.DataAdapter = New JobApplicationSystem.Data.PositionsSqlTable()
 		' The cast throws InvalidCastException unless PositionsSqlTable derives from
-		' MicrosoftDynamicSQLAdapter.
-		CType(Me.DataAdapter, SqlProvider.MicrosoftDynamicSQLAdapter).ConnectionName = Me.ConnectionName
+		' DynamicSQLServerAdapter.
+		CType(Me.DataAdapter, SqlProvider.DynamicSQLServerAdapter).ConnectionName = Me.ConnectionName
 		Me.TableDefinition.AdapterMetaData = Me.DataAdapter.AdapterMetaData
 
 		' Code names are set only after InitializeTableDefinition has filled the column list that
@@ -679,11 +679,11 @@ Public Class BasePositionsTable
 	''' bMutable is passed through to GetRecordData. Both key overloads cast the result to
 	''' PositionsRecord.
 	''' </summary>
-	Public Overloads Shared Function GetRecord(ByVal id As String, ByVal bMutable As Boolean) As PositionsRecord
+	Public Shared Function GetRecord(ByVal id As String, ByVal bMutable As Boolean) As PositionsRecord
 		Return CType(PositionsTable.Instance.GetRecordData(id, bMutable),PositionsRecord)
 	End Function
 
-	Public Overloads Shared Function GetRecord(ByVal id As KeyValue, ByVal bMutable As Boolean) As PositionsRecord
+	Public Shared Function GetRecord(ByVal id As KeyValue, ByVal bMutable As Boolean) As PositionsRecord
 		Return CType(PositionsTable.Instance.GetRecordData(id, bMutable),PositionsRecord)
 	End Function	
 
@@ -780,9 +780,9 @@ Public Class BasePositionsTable
 					
 						val = CType(values.GetValue(colIndex), String)
 						
-						' Views are keyed by the column's unique name and tables by its internal
+						' Virtual tables are keyed by the column's unique name and tables by its internal
 						' name, so the KeyValue matches how each kind of table looks up its keys.
-						If PositionsTable.Instance.TableDefinition.TableType = TableDefinition.TableTypes.View Then
+						If PositionsTable.Instance.TableDefinition.TableType = TableDefinition.TableTypes.VirtualTable Then
 							rvKey.AddElement(column.UniqueName, val)
 						Else
 							rvKey.AddElement(column.InternalName, val)

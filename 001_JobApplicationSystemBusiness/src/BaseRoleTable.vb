@@ -25,7 +25,7 @@ Public Class BaseRoleTable
 	''' Field initializers run before the constructor body, so this string is already loaded when
 	''' Initialize is called from New.
 	''' </summary>
-	Private ReadOnly TableDefinitionString As String = JobApplicationSystem.Data.RoleDefinition.GetXMLString()
+	Private ReadOnly TableDefinitionString As String = JobApplicationSystem.Business.RoleDefinition.GetXMLString()
 
 	Protected Sub New()
 		Initialize()

@@ -136,7 +136,7 @@ Public Class BaseUserRoleRecord
 
 	Public Function GetUserId() As String Implements IUserRoleRecord.GetUserId
 		' "UserId"
-		Return CType(Me, IRecord).GetString(CType(Me.TableAccess, IUserTable).UserIdColumn)
+		Return CType(Me, IRecord).GetString(CType(Me.TableAccess, IUserRoleTable).UserIdColumn)
 	End Function
 
 	''' <summary>

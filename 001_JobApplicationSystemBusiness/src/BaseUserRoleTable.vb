@@ -1115,10 +1115,10 @@ If isCompositeKey AndAlso key.GetType().IsArray Then
 
 		For Each column As BaseColumn In columnList
 			Dim valueInArray As String = key_array.GetValue(count)
-			' Data-source tables name key elements by the column's unique name.
+			' Virtual tables name key elements by the column's unique name.
 			' Other tables use the internal name. KeyValue lookups must use the
 			' same naming, or the elements will not match.
-			If UserRoleTable.Instance.TableDefinition.TableType = TableDefinition.TableTypes.DataSourceInterface Then
+			If UserRoleTable.Instance.TableDefinition.TableType = TableDefinition.TableTypes.VirtualTable Then
 				keyVal.AddElement(column.UniqueName, valueInArray)
 			Else
 				keyVal.AddElement(column.InternalName, valueInArray)

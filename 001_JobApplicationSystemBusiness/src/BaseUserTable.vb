@@ -62,7 +62,7 @@ Inherits PrimaryKeyTable
   ''' the number of rows matching the other parameters.</param>
   ''' <returns>A collection of record objects.</returns>
   '''--------------------------------------------------------------------------------
-  Public Function GetRecordList(ByVal userId As String, ByVal filter As BaseFilter, ByVal orderBy As OrderBy, ByVal pageNumber As Integer, ByVal batchSize As Integer, Optional ByRef totalRows As Integer = 0) As ArrayList Implements BaseClasses.IUserTable.GetRecordList
+  Public Overloads Function GetRecordList(ByVal userId As String, ByVal filter As BaseFilter, ByVal orderBy As OrderBy, ByVal pageNumber As Integer, ByVal batchSize As Integer, Optional ByRef totalRows As Integer = 0) As ArrayList Implements BaseClasses.IUserTable.GetRecordList
 
     ' Only Nothing skips the user id filter. An empty string still builds a user id filter,
     ' while Nothing returns all rows that match filter.
@@ -112,7 +112,7 @@ Inherits PrimaryKeyTable
     Return UserRoleTable.Instance
   End Function
 
-  Public Function GetRecordList(ByVal userName As String, ByVal userPassword As String, ByVal filter As BaseFilter, ByVal orderBy As OrderBy, ByVal pageNumber As Integer, ByVal batchSize As Integer, Optional ByRef totalRows As Integer = 0) As ArrayList Implements BaseClasses.IUserIdentityTable.GetRecordList
+  Public Overloads Function GetRecordList(ByVal userName As String, ByVal userPassword As String, ByVal filter As BaseFilter, ByVal orderBy As OrderBy, ByVal pageNumber As Integer, ByVal batchSize As Integer, Optional ByRef totalRows As Integer = 0) As ArrayList Implements BaseClasses.IUserIdentityTable.GetRecordList
     ' The authentication filter is added when at least one of name or password is given. When
     ' both are Nothing, no credential filter is applied, and the call returns every row that
     ' matches filter.
@@ -1096,7 +1096,7 @@ Inherits PrimaryKeyTable
   ''' <param name="id">The id of the record to retrieve.</param>
   ''' <param name="bMutable">Determines if the Records fetched can be modified.</param>
   ''' <returns>A UserRecord object.</returns>
-  Public Shared Shadows Function GetRecord(ByVal id As String, ByVal bMutable As Boolean) As UserRecord
+  Public Shared Function GetRecord(ByVal id As String, ByVal bMutable As Boolean) As UserRecord
           ' Shadows hides every inherited GetRecord by name, so base overloads are not reachable
           ' through this class.
           Return DirectCast(UserTable.Instance.GetRecordData(id, bMutable), UserRecord)
@@ -1109,7 +1109,7 @@ Inherits PrimaryKeyTable
   ''' <param name="id">The RecordIdentifier for the record to retrieve.</param>
   ''' <param name="bMutable">Determines if the Records fetched can be modified.</param>
   ''' <returns>A UserRecord object.</returns>
-  Public Shared Shadows Function GetRecord(ByVal id As KeyValue, ByVal bMutable As Boolean) As UserRecord
+  Public Shared Function GetRecord(ByVal id As KeyValue, ByVal bMutable As Boolean) As UserRecord
     Return DirectCast(UserTable.Instance.GetRecordData(id, bMutable), UserRecord)
   End Function
 
@@ -1199,9 +1199,9 @@ Inherits PrimaryKeyTable
               ' Array elements map to key columns by position. An array shorter than the column
               ' list throws when GetValue runs past its end. Extra elements are ignored.
               Dim colValue As String = CStr(keyValues.GetValue(colsCount))
-              ' Views store key parts under the column UniqueName and tables under InternalName.
+              ' Virtual tables store key parts under the column UniqueName and tables under InternalName.
               ' A KeyValue built the other way will not match the definition.
-              If UserTable.Instance.TableDefinition.TableType = TableDefinition.TableTypes.VIEW Then
+              If UserTable.Instance.TableDefinition.TableType = TableDefinition.TableTypes.VirtualTable Then
                 keyValue.AddElement(col.UniqueName, colValue)
               Else
                 keyValue.AddElement(col.InternalName, colValue)

@@ -635,10 +635,10 @@ Public Class BaseDepartmentsTable
                        ' Extra elements are ignored.
                        For Each col In CType(columns, IEnumerable)
                            Dim sPart As String = CStr(arKey.GetValue(iPart))
-                           ' Keyless tables address key elements by UniqueName; all others use
+                           ' Virtual tables address key elements by UniqueName; all others use
                            ' InternalName. The KeyValue must match whichever form the table
                            ' lookup expects.
-                           If DepartmentsTable.Instance.TableDefinition.TableType = TableDefinition.TableTypes.Keyless Then
+                           If DepartmentsTable.Instance.TableDefinition.TableType = TableDefinition.TableTypes.VirtualTable Then
                                kv.AddElement(col.UniqueName, sPart)
                            Else
                                kv.AddElement(col.InternalName, sPart)

@@ -59,53 +59,53 @@ Partial Public Class Add_UserRole_Mobile
     End Sub
 
     Public Sub LoadData()
-        MyBase.LoadData_Base()
+        LoadData_Base()
     End Sub
 
 
     
     Private Function EvaluateFormula(ByVal formula As String, ByVal dataSourceForEvaluate As BaseClasses.Data.BaseRecord, ByVal format As String, ByVal variables As System.Collections.Generic.IDictionary(Of String, Object), ByVal includeDS As Boolean) As String
-        Return MyBase.EvaluateFormula_Base(formula, dataSourceForEvaluate, format, variables, includeDS)
+        Return EvaluateFormula_Base(formula, dataSourceForEvaluate, format, variables, includeDS)
     End Function
 
 
     Public Sub Page_InitializeEventHandlers(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Init
-        MyBase.Page_InitializeEventHandlers_Base(sender, e)
+        Page_InitializeEventHandlers_Base(sender, e)
     End Sub
 
 
     Protected Overrides Sub SaveControlsToSession()
-        MyBase.SaveControlsToSession_Base()
+        SaveControlsToSession_Base()
     End Sub
 
     Protected Overrides Sub ClearControlsFromSession()
-        MyBase.ClearControlsFromSession_Base()
+        ClearControlsFromSession_Base()
     End Sub
 
     Protected Overrides Sub LoadViewState(ByVal savedState As Object)
-        MyBase.LoadViewState_Base(savedState)
+        LoadViewState_Base(savedState)
     End Sub
 
     Protected Overrides Function SaveViewState() As Object
-        Return MyBase.SaveViewState_Base()
+        Return SaveViewState_Base()
     End Function
 
     Public Sub Page_PreRender(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.PreRender
-        MyBase.Page_PreRender_Base(sender, e)
+        Page_PreRender_Base(sender, e)
     End Sub
 
     Public Overrides Sub SaveData()
-        MyBase.SaveData_Base()
+        SaveData_Base()
     End Sub
 
     Public Overrides Sub SetControl(ByVal control As String)
-        MyBase.SetControl_Base(control)
+        SetControl_Base(control)
     End Sub
 
     Public Sub Page_PreInit(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.PreInit
 
         Try
-            MyBase.PreInit_Base()
+            PreInit_Base()
         Catch ex As Exception
             'Throwing an Exception in this method causes Studio to lose connection with the page.
             'This leads to a "HTTP Request has been blocked." error in the Visual Studio RAD Designer.
@@ -121,7 +121,7 @@ Partial Public Class Add_UserRole_Mobile
         ByVal fieldName As String, ByVal title As String, ByVal closeBtnText As String, ByVal persist As Boolean, ByVal popupWindowHeight As Integer, _
         ByVal popupWindowWidth As Integer, ByVal popupWindowScrollBar As Boolean) As Object()
 
-        Return BaseApplicationPage.GetRecordFieldValue_Base(tableName, recordID, columnName, fieldName, title, closeBtnText, persist, popupWindowHeight, popupWindowWidth, popupWindowScrollBar)
+        Return GetRecordFieldValue_Base(tableName, recordID, columnName, fieldName, title, closeBtnText, persist, popupWindowHeight, popupWindowWidth, popupWindowScrollBar)
     End Function
 
 
@@ -130,7 +130,7 @@ Partial Public Class Add_UserRole_Mobile
             ByVal title As String, ByVal closeBtnText As String, ByVal persist As Boolean, ByVal popupWindowHeight As Integer, _
             ByVal popupWindowWidth As Integer, ByVal popupWindowScrollBar As Boolean) As Object()
 
-        Return BaseApplicationPage.GetImage_Base(tableName, recordID, columnName, title, closeBtnText, persist, popupWindowHeight, popupWindowWidth, popupWindowScrollBar)
+        Return GetImage_Base(tableName, recordID, columnName, title, closeBtnText, persist, popupWindowHeight, popupWindowWidth, popupWindowScrollBar)
     End Function
 
 
@@ -161,15 +161,15 @@ Partial Public Class Add_UserRole_Mobile
     End Sub
 
     Public Sub SaveButton_Click(ByVal sender As Object, ByVal args As System.Web.UI.ImageClickEventArgs)
-        MyBase.SaveButton_Click_Base(sender, args)
+        SaveButton_Click_Base(sender, args)
     End Sub
 
     Public Sub SetUserRoleRecordControl()
-        MyBase.SetUserRoleRecordControl_Base()
+        SetUserRoleRecordControl_Base()
     End Sub
 
     Public Sub SetSaveButton()
-        MyBase.SetSaveButton_Base()
+        SetSaveButton_Base()
     End Sub
 
     Protected Sub Page_InitializeEventHandlers_Base(ByVal sender As Object, ByVal e As System.EventArgs)

@@ -69,6 +69,7 @@ Public Class BaseApplicationMenuControlGEN
 
       ' A null or blank URL yields an empty string, not Nothing.
       If destUrl Is Nothing OrElse destUrl.Trim = "" Then
+        _modifyRedirectUrlInProgress = False
         Return ""
       End If
       ' if no expressions then just stick with it
@@ -101,6 +102,7 @@ Public Class BaseApplicationMenuControlGEN
       allRecordControls = GetAllRecordAndTableControls()
       If allRecordControls.Count = 0 Then
         ' nothing to replace
+        _modifyRedirectUrlInProgress = False
         Return destUrl
       End If
       ' Use a hash table to make look-up faster

@@ -200,28 +200,30 @@ Public Class Edit_JobOpenings_Mobile
 
       Dim strData As String = BaseClasses.Utils.MiscUtils.GetFieldData(tableName, recordID, columnName)
       strData = BaseClasses.Utils.NetUtils.EncodeStringForHtmlDisplay(strData)
-      GetRecordFieldValue_Base = New Object(6) {}
-      GetRecordFieldValue_Base(0) = title
-      GetRecordFieldValue_Base(1) = closeBtnText
-      GetRecordFieldValue_Base(2) = strData
-      GetRecordFieldValue_Base(3) = persist
-      GetRecordFieldValue_Base(4) = popupWindowWidth
-      GetRecordFieldValue_Base(5) = popupWindowHeight
-      GetRecordFieldValue_Base(6) = popupWindowScrollBar
+      Dim returnValue As Object() = New Object(6) {}
+      returnValue(0) = title
+      returnValue(1) = closeBtnText
+      returnValue(2) = strData
+      returnValue(3) = persist
+      returnValue(4) = popupWindowWidth
+      returnValue(5) = popupWindowHeight
+      returnValue(6) = popupWindowScrollBar
+      Return returnValue
     End Function
 
     Public Shared Function GetImage_Base(ByVal tableName As String, ByVal recordID As String, ByVal columnName As String, ByVal title As String, ByVal closeBtnText As String, ByVal persist As Boolean, ByVal popupWindowHeight As Integer, ByVal popupWindowWidth As Integer, ByVal popupWindowScrollBar As Boolean) As Object()
 
       Dim strImage As String = "<IMG alt =""" & HttpUtility.HtmlAttributeEncode(title) & """ src =""../Shared/ExportFieldValue.aspx?Table=" & HttpUtility.HtmlAttributeEncode(HttpUtility.UrlEncode(tableName)) & "&Field=" & HttpUtility.HtmlAttributeEncode(HttpUtility.UrlEncode(columnName)) & "&Record=" & HttpUtility.HtmlAttributeEncode(recordID) & """/>"
 
-      GetImage_Base = New Object(7) {}
-      GetImage_Base(0) = title
-      GetImage_Base(1) = closeBtnText
-      GetImage_Base(2) = strImage
-      GetImage_Base(3) = persist
-      GetImage_Base(4) = popupWindowWidth
-      GetImage_Base(5) = popupWindowHeight
-      GetImage_Base(6) = popupWindowScrollBar
+      Dim returnValue As Object() = New Object(7) {}
+      returnValue(0) = title
+      returnValue(1) = closeBtnText
+      returnValue(2) = strImage
+      returnValue(3) = persist
+      returnValue(4) = popupWindowWidth
+      returnValue(5) = popupWindowHeight
+      returnValue(6) = popupWindowScrollBar
+      Return returnValue
     End Function
 
     Public Sub SetControl_Base(ByVal control As String)

@@ -246,7 +246,7 @@ ByVal title As String, ByVal closeBtnText As String, ByVal persist As Boolean, B
         ''' logged in user.
         ''' 
         Protected Overridable Sub UserStatusInit()
-            Me.UserStatusLbl.Text = ""
+            Me.UserStatusLbl.Text = Me.Page.CurrentSecurity.GetUserStatus()
         End Sub
 		
         ''' Finds the available languages from the resources files and
@@ -529,7 +529,7 @@ ByVal title As String, ByVal closeBtnText As String, ByVal persist As Boolean, B
             End If
             '
             If Not String.IsNullOrEmpty(format) AndAlso (String.IsNullOrEmpty(formula) OrElse formula.IndexOf("Format(") < 0) Then
-                Return BaseClasses.Data.BaseFormulaUtils.Format(v, format)
+                Return JobApplicationSystem.Data.BaseFormulaUtilsGEN.Format(v, format)
             Else
                 Return v.ToString
             End If

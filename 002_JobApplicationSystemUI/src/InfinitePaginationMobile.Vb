@@ -66,7 +66,7 @@ Public Class InfinitePaginationMobile
         Page_PreRender_Base(sender, e)
     End Sub
 
-    Public Function GetCurrentPageSize() As Integer
+    Public Function GetCurrentPageSize() As Integer Implements IInfinitePaginationMobile.GetCurrentPageSize
         Return GetCurrentPageSize_Base()
     End Function
 

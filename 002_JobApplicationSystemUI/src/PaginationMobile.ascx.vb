@@ -237,7 +237,7 @@ Public Class PaginationMobile
     DesignerSerializationVisibility(DesignerSerializationVisibility.Content), _
     Bindable(true) _
     > _
-    Public ReadOnly Property CurrentPage() As global.System.Web.UI.WebControls.Label
+    Public ReadOnly Property CurrentPage() As global.System.Web.UI.WebControls.Label Implements IPaginationMobile.CurrentPage
         Get
             Return CType(MiscUtils.FindControlRecursively(Me, "_CurrentPage"), WebControls.Label) 
         End Get 
@@ -249,7 +249,7 @@ Public Class PaginationMobile
     DesignerSerializationVisibility(DesignerSerializationVisibility.Content), _
     Bindable(true) _
     > _
-    Public ReadOnly Property FirstPage() As global.System.Web.UI.WebControls.ImageButton
+    Public ReadOnly Property FirstPage() As global.System.Web.UI.WebControls.ImageButton Implements IPaginationMobile.FirstPage
         Get
             Return CType(MiscUtils.FindControlRecursively(Me, "_FirstPage"), WebControls.ImageButton) 
         End Get 
@@ -261,7 +261,7 @@ Public Class PaginationMobile
     DesignerSerializationVisibility(DesignerSerializationVisibility.Content), _
     Bindable(true) _
     > _
-    Public ReadOnly Property LastPage() As global.System.Web.UI.WebControls.ImageButton
+    Public ReadOnly Property LastPage() As global.System.Web.UI.WebControls.ImageButton Implements IPaginationMobile.LastPage
         Get
             Return CType(MiscUtils.FindControlRecursively(Me, "_LastPage"), WebControls.ImageButton) 
         End Get 
@@ -273,7 +273,7 @@ Public Class PaginationMobile
     DesignerSerializationVisibility(DesignerSerializationVisibility.Content), _
     Bindable(true) _
     > _
-    Public ReadOnly Property NextPage() As global.System.Web.UI.WebControls.ImageButton
+    Public ReadOnly Property NextPage() As global.System.Web.UI.WebControls.ImageButton Implements IPaginationMobile.NextPage
         Get
             Return CType(MiscUtils.FindControlRecursively(Me, "_NextPage"), WebControls.ImageButton) 
         End Get 
@@ -285,7 +285,7 @@ Public Class PaginationMobile
     DesignerSerializationVisibility(DesignerSerializationVisibility.Content), _
     Bindable(true) _
     > _
-    Public ReadOnly Property PageSizeButton() As global.System.Web.UI.WebControls.LinkButton
+    Public ReadOnly Property PageSizeButton() As global.System.Web.UI.WebControls.LinkButton Implements IPaginationMobile.PageSizeButton
         Get
             Return CType(MiscUtils.FindControlRecursively(Me, "_PageSizeButton"), WebControls.LinkButton) 
         End Get 
@@ -297,7 +297,7 @@ Public Class PaginationMobile
     DesignerSerializationVisibility(DesignerSerializationVisibility.Content), _
     Bindable(true) _
     > _
-    Public ReadOnly Property PreviousPage() As global.System.Web.UI.WebControls.ImageButton
+    Public ReadOnly Property PreviousPage() As global.System.Web.UI.WebControls.ImageButton Implements IPaginationMobile.PreviousPage
         Get
             Return CType(MiscUtils.FindControlRecursively(Me, "_PreviousPage"), WebControls.ImageButton) 
         End Get 

@@ -11,9 +11,6 @@ Imports System.Web
 Imports System.Web.UI
 Imports System.Web.UI.HtmlControls
 Imports System.Web.UI.WebControls
-Imports FormulaControl = JobApplicationSystem.UI.Controls.FormulaControl
-Imports TextBoxControl = JobApplicationSystem.UI.Controls.TextBoxControl
-Imports LabelControl = JobApplicationSystem.UI.Controls.LabelControl
 
 Partial Public Class Show_Applications_Mobile
     Inherits BaseApplicationPage

@@ -11,7 +11,7 @@ Partial Class Show_Positions_Table_Mobile
   '''Auto-generated field.
   '''To modify move field declaration from designer file to code-behind file.
   '''</remarks>
-  Public WithEvents FilterButton As Global.JobApplicationSystem.UI.Controls.ThemeButtonMobile
+  Public WithEvents FilterButton As Global.JobApplicationSystem.UI.ThemeButtonMobile
   
   '''<summary>
   '''MenuButton control.
@@ -20,7 +20,7 @@ Partial Class Show_Positions_Table_Mobile
   '''Auto-generated field.
   '''To modify move field declaration from designer file to code-behind file.
   '''</remarks>
-  Public WithEvents MenuButton As Global.JobApplicationSystem.UI.Controls.ThemeButtonMobile
+  Public WithEvents MenuButton As Global.JobApplicationSystem.UI.ThemeButtonMobile
   
   '''<summary>
   '''NewButton control.
@@ -47,7 +47,7 @@ Partial Class Show_Positions_Table_Mobile
   '''Auto-generated field.
   '''To modify move field declaration from designer file to code-behind file.
   '''</remarks>
-  Public WithEvents Pagination As Global.JobApplicationSystem.UI.Controls.InfinitePaginationMobile
+  Public WithEvents Pagination As Global.JobApplicationSystem.UI.InfinitePaginationMobile
   
   '''<summary>
   '''PositionsTableControl control.
@@ -65,7 +65,7 @@ Partial Class Show_Positions_Table_Mobile
   '''Auto-generated field.
   '''To modify move field declaration from designer file to code-behind file.
   '''</remarks>
-  Public WithEvents SearchButton As Global.JobApplicationSystem.UI.Controls.ThemeButtonMobile
+  Public WithEvents SearchButton As Global.JobApplicationSystem.UI.ThemeButtonMobile
   
   '''<summary>
   '''SearchText control.

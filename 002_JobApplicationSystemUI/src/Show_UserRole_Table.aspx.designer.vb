@@ -13,7 +13,7 @@ Partial Public Class Show_UserRole_Table_Mobile
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Public WithEvents FilterButton As BaseClasses.Web.UI.WebControls.ThemeButtonMobile
+    Public WithEvents FilterButton As Global.JobApplicationSystem.UI.ThemeButtonMobile
 
     '''<summary>
     '''MenuButton control.
@@ -22,7 +22,7 @@ Partial Public Class Show_UserRole_Table_Mobile
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Public WithEvents MenuButton As BaseClasses.Web.UI.WebControls.ThemeButtonMobile
+    Public WithEvents MenuButton As Global.JobApplicationSystem.UI.ThemeButtonMobile
 
     '''<summary>
     '''NewButton control.
@@ -49,7 +49,7 @@ Partial Public Class Show_UserRole_Table_Mobile
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Public WithEvents Pagination As BaseClasses.Web.UI.WebControls.InfinitePaginationMobile
+    Public WithEvents Pagination As Global.JobApplicationSystem.UI.InfinitePaginationMobile
 
     '''<summary>
     '''RoleIDLabel control.

@@ -330,7 +330,7 @@ Public Class SignInMobile
 
         If Not String.IsNullOrEmpty(format) Then
             If String.IsNullOrEmpty(formula) OrElse formula.IndexOf("Format(") < 0 Then
-                Return FormulaUtils.Format(result, format)
+                Return BaseFormulaUtils.Format(result, format)
             End If
         End If
 

@@ -14,7 +14,7 @@ Imports System.Collections.Generic
 ' be overwritten by the code generator.
 
 
-Public Class ThemeButtonMobile
+Partial Public Class ThemeButtonMobile
               Inherits BaseApplicationUserControl
     implements IThemeButtonMobile
 #Region "Variables declaration"

@@ -1172,7 +1172,7 @@ SSNLabel.Text = EvaluateFormula("""Social Security""")
         If startPosition <= quotientValue Then
           formattedSearchResult  = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
         Else
-          formattedSearchResult  = StringUtils.GetSubstringWithWholeWords(resultItem, startPosition - quotientValue, startPosition - quotientValue + columnLength, StringUtils.Direction.Center)
+          formattedSearchResult  = StringUtils.GetSubstringWithWholeWords(resultItem, startPosition - quotientValue, startPosition - quotientValue + columnLength, StringUtils.Direction.Both)
         End If
       End If
 

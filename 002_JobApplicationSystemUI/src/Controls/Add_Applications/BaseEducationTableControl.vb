@@ -590,7 +590,7 @@ Public Class BaseEducationTableControl
                             columnDisplayed = resultItem.Substring(nIndexStartMatchedText)
                         End If
                     Else
-                        columnDisplayed = StringUtils.GetSubstringWithWholeWords(resultItem, nIndexStartMatchedText, nIndexStartMatchedText + columnLength, StringUtils.Direction.Right)
+                        columnDisplayed = StringUtils.GetSubstringWithWholeWords(resultItem, nIndexStartMatchedText, nIndexStartMatchedText + columnLength, StringUtils.Direction.Forward)
                     End If
                 ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring") Then
 
@@ -604,13 +604,13 @@ Public Class BaseEducationTableControl
                         columnDisplayed = resultItem
                     ElseIf ((nIndexStartMatchedText + Len(prefixText) >= Len(resultItem) - 1) OrElse (Len(resultItem) - nIndexStartMatchedText < halfColumnLength)) Then
                         ' The matched text is at the end of the string
-                        columnDisplayed = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Left)
+                        columnDisplayed = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Backward)
                     ElseIf (nIndexStartMatchedText <= halfColumnLength) Then
                         ' The matched text is at the beginning of the string
-                        columnDisplayed = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Right)
+                        columnDisplayed = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
                     Else
                         ' Get half from either side
-                        columnDisplayed = StringUtils.GetSubstringWithWholeWords(resultItem, nIndexStartMatchedText - halfColumnLength, nIndexStartMatchedText - halfColumnLength + columnLength, StringUtils.Direction.Center)
+                        columnDisplayed = StringUtils.GetSubstringWithWholeWords(resultItem, nIndexStartMatchedText - halfColumnLength, nIndexStartMatchedText - halfColumnLength + columnLength, StringUtils.Direction.Both)
                     End If
                     
                 ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
@@ -636,7 +636,7 @@ Public Class BaseEducationTableControl
                     If nIndexStartMatchedText <= columnLength Then
                         columnDisplayed = resultItem.Substring(0, nIndexStartMatchedText)
                     Else
-                        columnDisplayed = StringUtils.GetSubstringWithWholeWords(resultItem, nIndexStartMatchedText - columnLength, nIndexStartMatchedText, StringUtils.Direction.Left)
+                        columnDisplayed = StringUtils.GetSubstringWithWholeWords(resultItem, nIndexStartMatchedText - columnLength, nIndexStartMatchedText, StringUtils.Direction.Backward)
                     End If
                 End If
                 

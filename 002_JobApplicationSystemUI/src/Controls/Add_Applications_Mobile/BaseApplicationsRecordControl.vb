@@ -595,11 +595,11 @@ Me.SetCancelButton()
 			    Dim key As KeyValue = KeyValue.XmlToKey(requestQuery)			
 				
 		            ' A value sent as an XML key and a raw value both filter on ID0 only.
-		            wc.iAND(ApplicationsTable.ID0, BaseFilter.ComparisonOperator.EQUAL_TO, key.GetColumnValueString(ApplicationsTable.ID0))
+		            wc.iAND(ApplicationsTable.ID0, BaseFilter.ComparisonOperator.EqualsTo, key.GetColumnValueString(ApplicationsTable.ID0))
         
             Else
 		      ' These are actual values being directly passed in on the query string
-              wc.iAND(ApplicationsTable.ID0, BaseFilter.ComparisonOperator.EQUAL_TO, requestQuery)
+              wc.iAND(ApplicationsTable.ID0, BaseFilter.ComparisonOperator.EqualsTo, requestQuery)
         
             End If
             
@@ -1324,7 +1324,7 @@ End Sub
 				' selected.
 				Dim whereClause As WhereClause = new WhereClause()
      
-				filter.AddFilter(New ColumnValueFilter(BaseJobOpeningsTable.ID0, selectedValue, BaseFilter.ComparisonOperator.EQUAL_TO, False))
+				filter.AddFilter(New ColumnValueFilter(BaseJobOpeningsTable.ID0, selectedValue, BaseFilter.ComparisonOperator.EqualsTo, False))
 
 				whereClause.AddFilter(filter, CompoundFilter.CompoundingOperators.And_Operator)
 				            

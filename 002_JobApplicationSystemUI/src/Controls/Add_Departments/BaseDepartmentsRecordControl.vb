@@ -432,7 +432,7 @@ Namespace Controls.Add_Departments
             End If
           Else
             
-          searchResult = StringUtils.GetSubstringWithWholeWords(resultItem, pos, (pos + columnLength), StringUtils.Direction.Right)
+          searchResult = StringUtils.GetSubstringWithWholeWords(resultItem, pos, (pos + columnLength), StringUtils.Direction.Forward)
 
           End If
 
@@ -450,13 +450,13 @@ Namespace Controls.Add_Departments
             ' characters instead of being centred.
             If ((((pos + Len(prefixText)) >= (Len(resultItem) - 1)) OrElse ((Len(resultItem) - pos) < midLen))) Then
               
-            searchResult = StringUtils.GetSubstringWithWholeWords(resultItem, ((Len(resultItem) - 1) - columnLength), (Len(resultItem) - 1), StringUtils.Direction.Left)
+            searchResult = StringUtils.GetSubstringWithWholeWords(resultItem, ((Len(resultItem) - 1) - columnLength), (Len(resultItem) - 1), StringUtils.Direction.Backward)
 
             Else
 
               If (pos <= midLen) Then
                 
-            searchResult = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Right)
+            searchResult = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
 
               Else
               
@@ -484,7 +484,7 @@ Namespace Controls.Add_Departments
             searchResult = resultItem.Substring(0, pos)
           Else
             
-            searchResult = StringUtils.GetSubstringWithWholeWords(resultItem, (pos - columnLength), pos, StringUtils.Direction.Left)
+            searchResult = StringUtils.GetSubstringWithWholeWords(resultItem, (pos - columnLength), pos, StringUtils.Direction.Backward)
 
           End If
         End If

@@ -298,7 +298,7 @@ Public Class BaseDepartmentsRecordControl
         End Sub
         
 
-        Public Overridable Shadows Function CreateWhereClause() As WhereClause
+        Public Overridable Function CreateWhereClause() As WhereClause
         
             ' Create a where clause for the filter DepartmentsDefaultView.
             ' This function is called by the LoadData method to help
@@ -342,12 +342,12 @@ Public Class BaseDepartmentsRecordControl
 
                 ' Make sure all primary key values are specified and set in the where clause.
 				
-                wc.iAND(DepartmentsTable.ID0, BaseFilter.ComparisonOperator.EQUALS, pk.GetColumnValueString(DepartmentsTable.ID0))
+                wc.iAND(DepartmentsTable.ID0, BaseFilter.ComparisonOperator.EqualsTo, pk.GetColumnValueString(DepartmentsTable.ID0))
             
             Else
 				' assume that the Id value itself is provided.
 				
-                wc.iAND(DepartmentsTable.ID0, BaseFilter.ComparisonOperator.EQUALS, recordKey)
+                wc.iAND(DepartmentsTable.ID0, BaseFilter.ComparisonOperator.EqualsTo, recordKey)
             
             End If
                 
@@ -434,7 +434,7 @@ Public Class BaseDepartmentsRecordControl
                             displayText = resultItem.Substring(matchIndex)
                         End If
                     Else
-                        displayText = StringUtils.GetSubstringWithWholeWords(resultItem, matchIndex, matchIndex + columnLength, StringUtils.Direction.ltor)
+                        displayText = StringUtils.GetSubstringWithWholeWords(resultItem, matchIndex, matchIndex + columnLength, StringUtils.Direction.Forward)
                     End If
 
                 ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring") Then
@@ -448,11 +448,11 @@ Public Class BaseDepartmentsRecordControl
                         ' characters ending at Len - 1. For example, with a length of 60 and a
                         ' columnLength of 20, the window is 39 to 59.
                         If ((matchIndex + Len(prefixText)) >= (Len(resultItem) - 1)) Or ((Len(resultItem) - matchIndex) < halfColumnLength) Then
-                            displayText = StringUtils.GetSubstringWithWholeWords(resultItem, (Len(resultItem) - 1) - columnLength, Len(resultItem) - 1, StringUtils.Direction.rtol)
+                            displayText = StringUtils.GetSubstringWithWholeWords(resultItem, (Len(resultItem) - 1) - columnLength, Len(resultItem) - 1, StringUtils.Direction.Backward)
                         ElseIf matchIndex <= halfColumnLength Then
-                            displayText = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.ltor)
+                            displayText = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
                         Else
-                            displayText = StringUtils.GetSubstringWithWholeWords(resultItem, (matchIndex - halfColumnLength), (matchIndex - halfColumnLength) + columnLength, StringUtils.Direction.center)
+                            displayText = StringUtils.GetSubstringWithWholeWords(resultItem, (matchIndex - halfColumnLength), (matchIndex - halfColumnLength) + columnLength, StringUtils.Direction.Both)
 
                         End If
                     End If
@@ -473,7 +473,7 @@ Public Class BaseDepartmentsRecordControl
                     If matchIndex <= columnLength Then
                         displayText = resultItem.Substring(0, matchIndex)
                     Else
-                        displayText = StringUtils.GetSubstringWithWholeWords(resultItem, matchIndex - columnLength, matchIndex, StringUtils.Direction.rtol)
+                        displayText = StringUtils.GetSubstringWithWholeWords(resultItem, matchIndex - columnLength, matchIndex, StringUtils.Direction.Backward)
                     End If
 
 

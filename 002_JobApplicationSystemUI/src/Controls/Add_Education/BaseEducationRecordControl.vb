@@ -185,7 +185,7 @@ Public Class BaseEducationRecordControl
                 Dim whereClause As WhereClause = New WhereClause()
                 ' The key is compared with the application's ID0 column, the same column whose
                 ' value becomes the new item's value.
-                parentWhereClause.AddFilter(New ColumnValueFilter(BaseApplicationsTable.ID0, skey, BaseFilter.ComparisonOperator.EQUALS, False))
+                parentWhereClause.AddFilter(New ColumnValueFilter(BaseApplicationsTable.ID0, skey, BaseFilter.ComparisonOperator.EqualsTo, False))
                 whereClause.AddFilter(parentWhereClause, CompoundFilter.CompoundingOperators.And_Operator)
                 Dim options As OrderBy = New OrderBy(False, False)
                 Try
@@ -538,9 +538,9 @@ Public Class BaseEducationRecordControl
             ' Both an XML key and a plain ID value are accepted. Only ID0 is used for the lookup.
             If (KeyValue.IsXmlKey(qs)) Then
                 Dim pkValue As KeyValue = KeyValue.XmlToKey(qs)
-                wc.iAND(BaseEducationTable.ID0, BaseFilter.ComparisonOperator.EQUALS, pkValue.GetColumnValueString(BaseEducationTable.ID0))
+                wc.iAND(BaseEducationTable.ID0, BaseFilter.ComparisonOperator.EqualsTo, pkValue.GetColumnValueString(BaseEducationTable.ID0))
             Else
-                wc.iAND(BaseEducationTable.ID0, BaseFilter.ComparisonOperator.EQUALS, qs)
+                wc.iAND(BaseEducationTable.ID0, BaseFilter.ComparisonOperator.EqualsTo, qs)
             End If
             Return wc
         End Function

@@ -684,7 +684,7 @@ Namespace Controls.Add_Education_Mobile
                         ' from the match onward, within columnLength characters.
                         newDisplayText = (StringUtils.GetSubstringWithWholeWords(resultItem, _
                                                             indexOfSearchText, _
-                                                            indexOfSearchText + columnLength, StringUtils.Direction.Right))
+                                                            indexOfSearchText + columnLength, StringUtils.Direction.Forward))
                     End If
                     'Display text is in the middle of the matched string
                 ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring") Then
@@ -700,10 +700,10 @@ Namespace Controls.Add_Education_Mobile
                         ' it, the window is the last columnLength characters.
                         If indexOfSearchText + Len(prefixText) >= Len(resultItem) - 1 OrElse Len(resultItem) - indexOfSearchText < middleLen Then
                             newDisplayText = (StringUtils.GetSubstringWithWholeWords(resultItem, _
-                            Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Left))
+                            Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Backward))
                         ElseIf indexOfSearchText <= middleLen Then
                             newDisplayText = (StringUtils.GetSubstringWithWholeWords(resultItem, _
-                                        0, columnLength, StringUtils.Direction.Right))
+                                        0, columnLength, StringUtils.Direction.Forward))
                         Else
                             ' Otherwise the window is centred on the match, starting middleLen
                             ' characters before it.
@@ -731,7 +731,7 @@ Namespace Controls.Add_Education_Mobile
                         newDisplayText = resultItem.Substring(0, indexOfSearchText)
                     Else
                         newDisplayText = (StringUtils.GetSubstringWithWholeWords(resultItem, _
-                        indexOfSearchText - columnLength, indexOfSearchText, StringUtils.Direction.Left))
+                        indexOfSearchText - columnLength, indexOfSearchText, StringUtils.Direction.Backward))
                     End If
                 End If
                 'To handle cases where there are two keywords separated by other words

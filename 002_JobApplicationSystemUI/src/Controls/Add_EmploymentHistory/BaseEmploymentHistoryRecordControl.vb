@@ -653,7 +653,7 @@ Public Class BaseEmploymentHistoryRecordControl
                             result = resultItem.Substring(foundAt)
                         End If
                     Else
-                        result = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, foundAt, foundAt + columnLength, BaseClasses.Utils.StringUtils.Direction.Right)
+                        result = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, foundAt, foundAt + columnLength, BaseClasses.Utils.StringUtils.Direction.Forward)
                     End If
                 
                 ElseIf BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring") Then
@@ -673,11 +673,11 @@ Public Class BaseEmploymentHistoryRecordControl
                         ' 30 in a 60-character item, the window is about 20..40.
                         If foundAt + Len(prefixText) >= Len(resultItem) - 1 OrElse Len(resultItem) - foundAt < approxAtMiddle Then
                             
-                            result = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, BaseClasses.Utils.StringUtils.Direction.Left)
+                            result = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, BaseClasses.Utils.StringUtils.Direction.Backward)
                         
                         ElseIf foundAt <= approxAtMiddle Then
                             
-                            result = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, BaseClasses.Utils.StringUtils.Direction.Right)
+                            result = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, BaseClasses.Utils.StringUtils.Direction.Forward)
                         
                         Else
                             
@@ -711,7 +711,7 @@ Public Class BaseEmploymentHistoryRecordControl
                         
                     Else
                         
-                        result = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, foundAt - columnLength, foundAt, BaseClasses.Utils.StringUtils.Direction.Left)
+                        result = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, foundAt - columnLength, foundAt, BaseClasses.Utils.StringUtils.Direction.Backward)
                 
                     End If
 

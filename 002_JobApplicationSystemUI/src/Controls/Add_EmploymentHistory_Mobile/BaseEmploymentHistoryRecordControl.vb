@@ -642,7 +642,7 @@ Public Class BaseEmploymentHistoryRecordControl
                             originalItem = resultItem.Substring(CInt(indexOfPrefix))
                         End If
                     Else
-                        originalItem = StringUtils.GetSubstringWithWholeWords(resultItem, indexOfPrefix, CInt(indexOfPrefix) + columnLength, StringUtils.Direction.Right)
+                        originalItem = StringUtils.GetSubstringWithWholeWords(resultItem, indexOfPrefix, CInt(indexOfPrefix) + columnLength, StringUtils.Direction.Forward)
                     End If
                 
                 ElseIf (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring")) Then
@@ -657,11 +657,11 @@ Public Class BaseEmploymentHistoryRecordControl
                         ' within extraChars of the start shows the first columnLength. Otherwise
                         ' the window starts extraChars before the match.
                         If (CInt(indexOfPrefix + Len(prefixText)) >= Len(resultItem) - 1) OrElse (Len(resultItem) - indexOfPrefix) < extraChars Then
-                            originalItem = StringUtils.GetSubstringWithWholeWords(resultItem, CInt(Len(resultItem) - 1 - columnLength), CInt(Len(resultItem) - 1), StringUtils.Direction.Left)
+                            originalItem = StringUtils.GetSubstringWithWholeWords(resultItem, CInt(Len(resultItem) - 1 - columnLength), CInt(Len(resultItem) - 1), StringUtils.Direction.Backward)
                         ElseIf (indexOfPrefix <= extraChars) Then
-                            originalItem = StringUtils.GetSubstringWithWholeWords(resultItem, 0, CInt(0) + columnLength, StringUtils.Direction.Right)
+                            originalItem = StringUtils.GetSubstringWithWholeWords(resultItem, 0, CInt(0) + columnLength, StringUtils.Direction.Forward)
                         Else
-                            originalItem = StringUtils.GetSubstringWithWholeWords(resultItem, CInt(indexOfPrefix) - extraChars, CInt(indexOfPrefix) - extraChars + columnLength, StringUtils.Direction.Center)
+                            originalItem = StringUtils.GetSubstringWithWholeWords(resultItem, CInt(indexOfPrefix) - extraChars, CInt(indexOfPrefix) - extraChars + columnLength, StringUtils.Direction.Both)
                         End If
                         
                     End If
@@ -684,7 +684,7 @@ Public Class BaseEmploymentHistoryRecordControl
                     If (indexOfPrefix <= columnLength) Then
                         originalItem = resultItem.Substring(0, CInt(indexOfPrefix))
                     Else
-                        originalItem = StringUtils.GetSubstringWithWholeWords(resultItem, CInt(indexOfPrefix) - columnLength, CInt(indexOfPrefix), StringUtils.Direction.Left)
+                        originalItem = StringUtils.GetSubstringWithWholeWords(resultItem, CInt(indexOfPrefix) - columnLength, CInt(indexOfPrefix), StringUtils.Direction.Backward)
                     End If
                  
                 End If

@@ -15,7 +15,7 @@ Imports JobApplicationSystem.UI.Controls.Add_EmploymentHistory_Mobile
 
 Namespace Controls.Add_EmploymentHistory_Mobile
 
-Public Class EmploymentHistoryRecordControl
+Partial Public Class EmploymentHistoryRecordControl
     Inherits BaseEmploymentHistoryRecordControl
 End Class
 End Namespace

@@ -652,9 +652,9 @@ Private _PreviousUIData As New Hashtable
             ' equality filter on ID0.
             If Global.BaseClasses.Data.KeyValue.IsXmlKey(encryptedParams) Then
                 Dim encryptedKey As KeyValue = Global.BaseClasses.Data.KeyValue.XmlToKey(encryptedParams)
-                wc.iAND(Business.JobOpeningsTable.ID0, BaseFilter.ComparisonOperator.EQUALS, encryptedKey.GetColumnValueString(Business.JobOpeningsTable.ID0))
+                wc.iAND(Business.JobOpeningsTable.ID0, BaseFilter.ComparisonOperator.EqualsTo, encryptedKey.GetColumnValueString(Business.JobOpeningsTable.ID0))
             Else
-                wc.iAND(Business.JobOpeningsTable.ID0, BaseFilter.ComparisonOperator.EQUALS, encryptedParams)
+                wc.iAND(Business.JobOpeningsTable.ID0, BaseFilter.ComparisonOperator.EqualsTo, encryptedParams)
             End If
 
             Return wc
@@ -754,7 +754,7 @@ Private _PreviousUIData As New Hashtable
                             suggestion = resultItem.Substring(indexOfprefixText)
                         End If
                     Else
-                        suggestion = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, indexOfprefixText, indexOfprefixText + columnLength, BaseClasses.Utils.StringUtils.Direction.Right)
+                        suggestion = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, indexOfprefixText, indexOfprefixText + columnLength, BaseClasses.Utils.StringUtils.Direction.Forward)
                     End If
                     ' suggestion should display the value whose whole word starts with prefixtext
                 ElseIf BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring") Then
@@ -771,12 +771,12 @@ Private _PreviousUIData As New Hashtable
                     ElseIf indexOfprefixText + Len(prefixText) < Len(resultItem) - 1 AndAlso (Len(resultItem) - indexOfprefixText) >= centerOfSearchTextLength Then
                         ' it compares the indexOfprefixText position with the length of resultItem and columnlength
                         If indexOfprefixText <= centerOfSearchTextLength Then
-                            suggestion = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, BaseClasses.Utils.StringUtils.Direction.Right)
+                            suggestion = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, BaseClasses.Utils.StringUtils.Direction.Forward)
                         Else
-                            suggestion = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, indexOfprefixText - centerOfSearchTextLength, indexOfprefixText - centerOfSearchTextLength + columnLength, BaseClasses.Utils.StringUtils.Direction.Center)
+                            suggestion = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, indexOfprefixText - centerOfSearchTextLength, indexOfprefixText - centerOfSearchTextLength + columnLength, BaseClasses.Utils.StringUtils.Direction.Both)
                         End If
                     Else
-                        suggestion = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, BaseClasses.Utils.StringUtils.Direction.Left)
+                        suggestion = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, BaseClasses.Utils.StringUtils.Direction.Backward)
                     End If
 
                     ' suggestion should display the value which ends with prefixtext
@@ -802,7 +802,7 @@ Private _PreviousUIData As New Hashtable
                     If indexOfprefixText <= columnLength Then
                         suggestion = resultItem.Substring(0, indexOfprefixText)
                     Else
-                        suggestion = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, indexOfprefixText - columnLength, indexOfprefixText, BaseClasses.Utils.StringUtils.Direction.Left)
+                        suggestion = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, indexOfprefixText - columnLength, indexOfprefixText, BaseClasses.Utils.StringUtils.Direction.Backward)
                     End If
                 End If
                 ' The trimming above can cut the match away. In that case nothing is added and the

@@ -96,7 +96,7 @@ Public Class BaseApplicationsTableControl
                 End If
 
                 ' The search-box placeholder text is treated as no value.
-                If StringUtils.InvariantEquals(OrderSortValue, "Search for", True) Or StringUtils.InvariantEquals(OrderSortValue, Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True) Then
+                If StringUtils.InvariantEquals(OrderSortValue, "Search for", True) Or StringUtils.InvariantEquals(OrderSortValue, BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True) Then
                     OrderSortValue = ""
                 End If
 
@@ -712,7 +712,7 @@ Public Class BaseApplicationsTableControl
                             formattedString = resultItem.Substring(iIndex)
                         End If
                     Else
-                        formattedString = StringUtils.GetSubstringWithWholeWords(resultItem, iIndex, iIndex + columnLength, StringUtils.Direction.FromBeginning)
+                        formattedString = StringUtils.GetSubstringWithWholeWords(resultItem, iIndex, iIndex + columnLength, StringUtils.Direction.Forward)
                     End If
                 
                 ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring") Then
@@ -725,11 +725,11 @@ Public Class BaseApplicationsTableControl
                     If Len(resultItem) <= columnLength Then
                         formattedString = resultItem
                     ElseIf iIndex + Len(prefixText) >= Len(resultItem) - 1 OrElse Len(resultItem) - iIndex < prefixWordLenHalved Then
-                        formattedString = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.FromEnd)
+                        formattedString = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Backward)
                     ElseIf iIndex <= prefixWordLenHalved Then
-                        formattedString = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.FromBeginning)
+                        formattedString = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
                     Else
-                        formattedString = StringUtils.GetSubstringWithWholeWords(resultItem, iIndex - prefixWordLenHalved, iIndex - prefixWordLenHalved + columnLength, StringUtils.Direction.FromMiddle)
+                        formattedString = StringUtils.GetSubstringWithWholeWords(resultItem, iIndex - prefixWordLenHalved, iIndex - prefixWordLenHalved + columnLength, StringUtils.Direction.Both)
                     End If
 
                 ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
@@ -750,7 +750,7 @@ Public Class BaseApplicationsTableControl
                     If iIndex <= columnLength Then
                         formattedString = resultItem.Substring(0, iIndex)
                     Else
-                        formattedString = StringUtils.GetSubstringWithWholeWords(resultItem, iIndex - columnLength, iIndex, StringUtils.Direction.FromEnd)
+                        formattedString = StringUtils.GetSubstringWithWholeWords(resultItem, iIndex - columnLength, iIndex, StringUtils.Direction.Backward)
                     End If
                 End If
 

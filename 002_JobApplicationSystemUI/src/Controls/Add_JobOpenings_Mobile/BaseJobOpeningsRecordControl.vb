@@ -413,9 +413,9 @@ End Sub
               If KeyValue.IsXmlKey(qs) Then
                     Dim pkValue As KeyValue = KeyValue.XmlToKey(qs)
                     
-                    wc.iAND(JobOpeningsTable.ID0, BaseFilter.ComparisonOperator.EQUAL_TO, pkValue.GetColumnValueString(JobOpeningsTable.ID0))
+                    wc.iAND(JobOpeningsTable.ID0, BaseFilter.ComparisonOperator.EqualsTo, pkValue.GetColumnValueString(JobOpeningsTable.ID0))
               Else
-                    wc.iAND(JobOpeningsTable.ID0, BaseFilter.ComparisonOperator.EQUAL_TO, qs)
+                    wc.iAND(JobOpeningsTable.ID0, BaseFilter.ComparisonOperator.EqualsTo, qs)
               End If
               
               Return wc
@@ -498,7 +498,7 @@ End Sub
 			                sTempResults = resultItem.Substring(Index)
 		                End If
 	                 Else
-		                sTempResults = StringUtils.GetSubstringWithWholeWords(resultItem, Index, Index + columnLength, StringUtils.Direction.Right)
+		                sTempResults = StringUtils.GetSubstringWithWholeWords(resultItem, Index, Index + columnLength, StringUtils.Direction.Forward)
 	                 End If
                
               ElseIf (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring")) 
@@ -512,11 +512,11 @@ End Sub
 	                 If Len(resultItem) <= columnLength Then
 		                sTempResults = resultItem
 	                 ElseIf (Index + Len(prefixText) >= Len(resultItem) - 1) OrElse (Len(resultItem) - Index < iSubStringLength) Then
-		                sTempResults = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Left)		
+		                sTempResults = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Backward)		
 	                 ElseIf Index <= iSubStringLength Then
-		                sTempResults = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Right)
+		                sTempResults = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
 	                 Else
-		                sTempResults = StringUtils.GetSubstringWithWholeWords(resultItem, Index - iSubStringLength, Index - iSubStringLength + columnLength, StringUtils.Direction.Middle)
+		                sTempResults = StringUtils.GetSubstringWithWholeWords(resultItem, Index - iSubStringLength, Index - iSubStringLength + columnLength, StringUtils.Direction.Both)
 	                 End If    
               ElseIf (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring"))
                       ' In "atendofmatchedstring" mode the window ends at the first whitespace
@@ -541,7 +541,7 @@ End Sub
 		                  If Index <= columnLength Then
 			                    sTempResults = resultItem.Substring(0, Index)
 		                  Else
-			                    sTempResults = StringUtils.GetSubstringWithWholeWords(resultItem, Index - columnLength, Index, StringUtils.Direction.Left)
+			                    sTempResults = StringUtils.GetSubstringWithWholeWords(resultItem, Index - columnLength, Index, StringUtils.Direction.Backward)
 		                  End If    
                     
               End If
@@ -819,7 +819,7 @@ End Sub
 				Dim additionalFilters As CompoundFilter = New CompoundFilter(CompoundFilter.CompoundingOperators.And_Operator, Nothing)
           	   	Dim selectedWhereClause As WhereClause = New WhereClause()
               
-              additionalFilters.AddFilter(New ColumnValueFilter(BaseDepartmentsTable.ID0, selectedValue, BaseFilter.ComparisonOperator.EQUAL_TO, False))
+              additionalFilters.AddFilter(New ColumnValueFilter(BaseDepartmentsTable.ID0, selectedValue, BaseFilter.ComparisonOperator.EqualsTo, False))
           
               selectedWhereClause.AddFilter(additionalFilters, CompoundFilter.CompoundingOperators.And_Operator)
 	    	   	Dim selectedRecords As DepartmentsRecord()
@@ -950,7 +950,7 @@ End Sub
 				Dim additionalFilters As CompoundFilter = New CompoundFilter(CompoundFilter.CompoundingOperators.And_Operator, Nothing)
           	   	Dim selectedWhereClause As WhereClause = New WhereClause()
               
-              additionalFilters.AddFilter(New ColumnValueFilter(BasePositionsTable.ID0, selectedValue, BaseFilter.ComparisonOperator.EQUAL_TO, False))
+              additionalFilters.AddFilter(New ColumnValueFilter(BasePositionsTable.ID0, selectedValue, BaseFilter.ComparisonOperator.EqualsTo, False))
           
               selectedWhereClause.AddFilter(additionalFilters, CompoundFilter.CompoundingOperators.And_Operator)
 	    	   	Dim selectedRecords As PositionsRecord()

@@ -45,7 +45,7 @@ Public Class BaseJobOpeningsTableControl
                 
                 ' A stored search prompt, in literal or localized form, counts as no value and is
                 ' never offered as a sort option.
-                If (StringUtils.InvariantEquals(sortSearchStr, "Search for", True) Or StringUtils.InvariantEquals(sortSearchStr, Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True)) Then
+                If (StringUtils.InvariantEquals(sortSearchStr, "Search for", True) Or StringUtils.InvariantEquals(sortSearchStr, BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True)) Then
                     sortSearchStr = ""
                 End If
                 If sortSearchStr <> "" Then
@@ -663,7 +663,7 @@ Public Class BaseJobOpeningsTableControl
                         ElseIf ((MatchIndex) <= DisplayCharactersLength) Then
                             result = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward) ' from the start
                         Else
-                            result = StringUtils.GetSubstringWithWholeWords(resultItem, (MatchIndex - DisplayCharactersLength), (MatchIndex - DisplayCharactersLength) + columnLength, StringUtils.Direction.Middle) ' some in the middle
+                            result = StringUtils.GetSubstringWithWholeWords(resultItem, (MatchIndex - DisplayCharactersLength), (MatchIndex - DisplayCharactersLength) + columnLength, StringUtils.Direction.Both) ' some in the middle
                         End If
 
 

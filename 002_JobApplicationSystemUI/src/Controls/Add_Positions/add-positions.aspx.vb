@@ -481,7 +481,7 @@ Public Class BasePositionsRecordControl
                      Else                  
                     'There is more string than size of the AutoTypeAheadReturnColumn
                     'Show part of string available within size of the AutoTypeAheadReturnColumn   
-                          returnString = StringUtils.GetSubstringWithWholeWords(resultItem, foundIndex, foundIndex + columnLength, Utils.StringUtils.Direction.Right)
+                          returnString = StringUtils.GetSubstringWithWholeWords(resultItem, foundIndex, foundIndex + columnLength, Utils.StringUtils.Direction.Forward)
                           
                     End If
                 
@@ -497,12 +497,12 @@ Public Class BasePositionsRecordControl
                   ElseIf foundIndex + Len(prefixText) >= Len(resultItem) - 1 OrElse Len(resultItem) - foundIndex < leftOfResultItem Then
                     ' This takes a window aligned to the right edge, ending at the last character.
                     ' It is used when the match sits too near the end to be centred.
-                    returnString = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, Utils.StringUtils.Direction.Left)
+                    returnString = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, Utils.StringUtils.Direction.Backward)
                   ' if match is too close to the beginning of resultItem then return leftmost number of characters
                   Else If foundIndex <= leftOfResultItem Then
-                    returnString = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, Utils.StringUtils.Direction.Right)
+                    returnString = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, Utils.StringUtils.Direction.Forward)
                   Else
-                    returnString = StringUtils.GetSubstringWithWholeWords(resultItem, foundIndex - leftOfResultItem, foundIndex - leftOfResultItem + columnLength, Utils.StringUtils.Direction.Middle)
+                    returnString = StringUtils.GetSubstringWithWholeWords(resultItem, foundIndex - leftOfResultItem, foundIndex - leftOfResultItem + columnLength, Utils.StringUtils.Direction.Both)
                   End If
                   
                 ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
@@ -526,7 +526,7 @@ Public Class BasePositionsRecordControl
                    Else
                       'There is more string than size of the AutoTypeAheadReturnColumn
                       'Show part of string available within size of the AutoTypeAheadReturnColumn
-                      returnString = StringUtils.GetSubstringWithWholeWords(resultItem, foundIndex - columnLength, foundIndex, Utils.StringUtils.Direction.Left)
+                      returnString = StringUtils.GetSubstringWithWholeWords(resultItem, foundIndex - columnLength, foundIndex, Utils.StringUtils.Direction.Backward)
                    End If
                 End If
 

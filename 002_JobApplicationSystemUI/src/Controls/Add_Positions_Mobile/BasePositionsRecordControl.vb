@@ -461,7 +461,7 @@ Public Class BasePositionsRecordControl
                         matchedString = resultItem.Substring(foundItemPos)
                     End If
                 Else
-                    matchedString = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, foundItemPos, foundItemPos + columnLength, BaseClasses.Utils.StringUtils.Direction.Right)
+                    matchedString = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, foundItemPos, foundItemPos + columnLength, BaseClasses.Utils.StringUtils.Direction.Forward)
                 End If
             ElseIf BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring") Then
                 ' VB rounds the Double from "/" to the nearest even integer, so columnLength 25
@@ -473,13 +473,13 @@ Public Class BasePositionsRecordControl
                     matchedString = resultItem
                 ElseIf foundItemPos + Len(prefixText) >= Len(resultItem) - 1 OrElse Len(resultItem) - foundItemPos < displayInMiddleLength Then
                     ' If the string is already at the end then the whole string cannot be displayed in the middle and hence display the last columnLength part of string only.
-                    matchedString = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, BaseClasses.Utils.StringUtils.Direction.Left)
+                    matchedString = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, BaseClasses.Utils.StringUtils.Direction.Backward)
                 ElseIf foundItemPos <= displayInMiddleLength Then
                     ' If the foundItemPos is near the begining then display the columnLength part from begining
-                    matchedString = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, BaseClasses.Utils.StringUtils.Direction.Right)
+                    matchedString = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, BaseClasses.Utils.StringUtils.Direction.Forward)
                 Else
                     ' If the foundItemPos is near middle then first try finding if the String can be displayed in the middle
-                    matchedString = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, foundItemPos - displayInMiddleLength, foundItemPos - displayInMiddleLength + columnLength, BaseClasses.Utils.StringUtils.Direction.Middle)
+                    matchedString = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, foundItemPos - displayInMiddleLength, foundItemPos - displayInMiddleLength + columnLength, BaseClasses.Utils.StringUtils.Direction.Both)
                 End If
             ElseIf BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                 Dim wordEnd As New System.Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
@@ -500,7 +500,7 @@ Public Class BasePositionsRecordControl
                     ' If the found position is less than column width then starting from begining, up to found position display the resultItem
                     matchedString = resultItem.Substring(0, foundItemPos)
                 Else
-                    matchedString = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, foundItemPos - columnLength, foundItemPos, BaseClasses.Utils.StringUtils.Direction.Left)
+                    matchedString = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, foundItemPos - columnLength, foundItemPos, BaseClasses.Utils.StringUtils.Direction.Backward)
                 End If
             End If
             ' if the prefixText is not found till endOfString, continue

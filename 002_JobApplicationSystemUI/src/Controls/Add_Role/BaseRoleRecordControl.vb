@@ -398,7 +398,7 @@ Public Class BaseRoleRecordControl
                 Else
                     ' Centre the match in the window. Example: index 30, columnLength 20 gives the
                     ' range 20 to 40.
-                    actualResultItem = StringUtils.GetSubstringWithWholeWords(resultItem, index - startIndex, index - startIndex + columnLength, StringUtils.Direction.BOTH_DIRECTIONS)
+                    actualResultItem = StringUtils.GetSubstringWithWholeWords(resultItem, index - startIndex, index - startIndex + columnLength, StringUtils.Direction.Both)
                 End If
 
             ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then

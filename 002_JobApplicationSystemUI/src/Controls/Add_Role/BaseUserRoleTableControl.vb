@@ -724,7 +724,7 @@ Public Class BaseUserRoleTableControl
                     '   completing a word
                     '   If the length value is not completing just a space of a complete word backward it will complete that 
                     '   word and return the result text
-                    resultValue = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, index, index + columnLength, BaseClasses.Utils.StringUtils.Direction.LeftToRight)
+                    resultValue = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, index, index + columnLength, BaseClasses.Utils.StringUtils.Direction.Forward)
                 End If
             ElseIf BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring") Then
                 '   The length value will be divided by 2 - this will fetch the resulttext in the middle starting from 
@@ -743,18 +743,18 @@ Public Class BaseUserRoleTableControl
                 If Len(resultItem) <= columnLength Then
                     resultValue = resultItem
                 ElseIf (index + Len(prefixText) >= Len(resultItem) - 1 OrElse Len(resultItem) - index < half) Then
-                    resultValue = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, BaseClasses.Utils.StringUtils.Direction.RightToLeft)
+                    resultValue = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, BaseClasses.Utils.StringUtils.Direction.Backward)
                     'if the difference value between 
                     'if the length of the entered resulttext to the (3 Votes) is greater than the column length or the (3 Votes)
                     ' till the end of the resulttext is less than the middle value calculated using the column length
                     ' then the last index of the result text will be reached from the (3 Votes)
                     ' substract half from (1 Votes)
                 ElseIf (index <= half) Then
-                    resultValue = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, BaseClasses.Utils.StringUtils.Direction.LeftToRight)
+                    resultValue = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, BaseClasses.Utils.StringUtils.Direction.Forward)
                     'if the index 0 is less than the half value then the columnLenth of values from index 0 will 
                     'be obtained
                 Else
-                    resultValue = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, index - half, index - half + columnLength, BaseClasses.Utils.StringUtils.Direction.NoSpace)
+                    resultValue = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, index - half, index - half + columnLength, BaseClasses.Utils.StringUtils.Direction.Both)
                     'else the length value before and after the index value is added and will be returned with 
                     ' the (3 Votes) subtracted from the obtained value
                 End If
@@ -784,7 +784,7 @@ Public Class BaseUserRoleTableControl
                     '   if the index is lesser than the literal length value the index will be used as start value and 0 
                     '   literal is the index when found below and Len(prefixText) is the length value 
                 Else
-                    resultValue = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, index - columnLength, index, BaseClasses.Utils.StringUtils.Direction.RightToLeft)
+                    resultValue = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, index - columnLength, index, BaseClasses.Utils.StringUtils.Direction.Backward)
                     ' else the index - length-value will be used as start value and the length value will be used as the length
                     ' value for the function .Substring
                 End If

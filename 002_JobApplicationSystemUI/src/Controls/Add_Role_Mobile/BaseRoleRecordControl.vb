@@ -463,7 +463,7 @@ Public Class BaseRoleRecordControl
                     ' Centres a columnLength window on the match. With a 50-character item, a
                     ' match at 25 and a columnLength of 20, the window runs from 15 to 35 and is
                     ' widened or narrowed to whole words.
-                    beginningOfAddress = StringUtils.GetSubstringWithWholeWords(resultItem, indexMatchedString - indexColumnLength, indexMatchedString - indexColumnLength + columnLength, StringUtils.Direction.Center)
+                    beginningOfAddress = StringUtils.GetSubstringWithWholeWords(resultItem, indexMatchedString - indexColumnLength, indexMatchedString - indexColumnLength + columnLength, StringUtils.Direction.Both)
                 End If
             ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then ' indicates, atendofmatchedstring
                 Dim End1 As Regex = New Regex("\s", RegexOptions.IgnoreCase) 'white character

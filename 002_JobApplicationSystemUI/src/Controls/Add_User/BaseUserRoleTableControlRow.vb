@@ -245,7 +245,7 @@ Public Class BaseUserRoleTableControlRow
                 Dim joinFilter As BaseClasses.Data.CompoundFilter = New BaseClasses.Data.CompoundFilter()
                 Dim wc As WhereClause = New WhereClause()
                       
-                joinFilter.AddFilter(New ColumnValueFilter(RoleTable.RoleID, value, BaseFilter.ComparisonOperator.EQUAL_TO, False))
+                joinFilter.AddFilter(New ColumnValueFilter(RoleTable.RoleID, value, BaseFilter.ComparisonOperator.EqualsTo, False))
                 wc.AddFilter(joinFilter, CompoundFilter.CompoundingOperators.And_Operator)
                 Dim rec() As RoleRecord
            

@@ -486,7 +486,7 @@ Namespace Controls.Add_UserRole
           Else
             'End of string is more than columnLength so need to save on space, use word boundary on end of string so that partial words are not displayed.
             'Truncation is at end of string, so search backwards from string end until space or end of string occurs.
-            DisplayString = StringUtils.GetSubstringWithWholeWords(resultItem, wordStartPosition, wordStartPosition + columnLength, StringUtils.Direction.Right)
+            DisplayString = StringUtils.GetSubstringWithWholeWords(resultItem, wordStartPosition, wordStartPosition + columnLength, StringUtils.Direction.Forward)
           End If
         ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring") Then
           'Display Text should be in the middle of long text.
@@ -494,13 +494,13 @@ Namespace Controls.Add_UserRole
           If Len(resultItem) <= columnLength Then
             DisplayString = resultItem
           ElseIf (wordStartPosition + Len(prefixText)) >= Len(resultItem) - 1 OrElse Len(resultItem) - wordStartPosition < remainder Then
-            DisplayString = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Left)
+            DisplayString = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Backward)
           ElseIf wordStartPosition <= remainder Then
-            DisplayString = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Right)
+            DisplayString = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
           Else
             ' Otherwise centre the match. With match at 40, remainder 12 and columnLength 25, the
             ' window is 28 to 53.
-            DisplayString = StringUtils.GetSubstringWithWholeWords(resultItem, wordStartPosition - remainder, wordStartPosition - remainder + columnLength, StringUtils.Direction.Middle)
+            DisplayString = StringUtils.GetSubstringWithWholeWords(resultItem, wordStartPosition - remainder, wordStartPosition - remainder + columnLength, StringUtils.Direction.Both)
           End If
         ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
           'End Of matched String or ending with DisplayString.
@@ -521,7 +521,7 @@ Namespace Controls.Add_UserRole
           If wordStartPosition <= columnLength Then
             DisplayString = resultItem.Substring(0, wordStartPosition)
           Else
-            DisplayString = StringUtils.GetSubstringWithWholeWords(resultItem, wordStartPosition - columnLength, wordStartPosition, StringUtils.Direction.Left)
+            DisplayString = StringUtils.GetSubstringWithWholeWords(resultItem, wordStartPosition - columnLength, wordStartPosition, StringUtils.Direction.Backward)
           End If
         End If
 

@@ -783,7 +783,7 @@ Public Class BaseSelectorTableControl
                         text = resultItem.Substring(foundPrefixIndex)
                     End If
                 Else
-                    text = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, foundPrefixIndex, foundPrefixIndex + columnLength, BaseClasses.Utils.StringUtils.Direction.Right)
+                    text = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, foundPrefixIndex, foundPrefixIndex + columnLength, BaseClasses.Utils.StringUtils.Direction.Forward)
                 End If
             ElseIf BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring") Then
                 ' Assigning the division to an Integer rounds it, so a columnLength of 20 gives
@@ -792,9 +792,9 @@ Public Class BaseSelectorTableControl
                 If Len(resultItem) <= columnLength Then
                     text = resultItem
                 ElseIf (foundPrefixIndex + Len(prefixText)) >= (Len(resultItem) - 1) OrElse (Len(resultItem) - foundPrefixIndex) < difference Then
-                    text = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, BaseClasses.Utils.StringUtils.Direction.Left)
+                    text = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, BaseClasses.Utils.StringUtils.Direction.Backward)
                 ElseIf foundPrefixIndex <= difference Then
-                    text = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, BaseClasses.Utils.StringUtils.Direction.Right)
+                    text = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, BaseClasses.Utils.StringUtils.Direction.Forward)
                 Else
                     ' Otherwise the window is centred on the match. For example, a match at 50
                     ' with columnLength 20 shows characters 40 to 60.
@@ -815,7 +815,7 @@ Public Class BaseSelectorTableControl
                 If foundPrefixIndex <= columnLength Then
                     text = resultItem.Substring(0, foundPrefixIndex)
                 Else
-                    text = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, foundPrefixIndex - columnLength, foundPrefixIndex, BaseClasses.Utils.StringUtils.Direction.Left)
+                    text = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, foundPrefixIndex - columnLength, foundPrefixIndex, BaseClasses.Utils.StringUtils.Direction.Backward)
                 End If
             End If
             ' The trimmed snippet must still contain the prefix. If it does not, the item is

@@ -1058,7 +1058,7 @@ Public Overridable Sub SetWorkPhone()
                             substringItem = resultItem.Substring(beginIndex)
                         End If
                     Else
-                        substringItem = StringUtils.GetSubstringWithWholeWords(resultItem, beginIndex, beginIndex + columnLength, StringUtils.Direction.right)
+                        substringItem = StringUtils.GetSubstringWithWholeWords(resultItem, beginIndex, beginIndex + columnLength, StringUtils.Direction.Forward)
                     End If
                 ElseIf (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText) = "inmiddleofmatchedstring" ) Then
                     ' Converting the Double rounds half to even: 15 / 2 = 7.5 gives 8, while 25 /
@@ -1069,11 +1069,11 @@ Public Overridable Sub SetWorkPhone()
                     ElseIf beginIndex + len(prefixtext) >= len(resultItem) - 1 OrElse len(resultItem) - beginIndex < halfLength Then
                         ' When the match sits near the end, the window is the last columnLength
                         ' characters.
-                        substringItem = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.left)
+                        substringItem = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Backward)
                     ElseIf beginIndex <= halfLength Then
                         ' When the match sits within halfLength of the start, the window is the
                         ' first columnLength characters.
-                        substringItem = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.right)
+                        substringItem = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
                     Else
                         ' Otherwise the window is centred on the match, about halfLength
                         ' characters on each side, widened to whole words both ways.
@@ -1097,7 +1097,7 @@ Public Overridable Sub SetWorkPhone()
                     Else
                        ' When the text up to the end point is longer than columnLength, only the
                        ' last columnLength characters before it are kept, cut on whole words.
-                       substringItem = StringUtils.GetSubstringWithWholeWords(resultItem, beginIndex - columnLength, beginIndex, StringUtils.Direction.left)
+                       substringItem = StringUtils.GetSubstringWithWholeWords(resultItem, beginIndex - columnLength, beginIndex, StringUtils.Direction.Backward)
                     End If
                 End If
                 

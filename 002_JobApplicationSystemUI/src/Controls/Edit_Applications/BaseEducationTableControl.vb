@@ -599,7 +599,7 @@ Public Class BaseEducationTableControl
                             newText = resultItem.Substring(startIndex)
                         End If
                     Else
-                        newText = StringUtils.GetSubstringWithWholeWords(resultItem, startIndex, startIndex + columnLength, BaseClasses.Utils.StringUtils.Direction.Right)
+                        newText = StringUtils.GetSubstringWithWholeWords(resultItem, startIndex, startIndex + columnLength, BaseClasses.Utils.StringUtils.Direction.Forward)
                     End If
 
                 ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring") Then
@@ -610,12 +610,12 @@ Public Class BaseEducationTableControl
                         newText = resultItem
                     ElseIf startIndex + Len(prefixText) >= Len(resultItem) - 1 OrElse Len(resultItem) - startIndex < ihalfLength Then
                         ' first part of the string
-                        newText = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, BaseClasses.Utils.StringUtils.Direction.Left)
+                        newText = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, BaseClasses.Utils.StringUtils.Direction.Backward)
                     Else
                         If startIndex <= ihalfLength Then
-                            newText = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, BaseClasses.Utils.StringUtils.Direction.Right) ' from 0th position
+                            newText = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, BaseClasses.Utils.StringUtils.Direction.Forward) ' from 0th position
                         Else
-                            newText = StringUtils.GetSubstringWithWholeWords(resultItem, startIndex - ihalfLength, startIndex - ihalfLength + columnLength, BaseClasses.Utils.StringUtils.Direction.Center)
+                            newText = StringUtils.GetSubstringWithWholeWords(resultItem, startIndex - ihalfLength, startIndex - ihalfLength + columnLength, BaseClasses.Utils.StringUtils.Direction.Both)
                         End If
                     End If
 
@@ -648,7 +648,7 @@ Public Class BaseEducationTableControl
                         newText = resultItem.Substring(0, startIndex)
 
                     Else
-                        newText = StringUtils.GetSubstringWithWholeWords(resultItem, startIndex - columnLength, startIndex, BaseClasses.Utils.StringUtils.Direction.Left)
+                        newText = StringUtils.GetSubstringWithWholeWords(resultItem, startIndex - columnLength, startIndex, BaseClasses.Utils.StringUtils.Direction.Backward)
 
                     End If
 

@@ -578,7 +578,7 @@ Public Class BaseEmploymentHistoryTableControl
 					Not IsNothing(_parentRecordControl.GetRecord().ID0) Then
         
             
-				wc.iAND(EmploymentHistoryTable.ApplicantID, BaseFilter.ComparisonOperator.EQUAL_TO, _parentRecordControl.GetRecord().ID0.ToString())
+				wc.iAND(EmploymentHistoryTable.ApplicantID, BaseFilter.ComparisonOperator.EqualsTo, _parentRecordControl.GetRecord().ID0.ToString())
 				temp.AddElement(EmploymentHistoryTable.ApplicantID.InternalName, _parentRecordControl.GetRecord().ID0.ToString())
             
             Else
@@ -610,7 +610,7 @@ Public Class BaseEmploymentHistoryTableControl
             If selectedRecordKeyValue IsNot Nothing AndAlso KeyValue.IsXmlKey(selectedRecordKeyValue) Then
                 Dim selectedRecordKey As KeyValue = KeyValue.XmlToKey(selectedRecordKeyValue)
                 If Not IsNothing(selectedRecordKey) AndAlso selectedRecordKey.ContainsColumn(EmploymentHistoryTable.ApplicantID) Then
-                    wc.iAND(EmploymentHistoryTable.ApplicantID, BaseFilter.ComparisonOperator.EQUAL_TO, selectedRecordKey.GetColumnValue(EmploymentHistoryTable.ApplicantID).ToString())
+                    wc.iAND(EmploymentHistoryTable.ApplicantID, BaseFilter.ComparisonOperator.EqualsTo, selectedRecordKey.GetColumnValue(EmploymentHistoryTable.ApplicantID).ToString())
                 End If
             End If
             

@@ -601,7 +601,7 @@ Namespace Controls.Edit_Departments
               resultString = resultItem.Substring(startIndex)
             End If
           Else
-            resultString = StringUtils.GetSubstringWithWholeWords(resultItem, startIndex, startIndex + columnLength, StringUtils.Direction.LeftToRight)
+            resultString = StringUtils.GetSubstringWithWholeWords(resultItem, startIndex, startIndex + columnLength, StringUtils.Direction.Forward)
           End If
 
         ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring") Then
@@ -615,11 +615,11 @@ Namespace Controls.Edit_Departments
             ' When the match sits near the end, the last columnLength characters are shown so the
             ' match stays visible.
             If startIndex + Len(prefixText) >= Len(resultItem) - 1 OrElse (Len(resultItem) - startIndex) < halfColumnLength Then
-              resultString = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.RightToLeft)
+              resultString = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Backward)
             ElseIf startIndex <= halfColumnLength Then
-              resultString = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.LeftToRight)
+              resultString = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
             Else
-              resultString = StringUtils.GetSubstringWithWholeWords(resultItem, startIndex - halfColumnLength, startIndex - halfColumnLength + columnLength, StringUtils.Direction.Middle)
+              resultString = StringUtils.GetSubstringWithWholeWords(resultItem, startIndex - halfColumnLength, startIndex - halfColumnLength + columnLength, StringUtils.Direction.Both)
             End If
           End If
 
@@ -641,7 +641,7 @@ Namespace Controls.Edit_Departments
           If startIndex <= columnLength Then
             resultString = resultItem.Substring(0, startIndex)
           Else
-            resultString = StringUtils.GetSubstringWithWholeWords(resultItem, startIndex - columnLength, startIndex, StringUtils.Direction.RightToLeft)
+            resultString = StringUtils.GetSubstringWithWholeWords(resultItem, startIndex - columnLength, startIndex, StringUtils.Direction.Backward)
           End If
         End If
 

@@ -47,7 +47,7 @@ Public Class BasePositionsTableControl
                     End If
                     If StringUtils.InvariantEquals(searchStr, "Search for", True) _
                       Or StringUtils.InvariantEquals(searchStr, _
-                      Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis"), True) Then 
+                      BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis"), True) Then 
                        searchStr = "" 
                     End If
                     If searchStr <> "" Then
@@ -66,7 +66,7 @@ Public Class BasePositionsTableControl
                     End If
                     If StringUtils.InvariantEquals(searchStr, "Search for", True) _
                       Or StringUtils.InvariantEquals(searchStr, _
-                      Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis"), True) Then 
+                      BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis"), True) Then 
                        searchStr = "" 
                     End If
                     If searchStr <> "" Then
@@ -85,7 +85,7 @@ Public Class BasePositionsTableControl
                     End If
                     If StringUtils.InvariantEquals(selectedValue, "Search for", True) _
                       Or StringUtils.InvariantEquals(selectedValue, _
-                      Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis"), True) Then 
+                      BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis"), True) Then 
                       selectedValue = ""
                     End If
                     If selectedValue <> "" Then
@@ -189,7 +189,7 @@ Public Class BasePositionsTableControl
   
     ' Puts the localised placeholder into SearchText on the client. The same text is stripped
     ' again in Control_Init and CreateWhereClause.
-    System.Web.UI.ScriptManager.RegisterStartupScript(Me, Me.GetType(), "SearchTextSearchBoxText", "setSearchBoxText(""" & Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") & """, """ & SearchText.ClientID & """);", True)
+    System.Web.UI.ScriptManager.RegisterStartupScript(Me, Me.GetType(), "SearchTextSearchBoxText", "setSearchBoxText(""" & BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") & """, """ & SearchText.ClientID & """);", True)
 
         End Sub
 
@@ -886,9 +886,9 @@ Public Class BasePositionsTableControl
       If MiscUtils.IsValueSelected(SearchText) Then
       ' The placeholder, or text beginning with it, means no search, and it is cleared from the
       ' box itself.
-      If SearchText.Text = Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") Then
+      If SearchText.Text = BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") Then
       SearchText.Text = ""
-    ElseIf SearchText.Text.StartsWith(Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis")) Then
+    ElseIf SearchText.Text.StartsWith(BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis")) Then
       SearchText.Text = ""
     Else
     ' A leading and a trailing "..." are cut off. After a trailing "..." is cut, the text is
@@ -1022,7 +1022,7 @@ Public Class BasePositionsTableControl
         columnList.Add(PositionsTable.Image, True)
 
       For Each col As BaseColumn in columnList
-            search_ClauseBaseClasses_Title.iOR(col, BaseFilter.ComparisonOperator.StartsWith, formattedSearchText, True, False)
+            search_ClauseBaseClasses_Title.iOR(col, BaseFilter.ComparisonOperator.Starts_With, formattedSearchText, True, False)
             search_ClauseBaseClasses_Title.iOR(col, BaseFilter.ComparisonOperator.Contains, AutoTypeAheadWordSeparators & formattedSearchText, True, False)
         Next
     Else
@@ -1503,8 +1503,8 @@ Public Class BasePositionsTableControl
     Public Overridable Sub SetSearchText() 
         ' The placeholder is cleared on focus and put back on blur when the box is empty,
         ' switching the CSS class between Search_Input and Search_InputHint.
-        Me.SearchText.Attributes.Add("onfocus", "if(this.value=='" & Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") & "') {this.value='';this.className='Search_Input';}")
-        Me.SearchText.Attributes.Add("onblur", "if(this.value=='') {this.value='" & Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") & "';this.className='Search_InputHint';}")
+        Me.SearchText.Attributes.Add("onfocus", "if(this.value=='" & BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") & "') {this.value='';this.className='Search_Input';}")
+        Me.SearchText.Attributes.Add("onblur", "if(this.value=='') {this.value='" & BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") & "';this.className='Search_InputHint';}")
     End Sub
 
     Public Overridable Sub SetTitleFilter() 

@@ -521,9 +521,9 @@ Public Class BaseDepartmentsRecordControl
 				' Both an XML key and a plain ID value are accepted. The XML form is unpacked to
 				' the ID0 column value before it is compared.
 				Dim kv As KeyValue = KeyValue.XmlToKey(pv_ID0)
-				wc.iAND(BaseDepartmentsTable.ID0, BaseFilter.ComparisonOperator.EQUAL_TO, kv.GetColumnValueString(BaseDepartmentsTable.ID0))
+				wc.iAND(BaseDepartmentsTable.ID0, BaseFilter.ComparisonOperator.EqualsTo, kv.GetColumnValueString(BaseDepartmentsTable.ID0))
 			Else
-                wc.iAND(BaseDepartmentsTable.ID0, BaseFilter.ComparisonOperator.EQUAL_TO, pv_ID0)
+                wc.iAND(BaseDepartmentsTable.ID0, BaseFilter.ComparisonOperator.EqualsTo, pv_ID0)
 			End If
 		Return wc
 

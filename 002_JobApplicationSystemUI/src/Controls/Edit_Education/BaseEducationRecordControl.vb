@@ -838,7 +838,7 @@ Public Class BaseEducationRecordControl
                      End If
                   Else
                      currentResult = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem _
-                               , index, index + columnLength, StringUtils.Direction.FrontToBack)
+                               , index, index + columnLength, StringUtils.Direction.Forward)
                   End If
                ElseIf StringUtils.InvariantLCase(autoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring")
                   ' Determine the number of chars appear on either side of matched text
@@ -852,19 +852,19 @@ Public Class BaseEducationRecordControl
                      ' => Assign whole words from existing index till end of string which is < total chars 
                      ' If first word itself is > total length then this comes to be a substring with the first word
                      currentResult = StringUtils.GetSubstringWithWholeWords(resultItem, _
-                                Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.BackToFront)
+                                Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Backward)
                   Else
                      ' If there is enough free space on right displaying for matched text to left then
                      ' Case 1 : If Index of text <= Control  - then Display from beginning till whole words for
                      '          columnLength
                      If index <= ctrlLeftRight
                         currentResult = StringUtils.GetSubstringWithWholeWords(resultItem, 0 _
-                                  , columnLength, StringUtils.Direction.FrontToBack)
+                                  , columnLength, StringUtils.Direction.Forward)
                      ' Case 2: Find chars till included left size ctrlLeftRight till whole words
                      Else
                         currentResult = StringUtils.GetSubstringWithWholeWords(resultItem, _
                                   index - ctrlLeftRight, index - ctrlLeftRight + columnLength _
-                                   , StringUtils.Direction.Around)
+                                   , StringUtils.Direction.Both)
                      End If
                   End If
                ElseIf StringUtils.InvariantLCase(autoTypeAheadDisplayFoundText).Equals("atendofmatchedstring")
@@ -893,7 +893,7 @@ Public Class BaseEducationRecordControl
                      ' If length of substring  > columnLength  substring from index-columnLength to index 
                      ' Eg : index = 25 columnLength =20 "substring(resultItem, 5, 25)"
                      currentResult = StringUtils.GetSubstringWithWholeWords(resultItem, index - columnLength, _
-                               index, StringUtils.Direction.BackToFront)
+                               index, StringUtils.Direction.Backward)
                   End If
                End If
                foundIndex = currentResult.IndexOf(prefixText, StringComparison.CurrentCultureIgnoreCase)

@@ -775,7 +775,7 @@ Public Class BaseEducationRecordControl
 		End If
 		' The decrypted key is kept in session under a fixed name, so every instance of this page
 		' in one session shares this slot.
-		Web.HttpContext.Current.Session("QueryString in Edit-Education-Mobile") = ApplicationIDKey
+		System.Web.HttpContext.Current.Session("QueryString in Edit-Education-Mobile") = ApplicationIDKey
 
 		' Make sure the ID field is decrypted and not corrupted by url corruption.
 		If KeyValue.IsXmlKey(ApplicationIDKey) Then
@@ -870,7 +870,7 @@ Public Class BaseEducationRecordControl
 						displayText = resultItem.Substring(itemPosition)
 					End If
 				Else
-					displayText = StringUtils.GetSubstringWithWholeWords(resultItem, itemPosition, itemPosition + columnLength, StringUtils.Direction.Left)
+					displayText = StringUtils.GetSubstringWithWholeWords(resultItem, itemPosition, itemPosition + columnLength, StringUtils.Direction.Forward)
 				End If
 			ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring") Then
 				' CInt rounds halves to even. So columnLength 25 gives startChars 12, and
@@ -883,9 +883,9 @@ Public Class BaseEducationRecordControl
 					' characters are left after it, the window is the last columnLength
 					' characters. Example: length 100 and columnLength 20 give the range 79 to 99.
 					If itemPosition + Len(prefixText) >= Len(resultItem) - 1 OrElse Len(resultItem) - itemPosition < startChars Then
-						displayText = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Right)
+						displayText = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Backward)
 					ElseIf itemPosition <= startChars Then
-						displayText = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Left)
+						displayText = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
 					Else
 						displayText = StringUtils.GetSubstringWithWholeWords(resultItem, itemPosition - startChars, itemPosition - startChars + columnLength, StringUtils.Direction.Both)
 					End If
@@ -911,7 +911,7 @@ Public Class BaseEducationRecordControl
 				If itemPosition <= columnLength Then
 					displayText = resultItem.Substring(0, itemPosition)
 				Else
-					displayText = StringUtils.GetSubstringWithWholeWords(resultItem, itemPosition - columnLength, itemPosition, StringUtils.Direction.Right)
+					displayText = StringUtils.GetSubstringWithWholeWords(resultItem, itemPosition - columnLength, itemPosition, StringUtils.Direction.Backward)
 				End If
 			End If
 			

@@ -59,7 +59,7 @@ Public Class BaseApplicationsTableControl
             
                 ' The search placeholder text, literal or localized, counts as no value, so it is
                 ' never added as a sort item.
-                If StringUtils.InvariantEquals(formulaValue,"Search for",True) Or StringUtils.InvariantEquals(formulaValue,Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis",Nothing),True) Then
+                If StringUtils.InvariantEquals(formulaValue,"Search for",True) Or StringUtils.InvariantEquals(formulaValue,BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis",Nothing),True) Then
                     formulaValue = ""
                 End If
 
@@ -643,7 +643,7 @@ Public Class BaseApplicationsTableControl
                     Else
                         ' The rest of the string, beginning with the first whole word containing the prefix, is longer than the length
                         ' of the column, so return a full column's length, or the rest of the string, whichever comes first.
-                        substring = StringUtils.GetSubstringWithWholeWords(resultItem, substringIndex, substringIndex + columnLength, StringUtils.Direction.Right)
+                        substring = StringUtils.GetSubstringWithWholeWords(resultItem, substringIndex, substringIndex + columnLength, StringUtils.Direction.Forward)
                     End If
                 ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring") Then
                     ' Return a substring with the first complete word that contains the prefix text in the middle.    
@@ -653,13 +653,13 @@ Public Class BaseApplicationsTableControl
                         substring = resultItem
                     ElseIf substringIndex + Len(prefixText) >= Len(resultItem) - 1 OrElse (Len(resultItem) - substringIndex) < halfOfColumn Then
                         ' The text is close to the end of the string, so stuff the string to the left maximally to fill up the column.
-                        substring = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Left)
+                        substring = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Backward)
                     ElseIf substringIndex <= halfOfColumn Then
                         ' The text is close to the beginning of the string, so just return the first full column.
-                        substring = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Right)
+                        substring = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
                     Else
                         ' Return substring that should fit all the way to the end of the string.
-                        substring = StringUtils.GetSubstringWithWholeWords(resultItem, substringIndex - halfOfColumn, substringIndex - halfOfColumn + columnLength, StringUtils.Direction.Center)
+                        substring = StringUtils.GetSubstringWithWholeWords(resultItem, substringIndex - halfOfColumn, substringIndex - halfOfColumn + columnLength, StringUtils.Direction.Both)
                     End If
                 ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                     ' Return a substring ending with the complete word that contains the prefix text.                
@@ -683,7 +683,7 @@ Public Class BaseApplicationsTableControl
                     Else
                         ' The beginning part of the string before the first whole word containing the prefix is longer than the length
                         ' of the column, so find out the substring from the reverse order
-                        substring = StringUtils.GetSubstringWithWholeWords(resultItem, substringIndex - columnLength, substringIndex, StringUtils.Direction.Left)
+                        substring = StringUtils.GetSubstringWithWholeWords(resultItem, substringIndex - columnLength, substringIndex, StringUtils.Direction.Backward)
                     End If
                 End If
                 

@@ -705,7 +705,7 @@ Public Class BaseJobOpeningsRecordControl
         
         ' Add the modification search criteria.
         ' Here is a simplistic example of how this is done.
-        ' wc.iAND(JobOpeningsTable.Name, BaseFilter.ComparisonOperator.BeginsWith, searchText)
+        ' wc.iAND(JobOpeningsTable.Name, BaseFilter.ComparisonOperator.Starts_With, searchText)
         
         useSessionFilter = False        
         Dim useSessionSort As Boolean = False

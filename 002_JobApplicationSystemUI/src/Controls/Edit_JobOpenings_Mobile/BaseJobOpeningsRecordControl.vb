@@ -601,7 +601,7 @@ Public Class BaseJobOpeningsRecordControl
                     End If
                 Else
                     resultText = StringUtils.GetSubstringWithWholeWords(resultItem, startOfPrefixText, _
-                        startOfPrefixText + columnLength, StringUtils.Direction.Right)
+                        startOfPrefixText + columnLength, StringUtils.Direction.Forward)
                 End If
             ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring") Then
                 ' CInt rounds halves to the nearest even number. A columnLength of 25 gives n =
@@ -610,13 +610,13 @@ Public Class BaseJobOpeningsRecordControl
                 If Len(resultItem) <= columnLength Then
                     resultText = resultItem
                 ElseIf (startOfPrefixText + Len(prefixText)) >= Len(resultItem) - 1 OrElse Len(resultItem) - startOfPrefixText < n Then
-                    resultText = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Left)
+                    resultText = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Backward)
                 ElseIf startOfPrefixText <= n Then
-                    resultText = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Right)
+                    resultText = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
                 Else
                     ' Otherwise the window starts n characters before the match, so the match
                     ' appears near the middle of the columnLength-wide text.
-                    resultText = StringUtils.GetSubstringWithWholeWords(resultItem, startOfPrefixText - n, startOfPrefixText - n + columnLength, StringUtils.Direction.Partial)
+                    resultText = StringUtils.GetSubstringWithWholeWords(resultItem, startOfPrefixText - n, startOfPrefixText - n + columnLength, StringUtils.Direction.Both)
                 End If
             ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                 ' In "atendofmatchedstring" mode the cut point moves to the first whitespace after
@@ -634,7 +634,7 @@ Public Class BaseJobOpeningsRecordControl
                 If startOfPrefixText <= columnLength Then
                     resultText = resultItem.Substring(0, startOfPrefixText)
                 Else
-                    resultText = StringUtils.GetSubstringWithWholeWords(resultItem, startOfPrefixText - columnLength, startOfPrefixText, StringUtils.Direction.Left)
+                    resultText = StringUtils.GetSubstringWithWholeWords(resultItem, startOfPrefixText - columnLength, startOfPrefixText, StringUtils.Direction.Backward)
                 End If
             End If
             ' The trimmed text must still contain the prefix, compared case-insensitively in the

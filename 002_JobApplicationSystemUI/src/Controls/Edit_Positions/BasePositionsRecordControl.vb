@@ -724,7 +724,7 @@ Public Class BasePositionsRecordControl
                         newItem = resultItem.Substring(foundIndex)
                     End If
                 Else
-                    newItem = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, foundIndex, (foundIndex + columnLength), BaseClasses.Utils.StringUtils.Direction.Left)
+                    newItem = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, foundIndex, (foundIndex + columnLength), BaseClasses.Utils.StringUtils.Direction.Forward)
                 End If
             ElseIf (BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring")) Then
                 ' CInt rounds halves to the nearest even number, so a columnLength of 15 gives a
@@ -734,9 +734,9 @@ Public Class BasePositionsRecordControl
                 If (Len(resultItem) <= columnLength) Then
                     newItem = resultItem
                 ElseIf (((foundIndex + Len(prefixText)) >= (Len(resultItem) - 1)) OrElse (Len(resultItem) - foundIndex) < halfwayPoint) Then
-                    newItem = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, BaseClasses.Utils.StringUtils.Direction.Right)
+                    newItem = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, BaseClasses.Utils.StringUtils.Direction.Backward)
                 ElseIf (foundIndex <= halfwayPoint) Then
-                    newItem = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, BaseClasses.Utils.StringUtils.Direction.Left)
+                    newItem = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, BaseClasses.Utils.StringUtils.Direction.Forward)
                 Else
                     ' Otherwise the window is centred on the match: it starts halfwayPoint
                     ' characters before foundIndex and spans columnLength characters.
@@ -758,7 +758,7 @@ Public Class BasePositionsRecordControl
                 If (foundIndex <= columnLength) Then
                     newItem = resultItem.Substring(0, foundIndex)
                 Else
-                    newItem = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, foundIndex - columnLength, foundIndex, BaseClasses.Utils.StringUtils.Direction.Right)
+                    newItem = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, foundIndex - columnLength, foundIndex, BaseClasses.Utils.StringUtils.Direction.Backward)
                 End If
 
             End If

@@ -617,7 +617,7 @@ Public Class BaseUserRoleTableControl
                             newString = resultItem.Substring(index)
                         End If
                     Else
-                        newString = StringUtils.GetSubstringWithWholeWords(resultItem, index, index + columnLength, StringUtils.Direction.Forwards)
+                        newString = StringUtils.GetSubstringWithWholeWords(resultItem, index, index + columnLength, StringUtils.Direction.Forward)
                     End If
                 ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring") Then
                     'If the Text should be displayed in the middle of matched string exrtract a string from matched string which is of length columnLength such that searchstring is in the middle
@@ -629,12 +629,12 @@ Public Class BaseUserRoleTableControl
                     If Len(resultItem) <= columnLength Then
                         newString = resultItem
                     ElseIf index + Len(prefixText) >= Len(resultItem) -1 OrElse (Len(resultItem) -index)  < middle Then
-                        newString = StringUtils.GetSubstringWithWholeWords(resultItem, (Len(resultItem) - 1) - (columnLength), Len(resultItem) - 1, StringUtils.Direction.Backwards)
+                        newString = StringUtils.GetSubstringWithWholeWords(resultItem, (Len(resultItem) - 1) - (columnLength), Len(resultItem) - 1, StringUtils.Direction.Backward)
                     Else
                         If index <= middle Then
-                            newString = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forwards)
+                            newString = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
                         Else
-                            newString = StringUtils.GetSubstringWithWholeWords(resultItem, index - middle, (index - middle) + columnLength, StringUtils.Direction.Center)
+                            newString = StringUtils.GetSubstringWithWholeWords(resultItem, index - middle, (index - middle) + columnLength, StringUtils.Direction.Both)
                         End If
                     End If
                 ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
@@ -655,7 +655,7 @@ Public Class BaseUserRoleTableControl
                     If (index <= columnLength) Then
                         newString = resultItem.Substring(0,index)
                     Else
-                        newString = StringUtils.GetSubstringWithWholeWords(resultItem, index - columnLength, index, StringUtils.Direction.Backwards)
+                        newString = StringUtils.GetSubstringWithWholeWords(resultItem, index - columnLength, index, StringUtils.Direction.Backward)
                     End If
                 End If
 

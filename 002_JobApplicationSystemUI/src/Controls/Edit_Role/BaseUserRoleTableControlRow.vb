@@ -150,11 +150,11 @@ Public Class BaseUserRoleTableControlRow
 
 
           ' Add in the current value if it is not in the list, otherwise it will be unset when saved.
-          Dim userIdSearchWhereClauseForUserId As CompoundFilter = New CompoundFilter(CompoundFilter.CompoundingOperators.[And], Nothing)
+          Dim userIdSearchWhereClauseForUserId As CompoundFilter = New CompoundFilter(CompoundFilter.CompoundingOperators.And_Operator, Nothing)
           Dim userIdWhereClauseForUserId As WhereClause = New WhereClause()
 
-          userIdSearchWhereClauseForUserId.AddFilter(New BaseClasses.Data.ColumnValueFilter(UserTable.UserId0, defaultValue, BaseClasses.Data.BaseFilter.ComparisonOperator.EQUAL_TO, False))
-          userIdWhereClauseForUserId.AddFilter(userIdSearchWhereClauseForUserId, CompoundFilter.CompoundingOperators.[And])
+          userIdSearchWhereClauseForUserId.AddFilter(New BaseClasses.Data.ColumnValueFilter(UserTable.UserId0, defaultValue, BaseClasses.Data.BaseFilter.ComparisonOperator.EqualsTo, False))
+          userIdWhereClauseForUserId.AddFilter(userIdSearchWhereClauseForUserId, CompoundFilter.CompoundingOperators.And_Operator)
           Try
             ' Page 0 with page size 1 fetches at most one matching user. The item is added only
             ' when exactly one comes back.

@@ -511,7 +511,7 @@ Public Class BaseUserRecordControl
               resultSubstr = resultItem.Substring(matchedIndex)
             End If
           Else
-            resultSubstr = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, matchedIndex, matchedIndex + columnLength, BaseClasses.Utils.StringUtils.Direction.Right)
+            resultSubstr = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, matchedIndex, matchedIndex + columnLength, BaseClasses.Utils.StringUtils.Direction.Forward)
           End If
                     
         ElseIf BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring") Then
@@ -529,12 +529,12 @@ Public Class BaseUserRecordControl
             ' If the matched string is the begining of the string or in the end of the string, 
             ' take the extra letters and add it in the front or the end
             If matchedIndex + Len(prefixText) >= Len(resultItem) - 1 OrElse Len(resultItem) - matchedIndex < numberOfletters Then
-              resultSubstr = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, BaseClasses.Utils.StringUtils.Direction.Left)
+              resultSubstr = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, BaseClasses.Utils.StringUtils.Direction.Backward)
             Else
               If matchedIndex <= numberOfletters Then
-                resultSubstr = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, BaseClasses.Utils.StringUtils.Direction.Right)
+                resultSubstr = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, BaseClasses.Utils.StringUtils.Direction.Forward)
               Else
-                resultSubstr = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, matchedIndex - numberOfletters, matchedIndex - numberOfletters + columnLength, BaseClasses.Utils.StringUtils.Direction.Center)
+                resultSubstr = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, matchedIndex - numberOfletters, matchedIndex - numberOfletters + columnLength, BaseClasses.Utils.StringUtils.Direction.Both)
               End If
             End If
           End If
@@ -557,7 +557,7 @@ Public Class BaseUserRecordControl
           If matchedIndex <= columnLength Then
             resultSubstr = resultItem.Substring(0, matchedIndex)
           Else
-            resultSubstr = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, matchedIndex - columnLength, matchedIndex, BaseClasses.Utils.StringUtils.Direction.Left)
+            resultSubstr = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, matchedIndex - columnLength, matchedIndex, BaseClasses.Utils.StringUtils.Direction.Backward)
           End If
         End If
         

@@ -383,7 +383,7 @@ Public class BaseUserRoleRecordControl
 		
                     Dim clause2 As New WhereClause
 		
-                    Dim filter1 As New ColumnValueFilter(RoleTable.RoleID, formula, BaseFilter.ComparisonOperator.EQUALS, False)
+                    Dim filter1 As New ColumnValueFilter(RoleTable.RoleID, formula, BaseFilter.ComparisonOperator.EqualsTo, False)
 			
                     filter2.AddFilter(filter1)
                     clause2.AddFilter(filter2, CompoundFilter.CompoundingOperators.And_Operator)
@@ -489,7 +489,7 @@ Public class BaseUserRoleRecordControl
 		
                     Dim clause2 As New WhereClause
 		
-                    Dim filter1 As New ColumnValueFilter(UserTable.UserId0, formula, BaseFilter.ComparisonOperator.EQUALS, False)
+                    Dim filter1 As New ColumnValueFilter(UserTable.UserId0, formula, BaseFilter.ComparisonOperator.EqualsTo, False)
 			
                     filter2.AddFilter(filter1)
                     clause2.AddFilter(filter2, CompoundFilter.CompoundingOperators.And_Operator)
@@ -753,9 +753,9 @@ Public class BaseUserRoleRecordControl
         ' The query string holds either an XML key or the plain key value.
         If KeyValue.IsXmlKey(searchString) Then
             Dim _keys As KeyValue = KeyValue.XmlToKey(searchString)
-            wc.iAND(UserRoleTable.UserId0, BaseFilter.ComparisonOperator.EQUALS, _keys.GetColumnValueString(UserRoleTable.UserId0))
+            wc.iAND(UserRoleTable.UserId0, BaseFilter.ComparisonOperator.EqualsTo, _keys.GetColumnValueString(UserRoleTable.UserId0))
         Else
-            wc.iAND(UserRoleTable.UserId0, BaseFilter.ComparisonOperator.EQUALS, searchString)
+            wc.iAND(UserRoleTable.UserId0, BaseFilter.ComparisonOperator.EqualsTo, searchString)
         End If
 
 
@@ -861,7 +861,7 @@ Public class BaseUserRoleRecordControl
 		            Else
                          ' The window is centred on the match: it starts half a column before the
                          ' match and spans one column width.
-                         newValue  = StringUtils.GetSubstringWithWholeWords(resultItem,index - requiredIndex , index - requiredIndex + columnLength, StringUtils.Direction.Centered)
+                         newValue  = StringUtils.GetSubstringWithWholeWords(resultItem,index - requiredIndex , index - requiredIndex + columnLength, StringUtils.Direction.Both)
             End If
 		    ElseIf Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
 					    Dim validChars As Regex = New Regex("\s", RegexOptions.IgnoreCase) 

@@ -505,7 +505,7 @@ Public Class BaseUserRoleRecordControl
                         End If
 
                     Else
-                        finalResultItem = StringUtils.GetSubstringWithWholeWords(resultItem, indexOfSubString, indexOfSubString + columnLength, StringUtils.Direction.Right)
+                        finalResultItem = StringUtils.GetSubstringWithWholeWords(resultItem, indexOfSubString, indexOfSubString + columnLength, StringUtils.Direction.Forward)
                     End If
 
                 ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring") Then
@@ -519,16 +519,16 @@ Public Class BaseUserRoleRecordControl
                     ElseIf indexOfSubString + Len(prefixText) >= (Len(resultItem) - 1) OrElse (Len(resultItem) - indexOfSubString) < displayCharsOnEachSide Then
                         ' For a match near the end, the last columnLength characters are kept,
                         ' widened to whole words leftward.
-                        finalResultItem = StringUtils.GetSubstringWithWholeWords(resultItem, (Len(resultItem) - 1) - columnLength, (Len(resultItem) - 1), StringUtils.Direction.Left)
+                        finalResultItem = StringUtils.GetSubstringWithWholeWords(resultItem, (Len(resultItem) - 1) - columnLength, (Len(resultItem) - 1), StringUtils.Direction.Backward)
 
                     Else
                         If indexOfSubString <= displayCharsOnEachSide Then
-                            finalResultItem = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Right)
+                            finalResultItem = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
 
                         Else
                             ' The window is centred on the match. Index 40 with columnLength 30
                             ' spans 25 to 55.
-                            finalResultItem = StringUtils.GetSubstringWithWholeWords(resultItem, indexOfSubString - displayCharsOnEachSide, indexOfSubString - displayCharsOnEachSide + columnLength, StringUtils.Direction.Middle)
+                            finalResultItem = StringUtils.GetSubstringWithWholeWords(resultItem, indexOfSubString - displayCharsOnEachSide, indexOfSubString - displayCharsOnEachSide + columnLength, StringUtils.Direction.Both)
 
                         End If
                     End If
@@ -554,7 +554,7 @@ Public Class BaseUserRoleRecordControl
                     Else
                         ' When the end point is past columnLength, the snippet is the columnLength
                         ' characters before it, widened to whole words.
-                        finalResultItem = StringUtils.GetSubstringWithWholeWords(resultItem, indexOfSubString - columnLength, indexOfSubString, StringUtils.Direction.Left)
+                        finalResultItem = StringUtils.GetSubstringWithWholeWords(resultItem, indexOfSubString - columnLength, indexOfSubString, StringUtils.Direction.Backward)
                     End If
                 End If
 
@@ -651,7 +651,7 @@ Public Class BaseUserRoleRecordControl
 
                 ' The reload runs inside a transaction. Any exception becomes a browser alert, and
                 ' EndTransaction runs in every case.
-                Business.BaseApplicationTable.StartTransaction()
+                BaseClasses.Utils.DbUtils.StartTransaction()
             
                RegisterPostback()
                ' The reload is skipped when the page has an error, so the values the user posted
@@ -671,7 +671,7 @@ Public Class BaseUserRoleRecordControl
             Catch ex As Exception
                 BaseClasses.Utils.MiscUtils.RegisterJScriptAlert(Me, "BUTTON_CLICK_MESSAGE", ex.Message)
             Finally
-                Business.BaseApplicationTable.EndTransaction()
+                BaseClasses.Utils.DbUtils.EndTransaction()
             End Try
         End Sub
 

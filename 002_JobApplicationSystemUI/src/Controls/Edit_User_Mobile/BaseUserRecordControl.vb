@@ -538,7 +538,7 @@ Public class BaseUserRecordControl
                             returnValue = resultItem.Substring(found)
                         End If
                     Else
-                        returnValue = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, found, found + columnLength, BaseClasses.Utils.StringUtils.Direction.Left)
+                        returnValue = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, found, found + columnLength, BaseClasses.Utils.StringUtils.Direction.Forward)
                     End If
                 ElseIf [StringUtils].InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring") Then
                     ' CType rounds to the nearest even number, not down. A columnLength of 25
@@ -547,14 +547,14 @@ Public class BaseUserRecordControl
                     If Len(resultItem) <= columnLength Then
                         returnValue = resultItem
                     ElseIf (found + Len(prefixText) >= Len(resultItem) - 1) Or (Len(resultItem) - found) < halfColumnLength Then
-                        returnValue = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, BaseClasses.Utils.StringUtils.Direction.Right)
+                        returnValue = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, BaseClasses.Utils.StringUtils.Direction.Backward)
                     Else
                         ' A match within half a column of the start is shown from position 0. Any
                         ' other match is centred, with half a column of text before it.
                         If found <= halfColumnLength Then
-                            returnValue = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, BaseClasses.Utils.StringUtils.Direction.Left)
+                            returnValue = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, BaseClasses.Utils.StringUtils.Direction.Forward)
                         Else
-                            returnValue = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, found - halfColumnLength, found - halfColumnLength + columnLength, BaseClasses.Utils.StringUtils.Direction.Center)
+                            returnValue = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, found - halfColumnLength, found - halfColumnLength + columnLength, BaseClasses.Utils.StringUtils.Direction.Both)
                         End If
                     End If
                 ElseIf [StringUtils].InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
@@ -574,7 +574,7 @@ Public class BaseUserRecordControl
                     If found <= columnLength Then
                         returnValue = resultItem.Substring(0, found)
                     Else
-                        returnValue = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, found - columnLength, found, BaseClasses.Utils.StringUtils.Direction.Right)
+                        returnValue = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, found - columnLength, found, BaseClasses.Utils.StringUtils.Direction.Backward)
                     End If
                 End If
                 ' Windowing can trim the matched text away. A window that no longer contains the

@@ -58,7 +58,7 @@ Public Class BaseSelectorTableControl
           
           ' The placeholder text, in English or from the resource, is not a real search and is not
           ' put back into the box.
-          If StringUtils.InvariantEquals(searchText, "Search for", true) Or StringUtils.InvariantEquals(searchText, Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis"), true) Then
+          If StringUtils.InvariantEquals(searchText, "Search for", true) Or StringUtils.InvariantEquals(searchText, BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis"), true) Then
             searchText = ""
           End If
           
@@ -156,7 +156,7 @@ Public Class BaseSelectorTableControl
 
         ' Registered on every load, so the client restores the placeholder text after every
         ' postback, including partial ones.
-        System.Web.UI.ScriptManager.RegisterStartupScript(Me, Me.GetType(), "SearchSearchBoxText", "setSearchBoxText(""" & Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") & """, """ & Search.ClientID & """);", True)
+        System.Web.UI.ScriptManager.RegisterStartupScript(Me, Me.GetType(), "SearchSearchBoxText", "setSearchBoxText(""" & BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") & """, """ & Search.ClientID & """);", True)
         
     End Sub
             
@@ -715,11 +715,11 @@ End If
                 If Utils.MiscUtils.IsValueSelected(Me.Search) Then
                   
                     ' Placeholder text, or text that begins with it, counts as an empty search.
-                    If Me.Search.Text = Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") Then
+                    If Me.Search.Text = BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") Then
                   
                       Me.Search.Text = ""
               
-                    ElseIf Me.Search.Text.StartsWith(Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis")) Then
+                    ElseIf Me.Search.Text.StartsWith(BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis")) Then
                   
                       Me.Search.Text = ""
               
@@ -759,7 +759,7 @@ End If
                             searchColumns = Me.GetColumnListFromURLParameters(True, False)
                         End If
                         For Each col as BaseColumn In searchColumns
-                                formSearchWC.iOR(col, BaseFilter.ComparisonOperator.EXT_Any_Word, Utils.MiscUtils.GetSelectedValue(Me.Search, Me.GetFromSession(Me.Search)), True, False)
+                                formSearchWC.iOR(col, BaseFilter.ComparisonOperator.Contains, Utils.MiscUtils.GetSelectedValue(Me.Search, Me.GetFromSession(Me.Search)), True, False)
                         Next
 
                         wc.iAND(formSearchWC)
@@ -776,7 +776,7 @@ End If
                 If Me.Page.Request("dependOnVal") IsNot Nothing Then
                     Dim col As BaseColumn = BaseEducationTable.GetColumnByName(Me.Page.GetDecryptedURLParameter("dependOnField"))                    
                     If col IsNot Nothing Then
-                        Dim dependOnWC As WhereClause = New WhereClause(col, BaseFilter.ComparisonOperator.EQUALS, Me.Page.GetDecryptedURLParameter("dependOnVal"))
+                        Dim dependOnWC As WhereClause = New WhereClause(col, BaseFilter.ComparisonOperator.EqualsTo, Me.Page.GetDecryptedURLParameter("dependOnVal"))
                         wc.iAND(dependOnWC)
                     End If
                 End If
@@ -850,7 +850,7 @@ End If
                     End If
                     For Each displaySavingColumn As BaseColumn In displaySavingColumns
                            formSearchWC.iOR(displaySavingColumn, BaseFilter.ComparisonOperator.Starts_With, formSearchText, True, False)
-                          formSearchWC.iOR(displaySavingColumn, BaseFilter.ComparisonOperator.EXT_Any_Word, AutoTypeAheadWordSeparators & formSearchText, True, False)
+                          formSearchWC.iOR(displaySavingColumn, BaseFilter.ComparisonOperator.Contains, AutoTypeAheadWordSeparators & formSearchText, True, False)
                   
                     Next
               
@@ -862,7 +862,7 @@ End If
                         searchColumns = Me.GetColumnListFromURLParameters(True, False)
                     End If
                     For Each searchColumn As BaseColumn In searchColumns
-                        formSearchWC.iOR(searchColumn, BaseFilter.ComparisonOperator.EXT_Any_Word, formSearchText, True, False)
+                        formSearchWC.iOR(searchColumn, BaseFilter.ComparisonOperator.Contains, formSearchText, True, False)
                     Next
                     
                 End If
@@ -1217,8 +1217,8 @@ End If
            
 
             
-                   Me.Search.Attributes.Add("onfocus", "if(this.value=='" & Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") & "') {this.value='';this.className='Search_Input';}")
-          Me.Search.Attributes.Add("onblur", "if(this.value=='') {this.value='" & Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") & "';this.className='Search_InputHint';}")
+                   Me.Search.Attributes.Add("onfocus", "if(this.value=='" & BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") & "') {this.value='';this.className='Search_Input';}")
+          Me.Search.Attributes.Add("onblur", "if(this.value=='') {this.value='" & BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") & "';this.className='Search_InputHint';}")
              
                    
    End Sub

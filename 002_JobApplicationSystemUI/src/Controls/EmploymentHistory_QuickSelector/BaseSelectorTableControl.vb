@@ -37,7 +37,7 @@ Public Class BaseSelectorTableControl
             End If
             ' A saved value equal to the hint text is treated as no search, so the placeholder is
             ' not restored as real input.
-            If BaseClasses.Utils.StringUtils.InvariantEquals(searchSavedData, "Search for", True) Or BaseClasses.Utils.StringUtils.InvariantEquals(searchSavedData, Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis"), True) Then
+            If BaseClasses.Utils.StringUtils.InvariantEquals(searchSavedData, "Search for", True) Or BaseClasses.Utils.StringUtils.InvariantEquals(searchSavedData, BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis"), True) Then
                 searchSavedData = ""
             End If
 
@@ -104,7 +104,7 @@ Public Class BaseSelectorTableControl
 
         ' The hint text and the box's client id are passed on every load, so the script restores
         ' the placeholder after each request.
-        ScriptManager.RegisterStartupScript(Me, Me.GetType(), "SearchSearchBoxText", "setSearchBoxText(""" + Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") + """, """ + Me.Search.ClientID + """);", True)
+        ScriptManager.RegisterStartupScript(Me, Me.GetType(), "SearchSearchBoxText", "setSearchBoxText(""" + BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") + """, """ + Me.Search.ClientID + """);", True)
 
     End Sub
 
@@ -576,9 +576,9 @@ Public Class BaseSelectorTableControl
             ' eg. if the user entered a search text - "Try...", then "Try" needs to 
             ' be extracted and assigned to the Search control 
 
-            If Me.Search.Text = Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") Then
+            If Me.Search.Text = BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") Then
                 Me.Search.Text = ""
-            ElseIf Me.Search.Text.StartsWith(Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis")) Then
+            ElseIf Me.Search.Text.StartsWith(BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis")) Then
                 Me.Search.Text = ""
             Else
                 ' A leading "..." is removed before the trailing check, so "...abc" searches for
@@ -620,7 +620,7 @@ Public Class BaseSelectorTableControl
                 For Each col As BaseColumn In searchCols
                     ' Each search column is LIKE-matched, and the columns are ORed together. The
                     ' whole group is then ANDed with any other conditions.
-                    orWhere.iOR(col, BaseFilter.ComparisonOperator.LIKE, MiscUtils.GetSelectedValue(Me.Search, GetFromSession(Me.Search)), True, False)
+                    orWhere.iOR(col, BaseFilter.ComparisonOperator.Contains, MiscUtils.GetSelectedValue(Me.Search, GetFromSession(Me.Search)), True, False)
                 Next
                 wc.iAND(orWhere)
             End If
@@ -645,7 +645,7 @@ Public Class BaseSelectorTableControl
             If bCol IsNot Nothing Then
 
                 Dim newWhere As BaseClasses.Data.WhereClause
-                newWhere = New WhereClause(bCol, BaseFilter.ComparisonOperator.EQUALS, Page.GetDecryptedURLParameter("dependOnVal"))
+                newWhere = New WhereClause(bCol, BaseFilter.ComparisonOperator.EqualsTo, Page.GetDecryptedURLParameter("dependOnVal"))
 
                 wc.iAND(newWhere)
 
@@ -742,9 +742,9 @@ Public Class BaseSelectorTableControl
                         searchCols = GetColumnListFromURLParameters(True, False)
                     End If
                     For Each col As BaseColumn In searchCols
-                        orWhere.iOR(col, BaseFilter.ComparisonOperator.BEGINS_WITH, phrase, True, False)
+                        orWhere.iOR(col, BaseFilter.ComparisonOperator.Starts_With, phrase, True, False)
                         ' code added to proper filter when searching for a word at beginning of any sentence)
-                        orWhere.iOR(col, BaseFilter.ComparisonOperator.LIKE, AutoTypeAheadWordSeparators + phrase, True, False)
+                        orWhere.iOR(col, BaseFilter.ComparisonOperator.Contains, AutoTypeAheadWordSeparators + phrase, True, False)
                     Next
                 Else
                     Dim searchCols As ColumnList = GetColumnListFromURLParameters(False, True)
@@ -752,7 +752,7 @@ Public Class BaseSelectorTableControl
                         searchCols = GetColumnListFromURLParameters(True, False)
                     End If
                     For Each col As BaseColumn In searchCols
-                        orWhere.iOR(col, BaseFilter.ComparisonOperator.LIKE, phrase, True, False)
+                        orWhere.iOR(col, BaseFilter.ComparisonOperator.Contains, phrase, True, False)
                     Next
                 End If
                 wc.iAND(orWhere)
@@ -897,11 +897,11 @@ Public Class BaseSelectorTableControl
                 If CInt(Microsoft.VisualBasic.Len(resultItem)) <= columnLength Then
                     formattedResult = resultItem
                 ElseIf placeFound + CInt(Microsoft.VisualBasic.Len(prefixText)) >= CInt(Microsoft.VisualBasic.Len(resultItem)) - 1 OrElse CInt(Microsoft.VisualBasic.Len(resultItem)) - placeFound < findMiddleWord Then
-                    formattedResult = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, CInt(Microsoft.VisualBasic.Len(resultItem)) - 1 - columnLength, CInt(Microsoft.VisualBasic.Len(resultItem)) - 1, Utils.StringUtils.Direction.Reverse)
+                    formattedResult = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, CInt(Microsoft.VisualBasic.Len(resultItem)) - 1 - columnLength, CInt(Microsoft.VisualBasic.Len(resultItem)) - 1, Utils.StringUtils.Direction.Backward)
                 ElseIf placeFound <= findMiddleWord Then
                     formattedResult = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, Utils.StringUtils.Direction.Forward)
                 Else
-                    formattedResult = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, placeFound - findMiddleWord, placeFound - findMiddleWord + columnLength, Utils.StringUtils.Direction.Middle)
+                    formattedResult = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, placeFound - findMiddleWord, placeFound - findMiddleWord + columnLength, Utils.StringUtils.Direction.Both)
                 End If
             ElseIf BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                 Dim regEx3 As System.Text.RegularExpressions.Regex
@@ -921,7 +921,7 @@ Public Class BaseSelectorTableControl
                 If placeFound <= columnLength Then
                     formattedResult = resultItem.Substring(0, placeFound)
                 Else
-                    formattedResult = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, placeFound - columnLength, placeFound, Utils.StringUtils.Direction.Reverse)
+                    formattedResult = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, placeFound - columnLength, placeFound, Utils.StringUtils.Direction.Backward)
                 End If
             End If
 
@@ -1089,8 +1089,8 @@ Public Class BaseSelectorTableControl
     Public Overridable Sub SetSearch()
 
         ' The hint text is cleared on focus and shown again when the box is left empty.
-        Search.Attributes.Add("onfocus", "if(this.value=='" & Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") & "') {this.value='';this.className='Search_Input';}")
-        Search.Attributes.Add("onblur", "if(this.value=='') {this.value='" & Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") & "';this.className='Search_InputHint';}")
+        Search.Attributes.Add("onfocus", "if(this.value=='" & BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") & "') {this.value='';this.className='Search_Input';}")
+        Search.Attributes.Add("onblur", "if(this.value=='') {this.value='" & BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") & "';this.className='Search_InputHint';}")
 
     End Sub
 

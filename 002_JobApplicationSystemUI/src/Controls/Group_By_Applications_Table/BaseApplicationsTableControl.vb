@@ -84,7 +84,7 @@ Public Class BaseApplicationsTableControl
                 
             ' Both the literal hint and its localized form count as no value, so the hint is never
             ' restored as a selection or as search text.
-            If (StringUtils.InvariantEquals(initValues, "Search for", True)) Or (StringUtils.InvariantEquals(initValues, Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True)) Then
+            If (StringUtils.InvariantEquals(initValues, "Search for", True)) Or (StringUtils.InvariantEquals(initValues, BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True)) Then
                 initValues = ""
             End If
             If (initValues <> "") Then
@@ -109,7 +109,7 @@ Public Class BaseApplicationsTableControl
                 initValues = Me.EvaluateFormula("URL(""LastName"")")
             End If
                 
-            If (StringUtils.InvariantEquals(initValues, "Search for", True)) Or (StringUtils.InvariantEquals(initValues, Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True)) Then
+            If (StringUtils.InvariantEquals(initValues, "Search for", True)) Or (StringUtils.InvariantEquals(initValues, BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True)) Then
                 initValues = ""
             End If
             If (initValues <> "") Then
@@ -157,7 +157,7 @@ Public Class BaseApplicationsTableControl
                 initValues = Me.EvaluateFormula("URL(""Name"")")
             End If
                 
-            If (StringUtils.InvariantEquals(initValues, "Search for", True)) Or (StringUtils.InvariantEquals(initValues, Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True)) Then
+            If (StringUtils.InvariantEquals(initValues, "Search for", True)) Or (StringUtils.InvariantEquals(initValues, BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True)) Then
                 initValues = ""
             End If
             If (initValues <> "") Then
@@ -193,7 +193,7 @@ Public Class BaseApplicationsTableControl
                 initValues = Me.GetFromSession(Me.SearchText)
             End If
                 
-            If (StringUtils.InvariantEquals(initValues, "Search for", True)) Or (StringUtils.InvariantEquals(initValues, Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True)) Then
+            If (StringUtils.InvariantEquals(initValues, "Search for", True)) Or (StringUtils.InvariantEquals(initValues, BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True)) Then
                 initValues = ""
             End If
             If (initValues <> "") Then
@@ -897,9 +897,9 @@ Public Class BaseApplicationsTableControl
                 ' The search box shows a localized hint (see SetSearchText). The hint, or text
                 ' starting with it, counts as no search. The cleaned text is written back into the
                 ' box, so the user sees the trimmed value afterwards.
-                If SearchText.Text = Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") Then
+                If SearchText.Text = BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") Then
                     SearchText.Text = ""
-                ElseIf SearchText.Text.StartsWith(Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis")) Then
+                ElseIf SearchText.Text.StartsWith(BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis")) Then
                     SearchText.Text = ""
                 Else
                     ' Suggestions picked from the autocomplete list can carry ellipses at either
@@ -933,7 +933,7 @@ Public Class BaseApplicationsTableControl
                     For Each selectedColumn_SearchText As BaseColumn In columnList_SearchText
         
                          ' Only the LastName column is searched, with a LIKE contains match.
-                         whereFilter_SearchText.iOR(selectedColumn_SearchText, BaseFilter.ComparisonOperator.Contains_SQL_LIKE, MiscUtils.GetSelectedValue(SearchText, Me.GetFromSession(SearchText)), True, False)
+                         whereFilter_SearchText.iOR(selectedColumn_SearchText, BaseFilter.ComparisonOperator.Contains, MiscUtils.GetSelectedValue(SearchText, Me.GetFromSession(SearchText)), True, False)
                     Next
                 
                     wc.iAND(whereFilter_SearchText)
@@ -1048,8 +1048,8 @@ Public Class BaseApplicationsTableControl
                         columnList_SearchText.Add(ApplicationsTable.LastName, True)
                         For Each selectedColumn_SearchText As BaseColumn In columnList_SearchText
         
-                            whereFilter_SearchText.iOR(selectedColumn_SearchText, BaseFilter.ComparisonOperator.Starts_With_SQL_LIKE, selectedValue_SearchText, True, False)
-                            whereFilter_SearchText.iOR(selectedColumn_SearchText, BaseFilter.ComparisonOperator.Contains_SQL_LIKE, AutoTypeAheadWordSeparators & selectedValue_SearchText, True, False)
+                            whereFilter_SearchText.iOR(selectedColumn_SearchText, BaseFilter.ComparisonOperator.Starts_With, selectedValue_SearchText, True, False)
+                            whereFilter_SearchText.iOR(selectedColumn_SearchText, BaseFilter.ComparisonOperator.Contains, AutoTypeAheadWordSeparators & selectedValue_SearchText, True, False)
                         Next
                 
                     Else
@@ -1058,7 +1058,7 @@ Public Class BaseApplicationsTableControl
                         columnList_SearchText.Add(ApplicationsTable.LastName, True)
                         For Each selectedColumn_SearchText As BaseColumn In columnList_SearchText
         
-                            whereFilter_SearchText.iOR(selectedColumn_SearchText, BaseFilter.ComparisonOperator.Contains_SQL_LIKE, selectedValue_SearchText, True, False)
+                            whereFilter_SearchText.iOR(selectedColumn_SearchText, BaseFilter.ComparisonOperator.Contains, selectedValue_SearchText, True, False)
                         Next
                     End If
                     wc.iAND(whereFilter_SearchText)
@@ -1209,7 +1209,7 @@ Public Class BaseApplicationsTableControl
                         End If
                        
                     Else
-                        outStr = StringUtils.GetSubstringWithWholeWords(resultItem, prefixIndex, prefixIndex + columnLength, StringUtils.Direction.Right)
+                        outStr = StringUtils.GetSubstringWithWholeWords(resultItem, prefixIndex, prefixIndex + columnLength, StringUtils.Direction.Forward)
                     End If
                 ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring") Then
                     ' CInt rounds half to even. Example: 50 gives 25, and 51 (25.5) gives 26.
@@ -1222,16 +1222,16 @@ Public Class BaseApplicationsTableControl
                     ElseIf (prefixIndex + Len(prefixText) >= Len(resultItem) - 1) OrElse (Len(resultItem) - prefixIndex < halfColumnLengthOffset) Then ' Since prepending with ..., using -1 instead of -3 for offset
                         ' When the match sits at or near the end, the window ends at the last
                         ' character.
-                        outStr = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Left)
+                        outStr = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Backward)
                     Else
                         ' A match within the first half-window is shown from the start of the
                         ' string.
                         If prefixIndex <= halfColumnLengthOffset Then
-                            outStr = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Right)
+                            outStr = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
                         Else
                             ' The window is centred on the match. Example: prefixIndex 60 with
                             ' columnLength 50 takes characters 35 to 85.
-                            outStr = StringUtils.GetSubstringWithWholeWords(resultItem, prefixIndex - halfColumnLengthOffset, prefixIndex - halfColumnLengthOffset + columnLength, StringUtils.Direction.Center)
+                            outStr = StringUtils.GetSubstringWithWholeWords(resultItem, prefixIndex - halfColumnLengthOffset, prefixIndex - halfColumnLengthOffset + columnLength, StringUtils.Direction.Both)
                         End If
                     End If
                     
@@ -1252,7 +1252,7 @@ Public Class BaseApplicationsTableControl
                     If prefixIndex <= columnLength Then
                         outStr = resultItem.Substring(0, prefixIndex)
                     Else
-                        outStr = StringUtils.GetSubstringWithWholeWords(resultItem, prefixIndex - columnLength, prefixIndex, StringUtils.Direction.Left)
+                        outStr = StringUtils.GetSubstringWithWholeWords(resultItem, prefixIndex - columnLength, prefixIndex, StringUtils.Direction.Backward)
                     End If
                 End If
                         
@@ -1553,8 +1553,8 @@ Public Class BaseApplicationsTableControl
         Public Overridable Sub SetSearchText()
             ' On focus the hint is cleared and the normal style restored. On blur an empty box
             ' gets the hint back. This is why server code treats the hint text as an empty search.
-            SearchText.Attributes.Add("onfocus", "if(this.value=='" & Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") & "') {this.value='';this.className='Search_Input';}")
-            SearchText.Attributes.Add("onblur", "if(this.value=='') {this.value='" & Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") & "';this.className='Search_InputHint';}")
+            SearchText.Attributes.Add("onfocus", "if(this.value=='" & BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") & "') {this.value='';this.className='Search_Input';}")
+            SearchText.Attributes.Add("onblur", "if(this.value=='') {this.value='" & BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") & "';this.className='Search_InputHint';}")
         End Sub
         
         ''' <summary>

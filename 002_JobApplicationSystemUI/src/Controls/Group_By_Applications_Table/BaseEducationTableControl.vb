@@ -473,7 +473,7 @@ Public Class BaseEducationTableControl
             ' ID0, the query is suppressed.
             If Not IsNothing(parentControlObject) AndAlso Not IsNothing(parentControlObject.GetRecord()) AndAlso Not IsNothing(CType(parentControlObject.GetRecord(),JobApplicationSystem.Business.BaseApplicationsRecord).ID0) Then
 
-                wc.iAND(EducationTable.ApplicationID, BaseFilter.ComparisonOperator.EQUALS, CType(parentControlObject.GetRecord(), JobApplicationSystem.Business.BaseApplicationsRecord).ID0.ToString())
+                wc.iAND(EducationTable.ApplicationID, BaseFilter.ComparisonOperator.EqualsTo, CType(parentControlObject.GetRecord(), JobApplicationSystem.Business.BaseApplicationsRecord).ID0.ToString())
             Else
                 wc.RunQuery = False
                 Return wc
@@ -504,7 +504,7 @@ Public Class BaseEducationTableControl
             Dim key As KeyValue = KeyValue.XmlToKey(allSearchKeys)
 
             If Not IsNothing(key) AndAlso key.ContainsColumn(BaseEducationTable.ApplicationID) Then
-                wc.iAND(BaseEducationTable.ApplicationID, BaseFilter.ComparisonOperator.EQUALS, key.GetColumnValue(BaseEducationTable.ApplicationID).ToString())
+                wc.iAND(BaseEducationTable.ApplicationID, BaseFilter.ComparisonOperator.EqualsTo, key.GetColumnValue(BaseEducationTable.ApplicationID).ToString())
             End If
         End If
 
@@ -582,7 +582,7 @@ Public Class BaseEducationTableControl
                         ElseIf firstIndexOf <= MaxChars Then
                             suggestion = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, Utils.StringUtils.Direction.Forward)
                         Else
-                            suggestion = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, firstIndexOf - MaxChars, firstIndexOf - MaxChars + columnLength, Utils.StringUtils.Direction.Surrounding) 'text does not fit column
+                            suggestion = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, firstIndexOf - MaxChars, firstIndexOf - MaxChars + columnLength, Utils.StringUtils.Direction.Both) 'text does not fit column
 
                         End If
                     ElseIf Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then

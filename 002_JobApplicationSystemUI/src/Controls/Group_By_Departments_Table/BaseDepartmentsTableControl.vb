@@ -625,7 +625,7 @@ Namespace Controls.Group_By_Departments_Table
                         ' Selected names are ORed together and the group is ANDed with the rest of
                         ' the clause. Example: Sales and HR selected gives (Name = Sales OR Name =
                         ' HR).
-                        subOrWhereClause.iOR(BaseDepartmentsTable.Name, BaseFilter.ComparisonOperator.EQUAL_TO, li.Value, False, False)
+                        subOrWhereClause.iOR(BaseDepartmentsTable.Name, BaseFilter.ComparisonOperator.EqualsTo, li.Value, False, False)
                     End If
                 Next
                 wc.iAND(subOrWhereClause)
@@ -704,7 +704,7 @@ Namespace Controls.Group_By_Departments_Table
                     Dim subOrWhereClause As WhereClause = New WhereClause()
                     For Each item As String In arraryNameFilterValue
                         If Not (index = 0 AndAlso (item.ToString().Equals(""))) Then
-                            subOrWhereClause.iOR(BaseDepartmentsTable.Name, BaseFilter.ComparisonOperator.EQUAL_TO, item, False, False)
+                            subOrWhereClause.iOR(BaseDepartmentsTable.Name, BaseFilter.ComparisonOperator.EqualsTo, item, False, False)
                             index += 1
                         End If
                     Next
@@ -910,7 +910,7 @@ Namespace Controls.Group_By_Departments_Table
                     ElseIf posStart <= Minus_Len_prefixText Then
                         strFormatted = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
                     Else
-                        strFormatted = StringUtils.GetSubstringWithWholeWords(resultItem, posStart - Minus_Len_prefixText, posStart - Minus_Len_prefixText + columnLength, StringUtils.Direction.Middle)
+                        strFormatted = StringUtils.GetSubstringWithWholeWords(resultItem, posStart - Minus_Len_prefixText, posStart - Minus_Len_prefixText + columnLength, StringUtils.Direction.Both)
                     End If
                 ElseIf (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring")) Then
                     Dim r As Regex = New Regex("\s", RegexOptions.IgnoreCase)
@@ -1270,7 +1270,7 @@ Namespace Controls.Group_By_Departments_Table
                 wc.RunQuery = False  ' no items were selected in the list
             Else
                 For Each itemValue As String In alSelectNameFilterList
-                    wc.iOR(BaseDepartmentsTable.Name, BaseFilter.ComparisonOperator.EQUAL_TO, itemValue)
+                    wc.iOR(BaseDepartmentsTable.Name, BaseFilter.ComparisonOperator.EqualsTo, itemValue)
                 Next
             End If
             Return wc

@@ -1205,7 +1205,7 @@ Namespace Controls.Group_By_Departments_Table
               subString = resultItem.Substring(Index)
             End If
           Else
-            subString = StringUtils.GetSubstringWithWholeWords(resultItem, Index, Index + columnLength, StringUtils.Direction.Right)
+            subString = StringUtils.GetSubstringWithWholeWords(resultItem, Index, Index + columnLength, StringUtils.Direction.Forward)
           End If
         ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring") Then
           ' Determine the starting and ending points for a substring
@@ -1223,10 +1223,10 @@ Namespace Controls.Group_By_Departments_Table
           ElseIf Index + Len(prefixText) >= Len(resultItem) - 1 OrElse Len(resultItem) - Index < centerPoint Then
             ' if match happens to be at the end of the resultItem
             ' then extract substring backwards from the end of resultItem
-            subString = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Left)
+            subString = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Backward)
           ElseIf Index <= centerPoint Then
             ' stop substring at the beginning of resultItem
-            subString = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Right)
+            subString = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
           Else
             subString = StringUtils.GetSubstringWithWholeWords(resultItem, Index - centerPoint, Index - centerPoint + columnLength, StringUtils.Direction.Both)
           End If
@@ -1250,7 +1250,7 @@ Namespace Controls.Group_By_Departments_Table
           If Index <= columnLength Then
             subString = resultItem.Substring(0, Index)
           Else
-            subString = StringUtils.GetSubstringWithWholeWords(resultItem, Index - columnLength, Index, StringUtils.Direction.Left)
+            subString = StringUtils.GetSubstringWithWholeWords(resultItem, Index - columnLength, Index, StringUtils.Direction.Backward)
           End If
         End If
 

@@ -468,7 +468,7 @@ Public Class BaseApplicationsTableControl
          Not IsNothing(CType(parentRowControl.GetRecord(), BaseJobOpeningsRecord).ID0) Then
         
         ' This restricts the list to the applications of the job opening in the enclosing row.
-        wc.iAND(BaseApplicationsTable.JobOpeningID, BaseFilter.ComparisonOperator.EQUAL_TO, CType(parentRowControl.GetRecord(), BaseJobOpeningsRecord).ID0.ToString())
+        wc.iAND(BaseApplicationsTable.JobOpeningID, BaseFilter.ComparisonOperator.EqualsTo, CType(parentRowControl.GetRecord(), BaseJobOpeningsRecord).ID0.ToString())
       Else
         ' Without a parent record there is nothing to filter on, so LoadData skips the query
         ' entirely.
@@ -508,7 +508,7 @@ Public Class BaseApplicationsTableControl
       If filterArray IsNot Nothing AndAlso BaseClasses.Data.KeyValue.IsXmlKey(filterArray) Then
         Dim keys As KeyValue = KeyValue.XmlToKey(filterArray) 
         If Not IsNothing(keys) AndAlso keys.ContainsColumn(BaseApplicationsTable.JobOpeningID) Then
-          wc.iAND(BaseApplicationsTable.JobOpeningID, BaseFilter.ComparisonOperator.EQUAL_TO, keys.GetColumnValue(BaseApplicationsTable.JobOpeningID).ToString())
+          wc.iAND(BaseApplicationsTable.JobOpeningID, BaseFilter.ComparisonOperator.EqualsTo, keys.GetColumnValue(BaseApplicationsTable.JobOpeningID).ToString())
       End If
       End If
 
@@ -572,7 +572,7 @@ Public Class BaseApplicationsTableControl
               textToBeAdded = resultItem.Substring(startOfSearchValue)
             End If
           Else
-            textToBeAdded = StringUtils.GetSubstringWithWholeWords(resultItem, startOfSearchValue, startOfSearchValue + columnLength, StringUtils.Direction.Left)
+            textToBeAdded = StringUtils.GetSubstringWithWholeWords(resultItem, startOfSearchValue, startOfSearchValue + columnLength, StringUtils.Direction.Forward)
 
           End If
           
@@ -585,15 +585,15 @@ Public Class BaseApplicationsTableControl
           Else
             ' When the match is near the end, the last columnLength characters are shown instead.
             If startOfSearchValue + Len(prefixText) >= Len(resultItem) - 1 OrElse (Len(resultItem) - startOfSearchValue) < halfwayPointToDisplayFoundText Then
-              textToBeAdded = (StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Right))
+              textToBeAdded = (StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Backward))
             Else
 
             'Text found near start of result item
             If startOfSearchValue <= halfwayPointToDisplayFoundText Then
-              textToBeAdded = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Left)
+              textToBeAdded = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
 
             Else
-              textToBeAdded = StringUtils.GetSubstringWithWholeWords(resultItem, startOfSearchValue - halfwayPointToDisplayFoundText, startOfSearchValue - halfwayPointToDisplayFoundText + columnLength, StringUtils.Direction.None)
+              textToBeAdded = StringUtils.GetSubstringWithWholeWords(resultItem, startOfSearchValue - halfwayPointToDisplayFoundText, startOfSearchValue - halfwayPointToDisplayFoundText + columnLength, StringUtils.Direction.Both)
             End If
 
             End If
@@ -620,7 +620,7 @@ Public Class BaseApplicationsTableControl
             textToBeAdded = resultItem.Substring(0, startOfSearchValue)
           Else
 
-            textToBeAdded = StringUtils.GetSubstringWithWholeWords(resultItem, startOfSearchValue - columnLength, startOfSearchValue, StringUtils.Direction.Right)
+            textToBeAdded = StringUtils.GetSubstringWithWholeWords(resultItem, startOfSearchValue - columnLength, startOfSearchValue, StringUtils.Direction.Backward)
           End If
 
         End If

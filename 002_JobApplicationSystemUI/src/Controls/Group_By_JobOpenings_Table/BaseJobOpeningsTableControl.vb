@@ -87,7 +87,7 @@ Public Class BaseJobOpeningsTableControl
             End If
             ' The watermark text, literal or localized, is not a real value and must never become
             ' a filter.
-            If (StringUtils.InvariantEquals(initialVal, "Search for", True) Or StringUtils.InvariantEquals(initialVal, Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True)) Then
+            If (StringUtils.InvariantEquals(initialVal, "Search for", True) Or StringUtils.InvariantEquals(initialVal, BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True)) Then
                 initialVal = ""
             End If
             If (initialVal <> "")
@@ -113,7 +113,7 @@ Public Class BaseJobOpeningsTableControl
                 initialVal = Me.EvaluateFormula("URL(""DepartmentID"")")
             
             End If
-            If (StringUtils.InvariantEquals(initialVal, "Search for", True) Or StringUtils.InvariantEquals(initialVal, Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True)) Then
+            If (StringUtils.InvariantEquals(initialVal, "Search for", True) Or StringUtils.InvariantEquals(initialVal, BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True)) Then
                 initialVal = ""
             End If
             If (initialVal <> "")
@@ -157,7 +157,7 @@ Public Class BaseJobOpeningsTableControl
                 initialVal = Me.EvaluateFormula("URL(""JobPosition"")")
             
             End If
-            If (StringUtils.InvariantEquals(initialVal, "Search for", True) Or StringUtils.InvariantEquals(initialVal, Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True)) Then
+            If (StringUtils.InvariantEquals(initialVal, "Search for", True) Or StringUtils.InvariantEquals(initialVal, BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True)) Then
                 initialVal = ""
             End If
             If (initialVal <> "")
@@ -194,7 +194,7 @@ Public Class BaseJobOpeningsTableControl
                 initialVal = Me.EvaluateFormula("URL(""OpenDateFrom"")")
             
             End If
-            If (StringUtils.InvariantEquals(initialVal, "Search for", True) Or StringUtils.InvariantEquals(initialVal, Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True)) Then
+            If (StringUtils.InvariantEquals(initialVal, "Search for", True) Or StringUtils.InvariantEquals(initialVal, BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True)) Then
                 initialVal = ""
             End If
             If (initialVal <> "")
@@ -217,7 +217,7 @@ Public Class BaseJobOpeningsTableControl
                 initialVal = Me.EvaluateFormula("URL(""OpenDateTo"")")
             
             End If
-            If (StringUtils.InvariantEquals(initialVal, "Search for", True) Or StringUtils.InvariantEquals(initialVal, Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True)) Then
+            If (StringUtils.InvariantEquals(initialVal, "Search for", True) Or StringUtils.InvariantEquals(initialVal, BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True)) Then
                 initialVal = ""
             End If
             If (initialVal <> "")
@@ -236,7 +236,7 @@ Public Class BaseJobOpeningsTableControl
                 initialVal = Me.GetFromSession(Me.SearchText)
             
             End If
-            If (StringUtils.InvariantEquals(initialVal, "Search for", True) Or StringUtils.InvariantEquals(initialVal, Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True)) Then
+            If (StringUtils.InvariantEquals(initialVal, "Search for", True) Or StringUtils.InvariantEquals(initialVal, BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True)) Then
                 initialVal = ""
             End If
             If (initialVal <> "")
@@ -321,7 +321,7 @@ Public Class BaseJobOpeningsTableControl
         AddHandler JobPositionFilter.SelectedIndexChanged, AddressOf JobPositionFilter_SelectedIndexChanged
                 
         ' The script puts the watermark text into the search box on the client.
-        ScriptManager.RegisterStartupScript(Me, Me.GetType(), "SearchTextSearchBoxText", String.Concat("setSearchBoxText(""", Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), """, """ & SearchText.ClientID & """);"), True)
+        ScriptManager.RegisterStartupScript(Me, Me.GetType(), "SearchTextSearchBoxText", String.Concat("setSearchBoxText(""", BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), """, """ & SearchText.ClientID & """);"), True)
         
     End Sub
 
@@ -838,7 +838,7 @@ Public Class BaseJobOpeningsTableControl
                             If li.Selected Then     
                                 ' Selected values are ORed together. The resulting group is then
                                 ' ANDed with the other filters.
-                                filter2.iOR(JobOpeningsTable.DepartmentID, BaseFilter.ComparisonOperator.EQUAL_TO, li.Value, False, False)
+                                filter2.iOR(JobOpeningsTable.DepartmentID, BaseFilter.ComparisonOperator.EqualsTo, li.Value, False, False)
                             End If
                         
                     Next
@@ -874,7 +874,7 @@ Public Class BaseJobOpeningsTableControl
                         
                             
                             If li.Selected Then     
-                                filter2.iOR(JobOpeningsTable.JobPosition, BaseFilter.ComparisonOperator.EQUAL_TO, li.Value, False, False)
+                                filter2.iOR(JobOpeningsTable.JobPosition, BaseFilter.ComparisonOperator.EqualsTo, li.Value, False, False)
                             End If
                         
                     Next
@@ -894,7 +894,7 @@ Public Class BaseJobOpeningsTableControl
             ' follows the current culture.
             formatString = parsedValue.ToShortDateString &  " 00:00:00"
           
-            wc.iAND(JobOpeningsTable.OpenDate, BaseFilter.ComparisonOperator.GREATER_THAN_EQUALS, formatString, False, False)
+            wc.iAND(JobOpeningsTable.OpenDate, BaseFilter.ComparisonOperator.Greater_Than_Or_Equal, formatString, False, False)
         
         End If
     
@@ -909,7 +909,7 @@ Public Class BaseJobOpeningsTableControl
             ' included.
             formatString = parsedValue.ToShortDateString &  " 23:59:59"
           
-            wc.iAND(JobOpeningsTable.OpenDate, BaseFilter.ComparisonOperator.LESS_THAN_EQUALS, formatString, False, False)
+            wc.iAND(JobOpeningsTable.OpenDate, BaseFilter.ComparisonOperator.Less_Than_Or_Equal, formatString, False, False)
         
         End If
     
@@ -919,9 +919,9 @@ Public Class BaseJobOpeningsTableControl
         If MiscUtils.IsValueSelected(Me.SearchText) Then 
             ' The watermark text, or anything starting with it, means no search. The cleaned text
             ' is written back into SearchText, so the user sees it after the postback.
-            If Me.SearchText.Text = Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing) Then
+            If Me.SearchText.Text = BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing) Then
                     Me.SearchText.Text = ""
-                ElseIf Me.SearchText.Text.StartsWith(Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing)) Then
+                ElseIf Me.SearchText.Text.StartsWith(BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing)) Then
                     Me.SearchText.Text = ""
                 Else
                     ' A leading "..." comes from picking a suggestion shown in the middle of a
@@ -960,7 +960,7 @@ Public Class BaseJobOpeningsTableControl
 
                    ' The full-text condition is ORed across JobPosition and DepartmentID, so a hit
                    ' in either column keeps the row.
-                   fltExpr.iOR(col, BaseFilter.ComparisonOperator.fts, Utils.MiscUtils.GetSelectedValue(Me.SearchText, Me.GetFromSession(Me.SearchText)), True, False)
+                   fltExpr.iOR(col, BaseFilter.ComparisonOperator.Contains, Utils.MiscUtils.GetSelectedValue(Me.SearchText, Me.GetFromSession(Me.SearchText)), True, False)
 
                 Next
                 wc.iAND(fltExpr)
@@ -999,7 +999,7 @@ Public Class BaseJobOpeningsTableControl
                     If valueArrayCount = 0 AndAlso arrayValue.ToString.Equals("") Then
                         Continue For
                     Else
-                        wcComplexFilter.iOR(JobOpeningsTable.DepartmentID, BaseFilter.ComparisonOperator.EQUAL_TO, arrayValue, false, false)
+                        wcComplexFilter.iOR(JobOpeningsTable.DepartmentID, BaseFilter.ComparisonOperator.EqualsTo, arrayValue, false, false)
                         valueArrayCount += 1
                     End If
                 Next
@@ -1018,7 +1018,7 @@ Public Class BaseJobOpeningsTableControl
                     If valueArrayCount = 0 AndAlso arrayValue.ToString.Equals("") Then
                         Continue For
                     Else
-                        wcComplexFilter.iOR(JobOpeningsTable.JobPosition, BaseFilter.ComparisonOperator.EQUAL_TO, arrayValue, false, false)
+                        wcComplexFilter.iOR(JobOpeningsTable.JobPosition, BaseFilter.ComparisonOperator.EqualsTo, arrayValue, false, false)
                         valueArrayCount += 1
                     End If
                 Next
@@ -1032,7 +1032,7 @@ Public Class BaseJobOpeningsTableControl
             Dim parsedValue As DateTime = DateParser.ParseDate(filterOpenDateFromSqlval, "O")
             filterOpenDateFromSqlval = parsedValue.ToShortDateString &  " 00:00:00"
           
-            wc.iAND(JobOpeningsTable.OpenDate, BaseFilter.ComparisonOperator.GREATER_THAN_EQUALS, filterOpenDateFromSqlval, False, False)
+            wc.iAND(JobOpeningsTable.OpenDate, BaseFilter.ComparisonOperator.Greater_Than_Or_Equal, filterOpenDateFromSqlval, False, False)
         End If
         Dim filterOpenDateToSqlval as string = CStr(System.Web.HttpContext.Current.Session(System.Web.HttpContext.Current.Session.SessionID & sessionPrefix & "OpenDateToFilter_Ajax"))
         If MiscUtils.IsValueSelected(filterOpenDateToSqlval) Then
@@ -1041,7 +1041,7 @@ Public Class BaseJobOpeningsTableControl
             Dim parsedValue As DateTime = DateParser.ParseDate(filterOpenDateToSqlval, "O")
             filterOpenDateToSqlval = parsedValue.ToShortDateString &  " 23:59:59"
           
-            wc.iAND(JobOpeningsTable.OpenDate, BaseFilter.ComparisonOperator.LESS_THAN_EQUALS, filterOpenDateToSqlval, False, False)
+            wc.iAND(JobOpeningsTable.OpenDate, BaseFilter.ComparisonOperator.Less_Than_Or_Equal, filterOpenDateToSqlval, False, False)
         End If
         If MiscUtils.IsValueSelected(searchText) And fromSearchControl = "SearchText" Then
             Dim searchTextText As String = searchText
@@ -1075,7 +1075,7 @@ Public Class BaseJobOpeningsTableControl
                     For Each col as BaseColumn In selectColumns
 
                        fltExpr.iOR(col, BaseFilter.ComparisonOperator.STARTS_WITH, searchTextText, True, False)
-                       fltExpr.iOR(col, BaseFilter.ComparisonOperator.fts, AutoTypeAheadWordSeparators & searchTextText, True, False)
+                       fltExpr.iOR(col, BaseFilter.ComparisonOperator.Contains, AutoTypeAheadWordSeparators & searchTextText, True, False)
 
                     Next
                 Else
@@ -1085,7 +1085,7 @@ Public Class BaseJobOpeningsTableControl
 
                     For Each col as BaseColumn In selectColumns
 
-                       fltExpr.iOR(col, BaseFilter.ComparisonOperator.fts, searchTextText, True, False)
+                       fltExpr.iOR(col, BaseFilter.ComparisonOperator.Contains, searchTextText, True, False)
 
                     Next    
                 End If 
@@ -1315,7 +1315,7 @@ Public Class BaseJobOpeningsTableControl
                                 Else
                                     ' Display half of the column length to the left and half to the right of the matched string
                                     
-                                    itemToAdd = StringUtils.GetSubstringWithWholeWords(resultItem, startPosition - k, startPosition - k + columnLength, StringUtils.Direction.Middle)
+                                    itemToAdd = StringUtils.GetSubstringWithWholeWords(resultItem, startPosition - k, startPosition - k + columnLength, StringUtils.Direction.Both)
                                     
                                 End If
                             End If
@@ -1606,11 +1606,11 @@ Public Class BaseJobOpeningsTableControl
     Public Overridable Sub SetSearchText()
        
         ' add the watermark to the search text
-        Me.SearchText.Attributes.Add("onfocus", "if(this.value=='" + Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing) + "') {this.value='';this.className='Search_Input';}")
+        Me.SearchText.Attributes.Add("onfocus", "if(this.value=='" + BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing) + "') {this.value='';this.className='Search_Input';}")
 
         ' The watermark text is placed inside single-quoted script literals, so the resource text
         ' must not contain a single quote.
-        Me.SearchText.Attributes.Add("onblur", "if(this.value=='') {this.value='" + Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing) + "';this.className='Search_InputHint';}")
+        Me.SearchText.Attributes.Add("onblur", "if(this.value=='') {this.value='" + BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing) + "';this.className='Search_InputHint';}")
         
     End Sub
     
@@ -1932,7 +1932,7 @@ Public Class BaseJobOpeningsTableControl
             whereClause.RunQuery = False
         Else
             For Each filterValue As String In selectedValuesList
-                whereClause.iOR(BaseDepartmentsTable.ID0, BaseFilter.ComparisonOperator.EQUAL_TO, filterValue)
+                whereClause.iOR(BaseDepartmentsTable.ID0, BaseFilter.ComparisonOperator.EqualsTo, filterValue)
             Next
         End If
         
@@ -1970,7 +1970,7 @@ Public Class BaseJobOpeningsTableControl
             whereClause.RunQuery = False
         Else
             For Each filterValue As String In selectedValuesList
-                whereClause.iOR(BasePositionsTable.ID0, BaseFilter.ComparisonOperator.EQUAL_TO, filterValue)
+                whereClause.iOR(BasePositionsTable.ID0, BaseFilter.ComparisonOperator.EqualsTo, filterValue)
             Next
         End If
         

@@ -62,7 +62,7 @@ Public Class BaseDepartmentsTableControl
           End If
           ' The stored value is compared, ignoring case, with both the literal hint and the
           ' localized hint. Either one means nothing was typed.
-          If (StringUtils.InvariantEquals(val, "Search for", True) Or StringUtils.InvariantEquals(val, Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True)) Then
+          If (StringUtils.InvariantEquals(val, "Search for", True) Or StringUtils.InvariantEquals(val, BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True)) Then
             val = ""
           End If
           If (val <> "") Then
@@ -78,7 +78,7 @@ Public Class BaseDepartmentsTableControl
           Else  
             val = Me.EvaluateFormula("URL(""Name"")")
           End If  
-          If (StringUtils.InvariantEquals(val, "Search for", True) Or StringUtils.InvariantEquals(val, Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True)) Then
+          If (StringUtils.InvariantEquals(val, "Search for", True) Or StringUtils.InvariantEquals(val, BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True)) Then
             val = ""
           End If
           If (val <> "") Then
@@ -107,7 +107,7 @@ Public Class BaseDepartmentsTableControl
           If (Me.InSession(Me.SearchText1)) Then
             val = Me.GetFromSession(Me.SearchText1)
           End If
-          If (StringUtils.InvariantEquals(val, "Search for", True) Or StringUtils.InvariantEquals(val, Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True)) Then
+          If (StringUtils.InvariantEquals(val, "Search for", True) Or StringUtils.InvariantEquals(val, BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True)) Then
             val = ""
           End If
           If (val <> "") Then
@@ -172,7 +172,7 @@ Public Class BaseDepartmentsTableControl
         AddHandler Me.NameFilter.SelectedIndexChanged, AddressOf NameFilter_SelectedIndexChanged
         AddHandler Me.ShowSelectedFilter.SelectedIndexChanged, AddressOf ShowSelectedFilter_SelectedIndexChanged
       
-        ScriptManager.RegisterStartupScript(Me, Me.GetType(), "SearchText1SearchBoxText", "setSearchBoxText(""" + Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing) + """, """ + Me.SearchText1.ClientID + """);", True)
+        ScriptManager.RegisterStartupScript(Me, Me.GetType(), "SearchText1SearchBoxText", "setSearchBoxText(""" + BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing) + """, """ + Me.SearchText1.ClientID + """);", True)
       
         End Sub
         
@@ -912,10 +912,10 @@ End Function
           
           ' The hint text, or anything starting with it, counts as an empty search and is also
           ' cleared from the box.
-          If Me.SearchText1.Text = Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing) Then
+          If Me.SearchText1.Text = BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing) Then
             Me.SearchText1.Text = ""
           Else
-            If Me.SearchText1.Text.StartsWith(Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing)) Then
+            If Me.SearchText1.Text.StartsWith(BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing)) Then
               Me.SearchText1.Text = ""
             Else
               ' Text with "..." at either end is trimmed. Leading dots are cut. With trailing
@@ -1201,7 +1201,7 @@ End Function
           formattedString = resultItem.Substring(BoundaryIndex)
             End If
           Else
-            formattedString = StringUtils.GetSubstringWithWholeWords(resultItem, BoundaryIndex, BoundaryIndex + columnLength, StringUtils.Direction.toTheRight)
+            formattedString = StringUtils.GetSubstringWithWholeWords(resultItem, BoundaryIndex, BoundaryIndex + columnLength, StringUtils.Direction.Forward)
           End If
         ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring") Then
           ' Converting a Double to Integer rounds to even. A columnLength of 50 gives 25, and 51
@@ -1215,10 +1215,10 @@ End Function
             formattedString = resultItem
           ElseIf BoundaryIndex + Microsoft.VisualBasic.Len(prefixText) >= Microsoft.VisualBasic.Len(resultItem) - 1 OrElse Microsoft.VisualBasic.Len(resultItem) - BoundaryIndex < halfColumnLength Then
             ' Show end of string
-            formattedString = StringUtils.GetSubstringWithWholeWords(resultItem, Microsoft.VisualBasic.Len(resultItem) - 1 - columnLength, Microsoft.VisualBasic.Len(resultItem) - 1, StringUtils.Direction.toTheLeft)
+            formattedString = StringUtils.GetSubstringWithWholeWords(resultItem, Microsoft.VisualBasic.Len(resultItem) - 1 - columnLength, Microsoft.VisualBasic.Len(resultItem) - 1, StringUtils.Direction.Backward)
           ElseIf BoundaryIndex <= halfColumnLength Then
             ' Show beginning of string
-            formattedString = StringUtils.GetSubstringWithWholeWords(resultItem, 0 , columnLength, StringUtils.Direction.toTheRight)
+            formattedString = StringUtils.GetSubstringWithWholeWords(resultItem, 0 , columnLength, StringUtils.Direction.Forward)
           Else
             ' Show string with match in middle
             formattedString = StringUtils.GetSubstringWithWholeWords(resultItem, BoundaryIndex - halfColumnLength , BoundaryIndex - halfColumnLength + columnLength, StringUtils.Direction.both)
@@ -1242,7 +1242,7 @@ End Function
           If BoundaryIndex <= columnLength Then
             formattedString = resultItem.Substring(0, BoundaryIndex)
           Else
-            formattedString = StringUtils.GetSubstringWithWholeWords(resultItem, BoundaryIndex - columnLength, BoundaryIndex, StringUtils.Direction.toTheLeft)
+            formattedString = StringUtils.GetSubstringWithWholeWords(resultItem, BoundaryIndex - columnLength, BoundaryIndex, StringUtils.Direction.Backward)
           End If
         End If
         
@@ -1446,8 +1446,8 @@ End Function
         Public Overridable Sub SetSearchText1()
       ' Focus clears the hint and switches the input style, and blur puts the hint back into an
       ' empty box.
-      SearchText1.Attributes.Add("onfocus", "if(this.value=='" & Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing) & "') {this.value='';this.className='Search_Input';}")
-      SearchText1.Attributes.Add("onblur", "if(this.value=='') {this.value='" & Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing) & "';this.className='Search_InputHint';}")
+      SearchText1.Attributes.Add("onfocus", "if(this.value=='" & BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing) & "') {this.value='';this.className='Search_Input';}")
+      SearchText1.Attributes.Add("onblur", "if(this.value=='') {this.value='" & BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing) & "';this.className='Search_InputHint';}")
       
       End Sub
                                 

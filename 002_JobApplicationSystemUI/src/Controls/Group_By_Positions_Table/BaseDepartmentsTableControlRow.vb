@@ -248,7 +248,7 @@ Public Class BaseDepartmentsTableControlRow
         ' "Format(x, 'c')" with a format given returns the evaluated text unchanged. An empty
         ' formula with a format does get formatted.
         If Not String.IsNullOrEmpty(format) AndAlso (String.IsNullOrEmpty(formula) OrElse formula.IndexOf("Format(") < 0) Then
-            Return FormulaUtils.Format(result, format)
+            Return BaseFormulaUtils.Format(result, format)
         Else
             Return result.ToString
         End If

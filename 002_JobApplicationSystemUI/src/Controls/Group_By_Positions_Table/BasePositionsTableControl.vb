@@ -51,7 +51,7 @@ Public Class BasePositionsTableControl
                 ' The hint text, either the literal "Search for" or the localized resource, may
                 ' have been saved as if it were a value. It is treated as empty so it never
                 ' becomes a selection.
-                If(StringUtils.InvariantEquals(initialVal, "Search for", true) Or StringUtils.InvariantEquals(initialVal, Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis"), true)) Then
+                If(StringUtils.InvariantEquals(initialVal, "Search for", true) Or StringUtils.InvariantEquals(initialVal, BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis"), true)) Then
                     initialVal = ""
                 End If
                 If initialVal <> "" Then
@@ -67,7 +67,7 @@ Public Class BasePositionsTableControl
                 If Me.InSession(Me.SearchText) Then
                     initialVal = CType(Me.GetFromSession(Me.SearchText), String)
                 End If
-                If(StringUtils.InvariantEquals(initialVal, "Search for", true) Or StringUtils.InvariantEquals(initialVal, Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis"), true)) Then
+                If(StringUtils.InvariantEquals(initialVal, "Search for", true) Or StringUtils.InvariantEquals(initialVal, BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis"), true)) Then
                     initialVal = ""
                 End If
                 If initialVal <> "" Then
@@ -87,7 +87,7 @@ Public Class BasePositionsTableControl
                     initialVal = Me.EvaluateFormula("URL(""Title"")")
                     
                 End If
-                If(StringUtils.InvariantEquals(initialVal, "Search for", true) Or StringUtils.InvariantEquals(initialVal, Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis"), true)) Then
+                If(StringUtils.InvariantEquals(initialVal, "Search for", true) Or StringUtils.InvariantEquals(initialVal, BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis"), true)) Then
                     initialVal = ""
                 End If
                 If initialVal <> "" Then
@@ -178,7 +178,7 @@ Public Class BasePositionsTableControl
             AddHandler TitleFilter.SelectedIndexChanged , AddressOf TitleFilter_SelectedIndexChanged
             
             ' Automatically add a hint into the Quick Search box
-            ScriptManager.RegisterStartupScript(Me, Me.GetType(), "SearchTextSearchBoxText", "setSearchBoxText(""" + Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") + """, """ + Me.SearchText.ClientID + """);", True)
+            ScriptManager.RegisterStartupScript(Me, Me.GetType(), "SearchTextSearchBoxText", "setSearchBoxText(""" + BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") + """, """ + Me.SearchText.ClientID + """);", True)
             
         End Sub
 #End Region
@@ -879,10 +879,10 @@ Public Class BasePositionsTableControl
     
             ' Limit search text to search clause defined in quick searchbox 
             If Utils.MiscUtils.IsValueSelected(SearchText) Then
-                If SearchText.Text = Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") Then
+                If SearchText.Text = BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") Then
                     ' Reset value to Nothing if hint value present
                     SearchText.Text = ""
-                ElseIf SearchText.Text.StartsWith(Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis")) Then
+                ElseIf SearchText.Text.StartsWith(BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis")) Then
                     ' Reset value to Nothing if hint value present at the beginning of string
                     SearchText.Text = ""
                 Else
@@ -1201,7 +1201,7 @@ Public Class BasePositionsTableControl
                     
                 Else
                     stringToDisplay = StringUtils.GetSubstringWithWholeWords(resultItem,indexToDisplay,indexToDisplay + columnLength,
-                                                                             StringUtils.Direction.Right)
+                                                                             StringUtils.Direction.Forward)
                         
                 End If
             elseif StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring") Then
@@ -1215,15 +1215,15 @@ Public Class BasePositionsTableControl
                 Elseif (indexToDisplay + len(prefixText) >= len(resultItem) - 1) _
                     OrElse (len(resultItem) - indexToDisplay < certerPoint) Then
                     stringToDisplay = StringUtils.GetSubstringWithWholeWords(resultItem,
-                            len(resultItem) - 1 - columnLength, len(resultItem) - 1, StringUtils.Direction.Left)
+                            len(resultItem) - 1 - columnLength, len(resultItem) - 1, StringUtils.Direction.Backward)
                 Else
                     If indexToDisplay <= certerPoint Then
-                        stringToDisplay = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Right)
+                        stringToDisplay = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
                     Else
                         stringToDisplay = StringUtils.GetSubstringWithWholeWords(resultItem,
                                                                                  indexToDisplay - certerPoint,
                                                                                  indexToDisplay - certerPoint + columnLength,
-                                                                                 StringUtils.Direction.CenterSearch)
+                                                                                 StringUtils.Direction.Both)
                     End If    
 
                 End If
@@ -1244,7 +1244,7 @@ Public Class BasePositionsTableControl
                     stringToDisplay = resultItem.Substring(0, indexToDisplay)   
                 Else
                     stringToDisplay = StringUtils.GetSubstringWithWholeWords(resultItem,
-                            indexToDisplay - columnLength, indexToDisplay, StringUtils.Direction.Left)
+                            indexToDisplay - columnLength, indexToDisplay, StringUtils.Direction.Backward)
 
                 End If
             End If
@@ -1431,10 +1431,10 @@ Public Class BasePositionsTableControl
     Public Overridable Sub SetSearchText()
     
           ' Show hint in Quick Search box
-          Me.SearchText.Attributes.Add("onfocus","if(this.value=='" + Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") + "') {this.value='';this.className='Search_Input';}")
+          Me.SearchText.Attributes.Add("onfocus","if(this.value=='" + BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") + "') {this.value='';this.className='Search_Input';}")
           ' The focus and blur handlers compare against the same resource text that the server
           ' treats as the empty hint.
-          Me.SearchText.Attributes.Add("onblur","if(this.value=='') {this.value='" + Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") + "';this.className='Search_InputHint';}")
+          Me.SearchText.Attributes.Add("onblur","if(this.value=='') {this.value='" + BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") + "';this.className='Search_InputHint';}")
           
             
     End Sub

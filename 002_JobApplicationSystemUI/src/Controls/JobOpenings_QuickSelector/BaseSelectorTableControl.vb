@@ -657,7 +657,7 @@ Public Class BaseSelectorTableControl
         If Not String.IsNullOrEmpty(Me.Page.Request("dependOnField")) AndAlso Me.Page.Request("dependOnVal") IsNot Nothing Then
             Dim dependColumn = BaseJobOpeningsTable.GetColumnByName((Me.Page.GetDecryptedURLParameter("dependOnField")))
             If dependColumn IsNot Nothing Then
-                Dim clause As New WhereClause(dependColumn, BaseFilter.ComparisonOperator.EQUAL_TO, (Me.Page.GetDecryptedURLParameter("dependOnVal")))
+                Dim clause As New WhereClause(dependColumn, BaseFilter.ComparisonOperator.EqualsTo, (Me.Page.GetDecryptedURLParameter("dependOnVal")))
                 wc.iAND(clause)
             End If
         End If
@@ -834,7 +834,7 @@ Public Class BaseSelectorTableControl
                         resultText = resultItem.Substring(prefixIndex)
                     End If
                 Else
-                    resultText = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, prefixIndex, prefixIndex + columnLength, BaseClasses.Utils.StringUtils.Direction.Left)
+                    resultText = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, prefixIndex, prefixIndex + columnLength, BaseClasses.Utils.StringUtils.Direction.Forward)
                 End If
 
             ElseIf Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring") Then
@@ -845,15 +845,15 @@ Public Class BaseSelectorTableControl
                     resultText = resultItem
                 ElseIf (prefixIndex + Len(prefixText) >= Len(resultItem) - 1 OrElse (Len(resultItem) - prefixIndex) < halfColumnLength) Then
                     'at end of string
-                    resultText = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, BaseClasses.Utils.StringUtils.Direction.Right)
+                    resultText = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, BaseClasses.Utils.StringUtils.Direction.Backward)
                 ElseIf prefixIndex <= halfColumnLength Then
                     ' at beginning of string
 
-                    resultText = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, BaseClasses.Utils.StringUtils.Direction.Left)
+                    resultText = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, BaseClasses.Utils.StringUtils.Direction.Forward)
                 Else
 
 
-                    resultText = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, prefixIndex - halfColumnLength, prefixIndex - halfColumnLength + columnLength, BaseClasses.Utils.StringUtils.Direction.Middle)
+                    resultText = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, prefixIndex - halfColumnLength, prefixIndex - halfColumnLength + columnLength, BaseClasses.Utils.StringUtils.Direction.Both)
                 End If
             ElseIf Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                 ' If AutoTypeAheadDisplayFoundText is "At end of matched string", the displayed text should lead to the found string
@@ -871,7 +871,7 @@ Public Class BaseSelectorTableControl
                 If (prefixIndex <= columnLength) Then
                     resultText = resultItem.Substring(0, prefixIndex)
                 Else
-                    resultText = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, prefixIndex - columnLength, prefixIndex, BaseClasses.Utils.StringUtils.Direction.Right)
+                    resultText = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, prefixIndex - columnLength, prefixIndex, BaseClasses.Utils.StringUtils.Direction.Backward)
                 End If
 
             End If

@@ -698,7 +698,7 @@ Namespace Controls.Role_QuickSelector
         Dim column As BaseClasses.Data.BaseColumn = JobApplicationSystem.Business.BaseRoleTable.GetColumnByName(Page.GetDecryptedURLParameter("dependOnField"))
         If column IsNot Nothing Then
 
-          Dim wc_dependOn As New WhereClause(column, BaseClasses.Data.BaseFilter.ComparisonOperator.EQUALS, Page.GetDecryptedURLParameter("dependOnVal"))
+          Dim wc_dependOn As New WhereClause(column, BaseClasses.Data.BaseFilter.ComparisonOperator.EqualsTo, Page.GetDecryptedURLParameter("dependOnVal"))
           wc.iAND(wc_dependOn)
         End If
       End If

@@ -763,10 +763,10 @@ Public Overridable Overloads Function EvaluateFormula(ByVal formula As String _
             If BaseClasses.Data.KeyValue.IsXmlKey(urlValue) Then
                 ' The key in the "Table_Column,Table_Column" format is specified
                 Dim pkValue As KeyValue = KeyValue.XmlToKey(urlValue)
-                wc.iAND(ApplicationsTable.ID0, BaseFilter.ComparisonOperator.EQUAL_TO, pkValue.GetColumnValueString(ApplicationsTable.ID0))
+                wc.iAND(ApplicationsTable.ID0, BaseFilter.ComparisonOperator.EqualsTo, pkValue.GetColumnValueString(ApplicationsTable.ID0))
             Else
                 ' Simple urls such as "?Table/ColumnValue" are specified  
-                wc.iAND(ApplicationsTable.ID0, BaseFilter.ComparisonOperator.EQUAL_TO, urlValue)
+                wc.iAND(ApplicationsTable.ID0, BaseFilter.ComparisonOperator.EqualsTo, urlValue)
             End If
 
             Return wc
@@ -876,7 +876,7 @@ Public Overridable Overloads Function EvaluateFormula(ByVal formula As String _
                         ' columnLength characters starting at the match is cut to whole words. A
                         ' 50-character item matched at 10 with columnLength 30 gives the window 10
                         ' to 40.
-                        suggestion = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, foundTextLoc, foundTextLoc + columnLength, BaseClasses.Utils.StringUtils.Direction.BEGINNING)
+                        suggestion = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, foundTextLoc, foundTextLoc + columnLength, BaseClasses.Utils.StringUtils.Direction.Forward)
                     End If
                 
                 Else If BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring") Then
@@ -892,17 +892,17 @@ Public Overridable Overloads Function EvaluateFormula(ByVal formula As String _
                         If foundTextLoc + Len(prefixText) >= Len(resultItem) - 1 Or Len(resultItem) - foundTextLoc < rememberLoc Then
                             ' The match sits near the end, or fewer than rememberLoc characters
                             ' follow it, so the last columnLength characters are shown.
-                            suggestion = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, BaseClasses.Utils.StringUtils.Direction.[END])
+                            suggestion = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, BaseClasses.Utils.StringUtils.Direction.Backward)
                         Else
                             If foundTextLoc <= rememberLoc Then
                                 ' The match lies within the first half-width, so the window starts
                                 ' at 0 rather than at a negative offset.
-                                suggestion = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, BaseClasses.Utils.StringUtils.Direction.BEGINNING)
+                                suggestion = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, BaseClasses.Utils.StringUtils.Direction.Forward)
                             Else
                                 ' The window starts rememberLoc characters before the match. With
                                 ' columnLength 20 and a match at 35 in a 60-character item, this
                                 ' is 25 to 45.
-                                suggestion = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, (foundTextLoc) - rememberLoc, foundTextLoc - rememberLoc + columnLength, BaseClasses.Utils.StringUtils.Direction.MIDDLE)
+                                suggestion = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, (foundTextLoc) - rememberLoc, foundTextLoc - rememberLoc + columnLength, BaseClasses.Utils.StringUtils.Direction.Both)
                         
                             End If
                         End If
@@ -928,7 +928,7 @@ Public Overridable Overloads Function EvaluateFormula(ByVal formula As String _
                     If foundTextLoc <= columnLength Then
                         suggestion = resultItem.Substring(0, foundTextLoc)
                     Else
-                        suggestion = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, foundTextLoc - columnLength, foundTextLoc, BaseClasses.Utils.StringUtils.Direction.[END])
+                        suggestion = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, foundTextLoc - columnLength, foundTextLoc, BaseClasses.Utils.StringUtils.Direction.Backward)
                     End If
                 End If
             

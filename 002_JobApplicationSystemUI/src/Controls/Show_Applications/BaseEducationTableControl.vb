@@ -675,7 +675,7 @@ Public Class BaseEducationTableControl
                 ElseIf foundIndex <= midLength Then
                     formattedString = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
                 Else
-                    formattedString = StringUtils.GetSubstringWithWholeWords(resultItem, foundIndex - midLength, foundIndex - midLength + columnLength, StringUtils.Direction.Middle)
+                    formattedString = StringUtils.GetSubstringWithWholeWords(resultItem, foundIndex - midLength, foundIndex - midLength + columnLength, StringUtils.Direction.Both)
                 End If
             ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                 Dim searchResult As Regex = New Regex("\s", RegularExpressions.RegexOptions.IgnoreCase)

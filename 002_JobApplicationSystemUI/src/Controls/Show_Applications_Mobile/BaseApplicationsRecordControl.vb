@@ -1407,12 +1407,12 @@ Public Overrides Function EvaluateExpressions(url As String, arg As String, bEnc
 				If (Len(resultItem) <= columnLength) Then
 					formattedSuggestion = resultItem
 				ElseIf (foundAt + Len(prefixText) >= Len(resultItem) - 1 OrElse Len(resultItem) - foundAt < base) Then
-					formattedSuggestion = StringUtils.GetSubstringWithWholeWords(resultItem, (Len(resultItem) - 1) - columnLength, Len(resultItem) - 1, StringUtils.Direction.Backwards)
+					formattedSuggestion = StringUtils.GetSubstringWithWholeWords(resultItem, (Len(resultItem) - 1) - columnLength, Len(resultItem) - 1, StringUtils.Direction.Backward)
       
 				ElseIf (foundAt <= base) Then
 					formattedSuggestion = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
 				Else
-					formattedSuggestion = StringUtils.GetSubstringWithWholeWords(resultItem, foundAt - base, foundAt - base + columnLength, StringUtils.Direction.BothDirections)
+					formattedSuggestion = StringUtils.GetSubstringWithWholeWords(resultItem, foundAt - base, foundAt - base + columnLength, StringUtils.Direction.Both)
 				End If
 			ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
 				' For "atendofmatchedstring", foundAt moves to the first whitespace after the
@@ -1435,7 +1435,7 @@ Public Overrides Function EvaluateExpressions(url As String, arg As String, bEnc
 				If (foundAt <= columnLength) Then
 					formattedSuggestion = resultItem.Substring(0, foundAt)
 				Else
-					formattedSuggestion = StringUtils.GetSubstringWithWholeWords(resultItem, (foundAt - columnLength), foundAt, StringUtils.Direction.Backwards)
+					formattedSuggestion = StringUtils.GetSubstringWithWholeWords(resultItem, (foundAt - columnLength), foundAt, StringUtils.Direction.Backward)
 				End If
 			End If
 

@@ -431,7 +431,7 @@ Namespace Controls.Show_Applications_Mobile
                         mainrecordcontrol.GetRecord().IsCreated AndAlso
                             Not IsNothing(CType(mainrecordcontrol.GetRecord(), BaseApplicationsRecord).ID0) Then
 
-                wc.iAND(EducationTable.ApplicationID, BaseFilter.ComparisonOperator.EQUAL_TO, CType(mainrecordcontrol.GetRecord(), BaseApplicationsRecord).ID0.ToString())
+                wc.iAND(EducationTable.ApplicationID, BaseFilter.ComparisonOperator.EqualsTo, CType(mainrecordcontrol.GetRecord(), BaseApplicationsRecord).ID0.ToString())
 
                 selectedKeyValues.AddElement(EducationTable.ApplicationID.InternalName, CType(mainrecordcontrol.GetRecord(), BaseApplicationsRecord).ID0.ToString())
             Else
@@ -472,7 +472,7 @@ Namespace Controls.Show_Applications_Mobile
                 Dim keyValues As KeyValue = KeyValue.XmlToKey(selectedKeyValues)
 
                 If Not IsNothing(keyValues) AndAlso keyValues.ContainsColumn(EducationTable.ApplicationID) Then
-                    wc.iAND(EducationTable.ApplicationID, BaseFilter.ComparisonOperator.EQUAL_TO, keyValues.GetColumnValue(EducationTable.ApplicationID).ToString())
+                    wc.iAND(EducationTable.ApplicationID, BaseFilter.ComparisonOperator.EqualsTo, keyValues.GetColumnValue(EducationTable.ApplicationID).ToString())
                 End If
             End If
 
@@ -560,11 +560,11 @@ Namespace Controls.Show_Applications_Mobile
                         ' the start; otherwise it is centred on the match. Example: length 100,
                         ' columnLength 20, match at 50 gives the window 40 to 60.
                         If (nIndexOf + Len(prefixText) >= Len(resultItem) - 1) OrElse (Len(resultItem) - nIndexOf) < half Then
-                            substring = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, Utils.StringUtils.Direction.Backwards)
+                            substring = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, Utils.StringUtils.Direction.Backward)
                         ElseIf nIndexOf <= half Then
                             substring = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, Utils.StringUtils.Direction.Forward)
                         Else
-                            substring = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, nIndexOf - half, nIndexOf - half + columnLength, Utils.StringUtils.Direction.Closest)
+                            substring = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, nIndexOf - half, nIndexOf - half + columnLength, Utils.StringUtils.Direction.Both)
                         End If
                     End If
                 ElseIf (Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring")) Then
@@ -582,7 +582,7 @@ Namespace Controls.Show_Applications_Mobile
                     If (nIndexOf <= columnLength) Then
                         substring = resultItem.Substring(0, nIndexOf)
                     Else
-                        substring = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, nIndexOf - columnLength, nIndexOf, Utils.StringUtils.Direction.Backwards)
+                        substring = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, nIndexOf - columnLength, nIndexOf, Utils.StringUtils.Direction.Backward)
                     End If
                 End If
                 Dim nHtmlEOL As Integer

@@ -651,7 +651,7 @@ Public Class BaseEmploymentHistoryTableControl
                             textToAdd = resultItem.Substring(foundPos)
                         End If
                     Else
-                        textToAdd = StringUtils.GetSubstringWithWholeWords(resultItem, foundPos, foundPos + columnLength, StringUtils.Direction.Right)
+                        textToAdd = StringUtils.GetSubstringWithWholeWords(resultItem, foundPos, foundPos + columnLength, StringUtils.Direction.Forward)
                     End If
 
                 ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring") Then
@@ -667,9 +667,9 @@ Public Class BaseEmploymentHistoryTableControl
                         ' Example: 100 characters, columnLength 30, match at 50 gives a window
                         ' from 35 to 65.
                         If foundPos + Len(prefixText) >= Len(resultItem) - 1 OrElse Len(resultItem) - foundPos < halfColumnLength Then
-                            textToAdd = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Left)
+                            textToAdd = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Backward)
                         ElseIf foundPos <= halfColumnLength Then
-                            textToAdd = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Right)
+                            textToAdd = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
                         Else
                             textToAdd = StringUtils.GetSubstringWithWholeWords(resultItem, foundPos - halfColumnLength, foundPos - halfColumnLength + columnLength, StringUtils.Direction.Both)
                         End If
@@ -690,7 +690,7 @@ Public Class BaseEmploymentHistoryTableControl
                     If foundPos <= columnLength Then
                         textToAdd = resultItem.Substring(0, foundPos)
                     Else
-                        textToAdd = StringUtils.GetSubstringWithWholeWords(resultItem, foundPos - columnLength, foundPos, StringUtils.Direction.Left)
+                        textToAdd = StringUtils.GetSubstringWithWholeWords(resultItem, foundPos - columnLength, foundPos, StringUtils.Direction.Backward)
                     End If
 
                 End If

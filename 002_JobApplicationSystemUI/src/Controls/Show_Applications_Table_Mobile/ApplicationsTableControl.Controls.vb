@@ -678,7 +678,7 @@ Public Class BaseApplicationsTableControl
         ''' <summary>
         ''' Creates a filter based on user input in the table user interface controls.
         ''' </summary>
-        Public Overloads Overridable Function CreateWhereClause(ByVal searchText As String, ByVal fromSearchControl As String, ByVal AutoTypeAheadSearch As String, ByVal AutoTypeAheadWordSeparators As String) As WhereClause
+        Public Overridable Function CreateWhereClause(ByVal searchText As String, ByVal fromSearchControl As String, ByVal AutoTypeAheadSearch As String, ByVal AutoTypeAheadWordSeparators As String) As WhereClause
 
             Business.ApplicationsTable.Instance.InnerFilter = Nothing
             Dim wc As New WhereClause()
@@ -1160,7 +1160,7 @@ Public Class BaseApplicationsTableControl
         ' Modify the whereclause below before calling GetValues if you want to 
         ' filter your dropdown list.
         ' For example if your page has a dropdown to filter on LastName you can say:
-        ' whereclause.iAND(TableName.LastName, BaseFilter.ComparisonOperator.EQUALS_TO, cboLastName.SelectedValue)
+        ' whereclause.iAND(TableName.LastName, BaseFilter.ComparisonOperator.EqualsTo, cboLastName.SelectedValue)
 
                     
             Me.LastNameFilter.Items.Insert(0, New ListItem(Page.GetResourceValue("Txt:All", "JobApplicationSystem"), "--ANY--"))

@@ -613,7 +613,7 @@ Public Class BaseDepartmentsRecordControl
                                     ' The match is placed near the window centre. For example,
                                     ' columnLength 20 gives midpoint 10, and strPos 35 asks for
                                     ' 25..45 and trims inward to whole words.
-                                    foundString = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, strPos - windowMidPoint, strPos - windowMidPoint + columnLength, BaseClasses.Utils.StringUtils.Direction.Inward)
+                                    foundString = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, strPos - windowMidPoint, strPos - windowMidPoint + columnLength, BaseClasses.Utils.StringUtils.Direction.Both)
                                 End If
                             End If
                         End If

@@ -57,7 +57,7 @@ Public Class BasePositionsTableControl
                     OrderSort1Filter = GetFromSession(Me.OrderSort1)
                 End If
                 If StringUtils.InvariantEquals(OrderSort1Filter, "Search for", True) _
-                  Or StringUtils.InvariantEquals(OrderSort1Filter, Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis"), True) Then
+                  Or StringUtils.InvariantEquals(OrderSort1Filter, BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis"), True) Then
                     OrderSort1Filter = ""
                 End If
                 If OrderSort1Filter = "" Then
@@ -81,7 +81,7 @@ Public Class BasePositionsTableControl
                     SearchTextFilter = GetFromSession(Me.SearchText)
                 End If
                 If StringUtils.InvariantEquals(SearchTextFilter, "Search for", True) _
-                  Or StringUtils.InvariantEquals(SearchTextFilter, Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis"), True) Then
+                  Or StringUtils.InvariantEquals(SearchTextFilter, BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis"), True) Then
                     SearchTextFilter = ""
                 End If
                 If SearchTextFilter = "" Then
@@ -103,7 +103,7 @@ Public Class BasePositionsTableControl
                     value = Me.EvaluateFormula("URL(""Title"")")
                 End If
                 If StringUtils.InvariantEquals(value, "Search for", True) _
-                  Or StringUtils.InvariantEquals(value, Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis"), True) Then
+                  Or StringUtils.InvariantEquals(value, BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis"), True) Then
                     value = ""
                 End If
                 If value = "" Then
@@ -207,7 +207,7 @@ Public Class BasePositionsTableControl
 
 
       
-            System.Web.UI.ScriptManager.RegisterStartupScript(Me, Me.GetType(), "SearchTextSearchBoxText", "setSearchBoxText(""" & Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") & """, """ & Me.SearchText.ClientID & """);", True)
+            System.Web.UI.ScriptManager.RegisterStartupScript(Me, Me.GetType(), "SearchTextSearchBoxText", "setSearchBoxText(""" & BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") & """, """ & Me.SearchText.ClientID & """);", True)
         End Sub
     
 #End Region
@@ -1512,12 +1512,12 @@ Public Class BasePositionsTableControl
             ' Client-side hint: focus clears the hint text, and blur puts it back when the box is
             ' empty. The server treats the hint as an empty search.
             Me.SearchText.Attributes.Add("onfocus", _
-                  "if(this.value=='" & Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") & "') " & _
+                  "if(this.value=='" & BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") & "') " & _
                   "{this.value='';this.className='Search_Input';}")
 
             Me.SearchText.Attributes.Add("onblur", _
                   "if(this.value=='') " & _
-                  "{this.value='" & Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") & "';this.className='Search_InputHint';}")
+                  "{this.value='" & BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") & "';this.className='Search_InputHint';}")
         
         End Sub
     

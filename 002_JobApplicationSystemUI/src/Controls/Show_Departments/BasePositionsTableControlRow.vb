@@ -279,7 +279,7 @@ Public Class BasePositionsTableControlRow
       If Not String.IsNullOrEmpty(format) _
               AndAlso (String.IsNullOrEmpty(formula) _
               OrElse formula.IndexOf("Format(") < 0) Then
-        Return FormulaUtils.Format(formattedValue, format)
+        Return BaseFormulaUtils.Format(formattedValue, format)
       End If
       Return formattedValue.ToString()
     End Function

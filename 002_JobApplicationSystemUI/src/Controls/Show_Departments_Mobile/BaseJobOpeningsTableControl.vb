@@ -672,7 +672,7 @@ Public Overridable Function CreateWhereClause() As WhereClause
                 ElseIf index <= center Then
                     formattedResultItem = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, 0 + columnLength, Utils.StringUtils.Direction.Forward)
                 Else
-                    formattedResultItem = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, index - center, index - center + columnLength, Utils.StringUtils.Direction.Center)
+                    formattedResultItem = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, index - center, index - center + columnLength, Utils.StringUtils.Direction.Both)
                 End If
             ElseIf Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                 ' Case End

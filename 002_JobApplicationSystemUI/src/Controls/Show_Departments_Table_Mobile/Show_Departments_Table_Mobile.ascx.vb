@@ -559,7 +559,7 @@ AddHandler Me.NameFilter.SelectedIndexChanged, AddressOf NameFilter_SelectedInde
                 ' This is an exact match on Name with the dropdown's selected value.
                 If MiscUtils.IsValueSelected(Me.NameFilter) Then
                     useFallBack = True
-                    wc.iAND(JobApplicationSystem.Business.BaseDepartmentsTable.Name, BaseFilter.ComparisonOperator.EQUALS, MiscUtils.GetSelectedValue(Me.NameFilter, GetFromSession(Me.NameFilter)), false, false)
+                    wc.iAND(JobApplicationSystem.Business.BaseDepartmentsTable.Name, BaseFilter.ComparisonOperator.EqualsTo, MiscUtils.GetSelectedValue(Me.NameFilter, GetFromSession(Me.NameFilter)), false, false)
                 End If
             
             
@@ -631,7 +631,7 @@ AddHandler Me.NameFilter.SelectedIndexChanged, AddressOf NameFilter_SelectedInde
             Dim filterval_NameFilter As String = CType(HttpContext.Current.Session(HttpContext.Current.Session.SessionID + currentPageName + "NameFilter_Ajax"), String)
             If MiscUtils.IsValueSelected(filterval_NameFilter) Then
                 useFallBack = True
-                wc.iAND(JobApplicationSystem.Business.BaseDepartmentsTable.Name, BaseFilter.ComparisonOperator.EQUALS, filterval_NameFilter, false, false)
+                wc.iAND(JobApplicationSystem.Business.BaseDepartmentsTable.Name, BaseFilter.ComparisonOperator.EqualsTo, filterval_NameFilter, false, false)
             End If
 			
 			
@@ -664,7 +664,7 @@ AddHandler Me.NameFilter.SelectedIndexChanged, AddressOf NameFilter_SelectedInde
                         Dim SelectedColumns As ColumnList = new ColumnList
                         SelectedColumns.Add(JobApplicationSystem.Business.BaseDepartmentsTable.Name, True)
                         For Each col As BaseColumn In SelectedColumns
-                            whereSearchText.iOR(col, BaseFilter.ComparisonOperator.BEGINS_WITH, modSearchText, true, false)
+                            whereSearchText.iOR(col, BaseFilter.ComparisonOperator.Starts_With, modSearchText, true, false)
                             whereSearchText.iOR(col, BaseFilter.ComparisonOperator.CONTAINS, AutoTypeAheadWordSeparators + modSearchText, true, false)
                         Next
                     Else
@@ -792,7 +792,7 @@ AddHandler Me.NameFilter.SelectedIndexChanged, AddressOf NameFilter_SelectedInde
                             foundText = resultItem.Substring(matchedIndex)
                         End If
                     Else
-                        foundText = StringUtils.GetSubstringWithWholeWords(resultItem, matchedIndex, matchedIndex + columnLength, StringUtils.Direction.RIGHT)
+                        foundText = StringUtils.GetSubstringWithWholeWords(resultItem, matchedIndex, matchedIndex + columnLength, StringUtils.Direction.Forward)
                     End If
 
                 ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring") Then
@@ -808,10 +808,10 @@ AddHandler Me.NameFilter.SelectedIndexChanged, AddressOf NameFilter_SelectedInde
                         foundText = resultItem
                     ElseIf (matchedIndex + Len(prefixText) >= Len(resultItem) - 1 OrElse (Len(resultItem) - matchedIndex) < expectedMatch) Then
                         ' it means matched string last in result string hence traverse in reverse direction
-                        foundText = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.LEFT)
+                        foundText = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Backward)
                     ElseIf matchedIndex <= expectedMatch Then
                         ' first Found
-                        foundText = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.RIGHT)
+                        foundText = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
                     Else
                         foundText = StringUtils.GetSubstringWithWholeWords(resultItem, matchedIndex - expectedMatch, matchedIndex - expectedMatch + columnLength, StringUtils.Direction.BOTH)
                     End If
@@ -834,7 +834,7 @@ AddHandler Me.NameFilter.SelectedIndexChanged, AddressOf NameFilter_SelectedInde
                         'Return whole string as substring incase substring is less than requested substring of given length
                         foundText = resultItem.Substring(0, matchedIndex)
                     Else
-                        foundText = StringUtils.GetSubstringWithWholeWords(resultItem, matchedIndex - columnLength, matchedIndex, StringUtils.Direction.LEFT)
+                        foundText = StringUtils.GetSubstringWithWholeWords(resultItem, matchedIndex - columnLength, matchedIndex, StringUtils.Direction.Backward)
                     End If
                 End If
 

@@ -803,7 +803,7 @@ Public Class BaseEducationRecordControl
           ' prefixText occurs in resultItemString such that the length of the text 
           ' from itemIndexInString to the end of resultItem will be over the columnLength.  
           ' So we want to show as much as possible on the end of resultItem
-          displayTextString = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, prefixIndex, prefixIndex + columnLength, BaseClasses.Utils.StringUtils.Direction.Left)
+          displayTextString = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, prefixIndex, prefixIndex + columnLength, BaseClasses.Utils.StringUtils.Direction.Forward)
         End If
 
       ElseIf (BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring")) Then
@@ -815,10 +815,10 @@ Public Class BaseEducationRecordControl
         ElseIf prefixIndex + Len(prefixText) >= Len(resultItem) - 1 OrElse _
                     Len(resultItem) - prefixIndex < middle Then
           'If this is at the end of the string (taking into account the middle of the column), show the last columnLength characters
-          displayTextString = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, BaseClasses.Utils.StringUtils.Direction.Right)
+          displayTextString = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, BaseClasses.Utils.StringUtils.Direction.Backward)
         ElseIf prefixIndex <= middle Then
           'If this is at the beginning of the string (taking into account the middle of the column), show the columnLength characters starting from the beginning of resultItem
-          displayTextString = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, BaseClasses.Utils.StringUtils.Direction.Left)
+          displayTextString = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, BaseClasses.Utils.StringUtils.Direction.Forward)
         Else
           'This is in the middle of the string, put the column span in the middle of the column
           displayTextString = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, prefixIndex - middle, prefixIndex - middle + columnLength, BaseClasses.Utils.StringUtils.Direction.Both)
@@ -842,7 +842,7 @@ Public Class BaseEducationRecordControl
           'If this is at the beginning of the string (i.e. end of word is within column length), show the columnLength characters starting from the beginning of resultItem
           displayTextString = resultItem.Substring(0, prefixIndex)
         Else
-          displayTextString = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, prefixIndex - columnLength, prefixIndex, BaseClasses.Utils.StringUtils.Direction.Right)
+          displayTextString = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, prefixIndex - columnLength, prefixIndex, BaseClasses.Utils.StringUtils.Direction.Backward)
         End If
       End If
 
@@ -1346,7 +1346,7 @@ Public Class BaseEducationRecordControl
   '''  Modifies the redirect url with information from this record and other information.
   ''' </summary>
   ''' <remarks>This method will be removed in a later release. Use EvaluateExpressions instead.</remarks>
-  Public Overrides Function ModifyRedirectUrl(url As String, arg As String, ByVal bEncrypt As Boolean, Optional ByVal includeSession As Boolean = True) As String
+  Public Overrides Function ModifyRedirectUrl(url As String, arg As String, ByVal bEncrypt As Boolean, ByVal includeSession As Boolean) As String
     Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
   End Function
 
@@ -1380,7 +1380,7 @@ Public Class BaseEducationRecordControl
   ''' </summary>
   ''' <remarks>You may override this method in Education.aspx.vb
   ''' if you wish to add additional expressions.</remarks>
-  Public Overrides Function EvaluateExpressions(url As String, arg As String, ByVal bEncrypt As Boolean, Optional ByVal includeSession As Boolean = True) As String
+  Public Overrides Function EvaluateExpressions(url As String, arg As String, ByVal bEncrypt As Boolean, ByVal includeSession As Boolean) As String
     Dim rec As EducationRecord = Nothing
     Try
       rec = Me.GetRecord()

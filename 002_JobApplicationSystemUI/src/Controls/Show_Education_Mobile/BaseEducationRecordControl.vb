@@ -1038,7 +1038,7 @@ Public Class BaseEducationRecordControl
             
         End Function 
     
-         Public Overridable Overloads Function CreateWhereClause(ByVal searchText as String, ByVal fromSearchControl as String _
+         Public Overridable Function CreateWhereClause(ByVal searchText as String, ByVal fromSearchControl as String _
             , ByVal AutoTypeAheadSearch as string, ByVal AutoTypeAheadWordSeparators as string) As WhereClause
             
             ' This overload adds no conditions, so the returned WhereClause does not filter.
@@ -1145,7 +1145,7 @@ Public Class BaseEducationRecordControl
                             subset = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
                         Else
                             ' When the substring exceeds the column length and starts in the middle of the string attempt to center the substring in the column
-                            subset = StringUtils.GetSubstringWithWholeWords(resultItem, offset - HalfOfColumnLength, offset - HalfOfColumnLength + columnLength, StringUtils.Direction.Centered)
+                            subset = StringUtils.GetSubstringWithWholeWords(resultItem, offset - HalfOfColumnLength, offset - HalfOfColumnLength + columnLength, StringUtils.Direction.Both)
                         End If
                         
                     Else

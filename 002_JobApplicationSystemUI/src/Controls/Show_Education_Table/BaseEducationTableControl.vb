@@ -69,7 +69,7 @@ Public Class BaseEducationTableControl
             End If
             ' A value equal to the search hint text is the empty-box hint, not a filter, so it is
             ' discarded. The same check is applied to every restored filter below.
-            If StringUtils.InvariantEquals(initialVal, "Search for", True) Or StringUtils.InvariantEquals(initialVal, Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True) Then
+            If StringUtils.InvariantEquals(initialVal, "Search for", True) Or StringUtils.InvariantEquals(initialVal, BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True) Then
                 initialVal = ""
             End If
             If initialVal <> "" Then
@@ -89,7 +89,7 @@ Public Class BaseEducationTableControl
                       initialVal = Me.EvaluateFormula("URL(""ApplicationID"")")
                     
             End If
-            If StringUtils.InvariantEquals(initialVal, "Search for", True) Or StringUtils.InvariantEquals(initialVal, Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True) Then
+            If StringUtils.InvariantEquals(initialVal, "Search for", True) Or StringUtils.InvariantEquals(initialVal, BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True) Then
                 initialVal = ""
             End If
             If initialVal <> "" Then
@@ -124,7 +124,7 @@ Public Class BaseEducationTableControl
                       initialVal = Me.EvaluateFormula("URL(""AttendedFromFrom"")")
                     
             End If
-            If StringUtils.InvariantEquals(initialVal, "Search for", True) Or StringUtils.InvariantEquals(initialVal, Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True) Then
+            If StringUtils.InvariantEquals(initialVal, "Search for", True) Or StringUtils.InvariantEquals(initialVal, BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True) Then
                 initialVal = ""
             End If
             If initialVal <> "" Then
@@ -141,7 +141,7 @@ Public Class BaseEducationTableControl
                       initialVal = Me.EvaluateFormula("URL(""AttendedFromTo"")")
                     
             End If
-            If StringUtils.InvariantEquals(initialVal, "Search for", True) Or StringUtils.InvariantEquals(initialVal, Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True) Then
+            If StringUtils.InvariantEquals(initialVal, "Search for", True) Or StringUtils.InvariantEquals(initialVal, BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True) Then
                 initialVal = ""
             End If
             If initialVal <> "" Then
@@ -154,7 +154,7 @@ Public Class BaseEducationTableControl
             If InSession(Me.SearchText) Then
                 initialVal = GetFromSession(Me.SearchText)
             End If
-            If StringUtils.InvariantEquals(initialVal, "Search for", True) Or StringUtils.InvariantEquals(initialVal, Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True) Then
+            If StringUtils.InvariantEquals(initialVal, "Search for", True) Or StringUtils.InvariantEquals(initialVal, BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True) Then
                 initialVal = ""
             End If
             If initialVal <> "" Then
@@ -213,7 +213,7 @@ Public Class BaseEducationTableControl
           AddHandler Me.ApplicationIDFilter.SelectedIndexChanged, AddressOf ApplicationIDFilter_SelectedIndexChanged
           ' The startup script passes the hint text and the search box's client ID to
           ' setSearchBoxText.
-          ScriptManager.RegisterStartupScript(Me, Me.GetType(), "SearchTextSearchBoxText", "setSearchBoxText(""" & Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing) & """, """ + SearchText.ClientID & """);", True)
+          ScriptManager.RegisterStartupScript(Me, Me.GetType(), "SearchTextSearchBoxText", "setSearchBoxText(""" & BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing) & """, """ + SearchText.ClientID & """);", True)
                   
         End Sub
 
@@ -740,9 +740,9 @@ Public Class BaseEducationTableControl
 
           If MiscUtils.IsValueSelected(Me.SearchText) Then
               ' The hint text in the box means nothing was typed.
-              If Me.SearchText.Text = Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing) Then
+              If Me.SearchText.Text = BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing) Then
                   Me.SearchText.Text = ""
-              ElseIf Me.SearchText.Text.StartsWith(Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing)) Then
+              ElseIf Me.SearchText.Text.StartsWith(BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing)) Then
                   Me.SearchText.Text = ""
               Else
                   ' Strip "..." from the beginning and the end of the search text.
@@ -1261,8 +1261,8 @@ Public Class BaseEducationTableControl
           ' topic in the documentation for a description of the initial search settings.
           ' Set the empty and hint text for the SearchText.
           
-              Me.SearchText.Attributes.Add("onfocus", "if(this.value=='" + Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing) + "') {this.value='';this.className='Search_Input';}")
-              Me.SearchText.Attributes.Add("onblur", "if(this.value=='') {this.value='" + Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing) + "';this.className='Search_InputHint';}")
+              Me.SearchText.Attributes.Add("onfocus", "if(this.value=='" + BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing) + "') {this.value='';this.className='Search_Input';}")
+              Me.SearchText.Attributes.Add("onblur", "if(this.value=='') {this.value='" + BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing) + "';this.className='Search_InputHint';}")
         
         End Sub
 

@@ -752,7 +752,7 @@ Public Class BaseEducationTableControl
               subString = resultItem.Substring(offset)
             End If
           Else
-            subString = StringUtils.GetSubstringWithWholeWords(resultItem, offset, offset + columnLength, StringUtils.Direction.Right)
+            subString = StringUtils.GetSubstringWithWholeWords(resultItem, offset, offset + columnLength, StringUtils.Direction.Forward)
           End If
         ElseIf (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring")) Then
           ' Half the window width. With columnLength 20 this is 10, so a match at offset 30 shows
@@ -762,10 +762,10 @@ Public Class BaseEducationTableControl
             subString = resultItem
           ElseIf offset + Len(prefixText) >= Len(resultItem) - 1 OrElse Len(resultItem) - offset < initialOffset Then
             ' This matches the end of the string
-            subString = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Left)
+            subString = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Backward)
           Else
             If offset <= initialOffset Then
-              subString = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Right)
+              subString = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
             Else
               subString = StringUtils.GetSubstringWithWholeWords(resultItem, offset - initialOffset, offset - initialOffset + columnLength, StringUtils.Direction.Both)
             End If
@@ -788,7 +788,7 @@ Public Class BaseEducationTableControl
           If offset <= columnLength Then
             subString = resultItem.Substring(0, offset)
           Else
-            subString = StringUtils.GetSubstringWithWholeWords(resultItem, offset - columnLength, offset, StringUtils.Direction.Left)
+            subString = StringUtils.GetSubstringWithWholeWords(resultItem, offset - columnLength, offset, StringUtils.Direction.Backward)
           End If
         End If
         ' Next remove any carriage return characters after the prefix is found

@@ -616,7 +616,7 @@ Public Overridable Function EvaluateFormula(ByVal formula As String) As String
                         result = resultItem.Substring(targetPosition)
                     End If
                 Else
-                    result = StringUtils.GetSubstringWithWholeWords(resultItem, targetPosition, targetPosition + columnLength, StringUtils.Direction.Left)
+                    result = StringUtils.GetSubstringWithWholeWords(resultItem, targetPosition, targetPosition + columnLength, StringUtils.Direction.Forward)
                 End If
 
                 ' if the AutoTypeAheadDisplayFoundText is set to inmiddleofmatchedstring then get column length even number of chars
@@ -628,11 +628,11 @@ Public Overridable Function EvaluateFormula(ByVal formula As String) As String
                 If Len(resultItem) <= columnLength Then
                     result = resultItem
                 ElseIf targetPosition + Len(prefixText) >= Len(resultItem) - 1 OrElse Len(resultItem) - targetPosition < halfColumnLength Then ' if not nearly ending searched string in resultitem
-                    result = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Right)
+                    result = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Backward)
                 ElseIf targetPosition <= halfColumnLength Then ' if not nearly starting searched string in resultitem
-                    result = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Left)
+                    result = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
                 Else
-                    result = StringUtils.GetSubstringWithWholeWords(resultItem, targetPosition - halfColumnLength, targetPosition - halfColumnLength + columnLength, StringUtils.Direction.Mid)
+                    result = StringUtils.GetSubstringWithWholeWords(resultItem, targetPosition - halfColumnLength, targetPosition - halfColumnLength + columnLength, StringUtils.Direction.Both)
                 End If
 
                 ' if the AutoTypeAheadDisplayFoundText is set to atendofmatchedstring then get column length number of chars
@@ -658,7 +658,7 @@ Public Overridable Function EvaluateFormula(ByVal formula As String) As String
                 If targetPosition <= columnLength Then
                     result = resultItem.Substring(0, targetPosition)
                 Else
-                    result = StringUtils.GetSubstringWithWholeWords(resultItem, targetPosition - columnLength, targetPosition, StringUtils.Direction.Right)
+                    result = StringUtils.GetSubstringWithWholeWords(resultItem, targetPosition - columnLength, targetPosition, StringUtils.Direction.Backward)
                 End If
             End If
 

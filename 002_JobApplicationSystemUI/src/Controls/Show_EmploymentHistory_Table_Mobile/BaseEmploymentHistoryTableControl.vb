@@ -585,7 +585,7 @@ Public Class BaseEmploymentHistoryTableControl
 
             If MiscUtils.IsValueSelected(Me.ApplicantIDFilter) Then
                 _Default1 = True
-                wc.iAND(EmploymentHistoryTable.ApplicantID, BaseFilter.ComparisonOperator.EQUALS, MiscUtils.GetSelectedValue(Me.ApplicantIDFilter, Me.GetFromSession(Me.ApplicantIDFilter)), False, False)
+                wc.iAND(EmploymentHistoryTable.ApplicantID, BaseFilter.ComparisonOperator.EqualsTo, MiscUtils.GetSelectedValue(Me.ApplicantIDFilter, Me.GetFromSession(Me.ApplicantIDFilter)), False, False)
             
             End If
 
@@ -660,7 +660,7 @@ Public Class BaseEmploymentHistoryTableControl
 
           If MiscUtils.IsValueSelected(ApplicantIDFilterText) Then
           _Default1 = True
-          wc.iAND(EmploymentHistoryTable.ApplicantID, BaseFilter.ComparisonOperator.EQUALS, ApplicantIDFilterText, False, False)
+          wc.iAND(EmploymentHistoryTable.ApplicantID, BaseFilter.ComparisonOperator.EqualsTo, ApplicantIDFilterText, False, False)
           End If
 
           If MiscUtils.IsValueSelected(searchText) And fromSearchControl = "SearchText" Then
@@ -694,7 +694,7 @@ Public Class BaseEmploymentHistoryTableControl
                       Dim colList As ColumnList = New ColumnList()
                       colList.Add(EmploymentHistoryTable.EmployerName,True)
                       For Each col As BaseColumn In colList
-                          whereSearch.iOR(col, BaseFilter.ComparisonOperator.BEGINS_WITH, searchStr, True, False)
+                          whereSearch.iOR(col, BaseFilter.ComparisonOperator.Starts_With, searchStr, True, False)
                           whereSearch.iOR(col, BaseFilter.ComparisonOperator.CONTAINS, AutoTypeAheadWordSeparators & searchStr, True, False)
                       Next
                   Else
@@ -820,7 +820,7 @@ Public Class BaseEmploymentHistoryTableControl
                         MatchResult = resultItem.Substring(index)
                     End If
                 Else
-                    MatchResult = StringUtils.GetSubstringWithWholeWords(resultItem, index, index + columnLength, StringUtils.Direction.Right)
+                    MatchResult = StringUtils.GetSubstringWithWholeWords(resultItem, index, index + columnLength, StringUtils.Direction.Forward)
                 End If
             Else
                 If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring") Then
@@ -833,13 +833,13 @@ Public Class BaseEmploymentHistoryTableControl
                         MatchResult = resultItem
                         'Case 2
                     ElseIf (index + Len(prefixText)) >= Len(resultItem) - 1 OrElse (Len(resultItem) - index) < halfLength Then
-                        MatchResult = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Left)
+                        MatchResult = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Backward)
                         'Case 3
                     ElseIf index <= halfLength Then
-                        MatchResult = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Right)
+                        MatchResult = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
                         'Case 1
                     Else
-                        MatchResult = StringUtils.GetSubstringWithWholeWords(resultItem, index - halfLength, index - halfLength + columnLength, StringUtils.Direction.Middle)
+                        MatchResult = StringUtils.GetSubstringWithWholeWords(resultItem, index - halfLength, index - halfLength + columnLength, StringUtils.Direction.Both)
                     End If
                 Else
                     If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
@@ -858,7 +858,7 @@ Public Class BaseEmploymentHistoryTableControl
                         If index <= columnLength Then
                             MatchResult = resultItem.Substring(0, index)
                         Else
-                            MatchResult = StringUtils.GetSubstringWithWholeWords(resultItem, index - columnLength, index, StringUtils.Direction.Left)
+                            MatchResult = StringUtils.GetSubstringWithWholeWords(resultItem, index - columnLength, index, StringUtils.Direction.Backward)
                         End If
                     End If
                 End If

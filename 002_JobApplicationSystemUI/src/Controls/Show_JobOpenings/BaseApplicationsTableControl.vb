@@ -681,7 +681,7 @@ Public Class BaseApplicationsTableControl
                         resultString = resultItem.Substring(charLocation)
                     End If
                 Else
-                    resultString = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, charLocation, charLocation + columnLength, BaseClasses.Utils.StringUtils.Direction.Right)
+                    resultString = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, charLocation, charLocation + columnLength, BaseClasses.Utils.StringUtils.Direction.Forward)
                 End If
             ElseIf BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring") Then
 
@@ -690,9 +690,9 @@ Public Class BaseApplicationsTableControl
                 If Len(resultItem) <= columnLength Then
                     resultString = resultItem
                 ElseIf charLocation + Len(prefixText) >= (Len(resultItem) - 1) OrElse (Len(resultItem) - charLocation) < halfColumn Then
-                    resultString = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, BaseClasses.Utils.StringUtils.Direction.Left)
+                    resultString = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, BaseClasses.Utils.StringUtils.Direction.Backward)
                 ElseIf charLocation <= halfColumn Then
-                    resultString = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, BaseClasses.Utils.StringUtils.Direction.Right)
+                    resultString = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, BaseClasses.Utils.StringUtils.Direction.Forward)
                 Else
                     resultString = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, charLocation - halfColumn, charLocation - halfColumn + columnLength, BaseClasses.Utils.StringUtils.Direction.Both)
                 End If
@@ -711,7 +711,7 @@ Public Class BaseApplicationsTableControl
                 If charLocation <= columnLength Then
                     resultString = resultItem.Substring(0, charLocation)
                 Else
-                    resultString = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, charLocation - columnLength, charLocation, BaseClasses.Utils.StringUtils.Direction.Left)
+                    resultString = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, charLocation - columnLength, charLocation, BaseClasses.Utils.StringUtils.Direction.Backward)
                 End If
             End If
 

@@ -682,7 +682,7 @@ Public Class BaseJobOpeningsRecordControl
                     returnString = BaseClasses.Utils.StringUtils. _
                         GetSubstringWithWholeWords( _
                             resultItem, startPos, startPos + columnLength, _
-                                BaseClasses.Utils.StringUtils.Direction.Right)
+                                BaseClasses.Utils.StringUtils.Direction.Forward)
                 End If
 
             ElseIf (BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring")) Then
@@ -700,13 +700,13 @@ Public Class BaseJobOpeningsRecordControl
                         GetSubstringWithWholeWords( _
                             resultItem, Len(resultItem) - 1 _
                                 - columnLength, Len(resultItem) - 1, _
-                                    BaseClasses.Utils.StringUtils.Direction.Left)
+                                    BaseClasses.Utils.StringUtils.Direction.Backward)
                 ElseIf startPos <= trailingTextLength Then
 
                     returnString = BaseClasses.Utils.StringUtils. _
                         GetSubstringWithWholeWords( _
                             resultItem, 0, columnLength, _
-                                BaseClasses.Utils.StringUtils.Direction.Right)
+                                BaseClasses.Utils.StringUtils.Direction.Forward)
                 Else
 
                     returnString = BaseClasses.Utils.StringUtils. _
@@ -714,7 +714,7 @@ Public Class BaseJobOpeningsRecordControl
                             resultItem, startPos - trailingTextLength, _
                                 startPos - trailingTextLength + _
                                     columnLength, _
-                                        BaseClasses.Utils.StringUtils.Direction.Middle)
+                                        BaseClasses.Utils.StringUtils.Direction.Both)
                 End If
             ElseIf (BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring")) Then
 
@@ -739,7 +739,7 @@ Public Class BaseJobOpeningsRecordControl
                     returnString = BaseClasses.Utils.StringUtils. _
                         GetSubstringWithWholeWords( _
                             resultItem, startPos - columnLength, startPos, _
-                                BaseClasses.Utils.StringUtils.Direction.Left)
+                                BaseClasses.Utils.StringUtils.Direction.Backward)
                 End If
             End If
 

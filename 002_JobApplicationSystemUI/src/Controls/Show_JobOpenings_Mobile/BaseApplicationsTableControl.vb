@@ -648,7 +648,7 @@ Public Class BaseApplicationsTableControl
                             noFormatResult = resultItem.Substring(prefixLoc)
                         End If
                     Else
-                        noFormatResult = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, prefixLoc, prefixLoc + columnLength, BaseClasses.Utils.StringUtils.Direction.TowardsRight)
+                        noFormatResult = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, prefixLoc, prefixLoc + columnLength, BaseClasses.Utils.StringUtils.Direction.Forward)
                     End If
                 ElseIf BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring") Then
                     ' The half-width is used to centre the window on the match. CInt rounds halves
@@ -663,11 +663,11 @@ Public Class BaseApplicationsTableControl
                         ' width before the match. Example: 100 characters, columnLength 30 and a
                         ' match at 50 give the range 35 to 65.
                         If prefixLoc + Len(prefixText) >= (Len(resultItem) - 1) OrElse Len(resultItem) - prefixLoc < stringCenteredOnPrefixStartLocationColumnLength Then
-                            noFormatResult = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, BaseClasses.Utils.StringUtils.Direction.TowardsLeft)
+                            noFormatResult = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, BaseClasses.Utils.StringUtils.Direction.Backward)
                         ElseIf prefixLoc <= stringCenteredOnPrefixStartLocationColumnLength Then
-                            noFormatResult = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, BaseClasses.Utils.StringUtils.Direction.TowardsRight)
+                            noFormatResult = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, BaseClasses.Utils.StringUtils.Direction.Forward)
                         Else
-                            noFormatResult = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, prefixLoc - stringCenteredOnPrefixStartLocationColumnLength, prefixLoc - stringCenteredOnPrefixStartLocationColumnLength + columnLength, BaseClasses.Utils.StringUtils.Direction.Centered)
+                            noFormatResult = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, prefixLoc - stringCenteredOnPrefixStartLocationColumnLength, prefixLoc - stringCenteredOnPrefixStartLocationColumnLength + columnLength, BaseClasses.Utils.StringUtils.Direction.Both)
                         End If
                     End If
                 ElseIf BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
@@ -685,7 +685,7 @@ Public Class BaseApplicationsTableControl
                     If prefixLoc <= columnLength Then
                         noFormatResult = resultItem.Substring(0, prefixLoc)
                     Else
-                        noFormatResult = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, prefixLoc - columnLength, prefixLoc, BaseClasses.Utils.StringUtils.Direction.TowardsLeft)
+                        noFormatResult = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, prefixLoc - columnLength, prefixLoc, BaseClasses.Utils.StringUtils.Direction.Backward)
                     End If
                 End If
 

@@ -574,7 +574,7 @@ ByVal resultList As ArrayList, ByVal stripHTML As Boolean) As Boolean
                             result = resultItem.Substring(index)
                         End If
                     Else
-                        result = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, index, index + columnLength, BaseClasses.Utils.StringUtils.Direction.RemoveFromEnd)
+                        result = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, index, index + columnLength, BaseClasses.Utils.StringUtils.Direction.Forward)
                     End If
                 ElseIf BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring") Then
                     Dim quarterColLength As Integer = CInt(columnLength / 2)
@@ -582,11 +582,11 @@ ByVal resultList As ArrayList, ByVal stripHTML As Boolean) As Boolean
                     If Len(resultItem) <= columnLength Then
                         result = resultItem
                     ElseIf (index + Len(prefixText) >= Len(resultItem) - 1 OrElse (Len(resultItem) - index) < quarterColLength) Then
-                        result = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, BaseClasses.Utils.StringUtils.Direction.RemoveFromBeginning)
+                        result = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, BaseClasses.Utils.StringUtils.Direction.Backward)
                     ElseIf index <= quarterColLength Then
-                        result = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, BaseClasses.Utils.StringUtils.Direction.RemoveFromEnd)
+                        result = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, BaseClasses.Utils.StringUtils.Direction.Forward)
                     Else
-                        result = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, index - quarterColLength, index - quarterColLength + columnLength, BaseClasses.Utils.StringUtils.Direction.NoPreference)
+                        result = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, index - quarterColLength, index - quarterColLength + columnLength, BaseClasses.Utils.StringUtils.Direction.Both)
                     End If
 
                 ElseIf BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
@@ -605,7 +605,7 @@ ByVal resultList As ArrayList, ByVal stripHTML As Boolean) As Boolean
                     If index <= columnLength Then
                         result = resultItem.Substring(0, index)
                     Else
-                        result = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, index - columnLength, index, BaseClasses.Utils.StringUtils.Direction.RemoveFromBeginning)
+                        result = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, index - columnLength, index, BaseClasses.Utils.StringUtils.Direction.Backward)
                     End If
 
                 End If

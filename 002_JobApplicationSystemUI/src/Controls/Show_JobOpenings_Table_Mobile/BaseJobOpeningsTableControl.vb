@@ -583,7 +583,7 @@ Public Class BaseJobOpeningsTableControl
             ' compose the where clause for the SearchText control.
             If MiscUtils.IsValueSelected(Me.SearchText) Then
                 ' The placeholder prompt text counts as no search and is cleared from the box.
-                If (Me.SearchText.Text = Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing)) Then
+                If (Me.SearchText.Text = BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing)) Then
                     Me.SearchText.Text = ""
                 Else
                     ' A leading "..." is removed before matching.
@@ -620,7 +620,7 @@ Public Class BaseJobOpeningsTableControl
                     ' filters, e.g. department 3 AND (position or department contains "Dev").
                     For Each col As BaseClasses.Data.BaseColumn In searchColumnsList
 
-                        search.iOR(col, BaseFilter.ComparisonOperator.Contains_, MiscUtils.GetSelectedValue(Me.SearchText, Me.GetFromSession(Me.SearchText)), True, False)
+                        search.iOR(col, BaseFilter.ComparisonOperator.Contains, MiscUtils.GetSelectedValue(Me.SearchText, Me.GetFromSession(Me.SearchText)), True, False)
 
                     Next
 
@@ -709,7 +709,7 @@ Public Class BaseJobOpeningsTableControl
                         For Each col As BaseClasses.Data.BaseColumn In SearchColumnsList
 
                             search1.iOR(col, BaseFilter.ComparisonOperator.Starts_With, tempSearchText, True, False)
-                            search1.iOR(col, BaseFilter.ComparisonOperator.Contains_, AutoTypeAheadWordSeparators & tempSearchText, True, False)
+                            search1.iOR(col, BaseFilter.ComparisonOperator.Contains, AutoTypeAheadWordSeparators & tempSearchText, True, False)
 
                         Next
 
@@ -723,7 +723,7 @@ Public Class BaseJobOpeningsTableControl
 
                         For Each col As BaseClasses.Data.BaseColumn In SearchColumnsList
 
-                            search1.iOR(col, BaseFilter.ComparisonOperator.Contains_, tempSearchText, True, False)
+                            search1.iOR(col, BaseFilter.ComparisonOperator.Contains, tempSearchText, True, False)
 
                         Next
 
@@ -890,7 +890,7 @@ Public Class BaseJobOpeningsTableControl
                             result = resultItem.Substring(position)
                         End If
                     Else
-                        result = (StringUtils.GetSubstringWithWholeWords(resultItem, position, (position + columnLength), StringUtils.Direction.Right))
+                        result = (StringUtils.GetSubstringWithWholeWords(resultItem, position, (position + columnLength), StringUtils.Direction.Forward))
                     End If
                 ElseIf (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring")) Then
                     ' With columnLength 20, widthSide is 10. For a 60-character item, a match at
@@ -900,9 +900,9 @@ Public Class BaseJobOpeningsTableControl
                     If Len(resultItem) <= columnLength Then
                         result = resultItem
                     ElseIf position + Len(prefixText) >= Len(resultItem) - 1 OrElse Len(resultItem) - position < widthSide Then
-                        result = (StringUtils.GetSubstringWithWholeWords(resultItem, (Len(resultItem) - 1 - columnLength), Len(resultItem) - 1, StringUtils.Direction.Left))
+                        result = (StringUtils.GetSubstringWithWholeWords(resultItem, (Len(resultItem) - 1 - columnLength), Len(resultItem) - 1, StringUtils.Direction.Backward))
                     ElseIf position <= widthSide Then
-                        result = (StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Right))
+                        result = (StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward))
                     Else
                         result = (StringUtils.GetSubstringWithWholeWords(resultItem, (position - widthSide), ((position - widthSide) + columnLength), StringUtils.Direction.Both))
                     End If
@@ -921,7 +921,7 @@ Public Class BaseJobOpeningsTableControl
                     If position <= columnLength Then
                         result = resultItem.Substring(0, position)
                     Else
-                        result = (StringUtils.GetSubstringWithWholeWords(resultItem, (position - columnLength), position, StringUtils.Direction.Left))
+                        result = (StringUtils.GetSubstringWithWholeWords(resultItem, (position - columnLength), position, StringUtils.Direction.Backward))
                     End If
                 End If
                 'to avoid pushing things in the middle: 

@@ -1056,7 +1056,7 @@ Public Class BaseDepartmentsTableControl
 						selectColumns.Add(JobApplicationSystem.Business.DepartmentsTable.Name, True)
 						selectColumns.Add(JobApplicationSystem.Business.DepartmentsTable.Image, True)
 						For Each selectedColumn As BaseClasses.Data.BaseColumn In selectColumns
-						   whereClauseSearch.iOR(selectedColumn, BaseFilter.ComparisonOperator.BeginsWith, searchTextValue, True, False)
+						   whereClauseSearch.iOR(selectedColumn, BaseFilter.ComparisonOperator.Starts_With, searchTextValue, True, False)
 							whereClauseSearch.iOR(selectedColumn, BaseFilter.ComparisonOperator.Contains, AutoTypeAheadWordSeparators + searchTextValue, True, False)
 						Next
 					Else
@@ -1198,7 +1198,7 @@ Public Class BaseDepartmentsTableControl
 						End If
 					Else
 						' In this case we are only returning the substring that is returned by the GetSubstringWithWholeWords method
-						resultListItem = StringUtils.GetSubstringWithWholeWords(resultItem, wordMatchIndex, wordMatchIndex + columnLength, StringUtils.Direction.Right)
+						resultListItem = StringUtils.GetSubstringWithWholeWords(resultItem, wordMatchIndex, wordMatchIndex + columnLength, StringUtils.Direction.Forward)
 					End If
 				ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring") Then
 					' With columnLength 50 this is 25. CInt rounds halves to even, so 51 also
@@ -1213,9 +1213,9 @@ Public Class BaseDepartmentsTableControl
 						' a width before the match. Example: 120 characters matched at 60 gives
 						' the window 35 to 85.
 						If wordMatchIndex + Len(prefixText) >= Len(resultItem) - 1 OrElse Len(resultItem) - wordMatchIndex < matchedStringLeftPartLength Then 
-							resultListItem = StringUtils.GetSubstringWithWholeWords( resultItem,  Len(resultItem) - 1 - columnLength ,  Len(resultItem) - 1 ,  StringUtils.Direction.Left )
+							resultListItem = StringUtils.GetSubstringWithWholeWords( resultItem,  Len(resultItem) - 1 - columnLength ,  Len(resultItem) - 1 ,  StringUtils.Direction.Backward )
 						Else If wordMatchIndex <= matchedStringLeftPartLength Then
-							resultListItem = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Right)
+							resultListItem = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
 						Else	
 							resultListItem = StringUtils.GetSubstringWithWholeWords(resultItem, wordMatchIndex - matchedStringLeftPartLength, wordMatchIndex - matchedStringLeftPartLength + columnLength, StringUtils.Direction.Both)
 						End If
@@ -1240,7 +1240,7 @@ Public Class BaseDepartmentsTableControl
 						resultListItem = resultItem.Substring(0, wordMatchIndex)
 					Else
 						' In this case we are only returning the substring that is returned by the GetSubstringWithWholeWords method.
-						resultListItem = StringUtils.GetSubstringWithWholeWords(resultItem, wordMatchIndex - columnLength, wordMatchIndex, StringUtils.Direction.Left)
+						resultListItem = StringUtils.GetSubstringWithWholeWords(resultItem, wordMatchIndex - columnLength, wordMatchIndex, StringUtils.Direction.Backward)
 					End If
 				End If
 				' Whole-word trimming can drop the match itself. Such a snippet is rejected.

@@ -510,7 +510,7 @@ Public Class BasePositionsRecordControl
                            displayText = resultItem.Substring(indexOfPrefixText)
                         End If
                      Else
-                        displayText = StringUtils.GetSubstringWithWholeWords(resultItem, indexOfPrefixText, indexOfPrefixText + columnLength, StringUtils.Direction.Right)
+                        displayText = StringUtils.GetSubstringWithWholeWords(resultItem, indexOfPrefixText, indexOfPrefixText + columnLength, StringUtils.Direction.Forward)
                      End If
                   ElseIf (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring")) Then
                      ' CInt rounds half to even. For example, columnLength 25 gives 12, and 27
@@ -522,10 +522,10 @@ Public Class BasePositionsRecordControl
                         ' The match ends at or near the last character, or fewer than half a
                         ' column remains after it, so show the tail of the item.
                         If ((indexOfPrefixText + Len(prefixText) >= Len(resultItem) - 1) OrElse (Len(resultItem) - indexOfPrefixText < startStrLength)) Then   'Just display the last "columnLength" characters in the column if the search text is at the end of result item
-                           displayText = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Left)
+                           displayText = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Backward)
                         Else
                            If indexOfPrefixText - startStrLength <= 0 Then
-                              displayText = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Right)
+                              displayText = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
                            Else
                               ' Window starts half a column before the match. For example, index
                               ' 50 and columnLength 20 give characters 40 to 60.
@@ -554,7 +554,7 @@ Public Class BasePositionsRecordControl
                      If indexOfPrefixText <= columnLength Then
                         displayText = resultItem.Substring(0, indexOfPrefixText)
                      Else
-                        displayText = StringUtils.GetSubstringWithWholeWords(resultItem, indexOfPrefixText - columnLength, indexOfPrefixText, StringUtils.Direction.Left)
+                        displayText = StringUtils.GetSubstringWithWholeWords(resultItem, indexOfPrefixText - columnLength, indexOfPrefixText, StringUtils.Direction.Backward)
                      End If
                   End If
 

@@ -409,8 +409,8 @@ Public Class BaseJobOpeningsTableControlRow
             Me.DataSource.Save()
             ' The row must sit inside a JobOpeningsTableControl. Otherwise this cast yields
             ' Nothing and setting the flag fails.
-            CType(MiscUtils.GetParentControlObject(Me, "JobOpeningsTableControl"), JobOpeningsTableControl).DataChanged = True
-            CType(MiscUtils.GetParentControlObject(Me, "JobOpeningsTableControl"), JobOpeningsTableControl).ResetData = True
+            CType(BaseClasses.Utils.MiscUtils.GetParentControlObject(Me, "JobOpeningsTableControl"), JobOpeningsTableControl).DataChanged = True
+            CType(BaseClasses.Utils.MiscUtils.GetParentControlObject(Me, "JobOpeningsTableControl"), JobOpeningsTableControl).ResetData = True
         End If
         
         'Setting the DataChanged to True results in the page being refreshed with
@@ -479,8 +479,8 @@ Public Class BaseJobOpeningsTableControlRow
         ' Delete the record.
         BaseJobOpeningsTable.DeleteRecord(pk)
                         
-        CType(MiscUtils.GetParentControlObject(Me, "JobOpeningsTableControl"), JobOpeningsTableControl).DataChanged = True
-        CType(MiscUtils.GetParentControlObject(Me, "JobOpeningsTableControl"), JobOpeningsTableControl).ResetData = True
+        CType(BaseClasses.Utils.MiscUtils.GetParentControlObject(Me, "JobOpeningsTableControl"), JobOpeningsTableControl).DataChanged = True
+        CType(BaseClasses.Utils.MiscUtils.GetParentControlObject(Me, "JobOpeningsTableControl"), JobOpeningsTableControl).ResetData = True
 
         
     End Sub
@@ -492,7 +492,7 @@ Public Class BaseJobOpeningsTableControlRow
         ' Loads reference records.  Applies changes to UI.  Checks for new DataChanged, ResetData or PageIndexChanged event.
         
         Try
-            DbUtils.StartTransaction
+            BaseClasses.Utils.DbUtils.StartTransaction
 
             Me.RegisterPostback()
                         
@@ -508,9 +508,9 @@ Public Class BaseJobOpeningsTableControlRow
         Catch ex As Exception
             ' Errors here are shown as a browser alert instead of failing the request. The Finally
             ' block always closes the transaction.
-            Utils.MiscUtils.RegisterJScriptAlert(Me, "BUTTON_CLICK_MESSAGE", ex.Message)
+            BaseClasses.Utils.MiscUtils.RegisterJScriptAlert(Me, "BUTTON_CLICK_MESSAGE", ex.Message)
         Finally
-            DbUtils.EndTransaction
+            BaseClasses.Utils.DbUtils.EndTransaction
         End Try
     End Sub
   
@@ -579,7 +579,7 @@ Public Class BaseJobOpeningsTableControlRow
         
         Dim shouldRedirect As Boolean = true
         Try
-            DbUtils.StartTransaction 
+            BaseClasses.Utils.DbUtils.StartTransaction 
             ' This replaces {PK} with this row's key. The row's own expansion runs first, then the
             ' page's.
             url = Me.ModifyRedirectURL(url, "",True)
@@ -592,9 +592,9 @@ Public Class BaseJobOpeningsTableControlRow
             shouldRedirect = false
             Page.ErrorOnPage = True
     
-            Utils.MiscUtils.RegisterJScriptAlert(Me, "BUTTON_CLICK_MESSAGE", ex.Message)
+            BaseClasses.Utils.MiscUtils.RegisterJScriptAlert(Me, "BUTTON_CLICK_MESSAGE", ex.Message)
         Finally
-            DbUtils.EndTransaction
+            BaseClasses.Utils.DbUtils.EndTransaction
         End Try
         If shouldRedirect Then
             ' Set this before Redirect, because Response.Redirect ends the response by default and

@@ -26,7 +26,7 @@ Namespace Controls.Show_Positions_Mobile
 ''' page size and pending deletions survive postbacks through view state, and are parked in session
 ''' between SaveControlsToSession and the next DataBind.
 ''' </summary>
-Class BaseJobOpeningsTableControl
+Public Class BaseJobOpeningsTableControl
         Inherits JobApplicationSystem.UI.BaseApplicationTableControl
 
 #Region "Section 3: You may modify this section."
@@ -549,7 +549,7 @@ Class BaseJobOpeningsTableControl
           truncteResult = resultItem
         ElseIf searchTextLoc + Len(prefixText) >= Len(resultItem) - 1 OrElse Len(resultItem) - searchTextLoc < stringStartLoc Then
           ' If the resultItem is at the end of string then display the last x characters of resultItem
-          truncteResult = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Left)
+          truncteResult = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Backward)
         ElseIf searchTextLoc <= stringStartLoc Then
           truncteResult = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength)
         Else
@@ -579,7 +579,7 @@ Class BaseJobOpeningsTableControl
         If searchTextLoc <= columnLength Then
           truncteResult = resultItem.Substring(0, searchTextLoc)
         Else
-          truncteResult = StringUtils.GetSubstringWithWholeWords(resultItem, searchTextLoc - columnLength, searchTextLoc, StringUtils.Direction.Left)
+          truncteResult = StringUtils.GetSubstringWithWholeWords(resultItem, searchTextLoc - columnLength, searchTextLoc, StringUtils.Direction.Backward)
         End If
       End If
 

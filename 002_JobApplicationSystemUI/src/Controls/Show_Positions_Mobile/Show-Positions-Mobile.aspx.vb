@@ -448,7 +448,7 @@ Namespace Controls.Show_Positions_Mobile
         If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And index <> 0 Then
             ' prefixText and AutoTypeAheadWordSeparators are joined into the pattern unescaped, so
             ' regex metacharacters in either change what matches.
-            matchTwo = New Regex((AutoTypeAheadWordSeparators + prefixText), Text.RegularExpressions.RegexOptions.IgnoreCase)
+            matchTwo = New Regex((AutoTypeAheadWordSeparators + prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
             If matchTwo.IsMatch(resultItem) Then
                 index = matchTwo.Match(resultItem).Index
                 matchstart = True
@@ -457,7 +457,7 @@ Namespace Controls.Show_Positions_Mobile
             ' This check is for handling the case: ' ABC'
             ' if the delimeter is not <space> and the word starts with the <delimeter>.
             If resultItem(index).ToString() <> " " Then
-                matchOne = New Regex((("\\S*" + AutoTypeAheadWordSeparators) + prefixText), Text.RegularExpressions.RegexOptions.IgnoreCase)
+                matchOne = New Regex((("\\S*" + AutoTypeAheadWordSeparators) + prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If matchOne.IsMatch(resultItem) Then
                     index = matchOne.Match(resultItem).Index
                     matchstart = True
@@ -474,7 +474,7 @@ Namespace Controls.Show_Positions_Mobile
         If index = 0 Or matchstart Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
             If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
                 ' By default display the text from beginning of the prefixtext.
-                Dim matchstartDelim As Regex = New Regex("\\S*" + prefixText, Text.RegularExpressions.RegexOptions.IgnoreCase)
+                Dim matchstartDelim As Regex = New Regex("\\S*" + prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 
                 If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso matchstartDelim.IsMatch(resultItem) Then
                     index = matchstartDelim.Match(resultItem).Index
@@ -504,7 +504,7 @@ Namespace Controls.Show_Positions_Mobile
                     ' If the remianing resultItem length from the index till end is less than remLen, then display the last
                     ' columnLength part of the text in resultItem.
                 ElseIf index + Len(prefixText) >= Len(resultItem) - 1 OrElse Len(resultItem) - index < remLen Then
-                    displayText = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, BaseClasses.Utils.StringUtils.Direction.Right)
+                    displayText = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, BaseClasses.Utils.StringUtils.Direction.Backward)
                 Else
                     ' If the prefixtext appears in the initial part of the resultItem then display the first columnLength of the text.
                     If (index <= remLen) Then
@@ -512,13 +512,13 @@ Namespace Controls.Show_Positions_Mobile
                         ' If the prefixtext appears in the middle or the end of the resule string then display 
                         ' text from (index - remLen) till (index + remLen).
                     Else
-                        displayText = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, (index - remLen), (index - remLen) + columnLength, BaseClasses.Utils.StringUtils.Direction.Middle)
+                        displayText = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, (index - remLen), (index - remLen) + columnLength, BaseClasses.Utils.StringUtils.Direction.Both)
                     End If
                 End If
 
             ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
 
-                Dim White As Regex = New Regex("\s", Text.RegularExpressions.RegexOptions.IgnoreCase)
+                Dim White As Regex = New Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 
                 ' Check the index of the next <space> from the current index.
                 ' The next word in the text would start after the <space>
@@ -535,7 +535,7 @@ Namespace Controls.Show_Positions_Mobile
                 If index <= columnLength Then
                     displayText = resultItem.Substring(0, index)
                 Else
-                    displayText = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, (index - columnLength), index, BaseClasses.Utils.StringUtils.Direction.Right)
+                    displayText = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, (index - columnLength), index, BaseClasses.Utils.StringUtils.Direction.Backward)
                 End If
             End If
             ' The shortened text must still contain the prefix. A window that cut it off yields
@@ -547,7 +547,7 @@ Namespace Controls.Show_Positions_Mobile
             End If
 
             ' Trim <CR> <LF>, if any.
-            reline = New Regex("(" + ControlChars.CrLf + "|" + ControlChars.Lf + ")", Text.RegularExpressions.RegexOptions.IgnoreCase)
+            reline = New Regex("(" + ControlChars.CrLf + "|" + ControlChars.Lf + ")", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
             index1 = -1
             If reline.IsMatch(displayText, ind) Then
                 Dim Tmatch As Match = reline.Match(displayText, ind)
@@ -557,7 +557,7 @@ Namespace Controls.Show_Positions_Mobile
                 displayText = displayText.Substring(0, index1)
             End If
             ' Trim <CR> <LF> at the beginning of the string, if exist.
-            Dim reline1 As Regex = New Regex("(" + ControlChars.CrLf + "|" + ControlChars.Lf + ")", Text.RegularExpressions.RegexOptions.IgnoreCase Or Text.RegularExpressions.RegexOptions.RightToLeft)
+            Dim reline1 As Regex = New Regex("(" + ControlChars.CrLf + "|" + ControlChars.Lf + ")", System.Text.RegularExpressions.RegexOptions.IgnoreCase Or System.Text.RegularExpressions.RegexOptions.RightToLeft)
             Dim index2 As Integer = -1
             If reline1.IsMatch(displayText, ind) Then
                 Dim Tmatch As Match = reline1.Match(displayText, ind)

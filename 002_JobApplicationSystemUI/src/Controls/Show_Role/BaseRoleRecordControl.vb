@@ -396,11 +396,11 @@ Public Class BaseRoleRecordControl
         If KeyValue.IsXmlKey(Role) Then
             Dim pkValue As KeyValue = KeyValue.XmlToKey(Role)
         
-            wc.iAND(BaseRoleTable.RoleID, BaseFilter.ComparisonOperator.EQUALS, pkValue.GetColumnValueString(BaseRoleTable.RoleID))
+            wc.iAND(BaseRoleTable.RoleID, BaseFilter.ComparisonOperator.EqualsTo, pkValue.GetColumnValueString(BaseRoleTable.RoleID))
       Else
         ' Handling for simple URL parameters for backward compatablity
             
-            wc.iAND(BaseRoleTable.RoleID, BaseFilter.ComparisonOperator.EQUALS, Role)
+            wc.iAND(BaseRoleTable.RoleID, BaseFilter.ComparisonOperator.EqualsTo, Role)
       
       End If
         
@@ -484,7 +484,7 @@ Public Class BaseRoleRecordControl
                         returnString = resultItem.Substring(iIndex)
                     End If
                 Else
-                    returnString = StringUtils.GetSubstringWithWholeWords(resultItem, iIndex, iIndex + columnLength, StringUtils.Direction.RightToLeft)
+                    returnString = StringUtils.GetSubstringWithWholeWords(resultItem, iIndex, iIndex + columnLength, StringUtils.Direction.Forward)
                 End If
             ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring") Then
                 ' Return the string in the middle of the found text, adding whole words as possible
@@ -495,13 +495,13 @@ Public Class BaseRoleRecordControl
                     returnString = resultItem
                 ElseIf iIndex + Len(prefixText) >= Len(resultItem) - 1 Or Len(resultItem) - iIndex < iHalfWay Then
                     ' The found text was at the end of the string, return the end of the string
-                    returnString = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.LeftToRight)
+                    returnString = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Backward)
                 ElseIf iIndex <= iHalfWay Then
                     ' The found text is found near the beginning of the string, return the beginning of the string
-                    returnString = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.RightToLeft)
+                    returnString = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
                 Else
                     ' The found text was in the middle, get the hit in the middle
-                    returnString = StringUtils.GetSubstringWithWholeWords(resultItem, iIndex - iHalfWay, iIndex - iHalfWay + columnLength, StringUtils.Direction.Center)
+                    returnString = StringUtils.GetSubstringWithWholeWords(resultItem, iIndex - iHalfWay, iIndex - iHalfWay + columnLength, StringUtils.Direction.Both)
                 End If
             ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                 ' Display the found text at the end of the result string, adding whole words as possible
@@ -523,7 +523,7 @@ Public Class BaseRoleRecordControl
                 If iIndex <= columnLength Then
                     returnString = resultItem.Substring(0, iIndex)
                 Else
-                    returnString = StringUtils.GetSubstringWithWholeWords(resultItem, iIndex - columnLength, iIndex, StringUtils.Direction.LeftToRight)
+                    returnString = StringUtils.GetSubstringWithWholeWords(resultItem, iIndex - columnLength, iIndex, StringUtils.Direction.Backward)
                 End If
             End If
 

@@ -738,7 +738,7 @@ Public Class BaseUserRoleTableControl
                         End If
                     Else
                         ' Get whole words
-                        displayText = StringUtils.GetSubstringWithWholeWords(resultItem, matchIndex, matchIndex + columnLength, StringUtils.Direction.Forwards)
+                        displayText = StringUtils.GetSubstringWithWholeWords(resultItem, matchIndex, matchIndex + columnLength, StringUtils.Direction.Forward)
                     End If
                 ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring") Then
                         
@@ -751,11 +751,11 @@ Public Class BaseUserRoleTableControl
                     If Len(resultItem) <= columnLength Then
                         displayText = resultItem
                     ElseIf (matchIndex + Len(prefixText) >= Len(resultItem) - 1) OrElse Len(resultItem) - matchIndex < distanceToEndOfString Then
-                        displayText = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Backwards)
+                        displayText = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Backward)
                     ElseIf matchIndex <= distanceToEndOfString Then
-                        displayText = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forwards)
+                        displayText = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
                     Else
-                        displayText = StringUtils.GetSubstringWithWholeWords(resultItem, matchIndex - distanceToEndOfString, CInt(matchIndex - distanceToEndOfString + columnLength), StringUtils.Direction.Middle)
+                        displayText = StringUtils.GetSubstringWithWholeWords(resultItem, matchIndex - distanceToEndOfString, CInt(matchIndex - distanceToEndOfString + columnLength), StringUtils.Direction.Both)
                     End If
                 ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                     ' atEndOfMatchedString
@@ -782,7 +782,7 @@ Public Class BaseUserRoleTableControl
                           ' from beginning of resultItem to get "sarasota sa"
                           displayText = resultItem.Substring(0, matchIndex)
                     Else
-                         displayText = StringUtils.GetSubstringWithWholeWords(resultItem, (matchIndex - columnLength), matchIndex, StringUtils.Direction.Backwards)
+                         displayText = StringUtils.GetSubstringWithWholeWords(resultItem, (matchIndex - columnLength), matchIndex, StringUtils.Direction.Backward)
                     End If
 
                 End If

@@ -279,7 +279,7 @@ Public Class BaseRoleRecordControl
       If (Not String.IsNullOrEmpty(format)) Then
         If String.IsNullOrEmpty(formula) OrElse formula.IndexOf("Format(") < 0 Then
           ' Apply the format only when the formula does not format the value itself.
-          Return FormulaUtils.Format(val, format)
+          Return BaseFormulaUtils.Format(val, format)
         End If
       End If
       Return val.ToString()
@@ -418,7 +418,7 @@ Public Class BaseRoleRecordControl
 
         ' load by the primary key in the query string
         Dim pkValue As KeyValue = KeyValue.XmlToKey(roleTablePK)
-      wc.iAND(BaseRoleTable.RoleID, BaseFilter.ComparisonOperator.EQUAL_TO, pkValue.GetColumnValueString(BaseRoleTable.RoleID))
+      wc.iAND(BaseRoleTable.RoleID, BaseFilter.ComparisonOperator.EqualsTo, pkValue.GetColumnValueString(BaseRoleTable.RoleID))
 
 
     Else
@@ -427,7 +427,7 @@ Public Class BaseRoleRecordControl
       '   This happens when we are adding a new child-of-self record.
 
       ' load by the primary key in the query string
-      wc.iAND(BaseRoleTable.RoleID, BaseFilter.ComparisonOperator.EQUAL_TO, roleTablePK)
+      wc.iAND(BaseRoleTable.RoleID, BaseFilter.ComparisonOperator.EqualsTo, roleTablePK)
 
 
     End If
@@ -539,7 +539,7 @@ Public Class BaseRoleRecordControl
                 ' This takes a window that starts midColumnLength characters before the match. For
                 ' example, with columnLength 20 and pos 35, the window is 25 to 45, which centres
                 ' the match.
-                resultListItem = StringUtils.GetSubstringWithWholeWords(resultItem, (pos - midColumnLength), ((pos - midColumnLength) + columnLength), StringUtils.Direction.Center)
+                resultListItem = StringUtils.GetSubstringWithWholeWords(resultItem, (pos - midColumnLength), ((pos - midColumnLength) + columnLength), StringUtils.Direction.Both)
               End If
             End If
           End If

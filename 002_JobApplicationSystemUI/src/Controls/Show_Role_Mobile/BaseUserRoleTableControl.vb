@@ -648,7 +648,7 @@ Public Class BaseUserRoleTableControl
                 AndAlso recordCtrl.GetRecord().IsCreated  _
                 AndAlso Not IsNothing(recordCtrl.GetRecord().RoleID) Then
 
-                wc.iAND(UserRoleTable.RoleID, BaseFilter.ComparisonOperator.EQUAL_TO, recordCtrl.GetRecord().RoleID.ToString)
+                wc.iAND(UserRoleTable.RoleID, BaseFilter.ComparisonOperator.EqualsTo, recordCtrl.GetRecord().RoleID.ToString)
                 urlKeyValues.AddElement(UserRoleTable.RoleID.InternalName, recordCtrl.GetRecord().RoleID.ToString)
 
             Else
@@ -689,7 +689,7 @@ Public Class BaseUserRoleTableControl
                 Dim kv As KeyValue = KeyValue.XmlToKey(keys)
 
                 If Not IsNothing(kv) AndAlso kv.ContainsColumn(UserRoleTable.RoleID) Then
-                    wc.iAND(UserRoleTable.RoleID, BaseFilter.ComparisonOperator.EQUAL_TO, kv.GetColumnValue(UserRoleTable.RoleID).ToString)
+                    wc.iAND(UserRoleTable.RoleID, BaseFilter.ComparisonOperator.EqualsTo, kv.GetColumnValue(UserRoleTable.RoleID).ToString)
                 End If
             End If
             Return wc
@@ -774,7 +774,7 @@ Public Class BaseUserRoleTableControl
                             formattedResultItem = resultItem.Substring(searchIndex)
                         End If
                     Else
-                        formattedResultItem = StringUtils.GetSubstringWithWholeWords(resultItem, searchIndex, searchIndex + columnLength, StringUtils.Direction.FromLeft)
+                        formattedResultItem = StringUtils.GetSubstringWithWholeWords(resultItem, searchIndex, searchIndex + columnLength, StringUtils.Direction.Forward)
                     End If
                 ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring") Then
                     ' This is half the column length, rounded half to even. Example: 20 gives 10,
@@ -783,11 +783,11 @@ Public Class BaseUserRoleTableControl
                     If Len(resultItem) <= columnLength Then
                         formattedResultItem = resultItem
                     ElseIf (searchIndex + Len(prefixText) >= Len(resultItem) - 1) OrElse (Len(resultItem) - searchIndex < preLength) Then
-                            formattedResultItem = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.FromRight)
+                            formattedResultItem = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Backward)
                         ElseIf (searchIndex <= preLength) Then
-                            formattedResultItem = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.FromLeft)
+                            formattedResultItem = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
                         Else
-                            formattedResultItem = StringUtils.GetSubstringWithWholeWords(resultItem, searchIndex - preLength, searchIndex - preLength + columnLength, StringUtils.Direction.Center)
+                            formattedResultItem = StringUtils.GetSubstringWithWholeWords(resultItem, searchIndex - preLength, searchIndex - preLength + columnLength, StringUtils.Direction.Both)
                         End If
                 ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                     ' We want the found text to be at the end of the matched string. So get the substring that starts prior to the found string and matches the column length.
@@ -810,7 +810,7 @@ Public Class BaseUserRoleTableControl
                     If searchIndex <= columnLength Then
                         formattedResultItem = resultItem.Substring(0, searchIndex)
                     Else
-                        formattedResultItem = StringUtils.GetSubstringWithWholeWords(resultItem, searchIndex - columnLength, searchIndex, StringUtils.Direction.FromRight)
+                        formattedResultItem = StringUtils.GetSubstringWithWholeWords(resultItem, searchIndex - columnLength, searchIndex, StringUtils.Direction.Backward)
                     End If
                 End If
 

@@ -152,7 +152,7 @@ Namespace Controls.Show_Role_Mobile
         ' The format is applied only when the formula does not already call Format(, so the value
         ' is not formatted twice.
         If (String.IsNullOrEmpty(formula) OrElse formula.IndexOf("Format(") < 0) Then
-          Return Business.BaseFormulaUtils.Format(result, format)
+          Return Data.BaseFormulaUtils.Format(result, format)
         End If
       End If
       Return result.ToString()

@@ -749,7 +749,7 @@ Public Class BaseRoleTableControl
               ' Get the selected RoleNameFilter Value.
               RoleNameFilterSelectedValue = Utils.MiscUtils.GetSelectedValue(Me.RoleNameFilter, GetFromSession(Me.RoleNameFilter))
         
-				wc.iAND(JobApplicationSystem.Business.RoleTable.RoleName, BaseFilter.ComparisonOperator.EQUALS, RoleNameFilterSelectedValue, False, False)     
+				wc.iAND(JobApplicationSystem.Business.RoleTable.RoleName, BaseFilter.ComparisonOperator.EqualsTo, RoleNameFilterSelectedValue, False, False)     
           
         End If
         If (Utils.MiscUtils.IsValueSelected(Me.SearchText)) Then
@@ -788,7 +788,7 @@ Public Class BaseRoleTableControl
         
               Dim SearchTextColumn As BaseColumn
               For Each SearchTextColumn In SearchTextColumnSearchText
-                  SearchTextWhere.iOR(SearchTextColumn, BaseFilter.ComparisonOperator.CONTAINS_SUBSTRING,Utils.MiscUtils.GetSelectedValue(SearchText, GetFromSession(SearchText)), True, False)
+                  SearchTextWhere.iOR(SearchTextColumn, BaseFilter.ComparisonOperator.Contains,Utils.MiscUtils.GetSelectedValue(SearchText, GetFromSession(SearchText)), True, False)
               Next
               wc.iAND(SearchTextWhere)
           End If
@@ -821,7 +821,7 @@ Public Class BaseRoleTableControl
         IsRoleNameFilterValueSelected = Utils.MiscUtils.IsValueSelected(RoleNameFilterSelectedValue)
         
         If (IsRoleNameFilterValueSelected) Then
-				wc.iAND(JobApplicationSystem.Business.RoleTable.RoleName, BaseFilter.ComparisonOperator.EQUALS, RoleNameFilterSelectedValue, False, False)           
+				wc.iAND(JobApplicationSystem.Business.RoleTable.RoleName, BaseFilter.ComparisonOperator.EqualsTo, RoleNameFilterSelectedValue, False, False)           
           End If
         If (Utils.MiscUtils.IsValueSelected(searchText) And fromSearchControl = "SearchText") Then
 
@@ -859,7 +859,7 @@ Public Class BaseRoleTableControl
                 Dim SearchTextColumn As BaseColumn
                 For Each SearchTextColumn In SearchTextColumnSearchText
                     SearchTextWhere.iOR(SearchTextColumn, BaseFilter.ComparisonOperator.STARTS_WITH, SearchTextCriteria, True, False)
-                    SearchTextWhere.iOR(SearchTextColumn, BaseFilter.ComparisonOperator.CONTAINS_SUBSTRING, AutoTypeAheadWordSeparators & SearchTextCriteria, True, False)
+                    SearchTextWhere.iOR(SearchTextColumn, BaseFilter.ComparisonOperator.Contains, AutoTypeAheadWordSeparators & SearchTextCriteria, True, False)
                 Next
                                   
                   Else
@@ -869,7 +869,7 @@ Public Class BaseRoleTableControl
                 
                 Dim SearchTextColumn As BaseColumn
                 For Each SearchTextColumn In SearchTextColumnSearchText
-                    SearchTextWhere.iOR(SearchTextColumn, BaseFilter.ComparisonOperator.CONTAINS_SUBSTRING, SearchTextCriteria, True, False)
+                    SearchTextWhere.iOR(SearchTextColumn, BaseFilter.ComparisonOperator.Contains, SearchTextCriteria, True, False)
                 Next
                
                   End If

@@ -675,7 +675,7 @@ Public Class BaseUserRecordControl
                     derivedResultItem = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
                 Else
                     'Set derivedResultItem to columnLength number of characters centered around the search text.
-                    derivedResultItem = StringUtils.GetSubstringWithWholeWords(resultItem, itemStartPosition - centerColumn, (itemStartPosition - centerColumn) + columnLength, StringUtils.Direction.BackAndForth)
+                    derivedResultItem = StringUtils.GetSubstringWithWholeWords(resultItem, itemStartPosition - centerColumn, (itemStartPosition - centerColumn) + columnLength, StringUtils.Direction.Both)
                 End If
     
             ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then      

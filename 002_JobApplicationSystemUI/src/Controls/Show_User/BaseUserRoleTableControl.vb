@@ -255,7 +255,7 @@ Public Class BaseUserRoleTableControl
             ' DataBind() method bind the control manually.
             
             
-            Dim repeater As WebControls.Repeater = DirectCast(BaseClasses.Utils.FindControlRecursively(Me, "UserRoleTableControlRepeater"), WebControls.Repeater)
+            Dim repeater As WebControls.Repeater = DirectCast(BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "UserRoleTableControlRepeater"), WebControls.Repeater)
             If repeater Is Nothing Then
                 Return
             End If
@@ -668,7 +668,7 @@ Public Class BaseUserRoleTableControl
                             strFound = resultItem.Substring(indexPosition)
                         End If
                     Else
-                        strFound = StringUtils.GetSubstringWithWholeWords(resultItem, indexPosition, indexPosition + columnLength, StringUtils.Direction.Right)
+                        strFound = StringUtils.GetSubstringWithWholeWords(resultItem, indexPosition, indexPosition + columnLength, StringUtils.Direction.Forward)
                     End If
                 ElseIf (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring")) Then
                     ' CInt rounds halves to even, so a columnLength of 25 gives 12 and 27 gives
@@ -677,10 +677,10 @@ Public Class BaseUserRoleTableControl
                     If (Len(resultItem) <= columnLength) Then
                         strFound = resultItem
                     ElseIf (((indexPosition + Len(prefixText)) >= Len(resultItem) - 1) OrElse (Len(resultItem) - indexPosition) < halfLength) Then
-                        strFound = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Left)
+                        strFound = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Backward)
                     Else
                         If indexPosition <= halfLength Then
-                            strFound = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Right)
+                            strFound = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
                         Else
                             strFound = StringUtils.GetSubstringWithWholeWords(resultItem, indexPosition - halfLength, indexPosition - halfLength + columnLength, StringUtils.Direction.Both)
                         End If
@@ -700,7 +700,7 @@ Public Class BaseUserRoleTableControl
                     If (indexPosition <= columnLength) Then
                         strFound = resultItem.Substring(0, indexPosition)
                     Else
-                        strFound = StringUtils.GetSubstringWithWholeWords(resultItem, indexPosition - columnLength, indexPosition, StringUtils.Direction.Left)
+                        strFound = StringUtils.GetSubstringWithWholeWords(resultItem, indexPosition - columnLength, indexPosition, StringUtils.Direction.Backward)
                     End If
                 End If
 
@@ -781,7 +781,7 @@ Public Class BaseUserRoleTableControl
         	      
             ' Add any new record to the list.
             If Not Me.ResetData Then 
-                Dim repeater As WebControls.Repeater = DirectCast(BaseClasses.Utils.FindControlRecursively(Me, "UserRoleTableControlRepeater"), WebControls.Repeater)
+                Dim repeater As WebControls.Repeater = DirectCast(BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "UserRoleTableControlRepeater"), WebControls.Repeater)
                 If repeater Is Nothing Then
                     Return
                 End If
@@ -1083,9 +1083,9 @@ Public Class BaseUserRoleTableControl
                 Dim NewButton_JavaScript As String = ""
                 ' RedirectStyle and Target are encrypted. Target carries the client id of this
                 ' table's postback tracker control.
-                newButtonUrl = newButtonUrl + "&RedirectStyle=" + Page.Encrypt("Popup", True) + "&Target=" + Page.Encrypt(BaseClasses.Utils.FindControlRecursively(Me, "UserRoleTableControl_PostbackTracker").ClientID, True)
+                newButtonUrl = newButtonUrl + "&RedirectStyle=" + Page.Encrypt("Popup", True) + "&Target=" + Page.Encrypt(BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "UserRoleTableControl_PostbackTracker").ClientID, True)
 
-                NewButton_JavaScript = "initializePopupPage2(document.getElementById('" + BaseClasses.Utils.FindControlRecursively(Me, "UserRoleTableControl_PostbackTracker").ClientID + "'), '" + newButtonUrl + "', true, event);"
+                NewButton_JavaScript = "initializePopupPage2(document.getElementById('" + BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "UserRoleTableControl_PostbackTracker").ClientID + "'), '" + newButtonUrl + "', true, event);"
                 ' Returning false keeps the browser from posting back. If building the URL throws,
                 ' no onClick is set, and the button posts back to NewButton_Click instead.
                 Me.NewButton.Attributes("onClick") = NewButton_JavaScript & "return false;"
@@ -1454,10 +1454,10 @@ Public Class BaseUserRoleTableControl
                 '     Response.Redirect allows the page to retain its scroll location on postback.
                 
         Me.Page.ShouldSaveControlsToSession = True
-        Dim jsNewButtonUrl As String = url + "&RedirectStyle=" + Page.Encrypt("Popup", True) + "&Target=" + Page.Encrypt(BaseClasses.Utils.FindControlRecursively(Me, "UserRoleTableControl_PostbackTracker").ClientID, True)
+        Dim jsNewButtonUrl As String = url + "&RedirectStyle=" + Page.Encrypt("Popup", True) + "&Target=" + Page.Encrypt(BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "UserRoleTableControl_PostbackTracker").ClientID, True)
            
                 Dim NewButton_JavaScript As String = ""
-        NewButton_JavaScript = "initializePopupPage2(document.getElementById('" + BaseClasses.Utils.FindControlRecursively(Me, "UserRoleTableControl_PostbackTracker").ClientID + "'), '" + jsNewButtonUrl + "', true, event);"
+        NewButton_JavaScript = "initializePopupPage2(document.getElementById('" + BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "UserRoleTableControl_PostbackTracker").ClientID + "'), '" + jsNewButtonUrl + "', true, event);"
                 ' A startup script opens the popup after the postback instead of using
                 ' Response.Redirect, so the page keeps its scroll position.
                 ScriptManager.RegisterStartupScript(Me, Me.GetType(), "NewButton_Click", NewButton_JavaScript, true)
@@ -2069,7 +2069,7 @@ Public Class BaseUserRoleTableControl
         
             Dim recList As New List(Of UserRoleTableControlRow)()
             ' Rows are found by control id anywhere under this control, in page order.
-            Dim recControls() As System.Web.UI.Control = BaseClasses.Utils.FindControlsRecursively(Me, "UserRoleTableControlRow")
+            Dim recControls() As System.Web.UI.Control = BaseClasses.Utils.MiscUtils.FindControlsRecursively(Me, "UserRoleTableControlRow")
         
             For Each ctl As JobApplicationSystem.UI.Controls.Show_User.UserRoleTableControlRow In recControls
                 recList.Add(ctl) 

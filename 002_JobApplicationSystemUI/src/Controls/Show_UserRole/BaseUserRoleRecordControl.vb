@@ -536,7 +536,7 @@ Public Class BaseUserRoleRecordControl
                 If (Len(resultItem) <= columnLength) Then
                     formattedString = resultItem
                 ElseIf indexOfPrefix + Len(prefixText) >= (Len(resultItem) - 1) OrElse Len(resultItem) - indexOfPrefix < halfColumnLength Then
-                    formattedString = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Reverse)
+                    formattedString = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Backward)
                 Else
                     ' A match in the first half-column keeps the start of the text. Otherwise the
                     ' window begins half a column before the match, so the match lands near its
@@ -544,7 +544,7 @@ Public Class BaseUserRoleRecordControl
                     If indexOfPrefix <= halfColumnLength Then
                         formattedString = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
                     Else
-                        formattedString = StringUtils.GetSubstringWithWholeWords(resultItem, indexOfPrefix - halfColumnLength, indexOfPrefix - halfColumnLength + columnLength, StringUtils.Direction.Default)
+                        formattedString = StringUtils.GetSubstringWithWholeWords(resultItem, indexOfPrefix - halfColumnLength, indexOfPrefix - halfColumnLength + columnLength, StringUtils.Direction.Both)
                     End If
                 End If
             ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
@@ -563,7 +563,7 @@ Public Class BaseUserRoleRecordControl
                 If indexOfPrefix <= columnLength Then
                     formattedString = resultItem.Substring(0, indexOfPrefix)
                 Else
-                    formattedString = StringUtils.GetSubstringWithWholeWords(resultItem, indexOfPrefix - columnLength, indexOfPrefix, StringUtils.Direction.Reverse)
+                    formattedString = StringUtils.GetSubstringWithWholeWords(resultItem, indexOfPrefix - columnLength, indexOfPrefix, StringUtils.Direction.Backward)
                 End If
 
             End If

@@ -59,7 +59,7 @@ Namespace Controls.Show_UserRole_Table
                 orderBy = Me.GetFromSession(Me.OrderSort) 
             End If
             ' The "Search for" hint text, plain or localized, counts as no value.
-            If StringUtils.InvariantEquals(orderBy, "Search for", True) Or StringUtils.InvariantEquals(orderBy, Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True) Then
+            If StringUtils.InvariantEquals(orderBy, "Search for", True) Or StringUtils.InvariantEquals(orderBy, BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True) Then
                 orderBy = ""
             End If
             If orderBy <> "" Then
@@ -88,7 +88,7 @@ Namespace Controls.Show_UserRole_Table
                         selectedValuesString = Me.EvaluateFormula("URL(""RoleID"")")
                   End If
     
-            If StringUtils.InvariantEquals(selectedValuesString, "Search for", True) Or StringUtils.InvariantEquals(selectedValuesString, Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True) Then
+            If StringUtils.InvariantEquals(selectedValuesString, "Search for", True) Or StringUtils.InvariantEquals(selectedValuesString, BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True) Then
                 selectedValuesString = ""
             End If
 
@@ -135,7 +135,7 @@ Namespace Controls.Show_UserRole_Table
                         selectedValuesString = Me.EvaluateFormula("URL(""UserId"")")
                   End If
     
-            If StringUtils.InvariantEquals(selectedValuesString, "Search for", True) Or StringUtils.InvariantEquals(selectedValuesString, Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True) Then
+            If StringUtils.InvariantEquals(selectedValuesString, "Search for", True) Or StringUtils.InvariantEquals(selectedValuesString, BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True) Then
                 selectedValuesString = ""
             End If
 
@@ -966,7 +966,7 @@ Public Overridable Sub LoadData()
         ElseIf (j <= searchLength) Then
           newResultItem = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
         Else
-          newResultItem = StringUtils.GetSubstringWithWholeWords(resultItem, j - searchLength, j - searchLength + columnLength, StringUtils.Direction.Center)
+          newResultItem = StringUtils.GetSubstringWithWholeWords(resultItem, j - searchLength, j - searchLength + columnLength, StringUtils.Direction.Both)
         End If
       ElseIf (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals(
                 "atendofmatchedstring")) Then

@@ -774,7 +774,7 @@ Public Class BaseUserRoleTableControl
                     End If
                 Else
                     'take enclosing whole words only
-                    substringFound = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, substringIndex, substringIndex + columnLength, Utils.StringUtils.Direction.Right)
+                    substringFound = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, substringIndex, substringIndex + columnLength, Utils.StringUtils.Direction.Forward)
                 End If
             ElseIf Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring")
                 ' CInt rounds half to even, so a columnLength of 25 gives 12 and 15 gives 8.
@@ -784,12 +784,12 @@ Public Class BaseUserRoleTableControl
                 ElseIf (substringIndex + Len(prefixText)) >= (Len(resultItem) - 1) _
                     OrElse (Len(resultItem) - substringIndex) < halfColumnLength
 
-                    substringFound = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, Utils.StringUtils.Direction.Left)
+                    substringFound = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, Utils.StringUtils.Direction.Backward)
                 Else
                     If(substringIndex <= halfColumnLength)
-                        substringFound = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, Utils.StringUtils.Direction.Right)
+                        substringFound = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, Utils.StringUtils.Direction.Forward)
                     else
-                        substringFound = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, substringIndex - halfColumnLength, (substringIndex - halfColumnLength) + columnLength, Utils.StringUtils.Direction.Middle)
+                        substringFound = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, substringIndex - halfColumnLength, (substringIndex - halfColumnLength) + columnLength, Utils.StringUtils.Direction.Both)
                     End If
                 End If
             ElseIf Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring")
@@ -809,7 +809,7 @@ Public Class BaseUserRoleTableControl
                     substringFound = resultItem.Substring(0, substringIndex)
                 Else
                     'take enclosing whole words only
-                    substringFound = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, substringIndex - columnLength, substringIndex, Utils.StringUtils.Direction.Left)
+                    substringFound = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, substringIndex - columnLength, substringIndex, Utils.StringUtils.Direction.Backward)
                 End If
 
             End If

@@ -220,14 +220,14 @@ Public Class BaseUserRoleTableControlRow
         End Function
 
         Public Overridable Function EvaluateFormula(ByVal formula As String, ByVal dataSourceForEvaluate As BaseClasses.Data.BaseRecord) As String
-            Return EvaluateFormula(formula, dataSourceForEvaluate, Nothing, Nothing)
+            Return EvaluateFormula(formula, dataSourceForEvaluate, Nothing, Nothing, True, Nothing)
         End Function
         Public Overridable Function EvaluateFormula(ByVal formula As String, ByVal includeDS As Boolean) As String
             Return EvaluateFormula(formula, Nothing, Nothing, Nothing, includeDS)
         End Function
 
         Public Overridable Function EvaluateFormula(ByVal formula As String) As String
-            Return EvaluateFormula(formula, Nothing, Nothing, Nothing)
+            Return EvaluateFormula(formula, Nothing, Nothing, Nothing, True, Nothing)
         End Function
         Public Overridable Sub RegisterPostback()
         End Sub

@@ -665,7 +665,7 @@ End Function
                 Else
                     ' If String length from Search Key to end of String is greater than columnLength, display
                     ' substring minus 15 characters
-                    itemWithBold = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, index, (index + columnLength), Utils.StringUtils.Direction.Right)
+                    itemWithBold = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, index, (index + columnLength), Utils.StringUtils.Direction.Forward)
                 End If
             ElseIf Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring") Then
                 'Get substring before and after Search Key appears
@@ -676,12 +676,12 @@ End Function
 
                     ' If search key is between end of string and half result length (50 char) from end of string,
                     ' string minus 50 char will be displayed 
-                    itemWithBold = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, Utils.StringUtils.Direction.Left)
+                    itemWithBold = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, Utils.StringUtils.Direction.Backward)
                 ElseIf index <= lenStr Then
 
                     ' If search key is between start of string and half result length (50 char) from start of string,
                     ' First 100 char of string will be displayed
-                    itemWithBold = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, Utils.StringUtils.Direction.Right)
+                    itemWithBold = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, Utils.StringUtils.Direction.Forward)
                 Else
                     ' If Search Key index is anywhere else rather than start or end of string,
                     ' 50 chars before and after search key will be displayed
@@ -704,7 +704,7 @@ End Function
                 If index <= columnLength Then
                     itemWithBold = resultItem.Substring(0, index)
                 Else
-                    itemWithBold = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, index - columnLength, index, Utils.StringUtils.Direction.Left)
+                    itemWithBold = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, index - columnLength, index, Utils.StringUtils.Direction.Backward)
                 End If
                 
             End If

@@ -51,7 +51,7 @@ Public Class BaseUserTableControl
         Dim initialVal As String = ""
         If Me.InSession(Me.OrderSort) Then initialVal = Me.GetFromSession(Me.OrderSort)
         ' The watermark text counts as no value, so hint text is never restored as a selection.
-        If StringUtils.InvariantEquals(initialVal, "Search for", True) Or StringUtils.InvariantEquals(initialVal, Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis"), True) Then initialVal = ""
+        If StringUtils.InvariantEquals(initialVal, "Search for", True) Or StringUtils.InvariantEquals(initialVal, BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis"), True) Then initialVal = ""
         If initialVal <> "" then
             ' The saved value is added as a temporary item so SelectedValue can be set to it.
             ' PopulateOrderSort later clears the list, builds the full list and selects the value
@@ -71,7 +71,7 @@ Public Class BaseUserTableControl
             ' Without a saved selection, the "Lastname" URL parameter seeds the filter.
             initialVal = EvaluateFormula("URL(""Lastname"")")
         End If
-        If StringUtils.InvariantEquals(initialVal, "Search for", True) Or StringUtils.InvariantEquals(initialVal, Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis"), True) Then initialVal = ""
+        If StringUtils.InvariantEquals(initialVal, "Search for", True) Or StringUtils.InvariantEquals(initialVal, BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis"), True) Then initialVal = ""
         If initialVal <> "" then
             ' The session value starts with a comma, as written by SaveControlsToSession.
             ' Splitting ",X,Y" gives "", "X" and "Y", so the loop must ignore the empty first
@@ -102,7 +102,7 @@ Public Class BaseUserTableControl
 
         Dim initialVal As String = ""
         If Me.InSession(Me.SearchText) Then initialVal = Me.GetFromSession(Me.SearchText)
-        If StringUtils.InvariantEquals(initialVal, "Search for", True) Or StringUtils.InvariantEquals(initialVal, Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis"), True) Then initialVal = ""
+        If StringUtils.InvariantEquals(initialVal, "Search for", True) Or StringUtils.InvariantEquals(initialVal, BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis"), True) Then initialVal = ""
         If initialVal <> "" then
             Me.SearchText.Text = initialVal
         End If
@@ -180,7 +180,7 @@ Public Class BaseUserTableControl
 
     
     ' Setup the ajax client-side methods for AutoTypeAhead 
-    Dim clientFun = "setSearchBoxText(""" & Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") & """, """ & SearchText.ClientID & """);"
+    Dim clientFun = "setSearchBoxText(""" & BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") & """, """ & SearchText.ClientID & """);"
             System.Web.UI.ScriptManager.RegisterStartupScript(Me, Me.GetType(), "SearchTextSearchBoxText", clientFun, True)
           
 End Sub
@@ -644,9 +644,9 @@ End Sub
         ' If the text is set to the watermark value then we clear it out since we don't
         ' want the watermark text ("Search for" or whatever you've set it to) to be
         ' the search string.
-        If SearchText.Text = Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") Then
+        If SearchText.Text = BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") Then
             SearchText.Text = ""
-        ElseIf SearchText.Text.StartsWith(Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis")) Then
+        ElseIf SearchText.Text.StartsWith(BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis")) Then
         
             SearchText.Text = ""
         
@@ -761,7 +761,7 @@ End Sub
           cols.Add(BaseUserTable.Lastname, True)
         
                 For Each col As BaseColumn In cols
-                    subCriteria.iOR(col, BaseFilter.ComparisonOperator.BeginsWith, searchTextStripped, True, False)
+                    subCriteria.iOR(col, BaseFilter.ComparisonOperator.Starts_With, searchTextStripped, True, False)
                     subCriteria.iOR(col, BaseFilter.ComparisonOperator.Contains, AutoTypeAheadWordSeparators & searchTextStripped, True, False)
                 Next
                     Else
@@ -890,7 +890,7 @@ End Function
                     End If
 
                 Else
-                    matchedString = StringUtils.GetSubstringWithWholeWords(resultItem, firstMatchLocation, firstMatchLocation + columnLength, StringUtils.Direction.Beginning)
+                    matchedString = StringUtils.GetSubstringWithWholeWords(resultItem, firstMatchLocation, firstMatchLocation + columnLength, StringUtils.Direction.Forward)
                 End If
             Else
 
@@ -907,13 +907,13 @@ End Function
                         ' at 60 gives a window from 35 to 85, trimmed to whole words.
                         If ((firstMatchLocation + Len(prefixText) >= (Len(resultItem) - 1)) OrElse
                             ((Len(resultItem) - firstMatchLocation) < halfLen)) Then
-                            matchedString = StringUtils.GetSubstringWithWholeWords(resultItem, ((Len(resultItem) - 1) - columnLength), (Len(resultItem) - 1), StringUtils.Direction.Ending)
+                            matchedString = StringUtils.GetSubstringWithWholeWords(resultItem, ((Len(resultItem) - 1) - columnLength), (Len(resultItem) - 1), StringUtils.Direction.Backward)
                         Else
                             If (firstMatchLocation <= halfLen) Then
                                 matchedString = StringUtils.GetSubstringWithWholeWords(resultItem, 0 _
-                                        , columnLength, StringUtils.Direction.Beginning)
+                                        , columnLength, StringUtils.Direction.Forward)
                             Else
-                                matchedString = StringUtils.GetSubstringWithWholeWords(resultItem, firstMatchLocation - halfLen, (firstMatchLocation - halfLen) + columnLength, StringUtils.Direction.Middle)
+                                matchedString = StringUtils.GetSubstringWithWholeWords(resultItem, firstMatchLocation - halfLen, (firstMatchLocation - halfLen) + columnLength, StringUtils.Direction.Both)
                             End If
                         End If
                     End If
@@ -932,7 +932,7 @@ End Function
                         If (firstMatchLocation <= columnLength) Then
                             matchedString = resultItem.Substring(0, firstMatchLocation)
                         Else
-                            matchedString = StringUtils.GetSubstringWithWholeWords(resultItem, firstMatchLocation - columnLength, firstMatchLocation, StringUtils.Direction.Ending)
+                            matchedString = StringUtils.GetSubstringWithWholeWords(resultItem, firstMatchLocation - columnLength, firstMatchLocation, StringUtils.Direction.Backward)
                         End If
                     End If
 
@@ -1142,8 +1142,8 @@ End Function
     Public Overridable Sub SetSearchText()
             ' Focus clears the watermark and blur restores it when the box is empty. The CSS class
             ' switches between hint style and input style.
-            SearchText.Attributes.Add("onfocus", "if(this.value=='" + Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") + "') {this.value='';this.className='Search_Input';}")
-            SearchText.Attributes.Add("onblur", "if(this.value=='') {this.value='" + Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") + "';this.className='Search_InputHint';}")
+            SearchText.Attributes.Add("onfocus", "if(this.value=='" + BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") + "') {this.value='';this.className='Search_Input';}")
+            SearchText.Attributes.Add("onblur", "if(this.value=='') {this.value='" + BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis") + "';this.className='Search_InputHint';}")
         End Sub
 
     ''' <summary>

@@ -523,13 +523,13 @@ Public Class BaseUserTableControl
     If MiscUtils.IsValueSelected(LastnameFilter) Then
       filterPresent = true
       
-        wc.iAND(BaseUserTable.Lastname, BaseFilter.ComparisonOperator.EQUALS, MiscUtils.GetSelectedValue(LastnameFilter, Me.GetFromSession(LastnameFilter)), False, False)   
+        wc.iAND(BaseUserTable.Lastname, BaseFilter.ComparisonOperator.EqualsTo, MiscUtils.GetSelectedValue(LastnameFilter, Me.GetFromSession(LastnameFilter)), False, False)   
        
      End If
     ' Compose the where clause for SearchText search text box.
     If MiscUtils.IsValueSelected(SearchText) Then
       ' The placeholder text counts as no search and is cleared.
-      If SearchText.Text = Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing) Then
+      If SearchText.Text = BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing) Then
         SearchText.Text = ""
       Else
         'Strip the "..." from the user input before the search operation
@@ -598,7 +598,7 @@ Public Class BaseUserTableControl
     If MiscUtils.IsValueSelected(selectedValue)Then   
         filterPresent = True
       
-        wc.iAND(BaseUserTable.Lastname, BaseFilter.ComparisonOperator.EQUALS, selectedValue, False, False)
+        wc.iAND(BaseUserTable.Lastname, BaseFilter.ComparisonOperator.EqualsTo, selectedValue, False, False)
       End If
     
       ' The search condition applies only when the request names "SearchText" as its source
@@ -841,7 +841,7 @@ Public Class BaseUserTableControl
                 Else
                       suggestion = _
                           StringUtils.GetSubstringWithWholeWords(resultItem, idx - half, idx - half + columnLength _
-                            , StringUtils.Direction.Centered)
+                            , StringUtils.Direction.Both)
                 End If
             End If
 

@@ -70,7 +70,7 @@ Public Class BaseSelectorTableControl
 				If InSession(Me.Search) Then searchSessInitVal = GetFromSession(Me.Search)
 				' The hint text is treated as empty so that it is never restored into the box or
 				' used as a search filter.
-				If StringUtils.InvariantEquals(searchSessInitVal, "Search for", True) Or StringUtils.InvariantEquals(searchSessInitVal, Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True) Then searchSessInitVal = ""
+				If StringUtils.InvariantEquals(searchSessInitVal, "Search for", True) Or StringUtils.InvariantEquals(searchSessInitVal, BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True) Then searchSessInitVal = ""
                 If searchSessInitVal <> "" Then Me.Search.Text = searchSessInitVal
             End If
             
@@ -138,7 +138,7 @@ Public Class BaseSelectorTableControl
         
             ' This passes the localized hint text to the client script that shows it in the empty
             ' search box.
-            ScriptManager.RegisterStartupScript(Me, Me.GetType(),"SearchSearchBoxText", "setSearchBoxText(""" & Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing) & """, """ & Search.ClientID & """);", True)
+            ScriptManager.RegisterStartupScript(Me, Me.GetType(),"SearchSearchBoxText", "setSearchBoxText(""" & BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing) & """, """ & Search.ClientID & """);", True)
         End Sub
 
         Public Overridable Sub LoadData()
@@ -595,9 +595,9 @@ Public Class BaseSelectorTableControl
 				' cruft from the phrase.Text before you search for it.
 				' if phrase.Text is pure cruft, just blank it out before proceeding.
 
-				If Me.Search.Text = Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing) Then
+				If Me.Search.Text = BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing) Then
 					Me.Search.Text = ""
-				Elseif Me.Search.Text.StartsWith(Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing)) Then
+				Elseif Me.Search.Text.StartsWith(BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing)) Then
 					Me.Search.Text = ""
 				Else
 					' if the phrase begins with "...", remove it
@@ -660,7 +660,7 @@ Public Class BaseSelectorTableControl
 			If Not string.IsNullOrEmpty(Page.Request("dependOnField")) AndAlso Page.Request("dependOnVal") IsNot Nothing Then
 				Dim dependOnColumn As BaseClasses.Data.BaseColumn = Business.BaseUserTable.GetColumnByName(Page.GetDecryptedURLParameter("dependOnField"))
 				If dependOnColumn IsNot Nothing Then
-					Dim dependOnWc As BaseClasses.Data.WhereClause = New BaseClasses.Data.WhereClause(dependOnColumn, BaseClasses.Data.BaseFilter.ComparisonOperator.EQUALS, Page.GetDecryptedURLParameter("dependOnVal"))
+					Dim dependOnWc As BaseClasses.Data.WhereClause = New BaseClasses.Data.WhereClause(dependOnColumn, BaseClasses.Data.BaseFilter.ComparisonOperator.EqualsTo, Page.GetDecryptedURLParameter("dependOnVal"))
 					wc.iAND(dependOnWc)
 				End If
 			End If
@@ -1027,8 +1027,8 @@ Public Class BaseSelectorTableControl
         Public Overridable Sub SetSearch()
 			' On focus the hint text is cleared, and on blur an empty box gets the hint back. The
 			' CSS class is switched to match.
-			Me.Search.Attributes.Add("onfocus", "if(this.value=='" & Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing) & "') {this.value='';this.className='Search_Input';}")
-			Me.Search.Attributes.Add("onblur", "if(this.value=='') {this.value='" & Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing) & "';this.className='Search_InputHint';}")
+			Me.Search.Attributes.Add("onfocus", "if(this.value=='" & BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing) & "') {this.value='';this.className='Search_Input';}")
+			Me.Search.Attributes.Add("onblur", "if(this.value=='') {this.value='" & BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing) & "';this.className='Search_InputHint';}")
         End Sub
 
 

@@ -257,7 +257,7 @@ Namespace Controls.User_QuickSelector
         ' A format is applied only when the formula has no Format( call of its own, so values are
         ' not formatted twice. An empty format returns the value as plain text.
         If String.IsNullOrEmpty(formula) OrElse (formula.IndexOf("Format(") < 0) Then
-          Return FormulaUtils.Format(value, format)
+          Return BaseFormulaUtils.Format(value, format)
         End If
       End If
       

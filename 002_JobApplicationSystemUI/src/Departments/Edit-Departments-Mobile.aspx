@@ -1,0 +1,22 @@
+<%@ Page AutoEventWireup="false" Inherits="JobApplicationSystem.UI.Edit_Departments_Mobile" MasterPageFile="~/Master Pages/Mobile.master" %>
+<%@ Register TagPrefix="rc" Namespace="JobApplicationSystem.UI.Controls.Edit_Departments_Mobile" Assembly="JobApplicationSystemUI" %>
+<asp:Content ContentPlaceHolderID="PageContent" runat="server">
+  <asp:ValidationSummary ID="ValidationSummary1" runat="server" />
+  <h1><asp:Literal ID="PageTitle" runat="server" Text="Edit Department" /></h1>
+  <rc:DepartmentsRecordControl ID="DepartmentsRecordControl" runat="server">
+    <h2><asp:Literal ID="Title" runat="server" Text="Department" /></h2>
+    <asp:Panel ID="DepartmentsRecordControlPanel" runat="server">
+      <table class="record">
+        <tr><th><asp:Literal ID="NameLabel" runat="server" Text="Name" /></th><td><asp:TextBox ID="Name" runat="server" MaxLength="50" /></td></tr>
+        <tr><th><asp:Literal ID="ImageLabel" runat="server" Text="Image" /></th><td><asp:TextBox ID="Image" runat="server" MaxLength="100" /></td></tr>
+        <tr><th><asp:Literal ID="PhotoLabel" runat="server" Text="Photo" /></th><td><asp:Image ID="Photo" runat="server" /></td></tr>
+      </table>
+    </asp:Panel>
+    <div class="toolbar">
+      <asp:ImageButton ID="CancelButton" runat="server" AlternateText="Cancel" ToolTip="Cancel" CausesValidation="false" ImageUrl="~/Shared/Images/Cancel.png" />
+    </div>
+  </rc:DepartmentsRecordControl>
+  <div class="toolbar">
+    <asp:ImageButton ID="SaveButton" runat="server" AlternateText="Save" ToolTip="Save" ImageUrl="~/Shared/Images/Save.png" />
+  </div>
+</asp:Content>

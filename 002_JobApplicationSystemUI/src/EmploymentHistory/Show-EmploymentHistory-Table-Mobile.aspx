@@ -1,0 +1,42 @@
+<%@ Page AutoEventWireup="false" Inherits="JobApplicationSystem.UI.Show_EmploymentHistory_Table_Mobile" MasterPageFile="~/Master Pages/Mobile.master" %>
+<%@ Register TagPrefix="rc" Namespace="JobApplicationSystem.UI.Controls.Show_EmploymentHistory_Table_Mobile" Assembly="JobApplicationSystemUI" %>
+<%@ Register TagPrefix="uc" TagName="ThemeButtonMobile" Src="~/Shared/ThemeButtonMobile.ascx" %>
+<%@ Register TagPrefix="uc" TagName="InfinitePaginationMobile" Src="~/Shared/InfinitePaginationMobile.ascx" %>
+<asp:Content ID="PageContentArea" ContentPlaceHolderID="PageContent" runat="server">
+  <asp:ValidationSummary ID="ValidationSummary1" runat="server" />
+  <rc:EmploymentHistoryTableControl ID="EmploymentHistoryTableControl" runat="server">
+    <h1><asp:Literal ID="PageTitle" runat="server" Text="Employment History" /></h1>
+    <h2><asp:Literal ID="Title" runat="server" Text="Employment History" /></h2>
+    <div class="toolbar">
+      <uc:ThemeButtonMobile ID="MenuButton" runat="server" Button-Text="Menu" Button-CausesValidation="false" />
+      <asp:ImageButton ID="NewButton" runat="server" AlternateText="New" ToolTip="New" CausesValidation="false" ImageUrl="~/Shared/Images/New.png" />
+    </div>
+    <div class="search">
+      <asp:TextBox ID="SearchText" runat="server" />
+      <uc:ThemeButtonMobile ID="SearchButton" runat="server" Button-Text="Search" Button-CausesValidation="false" />
+    </div>
+    <div class="filter">
+      <asp:Literal ID="ApplicantIDLabel" runat="server" Text="Applicant" /> <asp:DropDownList ID="ApplicantIDFilter" runat="server" />
+      <asp:Label ID="SortByLabel" runat="server" Text="Sort by" /> <asp:DropDownList ID="OrderSort" runat="server" />
+      <uc:ThemeButtonMobile ID="FilterButton" runat="server" Button-Text="Filter" Button-CausesValidation="false" />
+    </div>
+    <asp:Repeater ID="EmploymentHistoryTableControlRepeater" runat="server">
+      <ItemTemplate>
+        <asp:Repeater ID="EmploymentHistoryTableControlRepeater1" runat="server">
+          <ItemTemplate>
+          <rc:EmploymentHistoryTableControlRow ID="EmploymentHistoryTableControlRow" runat="server">
+            <div class="row">
+              <asp:CheckBox ID="SelectRow" runat="server" Visible="false" />
+              <span class="cell main"><asp:Label ID="EmployerName" runat="server" /></span>
+              <span class="cell"><asp:Literal ID="EmployerLocation" runat="server" /></span>
+              <span class="cell"><asp:Literal ID="ApplicantID" runat="server" /></span>
+              <asp:ImageButton ID="ViewRowButton" runat="server" AlternateText="View" ToolTip="View" CausesValidation="false" ImageUrl="~/Shared/Images/Show.png" />
+            </div>
+          </rc:EmploymentHistoryTableControlRow>
+          </ItemTemplate>
+        </asp:Repeater>
+      </ItemTemplate>
+    </asp:Repeater>
+    <uc:InfinitePaginationMobile ID="Pagination" runat="server" />
+  </rc:EmploymentHistoryTableControl>
+</asp:Content>

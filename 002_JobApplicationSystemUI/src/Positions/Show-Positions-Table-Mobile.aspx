@@ -1,0 +1,45 @@
+<%@ Page AutoEventWireup="false" Inherits="JobApplicationSystem.UI.Show_Positions_Table_Mobile" MasterPageFile="~/Master Pages/Mobile.master" %>
+<%@ Register TagPrefix="uc" TagName="ThemeButtonMobile" Src="~/Shared/ThemeButtonMobile.ascx" %>
+<%@ Register TagPrefix="uc" TagName="InfinitePaginationMobile" Src="~/Shared/InfinitePaginationMobile.ascx" %>
+<%@ Register TagPrefix="rc" Namespace="JobApplicationSystem.UI.Controls.Show_Positions_Table_Mobile" Assembly="JobApplicationSystemUI" %>
+<asp:Content ContentPlaceHolderID="PageContent" runat="server">
+  <asp:ValidationSummary ID="ValidationSummary1" runat="server" />
+  <h1><asp:Literal ID="PageTitle" runat="server" Text="Positions" /></h1>
+  <rc:PositionsTableControl ID="PositionsTableControl" runat="server">
+    <div class="toolbar">
+      <uc:ThemeButtonMobile ID="MenuButton" runat="server" Button-Text="Menu" Button-CausesValidation="false" />
+      <asp:ImageButton ID="NewButton" runat="server" AlternateText="New" ToolTip="Add a position" CausesValidation="false" ImageUrl="~/Shared/Images/New.png" />
+    </div>
+    <h2><asp:Literal ID="Title2" runat="server" Text="Positions" /></h2>
+    <div class="search">
+      <asp:TextBox ID="SearchText" runat="server" />
+      <uc:ThemeButtonMobile ID="SearchButton" runat="server" Button-Text="Search" Button-CausesValidation="false" />
+    </div>
+    <div class="filter">
+      <asp:Literal ID="TitleLabel" runat="server" Text="Title" />
+      <asp:DropDownList ID="TitleFilter" runat="server" />
+      <asp:Label ID="SortByLabel" runat="server" Text="Sort by" />
+      <asp:DropDownList ID="OrderSort" runat="server" />
+      <uc:ThemeButtonMobile ID="FilterButton" runat="server" Button-Text="Filter" Button-CausesValidation="false" />
+    </div>
+    <table class="list">
+      <asp:Repeater ID="PositionsTableControlRepeater" runat="server">
+        <ItemTemplate>
+          <asp:Repeater ID="PositionsTableControlRepeater1" runat="server">
+            <ItemTemplate>
+              <rc:PositionsTableControlRow ID="PositionsTableControlRow" runat="server">
+                <tr>
+                  <td><asp:CheckBox ID="SelectRow" runat="server" /></td>
+                  <td><asp:Image ID="Photo" runat="server" /></td>
+                  <td><asp:Label ID="Title" runat="server" /></td>
+                  <td><asp:ImageButton ID="ViewRowButton" runat="server" AlternateText="Show" ToolTip="Show this position" CausesValidation="false" ImageUrl="~/Shared/Images/Show.png" /></td>
+                </tr>
+              </rc:PositionsTableControlRow>
+            </ItemTemplate>
+          </asp:Repeater>
+        </ItemTemplate>
+      </asp:Repeater>
+    </table>
+    <uc:InfinitePaginationMobile ID="Pagination" runat="server" />
+  </rc:PositionsTableControl>
+</asp:Content>

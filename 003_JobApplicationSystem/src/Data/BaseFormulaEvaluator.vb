@@ -1,0 +1,166 @@
+Imports System.Collections.Generic
+Imports System.Text
+Imports System.Web.UI
+Imports BaseClasses.Data
+
+Namespace Data
+
+    ''' <summary>
+    ''' Evaluates the formulas the application hands it: the display formulas of foreign keys
+    ''' (e.g. "= Lastname + "", "" + Firstname") and the formulas of the pages (e.g. URL("Name")).
+    ''' A formula, after an optional leading "=", is one or more terms joined by "+", which
+    ''' concatenates their text. A term is a string literal in double quotes, URL("name") (that
+    ''' parameter of the current request's query string), or a name: a column of DataSource by its
+    ''' code name, else a variable. Names match without regard to case. A single term gives its
+    ''' value, several give a String.
+    ''' </summary>
+    Public Class BaseFormulaEvaluator
+
+        Private _Variables As IDictionary(Of String, Object) = New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
+        Private _DataSource As BaseRecord
+        Private _CallingControl As Control
+
+        Public Sub New(ByVal callingControl As Control)
+            Me._CallingControl = callingControl
+        End Sub
+
+        ''' <summary>
+        ''' The object that holds the variables a formula can name; the evaluator itself.
+        ''' </summary>
+        Public ReadOnly Property Evaluator() As BaseFormulaEvaluator
+            Get
+                Return Me
+            End Get
+        End Property
+
+        Public ReadOnly Property Variables() As IDictionary(Of String, Object)
+            Get
+                Return Me._Variables
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' The record whose columns a formula names.
+        ''' </summary>
+        Public Property DataSource() As BaseRecord
+            Get
+                Return Me._DataSource
+            End Get
+            Set(ByVal value As BaseRecord)
+                Me._DataSource = value
+            End Set
+        End Property
+
+        Public Property CallingControl() As Control
+            Get
+                Return Me._CallingControl
+            End Get
+            Set(ByVal value As Control)
+                Me._CallingControl = value
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' Returns Nothing for an empty formula; throws a FormatException for text it cannot read
+        ''' and for a name that is neither a column nor a variable.
+        ''' </summary>
+        Public Function Evaluate(ByVal formula As String) As Object
+            If String.IsNullOrEmpty(formula) Then
+                Return Nothing
+            End If
+            Dim text As String = formula.Trim()
+            If text.StartsWith("=") Then
+                text = text.Substring(1)
+            End If
+            Dim pos As Integer = 0
+            Dim values As New List(Of Object)
+            Do
+                values.Add(Me.ReadTerm(text, pos))
+                SkipSpaces(text, pos)
+                If pos >= text.Length Then
+                    Exit Do
+                End If
+                If text(pos) <> "+"c Then
+                    Throw New FormatException("Unexpected '" & text(pos) & "' in formula: " & formula)
+                End If
+                pos += 1
+            Loop
+            If values.Count = 1 Then
+                Return values(0)
+            End If
+            Dim result As New StringBuilder()
+            For Each value As Object In values
+                If value IsNot Nothing Then
+                    result.Append(value.ToString())
+                End If
+            Next
+            Return result.ToString()
+        End Function
+
+        Private Function ReadTerm(ByVal text As String, ByRef pos As Integer) As Object
+            SkipSpaces(text, pos)
+            If pos < text.Length AndAlso text(pos) = """"c Then
+                Return ReadString(text, pos)
+            End If
+            Dim start As Integer = pos
+            While pos < text.Length AndAlso (Char.IsLetterOrDigit(text(pos)) OrElse text(pos) = "_"c)
+                pos += 1
+            End While
+            If pos = start Then
+                Throw New FormatException("Name or string expected at position " & pos & " of formula: " & text)
+            End If
+            Dim name As String = text.Substring(start, pos - start)
+            SkipSpaces(text, pos)
+            If pos < text.Length AndAlso text(pos) = "("c AndAlso String.Equals(name, "URL", StringComparison.OrdinalIgnoreCase) Then
+                pos += 1
+                SkipSpaces(text, pos)
+                Dim parameter As String = ReadString(text, pos)
+                SkipSpaces(text, pos)
+                If pos >= text.Length OrElse text(pos) <> ")"c Then
+                    Throw New FormatException("')' expected in formula: " & text)
+                End If
+                pos += 1
+                Return HttpContext.Current.Request.QueryString(parameter)
+            End If
+            Return Me.GetNamedValue(name)
+        End Function
+
+        ''' <summary>
+        ''' A column of DataSource gives its display text (the record's Format of that column).
+        ''' </summary>
+        Private Function GetNamedValue(ByVal name As String) As Object
+            If Me.DataSource IsNot Nothing Then
+                For Each column As BaseColumn In Me.DataSource.TableAccess.TableDefinition.Columns
+                    If String.Equals(column.CodeName, name, StringComparison.OrdinalIgnoreCase) Then
+                        Return Me.DataSource.Format(column)
+                    End If
+                Next
+            End If
+            If Me.Variables.ContainsKey(name) Then
+                Return Me.Variables(name)
+            End If
+            Throw New FormatException("Unknown name '" & name & "' in formula.")
+        End Function
+
+        Private Shared Function ReadString(ByVal text As String, ByRef pos As Integer) As String
+            If pos >= text.Length OrElse text(pos) <> """"c Then
+                Throw New FormatException("String expected at position " & pos & " of formula: " & text)
+            End If
+            Dim close As Integer = text.IndexOf(""""c, pos + 1)
+            If close < 0 Then
+                Throw New FormatException("Unterminated string in formula: " & text)
+            End If
+            Dim result As String = text.Substring(pos + 1, close - pos - 1)
+            pos = close + 1
+            Return result
+        End Function
+
+        Private Shared Sub SkipSpaces(ByVal text As String, ByRef pos As Integer)
+            While pos < text.Length AndAlso Char.IsWhiteSpace(text(pos))
+                pos += 1
+            End While
+        End Sub
+
+    End Class
+
+End Namespace
