@@ -63,6 +63,9 @@ http {
 }
 CONF
 export MONO_IOMAP=all
+# Pages compile under $TMPDIR; a folder of this instance's own keeps sites served at once apart.
+export TMPDIR=$RUN/aspnet
+mkdir -p "$TMPDIR"
 fastcgi-mono-server4 /applications=/:"$SITE" /socket=tcp:127.0.0.1:$FCGI_PORT > "$RUN/fastcgi.log" 2>&1 &
 FCGI=$!
 nginx -c "$RUN/nginx.conf" &

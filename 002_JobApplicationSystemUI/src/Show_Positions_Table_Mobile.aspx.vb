@@ -6,7 +6,7 @@ Imports BaseClasses
 Imports BaseClasses.Utils
 Imports System.Web.UI
 
-Partial Class Show_Positions_Table_Mobile
+Partial Public Class Show_Positions_Table_Mobile
   Inherits BaseApplicationPage
 
   Public EvaluateFormulaDelegate As New DataSource.EvaluateFormulaDelegate(AddressOf EvaluateFormula)

@@ -52,7 +52,7 @@ Public Class SignInTests
             s.Open("Menu Panels/StartMobile.aspx")
             s.Open(link.Groups("href").Value)
             Assert.EndsWith("/" & link.Groups("table").Value & "/Show-" & link.Groups("table").Value & "-Table-Mobile.aspx", s.Url)
-            Assert.DoesNotContain("Server Error", s.Html)
+            Assert.DoesNotContain("alert(", s.Html)
         Next
     End Sub
 

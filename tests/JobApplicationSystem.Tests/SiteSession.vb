@@ -15,6 +15,7 @@ Public Class SiteSession
 
     Private Shared ReadOnly _site As New Lazy(Of String)(AddressOf StartSite, True)
     Private Shared _server As Process
+    Private Shared _data As String
 
     Private ReadOnly _cookies As New CookieContainer()
     Private _html As String = ""
@@ -177,6 +178,12 @@ Public Class SiteSession
                 End Using
                 _url = address
                 _form = Nothing
+                If status >= 400 Then
+                    ' An error page fails the test with the server's own words.
+                    Dim text As String = HttpUtility.HtmlDecode(Regex.Replace(Regex.Replace(_html, "<(script|style)\b.*?</\1>", "", RegexOptions.Singleline), "<[^>]*>", " "))
+                    text = Regex.Replace(text, "\s+", " ").Trim()
+                    Throw New InvalidOperationException(status & " from " & Url & ": " & text.Substring(0, Math.Min(text.Length, 1500)))
+                End If
                 Return _html
             End Using
         Next
@@ -320,9 +327,9 @@ Public Class SiteSession
         End While
 
         Dim port As Integer = FreePort()
-        Dim data As String = Path.Combine(Path.GetTempPath(), "jas-tests-" & port)
-        If Directory.Exists(data) Then Directory.Delete(data, True)
-        Directory.CreateDirectory(data)
+        _data = Path.Combine(Path.GetTempPath(), "jas-tests-" & port)
+        If Directory.Exists(_data) Then Directory.Delete(_data, True)
+        Directory.CreateDirectory(_data)
 
         Dim info As New ProcessStartInfo("/bin/bash", "start.sh")
         info.WorkingDirectory = root
@@ -331,7 +338,7 @@ Public Class SiteSession
         info.RedirectStandardError = True
         info.EnvironmentVariables("PORT") = port.ToString()
         info.EnvironmentVariables("FCGI_PORT") = FreePort().ToString()
-        info.EnvironmentVariables("DATA_DIR") = data
+        info.EnvironmentVariables("DATA_DIR") = _data
         Dim built As String = Path.Combine(root, "002_JobApplicationSystemUI", "src", "bin", "Debug", "net48", "JobApplicationSystemUI.dll")
         If File.Exists(built) Then info.EnvironmentVariables("SKIP_BUILD") = "1"
 
@@ -376,12 +383,15 @@ Public Class SiteSession
     Private Shared Sub StopSite()
         Dim server As Process = _server
         _server = Nothing
-        If server Is Nothing OrElse server.HasExited Then Return
-        ' SIGTERM, so that start.sh stops its nginx and fastcgi server.
-        Using kill As Process = Process.Start("kill", "-TERM " & server.Id)
-            kill.WaitForExit()
-        End Using
-        server.WaitForExit(10000)
+        If server Is Nothing Then Return
+        If Not server.HasExited Then
+            ' SIGTERM, so that start.sh stops its nginx and fastcgi server.
+            Using kill As Process = Process.Start("kill", "-TERM " & server.Id)
+                kill.WaitForExit()
+            End Using
+            server.WaitForExit(10000)
+        End If
+        If Directory.Exists(_data) Then Directory.Delete(_data, True)
     End Sub
 
     Private Shared Function FreePort() As Integer

@@ -15,7 +15,7 @@ Namespace BaseClasses.Utils
 
         ''' <summary>The first control with this ID under parent, depth first; Nothing when there is none.</summary>
         Public Shared Function FindControlRecursively(ByVal parent As Control, ByVal id As String) As Control
-            If parent Is Nothing OrElse id Is Nothing Then Return Nothing
+            If parent Is Nothing OrElse id Is Nothing OrElse Not parent.HasControls() Then Return Nothing
             For Each child As Control In parent.Controls
                 If String.Equals(child.ID, id, StringComparison.OrdinalIgnoreCase) Then Return child
                 Dim found As Control = FindControlRecursively(child, id)
@@ -32,7 +32,7 @@ Namespace BaseClasses.Utils
         End Function
 
         Private Shared Sub AddControlsRecursively(ByVal parent As Control, ByVal id As String, ByVal found As List(Of Control))
-            If parent Is Nothing Then Return
+            If parent Is Nothing OrElse Not parent.HasControls() Then Return
             For Each child As Control In parent.Controls
                 If String.Equals(child.ID, id, StringComparison.OrdinalIgnoreCase) Then found.Add(child)
                 AddControlsRecursively(child, id, found)
