@@ -147,6 +147,7 @@ Public Class BaseApplicationPageGEN
 
     Private Shared Function HasFileUpload(ByVal parent As Control) As Boolean
         Dim c As Control
+        If Not parent.HasControls() Then Return False
         For Each c In parent.Controls
             If TypeOf c Is FileUpload OrElse HasFileUpload(c) Then
                 Return True

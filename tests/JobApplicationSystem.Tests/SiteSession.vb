@@ -16,6 +16,7 @@ Public Class SiteSession
     Private Shared ReadOnly _site As New Lazy(Of String)(AddressOf StartSite, True)
     Private Shared _server As Process
     Private Shared _data As String
+    Private Shared _run As String
 
     Private ReadOnly _cookies As New CookieContainer()
     Private _html As String = ""
@@ -63,13 +64,17 @@ Public Class SiteSession
 
     ''' <summary>
     ''' Sets the form field whose name is id or ends with "$" &amp; id (text box, text area, select value,
-    ''' check box: "on" or "").
+    ''' check box: "on" or "", radio buttons: the value of the one to check).
     ''' </summary>
     Public Sub SetField(id As String, value As String)
         Dim form As FormState = ReadForm()
         Dim field As FormField = form.Find(id)
         If field Is Nothing Then Throw New ArgumentException("No form field " & id & " on " & Url)
-        If field.IsCheck Then
+        If field.IsRadio Then
+            For Each f As FormField In form.Fields
+                If f.Name = field.Name Then f.Value = If(f.CheckedValue = value, value, Nothing)
+            Next
+        ElseIf field.IsCheck Then
             field.Value = If(String.IsNullOrEmpty(value), Nothing, field.CheckedValue)
         Else
             field.Value = value
@@ -200,6 +205,7 @@ Public Class SiteSession
         Public Name As String
         Public Value As String
         Public IsCheck As Boolean
+        Public IsRadio As Boolean
         Public CheckedValue As String
     End Class
 
@@ -249,6 +255,7 @@ Public Class SiteSession
                         Continue For
                     Case "checkbox", "radio"
                         field.IsCheck = True
+                        field.IsRadio = Attr(attrs, "type").ToLowerInvariant() = "radio"
                         field.CheckedValue = If(attrs.ContainsKey("value"), attrs("value"), "on")
                         field.Value = If(attrs.ContainsKey("checked"), field.CheckedValue, Nothing)
                     Case Else
@@ -280,7 +287,7 @@ Public Class SiteSession
     Private Shared Function FindPostBackLink(html As String, id As String) As Match
         Dim links As New List(Of Match)
         Dim decoded As String = System.Net.WebUtility.HtmlDecode(html)
-        Dim pattern As String = "__doPostBack\(\s*['""](?<target>[^'""]+)['""]\s*,\s*['""](?<arg>[^'""]*)['""]|WebForm_PostBackOptions\(\s*['""](?<target>[^'""]+)['""]\s*,\s*['""](?<arg>[^'""]*)['""]"
+        Dim pattern As String = "__doPostBack\(\s*['""](?<target>[^'""]+)['""]\s*,\s*['""](?<arg>[^'""]*)['""]|WebForm_(PostBackOptions|DoPostback)\(\s*['""](?<target>[^'""]+)['""]\s*,\s*['""](?<arg>[^'""]*)['""]"
         For Each m As Match In Regex.Matches(decoded, pattern)
             links.Add(m)
         Next
@@ -327,6 +334,7 @@ Public Class SiteSession
         End While
 
         Dim port As Integer = FreePort()
+        _run = Path.Combine(root, ".run", port.ToString())
         _data = Path.Combine(Path.GetTempPath(), "jas-tests-" & port)
         If Directory.Exists(_data) Then Directory.Delete(_data, True)
         Directory.CreateDirectory(_data)
@@ -392,6 +400,10 @@ Public Class SiteSession
             server.WaitForExit(10000)
         End If
         If Directory.Exists(_data) Then Directory.Delete(_data, True)
+        ' The instance's folder holds links into the site: rm removes the links, not what they point to.
+        Using rm As Process = Process.Start("rm", "-rf """ & _run & """")
+            rm.WaitForExit()
+        End Using
     End Sub
 
     Private Shared Function FreePort() As Integer

@@ -23,6 +23,7 @@
   </rc:JobOpeningsRecordControl>
   <h2>Applications</h2>
   <rc:ApplicationsTableControl ID="ApplicationsTableControl" runat="server">
+    <uc:PaginationMobile ID="Pagination" runat="server" />
     <table class="list">
       <tr><th></th><th></th><th>First Name</th><th>Last Name</th><th></th></tr>
       <asp:Repeater ID="ApplicationsTableControlRepeater" runat="server">
@@ -39,6 +40,5 @@
         </ItemTemplate>
       </asp:Repeater>
     </table>
-    <uc:PaginationMobile ID="Pagination" runat="server" />
   </rc:ApplicationsTableControl>
 </asp:Content>

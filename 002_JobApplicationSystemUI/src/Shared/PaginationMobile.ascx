@@ -5,6 +5,6 @@
   <asp:Label ID="_CurrentPage" runat="server" CssClass="currentpage" />
   <asp:ImageButton ID="_NextPage" runat="server" ImageUrl="~/Images/MobileButtonNextPage.png" AlternateText="Next" ToolTip="Next page" CausesValidation="false" />
   <asp:ImageButton ID="_LastPage" runat="server" ImageUrl="~/Images/MobileButtonLastPage.png" AlternateText="Last" ToolTip="Last page" CausesValidation="false" />
-  <asp:TextBox ID="_PageSize" runat="server" Text="5" Columns="3" CssClass="pagesize" />
+  <asp:TextBox ID="_PageSize" runat="server" Text="20" Columns="3" CssClass="pagesize" />
   <asp:LinkButton ID="_PageSizeButton" runat="server" Text="Page size" CausesValidation="false" />
 </div>

@@ -29,6 +29,8 @@ Namespace BaseClasses.Utils
             b64 &= New String("="c, (4 - b64.Length Mod 4) Mod 4)
             Try
                 Dim cipher As Byte() = Convert.FromBase64String(b64)
+                ' Cipher text is made of whole 16-byte blocks.
+                If cipher.Length = 0 OrElse cipher.Length Mod 16 <> 0 Then Return ""
                 Using aes As Aes = CreateAes(keyString)
                     Using dec As ICryptoTransform = aes.CreateDecryptor()
                         Return textEncoding.GetString(dec.TransformFinalBlock(cipher, 0, cipher.Length))

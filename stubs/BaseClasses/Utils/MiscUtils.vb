@@ -17,7 +17,8 @@ Namespace BaseClasses.Utils
         Public Shared Function FindControlRecursively(ByVal parent As Control, ByVal id As String) As Control
             If parent Is Nothing OrElse id Is Nothing OrElse Not parent.HasControls() Then Return Nothing
             For Each child As Control In parent.Controls
-                If String.Equals(child.ID, id, StringComparison.OrdinalIgnoreCase) Then Return child
+                ' Reading Controls builds a repeater's items from view state, which Mono's Repeater.Items does not do.
+                If String.Equals(child.ID, id, StringComparison.OrdinalIgnoreCase) AndAlso child.Controls IsNot Nothing Then Return child
                 Dim found As Control = FindControlRecursively(child, id)
                 If found IsNot Nothing Then Return found
             Next

@@ -6,13 +6,12 @@ Imports BaseClasses.Configuration
 Namespace BaseClasses.Utils
     Public Class SecurityControls
 
-        Private Const UserIdKey As String = "BaseClasses.Security.UserId"
         Private Const UserNameKey As String = "BaseClasses.Security.UserName"
         Private Const UserRolesKey As String = "BaseClasses.Security.UserRoles"
 
         ''' <summary>
         ''' Signs the user in when the identity table holds exactly one user with this name and
-        ''' password, keeping the user's id, name and roles in the session. Otherwise returns False,
+        ''' password, keeping the user's name and roles in the session. Otherwise returns False,
         ''' with invalidMessage left as it is.
         ''' </summary>
         Public Function SetLoginInfo(ByVal userName As String, ByVal password As String, ByRef invalidMessage As String) As Boolean
@@ -26,7 +25,6 @@ Namespace BaseClasses.Utils
             Dim user As IUserIdentityRecord = CType(users(0), IUserIdentityRecord)
             Dim roles As String() = user.GetUserRoles()
             Dim session As SessionState.HttpSessionState = HttpContext.Current.Session
-            session(UserIdKey) = user.GetUserId()
             session(UserNameKey) = user.GetUserName()
             session(UserRolesKey) = If(roles, New String() {})
             Return True
@@ -39,24 +37,10 @@ Namespace BaseClasses.Utils
             Return If(CStr(session(UserNameKey)), "")
         End Function
 
-        ''' <summary>The signed-in user's id, or "" when nobody is signed in.</summary>
-        Public Function GetUserID() As String
-            Dim session As SessionState.HttpSessionState = HttpContext.Current.Session
-            If session Is Nothing Then Return ""
-            Return If(CStr(session(UserIdKey)), "")
-        End Function
-
-        ''' <summary>The signed-in user's roles (none when nobody is signed in).</summary>
-        Public Function GetUserRoles() As String()
-            Dim session As SessionState.HttpSessionState = HttpContext.Current.Session
-            If session Is Nothing OrElse session(UserRolesKey) Is Nothing Then Return New String() {}
-            Return CType(session(UserRolesKey), String())
-        End Function
-
+        ''' <summary>Forgets the signed-in user (the signed-out page calls it).</summary>
         Public Sub SignOut()
             Dim session As SessionState.HttpSessionState = HttpContext.Current.Session
             If session Is Nothing Then Return
-            session.Remove(UserIdKey)
             session.Remove(UserNameKey)
             session.Remove(UserRolesKey)
         End Sub

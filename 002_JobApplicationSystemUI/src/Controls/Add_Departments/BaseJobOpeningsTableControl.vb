@@ -1402,9 +1402,9 @@ Public Class BaseJobOpeningsTableControl
 		End Property
 	
     
-		Public ReadOnly Property Pagination() As JobApplicationSystem.UI.Controls.IPaginationModern
+		Public ReadOnly Property Pagination() As JobApplicationSystem.UI.IPaginationModern
 			Get
-				Return CType(BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "Pagination"), JobApplicationSystem.UI.Controls.IPaginationModern)
+				Return CType(BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "Pagination"), JobApplicationSystem.UI.IPaginationModern)
 			End Get
 		End Property
 	

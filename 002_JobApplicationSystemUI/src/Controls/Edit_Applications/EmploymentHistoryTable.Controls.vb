@@ -35,7 +35,7 @@ Public Class BaseEmploymentHistoryTableControl
         ''' <summary>
         ''' Delegate form of EvaluateFormula for data source code that takes a callback.
         ''' </summary>
-        Public EvaluateFormulaDelegate As Data.DataSource.EvaluateFormulaDelegate = AddressOf EvaluateFormula
+        Public EvaluateFormulaDelegate As BaseClasses.Data.DataSource.EvaluateFormulaDelegate = AddressOf EvaluateFormula
 
 #Region "Event Handlers"
 
@@ -75,7 +75,7 @@ Public Class BaseEmploymentHistoryTableControl
             ' Init runs before LoadViewState, so on a postback the sort and paging values read
             ' here are replaced by the view state values.
             If Me.InSession(Me, "Order_By") Then
-				Me.CurrentSortOrder = Data.OrderBy.FromXmlString(Me.GetFromSession(Me, "Order_By", Nothing))
+				Me.CurrentSortOrder = BaseClasses.Data.OrderBy.FromXmlString(Me.GetFromSession(Me, "Order_By", Nothing))
 			Else
                 Me.CurrentSortOrder = New OrderBy(True, False)
             End If
@@ -134,8 +134,8 @@ Public Class BaseEmploymentHistoryTableControl
                 
                 ' Read data from database. Returns an array of records that can be assigned
                 ' to the DataSource table control property.
-                Dim join As Data.CompoundFilter = Me.CreateCompoundJoinFilter() 
-                Dim [where] As Data.WhereClause = CreateWhereClause()
+                Dim join As BaseClasses.Data.CompoundFilter = Me.CreateCompoundJoinFilter() 
+                Dim [where] As BaseClasses.Data.WhereClause = CreateWhereClause()
                 ' Check if the "Run Query" property is enabled
                 If [where] IsNot Nothing AndAlso Not [where].RunQuery Then
                     ' If the "Run Query" property is disabled then don't run the SQL query and set the Data Source 
@@ -238,8 +238,8 @@ Public Class BaseEmploymentHistoryTableControl
 
         ' Retrieves and returns an array of records from the database that matched the search 
         ' criteria specified by the join, where, orderBy and limit parameters.
-        Public Overridable Function GetRecords(ByVal join As Data.BaseFilter, _
-            ByVal where As Data.WhereClause, ByVal orderBy As Data.OrderBy, _
+        Public Overridable Function GetRecords(ByVal join As BaseClasses.Data.BaseFilter, _
+            ByVal where As BaseClasses.Data.WhereClause, ByVal orderBy As BaseClasses.Data.OrderBy, _
             ByVal pageIndex As Integer, ByVal pageSize As Integer) As EmploymentHistoryRecord() 
             Dim selectList As ColumnList = New ColumnList
             
@@ -264,8 +264,8 @@ Public Class BaseEmploymentHistoryTableControl
 
         ' Retrieves and returns the count of the total records in the 
         ' database for the given search criteria.
-        Public Overridable Function GetRecordCount(ByVal join As Data.BaseFilter, _
-            ByVal where As Data.WhereClause) As Integer
+        Public Overridable Function GetRecordCount(ByVal join As BaseClasses.Data.BaseFilter, _
+            ByVal where As BaseClasses.Data.WhereClause) As Integer
             Dim selectList As ColumnList = New ColumnList
             
             If selectList.Count = 0 Then
@@ -437,7 +437,7 @@ Public Class BaseEmploymentHistoryTableControl
             ' OrderBy.
             Me.CurrentSortOrder.Reset()
             If Me.InSession(Me, "Order_By") Then
-                Me.CurrentSortOrder = Data.OrderBy.FromXmlString(Me.GetFromSession(Me, "Order_By", Nothing))
+                Me.CurrentSortOrder = BaseClasses.Data.OrderBy.FromXmlString(Me.GetFromSession(Me, "Order_By", Nothing))
             Else
                 Me.CurrentSortOrder = New OrderBy(True, False)
             End If
@@ -542,8 +542,8 @@ Public Class BaseEmploymentHistoryTableControl
 
         'Creates filter, sort and search clauses specific to this table and it's joined
         'tables if any
-        Public Overridable Function CreateCompoundJoinFilter() As Data.CompoundFilter    
-            Dim filter As Data.CompoundFilter = New Data.CompoundFilter()
+        Public Overridable Function CreateCompoundJoinFilter() As BaseClasses.Data.CompoundFilter    
+            Dim filter As BaseClasses.Data.CompoundFilter = New BaseClasses.Data.CompoundFilter()
             Return filter
         End Function
 
@@ -551,7 +551,7 @@ Public Class BaseEmploymentHistoryTableControl
             Return Me.CurrentSortOrder
         End Function
 
-        Public Overridable Function CreateWhereClause() As Data.WhereClause
+        Public Overridable Function CreateWhereClause() As BaseClasses.Data.WhereClause
 
             ' The shared table instance may still hold a filter from an earlier call, so it is
             ' cleared before this clause is built.
@@ -564,7 +564,7 @@ Public Class BaseEmploymentHistoryTableControl
             
             
             
-            Dim temp As Data.KeyValue = New Data.KeyValue
+            Dim temp As BaseClasses.Data.KeyValue = New BaseClasses.Data.KeyValue
             
             
         
@@ -600,7 +600,7 @@ Public Class BaseEmploymentHistoryTableControl
         ''' session, and when that key is missing or holds no ApplicantID, the clause has no
         ''' restriction.
         ''' </summary>
-        Public Overridable Function CreateWhereClause(ByVal searchText As String,        ByVal fromSearchControl As String, ByVal AutoTypeAheadSearch As String, ByVal AutoTypeAheadWordSeparators As String) As Data.WhereClause
+        Public Overridable Function CreateWhereClause(ByVal searchText As String,        ByVal fromSearchControl As String, ByVal AutoTypeAheadSearch As String, ByVal AutoTypeAheadWordSeparators As String) As BaseClasses.Data.WhereClause
 
             EmploymentHistoryTable.Instance.InnerFilter = Nothing
             Dim wc As WhereClause = New WhereClause()
@@ -1035,7 +1035,7 @@ Public Class BaseEmploymentHistoryTableControl
             Me.SaveToSession(Me.OrderSort2, Me.OrderSort2.SelectedValue)
 
             ' The sort order goes to session only when it is a GeoOrderBy.
-            If Not (Me.CurrentSortOrder Is Nothing) AndAlso TypeOf Me.CurrentSortOrder Is Data.GeoOrderBy Then
+            If Not (Me.CurrentSortOrder Is Nothing) AndAlso TypeOf Me.CurrentSortOrder Is BaseClasses.Data.GeoOrderBy Then
 				Me.SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString())
 			End If
             
@@ -1324,7 +1324,7 @@ Public Class BaseEmploymentHistoryTableControl
            
             If selectedItem<>"" Then
                 selectedItem =  selectedItem.Replace(catArr(catArr.Length-1), "").TrimEnd
-                Dim c As Data.BaseColumn
+                Dim c As BaseClasses.Data.BaseColumn
                 For Each c In Business.EmploymentHistoryTable.GetColumns
                     If c.Name.ToUpper=selectedItem Then
                           selectedItem = c.InternalName.ToString
@@ -1340,7 +1340,7 @@ Public Class BaseEmploymentHistoryTableControl
                     Me.CurrentSortOrder.Reset()
                 End If
                 
-                If TypeOf Me.CurrentSortOrder is Data.GeoOrderBy
+                If TypeOf Me.CurrentSortOrder is BaseClasses.Data.GeoOrderBy
                 
                 ' A geographic sort is replaced by a plain OrderBy before a column sort is added.
                 Me.CurrentSortOrder = New OrderBy(True, False)

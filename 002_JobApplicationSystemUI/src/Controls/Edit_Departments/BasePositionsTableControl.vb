@@ -873,7 +873,7 @@ Public Class BasePositionsTableControl
           Return Me.CurrentSortOrder
     End Function
 
-    Public Overridable Shadows Function CreateWhereClause() As WhereClause
+    Public Overridable Function CreateWhereClause() As WhereClause
       ' Clears any inner filter left on the shared PositionsTable instance before this clause is
       ' built.
       PositionsTable.Instance.InnerFilter = Nothing

@@ -26,7 +26,7 @@ Namespace Controls.Edit_Departments
 ''' The PositionsTableControlRow control implements the 
 ''' user interface for the Positions table.
 ''' </summary>
-Partial Class PositionsTableControlRow
+Partial Public Class PositionsTableControlRow
 	Inherits BasePositionsTableControlRow
 		
 	' The BaseApplicationRecordControl implements the LoadData, DataBind and other

@@ -30,7 +30,7 @@ Namespace Controls.Show_Education_Table
 ''' handles the export, add and pagination buttons.
 ''' </summary>
 Public Class BaseEducationTableControl
-        Inherits ApplicationBaseTableControl
+        Inherits BaseApplicationTableControl
 
         ''' <summary>
         ''' Lets the data layer evaluate formulas through this control's EvaluateFormula overloads.
