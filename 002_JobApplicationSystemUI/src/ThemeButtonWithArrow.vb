@@ -304,7 +304,7 @@ Public Class ThemeButtonWithArrow
         <System.ComponentModel.NotifyParentPropertyAttribute(True)>
         <System.ComponentModel.Bindable(True),
         System.ComponentModel.DefaultValue("")>
-        Public ReadOnly Property ArrowImage() As System.Web.UI.WebControls.Image
+        Public ReadOnly Property ArrowImage() As System.Web.UI.WebControls.Image Implements IThemeButtonWithArrow.ArrowImage
             Get
                 Return CType(BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "_ArrowImage"), System.Web.UI.WebControls.Image)
             End Get
@@ -315,7 +315,7 @@ Public Class ThemeButtonWithArrow
         <System.ComponentModel.DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Content)>
         <System.ComponentModel.Category("Behavior")>
         <System.ComponentModel.Bindable(True)>
-        Public ReadOnly Property Button() As System.Web.UI.WebControls.LinkButton
+        Public ReadOnly Property Button() As System.Web.UI.WebControls.LinkButton Implements IThemeButtonWithArrow.Button
             Get
                 Return CType(BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "_Button"), System.Web.UI.WebControls.LinkButton)
             End Get

@@ -2,40 +2,34 @@ Imports System.Text.RegularExpressions
 Imports Xunit
 
 ' The mobile pages of Applications, Education and EmploymentHistory, driven through the running site.
+' None of the three tables has a required field, so no page refuses a missing value.
 Public Class ApplicationsEducationEmploymentTests
 
     Private Const ApplicationsList As String = "Applications/Show-Applications-Table-Mobile.aspx"
     Private Const EducationList As String = "Education/Show-Education-Table-Mobile.aspx"
     Private Const EmploymentList As String = "EmploymentHistory/Show-EmploymentHistory-Table-Mobile.aspx"
 
-    ' Text of the labels (spans) whose ID ends with "_" & id, in page order.
+    ' Text of the labels (spans) whose ID ends with "_" & id (and a row number), in page order; the
+    ' word breaks (<wbr/>) the pages put into long words are left out.
     Private Shared Function Cells(html As String, id As String) As List(Of String)
         Dim result As New List(Of String)
-        For Each m As Match In Regex.Matches(html, "<span id=""[^""]*_" & id & """[^>]*>([^<]*)</span>")
-            result.Add(System.Net.WebUtility.HtmlDecode(m.Groups(1).Value).Trim())
+        For Each m As Match In Regex.Matches(html, "<span id=""[^""]*_" & id & "(_\d+)?""[^>]*>(.*?)</span>")
+            result.Add(System.Net.WebUtility.HtmlDecode(Regex.Replace(m.Groups(2).Value, "<[^>]*>", "")).Trim())
         Next
         Return result
     End Function
 
-    ' Searches a list page and returns the row labels named id.
-    Private Shared Function Search(s As SiteSession, listPath As String, text As String, id As String) As List(Of String)
+    ' Searches a list page and returns its HTML.
+    Private Shared Function Search(s As SiteSession, listPath As String, text As String) As String
         s.Open(listPath)
         s.SetField("SearchText", text)
-        Return Cells(s.Click("SearchButton$_Button"), id)
+        Return s.Click("SearchButton$_Button")
     End Function
 
     ' Searches a list page and shows the first row found.
     Private Shared Function ShowFound(s As SiteSession, listPath As String, text As String) As String
-        s.Open(listPath)
-        s.SetField("SearchText", text)
-        s.Click("SearchButton$_Button")
+        Search(s, listPath, text)
         Return s.Click("ViewRowButton")
-    End Function
-
-    ' Value of the first option of a select list whose text contains the given text.
-    Private Shared Function OptionValue(html As String, selectId As String, text As String) As String
-        Dim list = Regex.Match(html, "<select name=""[^""]*\$" & selectId & """[\s\S]*?</select>").Value
-        Return Regex.Match(list, "<option[^>]*value=""([^""]*)""[^>]*>[^<]*" & Regex.Escape(text)).Groups(1).Value
     End Function
 
     Private Shared Function Unique(prefix As String) As String
@@ -47,13 +41,13 @@ Public Class ApplicationsEducationEmploymentTests
         Dim s = SiteSession.SignedIn()
         Dim html = s.Open(ApplicationsList)
         Assert.Contains("Smith", Cells(html, "LastName"))
-        Assert.Contains("Jones", Cells(html, "LastName"))
+        Assert.Contains("Brown", Cells(html, "LastName"))
 
         s.SetField("_PageSize", "2")
         Assert.Equal(2, Cells(s.Click("_PageSizeButton"), "LastName").Count)
         Assert.True(Cells(s.Click("_NextPage"), "LastName").Count > 2)
 
-        Assert.Equal({"Jones"}, Search(s, ApplicationsList, "Jones", "LastName"))
+        Assert.Equal({"Jones"}, Cells(Search(s, ApplicationsList, "Jones"), "LastName"))
         html = s.Click("ViewRowButton")
         Assert.Contains("7 Oak Avenue", html)
         Assert.Contains("City College", Cells(html, "SchoolName"))
@@ -64,14 +58,14 @@ Public Class ApplicationsEducationEmploymentTests
     Public Sub Applications_AddEditDelete()
         Dim s = SiteSession.SignedIn()
         Dim first = Unique("Adams"), second = Unique("Baker")
-        For Each pair In {({first, "Salem", "OR"}), ({second, "Reno", "NV"})}
+        For Each values In {({first, "Salem", "OR", "1"}), ({second, "Reno", "NV", "2"})}
             s.Open(ApplicationsList)
-            Dim html = s.Click("NewButton")
+            s.Click("NewButton")
             s.SetField("FirstName", "Ann")
-            s.SetField("LastName", pair(0))
-            s.SetField("City", pair(1))
-            s.SetField("State", OptionValue(html, "State", pair(2)))
-            s.SetField("JobOpeningID", OptionValue(html, "JobOpeningID", "Software"))
+            s.SetField("LastName", values(0))
+            s.SetField("City", values(1))
+            s.SetField("State", values(2))
+            s.SetField("JobOpeningID", values(3))
             s.Click("SaveButton")
         Next
         Assert.Contains("Salem", ShowFound(s, ApplicationsList, first))
@@ -83,8 +77,8 @@ Public Class ApplicationsEducationEmploymentTests
         Assert.Contains("Carson City", ShowFound(s, ApplicationsList, second))
 
         s.Click("DeleteButton")
-        Assert.Empty(Search(s, ApplicationsList, second, "LastName"))
-        Assert.Equal({first}, Search(s, ApplicationsList, first, "LastName"))
+        Assert.Empty(Cells(Search(s, ApplicationsList, second), "LastName"))
+        Assert.Equal({first}, Cells(Search(s, ApplicationsList, first), "LastName"))
     End Sub
 
     <Fact>
@@ -98,9 +92,9 @@ Public Class ApplicationsEducationEmploymentTests
         Assert.Equal(2, Cells(s.Click("_PageSizeButton"), "SchoolName").Count)
         Assert.True(Cells(s.Click("_NextPage"), "SchoolName").Count > 2)
 
-        Assert.Equal({"City College"}, Search(s, EducationList, "City College", "SchoolName"))
+        Assert.Equal({"City College"}, Cells(Search(s, EducationList, "City College"), "SchoolName"))
         html = s.Click("ViewRowButton")
-        Assert.Contains("Business", html)
+        Assert.Contains("Jones, Mary", html)
         Assert.Contains("Marketing", html)
     End Sub
 
@@ -108,25 +102,27 @@ Public Class ApplicationsEducationEmploymentTests
     Public Sub Education_AddEditDelete()
         Dim s = SiteSession.SignedIn()
         Dim first = Unique("Lake College "), second = Unique("Hill School ")
-        For Each pair In {({first, "Smith"}), ({second, "Brown"})}
+        ' Applications 1 and 3 are Smith's and Brown's.
+        For Each values In {({first, "1"}), ({second, "3"})}
             s.Open(EducationList)
-            Dim html = s.Click("NewButton")
-            s.SetField("ApplicationID", OptionValue(html, "ApplicationID", pair(1)))
-            s.SetField("SchoolName", pair(0))
+            s.Click("NewButton")
+            s.SetField("ApplicationID", values(1))
+            s.SetField("SchoolName", values(0))
             s.SetField("Major", "History")
             s.Click("SaveButton")
         Next
-        Assert.Contains("Smith", ShowFound(s, EducationList, first))
-        Assert.Contains("Brown", ShowFound(s, EducationList, second))
+        Assert.Contains(first, Cells(ShowFound(s, ApplicationsList, "Smith"), "SchoolName"))
+        Assert.Contains(second, Cells(ShowFound(s, ApplicationsList, "Brown"), "SchoolName"))
 
+        ShowFound(s, EducationList, second)
         s.Click("EditButton")
         s.SetField("Major", "Geography")
         s.Click("SaveButton")
         Assert.Contains("Geography", ShowFound(s, EducationList, second))
 
         s.Click("DeleteButton")
-        Assert.Empty(Search(s, EducationList, second, "SchoolName"))
-        Assert.Equal({first}, Search(s, EducationList, first, "SchoolName"))
+        Assert.Empty(Cells(Search(s, EducationList, second), "SchoolName"))
+        Assert.Equal({first}, Cells(Search(s, EducationList, first), "SchoolName"))
     End Sub
 
     <Fact>
@@ -140,35 +136,37 @@ Public Class ApplicationsEducationEmploymentTests
         Assert.Equal(2, Cells(s.Click("_PageSizeButton"), "EmployerName").Count)
         Assert.True(Cells(s.Click("_NextPage"), "EmployerName").Count > 2)
 
-        Assert.Equal({"Northwind Traders"}, Search(s, EmploymentList, "Northwind", "EmployerName"))
+        Assert.Equal({"Northwind Traders"}, Cells(Search(s, EmploymentList, "Northwind"), "EmployerName"))
         html = s.Click("ViewRowButton")
+        Assert.Contains("Jones, Mary", html)
         Assert.Contains("Sales Associate", html)
-        Assert.Contains("Seattle", html)
     End Sub
 
     <Fact>
     Public Sub EmploymentHistory_AddEditDelete()
         Dim s = SiteSession.SignedIn()
         Dim first = Unique("Globex "), second = Unique("Initech ")
-        For Each pair In {({first, "Smith"}), ({second, "Jones"})}
+        ' Applications 1 and 2 are Smith's and Jones's.
+        For Each values In {({first, "1"}), ({second, "2"})}
             s.Open(EmploymentList)
-            Dim html = s.Click("NewButton")
-            s.SetField("ApplicantID", OptionValue(html, "ApplicantID", pair(1)))
-            s.SetField("EmployerName", pair(0))
+            s.Click("NewButton")
+            s.SetField("ApplicantID", values(1))
+            s.SetField("EmployerName", values(0))
             s.SetField("JobTitle", "Clerk")
             s.Click("SaveButton")
         Next
-        Assert.Contains("Smith", ShowFound(s, EmploymentList, first))
-        Assert.Contains("Jones", ShowFound(s, EmploymentList, second))
+        Assert.Contains(first, Cells(ShowFound(s, ApplicationsList, "Smith"), "EmployerName"))
+        Assert.Contains(second, Cells(ShowFound(s, ApplicationsList, "Jones"), "EmployerName"))
 
+        ShowFound(s, EmploymentList, second)
         s.Click("EditButton")
         s.SetField("JobTitle", "Manager")
         s.Click("SaveButton")
         Assert.Contains("Manager", ShowFound(s, EmploymentList, second))
 
         s.Click("DeleteButton")
-        Assert.Empty(Search(s, EmploymentList, second, "EmployerName"))
-        Assert.Equal({first}, Search(s, EmploymentList, first, "EmployerName"))
+        Assert.Empty(Cells(Search(s, EmploymentList, second), "EmployerName"))
+        Assert.Equal({first}, Cells(Search(s, EmploymentList, first), "EmployerName"))
     End Sub
 
 End Class

@@ -13,10 +13,8 @@
       </table>
     </asp:Panel>
     <div class="toolbar">
+      <asp:ImageButton ID="SaveButton" runat="server" AlternateText="Save" ToolTip="Save" ImageUrl="~/Shared/Images/Save.png" />
       <asp:ImageButton ID="CancelButton" runat="server" AlternateText="Cancel" ToolTip="Cancel" CausesValidation="false" ImageUrl="~/Shared/Images/Cancel.png" />
     </div>
   </rc:DepartmentsRecordControl>
-  <div class="toolbar">
-    <asp:ImageButton ID="SaveButton" runat="server" AlternateText="Save" ToolTip="Save" ImageUrl="~/Shared/Images/Save.png" />
-  </div>
 </asp:Content>

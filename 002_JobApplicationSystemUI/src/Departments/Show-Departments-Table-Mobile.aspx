@@ -22,7 +22,6 @@
       <asp:DropDownList ID="OrderSort" runat="server" />
       <uc:ThemeButtonMobile ID="FilterButton" runat="server" Button-Text="Filter" Button-CausesValidation="false" />
     </div>
-    <uc:InfinitePaginationMobile ID="Pagination" runat="server" />
     <table class="list">
       <asp:Repeater ID="DepartmentsTableControlRepeater" runat="server">
         <ItemTemplate>
@@ -41,5 +40,6 @@
         </ItemTemplate>
       </asp:Repeater>
     </table>
+    <uc:InfinitePaginationMobile ID="Pagination" runat="server" />
   </rc:DepartmentsTableControl>
 </asp:Content>

@@ -7,18 +7,16 @@
     <h2><asp:Literal ID="Title" runat="server" Text="Job Opening" /></h2>
     <asp:Panel ID="JobOpeningsRecordControlPanel" runat="server">
     <table class="record">
-      <tr><th><asp:Literal ID="JobPositionLabel" runat="server" Text="Job Position" /> *</th><td><asp:DropDownList ID="JobPosition" runat="server" /></td></tr>
+      <tr><th><asp:Literal ID="JobPositionLabel" runat="server" Text="Job Position" /> *</th><td><asp:DropDownList ID="JobPosition" runat="server" /><asp:RequiredFieldValidator ID="JobPositionRequiredFieldValidator" runat="server" ControlToValidate="JobPosition" InitialValue="--PLEASE_SELECT--" ErrorMessage="Job Position is required." Text="*" Display="Dynamic" /></td></tr>
       <tr><th><asp:Literal ID="DepartmentIDLabel" runat="server" Text="Department" /></th><td><asp:DropDownList ID="DepartmentID" runat="server" /></td></tr>
       <tr><th><asp:Literal ID="OpenDateLabel" runat="server" Text="Open Date" /></th><td><asp:TextBox ID="OpenDate" runat="server" /></td></tr>
       <tr><th><asp:Literal ID="ExpirationDateLabel" runat="server" Text="Expiration Date" /></th><td><asp:TextBox ID="ExpirationDate" runat="server" /></td></tr>
-      <tr><th><asp:Literal ID="DescriptionLabel" runat="server" Text="Description" /></th><td><asp:TextBox ID="Description" runat="server" TextMode="MultiLine" Rows="6" Columns="40" /></td></tr>
+      <tr><th><asp:Literal ID="DescriptionLabel" runat="server" Text="Description" /></th><td><asp:TextBox ID="Description" runat="server" TextMode="MultiLine" Rows="6" Width="95%" /></td></tr>
     </table>
     </asp:Panel>
     <div class="toolbar">
+      <asp:ImageButton ID="SaveButton" runat="server" AlternateText="Save" ToolTip="Save" ImageUrl="~/Shared/Images/Save.png" />
       <asp:ImageButton ID="CancelButton" runat="server" AlternateText="Cancel" ToolTip="Cancel" CausesValidation="false" ImageUrl="~/Shared/Images/Cancel.png" />
     </div>
   </rc:JobOpeningsRecordControl>
-  <div class="toolbar">
-    <asp:ImageButton ID="SaveButton" runat="server" AlternateText="Save" ToolTip="Save" ImageUrl="~/Shared/Images/Save.png" />
-  </div>
 </asp:Content>

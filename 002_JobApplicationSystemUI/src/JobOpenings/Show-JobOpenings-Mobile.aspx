@@ -23,7 +23,6 @@
   </rc:JobOpeningsRecordControl>
   <h2>Applications</h2>
   <rc:ApplicationsTableControl ID="ApplicationsTableControl" runat="server">
-    <uc:PaginationMobile ID="Pagination" runat="server" />
     <table class="list">
       <tr><th></th><th></th><th>First Name</th><th>Last Name</th><th></th></tr>
       <asp:Repeater ID="ApplicationsTableControlRepeater" runat="server">
@@ -40,5 +39,6 @@
         </ItemTemplate>
       </asp:Repeater>
     </table>
+    <uc:PaginationMobile ID="Pagination" runat="server" />
   </rc:ApplicationsTableControl>
 </asp:Content>

@@ -24,7 +24,6 @@
       <asp:DropDownList ID="OrderSort" runat="server" />
       <uc:ThemeButtonMobile ID="FilterButton" runat="server" Button-Text="Filter" Button-CausesValidation="false" />
     </div>
-    <uc:InfinitePaginationMobile ID="Pagination" runat="server" />
     <table class="list">
       <asp:Repeater ID="JobOpeningsTableControlRepeater" runat="server">
         <ItemTemplate>
@@ -44,5 +43,6 @@
         </ItemTemplate>
       </asp:Repeater>
     </table>
+    <uc:InfinitePaginationMobile ID="Pagination" runat="server" />
   </rc:JobOpeningsTableControl>
 </asp:Content>

@@ -10,10 +10,8 @@
       <tr><th><asp:Literal ID="ImageLabel" runat="server" Text="Image" /></th><td><asp:TextBox ID="Image" runat="server" MaxLength="100" /></td></tr>
     </table>
     <div class="toolbar">
+      <asp:ImageButton ID="SaveButton" runat="server" AlternateText="Save" ToolTip="Save" ImageUrl="~/Shared/Images/Save.png" />
       <asp:ImageButton ID="CancelButton" runat="server" AlternateText="Cancel" ToolTip="Cancel" CausesValidation="false" ImageUrl="~/Shared/Images/Cancel.png" />
     </div>
   </rc:PositionsRecordControl>
-  <div class="toolbar">
-    <asp:ImageButton ID="SaveButton" runat="server" AlternateText="Save" ToolTip="Save" ImageUrl="~/Shared/Images/Save.png" />
-  </div>
 </asp:Content>

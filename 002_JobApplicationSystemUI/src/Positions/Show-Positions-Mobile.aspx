@@ -20,7 +20,6 @@
   </rc:PositionsRecordControl>
   <h2>Job Openings</h2>
   <rc:JobOpeningsTableControl ID="JobOpeningsTableControl" runat="server">
-    <uc:PaginationMobile ID="Pagination" runat="server" />
     <table class="list">
       <tr><th></th><th>Department</th><th>Open Date</th><th>Expiration Date</th><th></th></tr>
       <asp:Repeater ID="JobOpeningsTableControlRepeater" runat="server">
@@ -37,5 +36,6 @@
         </ItemTemplate>
       </asp:Repeater>
     </table>
+    <uc:PaginationMobile ID="Pagination" runat="server" />
   </rc:JobOpeningsTableControl>
 </asp:Content>

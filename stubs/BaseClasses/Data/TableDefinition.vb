@@ -158,6 +158,7 @@ Namespace BaseClasses.Data
                 col.IsRequired = Text(node, "columnRequired") = "Y"
                 col.IsValuesReadOnly = Text(node, "columnReadOnly") = "Y" OrElse Text(node, "columnComputed") = "Y"
                 col.IsFullTextSearchable = Text(node, "columnFullText") = "Y"
+                If TypeOf col Is NumberColumn Then CType(col, NumberColumn).IsApplyDisplayAs = Text(node, "applyDFKA") = "Y"
                 col.ColumnType = ColumnTypeOf(col)
                 col.TableDefinition = def
                 Dim fkNode As XmlNode = node.SelectSingleNode("foreignKey")

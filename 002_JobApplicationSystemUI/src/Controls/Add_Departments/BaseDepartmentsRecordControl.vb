@@ -11,6 +11,7 @@ Imports System.Web.UI.WebControls
 Imports JobApplicationSystem.Business
 Imports JobApplicationSystem.Data
 Imports BaseClasses
+Imports BaseClasses.Data
 Imports BaseClasses.Web.UI
 Imports BaseClasses.Utils
 

@@ -258,7 +258,7 @@ Public Class BaseSelectorTableControlRow
 
         End Sub
 
-        Public Overridable Function CreateWhereClause() As WhereClause
+        Public Overridable Function CreateWhereClause() As BaseClasses.Data.WhereClause
             Return Nothing
         End Function
 

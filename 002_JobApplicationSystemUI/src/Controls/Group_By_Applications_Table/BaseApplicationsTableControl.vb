@@ -807,7 +807,7 @@ Public Class BaseApplicationsTableControl
         ''' Clears InnerFilter on the shared ApplicationsTable.Instance before building. This
         ''' affects this query and any later one that uses that instance.
         ''' </summary>
-        Public Overridable Function CreateWhereClause() As WhereClause
+        Public Overridable Overloads Function CreateWhereClause() As WhereClause
             ApplicationsTable.Instance.InnerFilter = Nothing
             Dim wc As WhereClause = New WhereClause()
                         

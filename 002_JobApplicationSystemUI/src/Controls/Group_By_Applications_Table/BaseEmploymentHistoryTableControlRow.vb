@@ -228,7 +228,7 @@ Public Class BaseEmploymentHistoryTableControlRow
         ' These functions allow the base class to be shared between the Details and the Table control.
         ' These functions, if defined will be called by the base class.
 
-        Public Overridable Function EvaluateFormula(ByVal formula As String, _
+        Public Overridable Overloads Function EvaluateFormula(ByVal formula As String, _
                                                     ByVal dataSourceForEvaluate As BaseClasses.Data.BaseRecord, _
                                                     ByVal format As String, _
                                                     ByVal variables As IDictionary(Of String, Object), _

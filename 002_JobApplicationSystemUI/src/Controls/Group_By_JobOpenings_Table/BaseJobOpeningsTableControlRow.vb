@@ -21,7 +21,7 @@ Namespace Controls.Group_By_JobOpenings_Table
   ''' Display row for one job opening in the grouped table. It binds department, position,
   ''' description and dates, links to the related records, and holds a nested applications table.
   ''' </summary>
-  Class BaseJobOpeningsTableControlRow
+  Public Class BaseJobOpeningsTableControlRow
     Inherits BaseApplicationRecordControl
     Public EvaluateFormulaDelegate As BaseClasses.Data.DataSource.EvaluateFormulaDelegate = AddressOf EvaluateFormula
 

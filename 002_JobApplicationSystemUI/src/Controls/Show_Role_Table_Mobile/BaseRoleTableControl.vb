@@ -463,7 +463,9 @@ Public Class BaseRoleTableControl
             Return
         End If
 
-        MyBase.DataBind()
+        If Me.PageIndex = 0 Then
+            MyBase.DataBind()
+        End If
 
         ' Setup the pagination controls.
         BindPaginationControls()

@@ -1,0 +1,13 @@
+Namespace Controls.Edit_Role
+''' <summary>
+''' The UserRoleTableControlRow.
+''' This file can be customized as desired.
+''' </summary>
+Public Class UserRoleTableControlRow
+
+    Inherits BaseUserRoleTableControlRow
+
+    
+End Class
+
+End Namespace

@@ -1,0 +1,32 @@
+#Region "Imports statements"
+
+Imports System.Web
+Imports System.Web.UI
+Imports System.Web.UI.WebControls
+
+Imports BaseClasses
+Imports BaseClasses.Data
+Imports BaseClasses.Utils
+
+Imports JobApplicationSystem.Business
+Imports JobApplicationSystem.Data
+
+#End Region
+
+  
+Namespace Controls.Group_By_Applications_Table 
+
+
+#Region "Control Class: EducationTableControl"
+
+'
+' Summary description for EducationTableControl.
+'
+Public Class EducationTableControl
+    Inherits BaseEducationTableControl
+
+End Class
+  
+#End Region
+
+End Namespace

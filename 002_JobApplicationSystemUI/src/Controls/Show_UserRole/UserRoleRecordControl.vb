@@ -1,0 +1,13 @@
+Namespace Controls.Show_UserRole
+''' <summary>
+''' The UserRoleRecordControl.
+''' This file can be customized as desired.
+''' </summary>
+Public Class UserRoleRecordControl
+
+    Inherits BaseUserRoleRecordControl
+
+    
+End Class
+
+End Namespace

@@ -1,0 +1,13 @@
+Namespace Controls.Show_UserRole_Table
+''' <summary>
+''' The UserRoleTableControl.
+''' This file can be customized as desired.
+''' </summary>
+Public Class UserRoleTableControl
+
+    Inherits BaseUserRoleTableControl
+
+    
+End Class
+
+End Namespace

@@ -1,0 +1,177 @@
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+' The mobile pages of Departments, Positions and JobOpenings, driven through the running site.
+Public Class DepartmentsPositionsJobOpeningsTests
+
+    ' Text of the row labels (spans) with the given ID, in page order.
+    Private Shared Function Cells(html As String, id As String) As List(Of String)
+        Dim result As New List(Of String)
+        For Each m As Match In Regex.Matches(html, "<span id=""[^""]*_" & id & "(?:_\d+)?""[^>]*>(.*?)</span>", RegexOptions.Singleline)
+            result.Add(System.Net.WebUtility.HtmlDecode(Regex.Replace(m.Groups(1).Value, "<[^>]+>", "")).Trim())
+        Next
+        Return result
+    End Function
+
+    ' Opens a list page and shows the row that holds text.
+    Private Shared Function ShowRow(s As SiteSession, listPath As String, text As String) As String
+        Dim m = Regex.Match(s.Open(listPath), "<tr>(?:(?!</tr>).)*?" & Regex.Escape(text) & "(?:(?!</tr>).)*?name=""([^""]*ViewRowButton)""", RegexOptions.Singleline)
+        Assert.True(m.Success, text & " is not in " & listPath)
+        Return s.Click(m.Groups(1).Value)
+    End Function
+
+    Private Shared Function Unique(prefix As String) As String
+        Return prefix & " " & Guid.NewGuid().ToString("N").Substring(0, 6)
+    End Function
+
+    <Fact>
+    Public Sub Departments_ListSearchPageAndShow()
+        Dim s = SiteSession.SignedIn()
+        Dim html = s.Open("Departments/Show-Departments-Table-Mobile.aspx")
+        Assert.Contains("Engineering", Cells(html, "Name"))
+        Assert.Contains("Sales", Cells(html, "Name"))
+
+        s.SetField("_PageSize", "2")
+        Assert.Equal(2, Cells(s.Click("_PageSizeButton"), "Name").Count)
+        Assert.True(Cells(s.Click("_NextPage"), "Name").Count > 2)
+
+        s.SetField("SearchText", "Fin")
+        Assert.Equal({"Finance"}, Cells(s.Click("SearchButton"), "Name"))
+        html = s.Click("ViewRowButton")
+        Assert.Contains("Finance", html)
+        Assert.Contains("Accountant", Cells(html, "JobPosition"))
+    End Sub
+
+    <Fact>
+    Public Sub Departments_AddEditDelete()
+        Dim s = SiteSession.SignedIn()
+        Dim first = Unique("Legal"), second = Unique("Marketing")
+        For Each name In {first, second}
+            s.Open("Departments/Show-Departments-Table-Mobile.aspx")
+            s.Click("NewButton")
+            s.SetField("Name", name)
+            s.Click("SaveButton")
+        Next
+        Dim names = Cells(s.Open("Departments/Show-Departments-Table-Mobile.aspx"), "Name")
+        Assert.Contains(first, names)
+        Assert.Contains(second, names)
+
+        ShowRow(s, "Departments/Show-Departments-Table-Mobile.aspx", first)
+        s.Click("EditButton")
+        s.SetField("Name", first & " Affairs")
+        s.Click("SaveButton")
+        Assert.Contains(first & " Affairs", ShowRow(s, "Departments/Show-Departments-Table-Mobile.aspx", first))
+
+        s.Click("DeleteButton")
+        Assert.DoesNotContain(first & " Affairs", Cells(s.Open("Departments/Show-Departments-Table-Mobile.aspx"), "Name"))
+    End Sub
+
+    <Fact>
+    Public Sub Positions_ListSearchPageAndShow()
+        Dim s = SiteSession.SignedIn()
+        Dim html = s.Open("Positions/Show-Positions-Table-Mobile.aspx")
+        Assert.Contains("Software Developer", Cells(html, "Title"))
+        Assert.Contains("Account Manager", Cells(html, "Title"))
+
+        s.SetField("_PageSize", "2")
+        Assert.Equal(2, Cells(s.Click("_PageSizeButton"), "Title").Count)
+        Assert.True(Cells(s.Click("_NextPage"), "Title").Count > 2)
+
+        s.SetField("SearchText", "Accountant")
+        Assert.Equal({"Accountant"}, Cells(s.Click("SearchButton"), "Title"))
+        html = s.Click("ViewRowButton")
+        Assert.Contains("Accountant", html)
+        Assert.Contains("Finance", Cells(html, "DepartmentID"))
+    End Sub
+
+    <Fact>
+    Public Sub Positions_AddEditDelete()
+        Dim s = SiteSession.SignedIn()
+        Dim first = Unique("Analyst"), second = Unique("Designer")
+        For Each title In {first, second}
+            s.Open("Positions/Show-Positions-Table-Mobile.aspx")
+            s.Click("NewButton")
+            s.SetField("Title", title)
+            s.Click("SaveButton")
+        Next
+        Dim titles = Cells(s.Open("Positions/Show-Positions-Table-Mobile.aspx"), "Title")
+        Assert.Contains(first, titles)
+        Assert.Contains(second, titles)
+
+        ShowRow(s, "Positions/Show-Positions-Table-Mobile.aspx", first)
+        s.Click("EditButton")
+        s.SetField("Title", first & " Lead")
+        s.Click("SaveButton")
+        Assert.Contains(first & " Lead", ShowRow(s, "Positions/Show-Positions-Table-Mobile.aspx", first))
+
+        s.Click("DeleteButton")
+        Assert.DoesNotContain(first & " Lead", Cells(s.Open("Positions/Show-Positions-Table-Mobile.aspx"), "Title"))
+    End Sub
+
+    <Fact>
+    Public Sub JobOpenings_ListSearchPageAndShow()
+        Dim s = SiteSession.SignedIn()
+        Dim html = s.Open("JobOpenings/Show-JobOpenings-Table-Mobile.aspx")
+        Assert.Contains("Software Developer", Cells(html, "JobPosition"))
+        Assert.Contains("Account Manager", Cells(html, "JobPosition"))
+
+        s.SetField("_PageSize", "2")
+        Assert.Equal(2, Cells(s.Click("_PageSizeButton"), "JobPosition").Count)
+        Assert.True(Cells(s.Click("_NextPage"), "JobPosition").Count > 2)
+
+        s.SetField("SearchText", "Accountant")
+        Assert.Equal({"Accountant"}, Cells(s.Click("SearchButton"), "JobPosition"))
+        html = s.Click("ViewRowButton")
+        Assert.Contains("Keep the books", html)
+        Assert.Contains("Finance", html)
+        Assert.Contains("Peter", Cells(html, "FirstName"))
+    End Sub
+
+    <Fact>
+    Public Sub JobOpenings_AddEditDelete()
+        Dim s = SiteSession.SignedIn()
+        Const List As String = "JobOpenings/Show-JobOpenings-Table-Mobile.aspx"
+        s.Open(List)
+        s.Click("NewButton")
+        s.SetField("JobPosition", "1")
+        s.SetField("DepartmentID", "3")
+        s.SetField("OpenDate", "2031-07-14")
+        s.SetField("Description", "Lead the mobile team." & vbCrLf & "Second line of the job text.")
+        s.Click("SaveButton")
+        s.Open(List)
+        s.Click("NewButton")
+        s.SetField("JobPosition", "2")
+        s.SetField("OpenDate", "2032-08-15")
+        s.Click("SaveButton")
+        Dim html = s.Open(List)
+        Assert.Contains("2031", html)
+        Assert.Contains("2032", html)
+
+        html = ShowRow(s, List, "2031")
+        Assert.Contains("Second line of the job text.", html)
+        Assert.Contains("Finance", html)
+        s.Click("EditButton")
+        s.SetField("JobPosition", "2")
+        s.SetField("Description", "Hire the mobile team.")
+        s.Click("SaveButton")
+        html = ShowRow(s, List, "2031")
+        Assert.Contains("Hire the mobile team.", html)
+        Assert.Contains("Account Manager", html)
+
+        s.Click("DeleteButton")
+        Assert.DoesNotContain("2031", s.Open(List))
+    End Sub
+
+    <Fact>
+    Public Sub JobOpenings_AddWithoutJobPositionIsRefused()
+        Dim s = SiteSession.SignedIn()
+        s.Open("JobOpenings/Add-JobOpenings-Mobile.aspx")
+        s.SetField("OpenDate", "2033-01-01")
+        s.SetField("Description", "No position given.")
+        Dim html = s.Click("SaveButton")
+        Assert.Contains("Add-JobOpenings-Mobile.aspx", s.Url)
+        Assert.Contains("Job Position is required.", html)
+        Assert.DoesNotContain("2033", s.Open("JobOpenings/Show-JobOpenings-Table-Mobile.aspx"))
+    End Sub
+
+End Class
