@@ -13,7 +13,8 @@ RUN=$ROOT/.run/$PORT
 mkdir -p "$SITE/bin" "$RUN/tmp"
 cp 002_JobApplicationSystemUI/src/bin/Debug/net48/*.dll "$SITE/bin/"
 # DATA_DIR (optional) names another App_Data folder, e.g. a scratch one for the tests: the site is then
-# served from $RUN/site, a view of the site root made of links, whose App_Data is that folder.
+# served from $RUN/site, a view of the site root made of links, whose App_Data is that folder (and
+# whose bin/ is a copy, so that a later build does not restart this instance).
 DATA=${DATA_DIR:-$SITE/App_Data}
 DB=$DATA/JobApplication.db
 if [ ! -f "$DB" ]; then
@@ -25,7 +26,11 @@ if [ -n "$DATA_DIR" ]; then
   rm -rf "$RUN/site"
   mkdir -p "$RUN/site"
   for f in "$SITE"/*; do
-    [ "$(basename "$f")" = App_Data ] || ln -s "$f" "$RUN/site/"
+    case "$(basename "$f")" in
+      App_Data) ;;
+      bin) cp -r "$f" "$RUN/site/bin" ;;
+      *) ln -s "$f" "$RUN/site/" ;;
+    esac
   done
   ln -s "$(cd "$DATA" && pwd)" "$RUN/site/App_Data"
   SITE=$RUN/site
@@ -47,7 +52,6 @@ http {
   server {
     listen 127.0.0.1:$PORT;
     root $SITE;
-    index "Menu Panels/StartMobile.aspx";
     # The start page is the default document; it is sent by its address, so that its relative links
     # and its form's action resolve from its own folder.
     location = / {

@@ -301,7 +301,7 @@ Public Class PaginationModern
     DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Content), _
     NotifyParentProperty(True), _
     Category("Behavior")> _
-    Public ReadOnly Property CurrentPage() As System.Web.UI.WebControls.TextBox
+    Public ReadOnly Property CurrentPage() As System.Web.UI.WebControls.TextBox Implements IPaginationModern.CurrentPage
         Get
             Return CType(Utils.MiscUtils.FindControlRecursively(Me, "_CurrentPage"), System.Web.UI.WebControls.TextBox)
         End Get
@@ -313,7 +313,7 @@ Public Class PaginationModern
     DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Content), _
     NotifyParentProperty(True), _
     Category("Behavior")> _
-    Public ReadOnly Property FirstPage() As System.Web.UI.WebControls.ImageButton
+    Public ReadOnly Property FirstPage() As System.Web.UI.WebControls.ImageButton Implements IPaginationModern.FirstPage
         Get
             Return CType(Utils.MiscUtils.FindControlRecursively(Me, "_FirstPage"), System.Web.UI.WebControls.ImageButton)
         End Get
@@ -325,7 +325,7 @@ Public Class PaginationModern
     DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Content), _
     NotifyParentProperty(True), _
     Category("Behavior")> _
-    Public ReadOnly Property LastPage() As System.Web.UI.WebControls.ImageButton
+    Public ReadOnly Property LastPage() As System.Web.UI.WebControls.ImageButton Implements IPaginationModern.LastPage
         Get
             Return CType(Utils.MiscUtils.FindControlRecursively(Me, "_LastPage"), System.Web.UI.WebControls.ImageButton)
         End Get
@@ -337,7 +337,7 @@ Public Class PaginationModern
     DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Content), _
     NotifyParentProperty(True), _
     Category("Behavior")> _
-    Public ReadOnly Property NextPage() As System.Web.UI.WebControls.ImageButton
+    Public ReadOnly Property NextPage() As System.Web.UI.WebControls.ImageButton Implements IPaginationModern.NextPage
         Get
             Return CType(Utils.MiscUtils.FindControlRecursively(Me, "_NextPage"), System.Web.UI.WebControls.ImageButton)
         End Get
@@ -349,7 +349,7 @@ Public Class PaginationModern
     DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Content), _
     NotifyParentProperty(True), _
     Category("Behavior")> _
-    Public ReadOnly Property PageSize() As System.Web.UI.WebControls.TextBox
+    Public ReadOnly Property PageSize() As System.Web.UI.WebControls.TextBox Implements IPaginationModern.PageSize
         Get
             Return CType(Utils.MiscUtils.FindControlRecursively(Me, "_PageSize"), System.Web.UI.WebControls.TextBox)
         End Get
@@ -361,7 +361,7 @@ Public Class PaginationModern
     DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Content), _
     NotifyParentProperty(True), _
     Category("Behavior")> _
-    Public ReadOnly Property PageSizeButton() As System.Web.UI.WebControls.LinkButton
+    Public ReadOnly Property PageSizeButton() As System.Web.UI.WebControls.LinkButton Implements IPaginationModern.PageSizeButton
         Get
             Return CType(Utils.MiscUtils.FindControlRecursively(Me, "_PageSizeButton"), System.Web.UI.WebControls.LinkButton)
         End Get
@@ -373,7 +373,7 @@ Public Class PaginationModern
     DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Content), _
     NotifyParentProperty(True), _
     Category("Behavior")> _
-    Public ReadOnly Property PreviousPage() As System.Web.UI.WebControls.ImageButton
+    Public ReadOnly Property PreviousPage() As System.Web.UI.WebControls.ImageButton Implements IPaginationModern.PreviousPage
         Get
             Return CType(Utils.MiscUtils.FindControlRecursively(Me, "_PreviousPage"), System.Web.UI.WebControls.ImageButton)
         End Get

@@ -23,7 +23,7 @@ Namespace ReportTools.ReportCreator
         Public Sub AddColumn(ByVal columnName As String, ByVal headerAlign As ReportEnum.Align, ByVal dataKey As String, ByVal dataAlign As ReportEnum.Align, ByVal width As Single)
         End Sub
 
-        Public Sub AddData(ByVal dataKey As String, ByVal value As String, ByVal align As ReportEnum.Align, ByVal maxLength As Integer)
+        Public Sub AddData(ByVal dataKey As String, ByVal value As String, ByVal align As ReportEnum.Align, Optional ByVal maxLength As Integer = 0)
         End Sub
 
         Public Sub WriteRow()

@@ -46,6 +46,7 @@ Public Class SignInTests
     Public Sub MenuOpensEachList()
         Dim s As SiteSession = SiteSession.SignedIn()
         Dim start As String = s.Open("Menu Panels/StartMobile.aspx")
+        Assert.Contains("/StartMobile.aspx", s.Url)
         Dim links As MatchCollection = Regex.Matches(start, "href=""(?<href>[^""]*Show-(?<table>\w+)-Table-Mobile\.aspx)""")
         Assert.Equal(9, links.Count)
         For Each link As Match In links

@@ -29,6 +29,7 @@ Namespace BaseClasses.Data
         Public Property DefaultValue As String = ""
         Public Property IsFullTextSearchable As Boolean
         Public Property IsValuesReadOnly As Boolean
+        Public Property IsApplyDisplayAs As Boolean
         Public Property TableDefinition As TableDefinition
         Public Property ColumnType As ColumnTypes
         Friend Property DbType As String = ""
@@ -80,8 +81,6 @@ Namespace BaseClasses.Data
 
     Public Class NumberColumn
         Inherits BaseColumn
-
-        Public Property IsApplyDisplayAs As Boolean
 
         Private ReadOnly Property IsWholeNumber As Boolean
             Get

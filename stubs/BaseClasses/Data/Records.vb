@@ -109,7 +109,28 @@ Namespace BaseClasses.Data
         Public Function Format(ByVal col As BaseColumn) As String
             Dim v As Object = Nothing
             If Not col Is Nothing Then Values.TryGetValue(col.InternalName, v)
+            Dim shown As String = ForeignDisplayText(col, v)
+            If Not shown Is Nothing Then Return shown
             Return col.FormatValue(v)
+        End Function
+
+        ''' <summary>For a foreign key shown as a plain column of its parent table (not a "=" formula), that column of the parent record.</summary>
+        Private Shared Function ForeignDisplayText(ByVal col As BaseColumn, ByVal value As Object) As String
+            If col Is Nothing OrElse value Is Nothing OrElse col.TableDefinition Is Nothing Then Return Nothing
+            Dim fk As ForeignKey = col.TableDefinition.GetExpandableNonCompositeForeignKey(col)
+            If fk Is Nothing OrElse fk.PrimaryKeyDisplayColumns.Trim().StartsWith("=") Then Return Nothing
+            Dim parent As PrimaryKeyTable = TryCast(BaseTable.CreateInstance(fk.TableClassName), PrimaryKeyTable)
+            If parent Is Nothing Then Return Nothing
+            For Each parentCol As BaseColumn In parent.TableDefinition.Columns
+                If parentCol.CodeName = fk.PrimaryKeyDisplayColumns.Trim() Then
+                    Try
+                        Return parent.GetRecordData(Convert.ToString(value, Globalization.CultureInfo.InvariantCulture), False).Format(parentCol)
+                    Catch ex As Exception
+                        Return Nothing
+                    End Try
+                End If
+            Next
+            Return Nothing
         End Function
 
         Public Function GetString(ByVal col As BaseColumn) As String Implements IRecord.GetString

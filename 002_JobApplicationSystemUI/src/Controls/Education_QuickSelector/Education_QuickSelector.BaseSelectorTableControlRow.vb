@@ -272,7 +272,7 @@ Public Class BaseSelectorTableControlRow
 			End If
 
 			' The key is rebuilt from the XML form that DataBind stored.
-			Dim pk As KeyValue = KeyValue.XmlToKey(RecordUniqueId)
+			Dim pk As BaseClasses.Data.KeyValue = BaseClasses.Data.KeyValue.XmlToKey(RecordUniqueId)
 
 			BaseEducationTable.DeleteRecord(pk)
 

@@ -2538,17 +2538,17 @@ Public Class BaseApplicationsTableControl
                 Dim pDFReport As ReportTools.ReportCreator.PDFReport = New ReportTools.ReportCreator.PDFReport()
                 pDFReport.SpecificReportFileName = Page.Server.MapPath("Group-By-Applications-Table.PDFButton.report")
                 pDFReport.Title = "Applications"
-                pDFReport.AddColumn(ApplicationsTable.FirstName.Name, ReportTools.Shared.ReportEnum.Align.Near, "${FirstName}", ReportTools.Shared.ReportEnum.Align.Near, 28)
-                pDFReport.AddColumn(ApplicationsTable.Address.Name, ReportTools.Shared.ReportEnum.Align.Near, "${Address}", ReportTools.Shared.ReportEnum.Align.Near, 28)
-                pDFReport.AddColumn(ApplicationsTable.City.Name, ReportTools.Shared.ReportEnum.Align.Near, "${City}", ReportTools.Shared.ReportEnum.Align.Near, 28)
-                pDFReport.AddColumn(ApplicationsTable.State.Name, ReportTools.Shared.ReportEnum.Align.Near, "${State}", ReportTools.Shared.ReportEnum.Align.Near, 20)
-                pDFReport.AddColumn(ApplicationsTable.ZIP.Name, ReportTools.Shared.ReportEnum.Align.Near, "${ZIP}", ReportTools.Shared.ReportEnum.Align.Near, 20)
-                pDFReport.AddColumn(ApplicationsTable.EmailAddress.Name, ReportTools.Shared.ReportEnum.Align.Near, "${EmailAddress}", ReportTools.Shared.ReportEnum.Align.Near, 28)
-                pDFReport.AddColumn(ApplicationsTable.HomePhone.Name, ReportTools.Shared.ReportEnum.Align.Near, "${HomePhone}", ReportTools.Shared.ReportEnum.Align.Near, 20)
-                pDFReport.AddColumn(ApplicationsTable.WorkPhone.Name, ReportTools.Shared.ReportEnum.Align.Near, "${WorkPhone}", ReportTools.Shared.ReportEnum.Align.Near, 20)
-                pDFReport.AddColumn(ApplicationsTable.SSN.Name, ReportTools.Shared.ReportEnum.Align.Near, "${SSN}", ReportTools.Shared.ReportEnum.Align.Near, 15)
-                pDFReport.AddColumn(ApplicationsTable.AvaliableToStart.Name, ReportTools.Shared.ReportEnum.Align.Near, "${AvaliableToStart}", ReportTools.Shared.ReportEnum.Align.Near, 20)
-                pDFReport.AddColumn(ApplicationsTable.JobOpeningID.Name, ReportTools.Shared.ReportEnum.Align.Far, "${JobOpeningID}", ReportTools.Shared.ReportEnum.Align.Far, 15)
+                pDFReport.AddColumn(ApplicationsTable.FirstName.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${FirstName}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 28)
+                pDFReport.AddColumn(ApplicationsTable.Address.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${Address}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 28)
+                pDFReport.AddColumn(ApplicationsTable.City.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${City}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 28)
+                pDFReport.AddColumn(ApplicationsTable.State.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${State}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 20)
+                pDFReport.AddColumn(ApplicationsTable.ZIP.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${ZIP}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 20)
+                pDFReport.AddColumn(ApplicationsTable.EmailAddress.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${EmailAddress}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 28)
+                pDFReport.AddColumn(ApplicationsTable.HomePhone.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${HomePhone}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 20)
+                pDFReport.AddColumn(ApplicationsTable.WorkPhone.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${WorkPhone}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 20)
+                pDFReport.AddColumn(ApplicationsTable.SSN.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${SSN}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 15)
+                pDFReport.AddColumn(ApplicationsTable.AvaliableToStart.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${AvaliableToStart}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 20)
+                pDFReport.AddColumn(ApplicationsTable.JobOpeningID.Name, ReportTools.Shared.ReportEnum.Align.RightAlign, "${JobOpeningID}", ReportTools.Shared.ReportEnum.Align.RightAlign, 15)
                 Dim reportPageSize as Integer = 5000
                 Dim recordsRetrieved As Integer = 0
                 pDFReport.Page = Page.GetResourceValue("Txt:Page", "JobApplicationSystem")
@@ -2576,29 +2576,29 @@ Public Class BaseApplicationsTableControl
                         Dim rec As ApplicationsRecord
                         For each rec In _recordList
                           
-                            pDFReport.AddData("${FirstName}", rec.Format(ApplicationsTable.FirstName), ReportTools.Shared.ReportEnum.Align.Near, 300)
-                            pDFReport.AddData("${Address}", rec.Format(ApplicationsTable.Address), ReportTools.Shared.ReportEnum.Align.Near, 300)
-                            pDFReport.AddData("${City}", rec.Format(ApplicationsTable.City), ReportTools.Shared.ReportEnum.Align.Near, 300)
-                            pDFReport.AddData("${State}", rec.Format(ApplicationsTable.State), ReportTools.Shared.ReportEnum.Align.Near, 300)
-                            pDFReport.AddData("${ZIP}", rec.Format(ApplicationsTable.ZIP), ReportTools.Shared.ReportEnum.Align.Near, 300)
-                            pDFReport.AddData("${EmailAddress}", rec.Format(ApplicationsTable.EmailAddress), ReportTools.Shared.ReportEnum.Align.Near, 300)
-                            pDFReport.AddData("${HomePhone}", rec.Format(ApplicationsTable.HomePhone), ReportTools.Shared.ReportEnum.Align.Near, 300)
-                            pDFReport.AddData("${WorkPhone}", rec.Format(ApplicationsTable.WorkPhone), ReportTools.Shared.ReportEnum.Align.Near, 300)
-                            pDFReport.AddData("${SSN}", rec.Format(ApplicationsTable.SSN), ReportTools.Shared.ReportEnum.Align.Near, 300)
-                            pDFReport.AddData("${AvaliableToStart}", rec.Format(ApplicationsTable.AvaliableToStart), ReportTools.Shared.ReportEnum.Align.Near, 300)
+                            pDFReport.AddData("${FirstName}", rec.Format(ApplicationsTable.FirstName), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
+                            pDFReport.AddData("${Address}", rec.Format(ApplicationsTable.Address), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
+                            pDFReport.AddData("${City}", rec.Format(ApplicationsTable.City), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
+                            pDFReport.AddData("${State}", rec.Format(ApplicationsTable.State), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
+                            pDFReport.AddData("${ZIP}", rec.Format(ApplicationsTable.ZIP), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
+                            pDFReport.AddData("${EmailAddress}", rec.Format(ApplicationsTable.EmailAddress), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
+                            pDFReport.AddData("${HomePhone}", rec.Format(ApplicationsTable.HomePhone), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
+                            pDFReport.AddData("${WorkPhone}", rec.Format(ApplicationsTable.WorkPhone), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
+                            pDFReport.AddData("${SSN}", rec.Format(ApplicationsTable.SSN), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
+                            pDFReport.AddData("${AvaliableToStart}", rec.Format(ApplicationsTable.AvaliableToStart), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
                             ' A null JobOpeningID prints as empty. Otherwise the display-as text
                             ' is used when the column is an expandable foreign key with display-as
                             ' and the lookup returns a value; otherwise the formatted ID is used.
                             If MiscUtils.IsNull(rec.JobOpeningID) Then
-                                pDFReport.AddData("${JobOpeningID}", "", ReportTools.Shared.ReportEnum.Align.Far)
+                                pDFReport.AddData("${JobOpeningID}", "", ReportTools.Shared.ReportEnum.Align.RightAlign)
                             Else
                                args4 = ""
                                 Dim isApplyDisplayAsForExport As Boolean = ApplicationsTable.Instance.TableDefinition.IsExpandableNonCompositeForeignKey(ApplicationsTable.JobOpeningID)
                                 args4 = BaseApplicationsTable.GetDFKA(rec.JobOpeningID.ToString(), ApplicationsTable.JobOpeningID, Nothing)
                                 If (isApplyDisplayAsForExport AndAlso args4 IsNot Nothing AndAlso ApplicationsTable.JobOpeningID.IsApplyDisplayAs) Then
-                                    pDFReport.AddData("${JobOpeningID}", args4, ReportTools.Shared.ReportEnum.Align.Far)
+                                    pDFReport.AddData("${JobOpeningID}", args4, ReportTools.Shared.ReportEnum.Align.RightAlign)
                                 Else 
-                                    pDFReport.AddData("${JobOpeningID}", rec.Format(BaseApplicationsTable.JobOpeningID), ReportTools.Shared.ReportEnum.Align.Far)
+                                    pDFReport.AddData("${JobOpeningID}", rec.Format(BaseApplicationsTable.JobOpeningID), ReportTools.Shared.ReportEnum.Align.RightAlign)
                                 End If
                             End If
                             
@@ -2689,17 +2689,17 @@ Public Class BaseApplicationsTableControl
                 Dim pDFReport As ReportTools.ReportCreator.WordReport = New ReportTools.ReportCreator.WordReport()
                 pDFReport.SpecificReportFileName = Page.Server.MapPath("Group-By-Applications-Table.WordButton.word")
                 pDFReport.Title = "Applications"
-                pDFReport.AddColumn(ApplicationsTable.FirstName.Name, ReportTools.Shared.ReportEnum.Align.Near, "${FirstName}", ReportTools.Shared.ReportEnum.Align.Near, 28)
-                pDFReport.AddColumn(ApplicationsTable.Address.Name, ReportTools.Shared.ReportEnum.Align.Near, "${Address}", ReportTools.Shared.ReportEnum.Align.Near, 28)
-                pDFReport.AddColumn(ApplicationsTable.City.Name, ReportTools.Shared.ReportEnum.Align.Near, "${City}", ReportTools.Shared.ReportEnum.Align.Near, 28)
-                pDFReport.AddColumn(ApplicationsTable.State.Name, ReportTools.Shared.ReportEnum.Align.Near, "${State}", ReportTools.Shared.ReportEnum.Align.Near, 20)
-                pDFReport.AddColumn(ApplicationsTable.ZIP.Name, ReportTools.Shared.ReportEnum.Align.Near, "${ZIP}", ReportTools.Shared.ReportEnum.Align.Near, 20)
-                pDFReport.AddColumn(ApplicationsTable.EmailAddress.Name, ReportTools.Shared.ReportEnum.Align.Near, "${EmailAddress}", ReportTools.Shared.ReportEnum.Align.Near, 28)
-                pDFReport.AddColumn(ApplicationsTable.HomePhone.Name, ReportTools.Shared.ReportEnum.Align.Near, "${HomePhone}", ReportTools.Shared.ReportEnum.Align.Near, 20)
-                pDFReport.AddColumn(ApplicationsTable.WorkPhone.Name, ReportTools.Shared.ReportEnum.Align.Near, "${WorkPhone}", ReportTools.Shared.ReportEnum.Align.Near, 20)
-                pDFReport.AddColumn(ApplicationsTable.SSN.Name, ReportTools.Shared.ReportEnum.Align.Near, "${SSN}", ReportTools.Shared.ReportEnum.Align.Near, 15)
-                pDFReport.AddColumn(ApplicationsTable.AvaliableToStart.Name, ReportTools.Shared.ReportEnum.Align.Near, "${AvaliableToStart}", ReportTools.Shared.ReportEnum.Align.Near, 20)
-                pDFReport.AddColumn(ApplicationsTable.JobOpeningID.Name, ReportTools.Shared.ReportEnum.Align.Far, "${JobOpeningID}", ReportTools.Shared.ReportEnum.Align.Far, 15)
+                pDFReport.AddColumn(ApplicationsTable.FirstName.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${FirstName}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 28)
+                pDFReport.AddColumn(ApplicationsTable.Address.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${Address}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 28)
+                pDFReport.AddColumn(ApplicationsTable.City.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${City}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 28)
+                pDFReport.AddColumn(ApplicationsTable.State.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${State}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 20)
+                pDFReport.AddColumn(ApplicationsTable.ZIP.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${ZIP}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 20)
+                pDFReport.AddColumn(ApplicationsTable.EmailAddress.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${EmailAddress}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 28)
+                pDFReport.AddColumn(ApplicationsTable.HomePhone.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${HomePhone}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 20)
+                pDFReport.AddColumn(ApplicationsTable.WorkPhone.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${WorkPhone}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 20)
+                pDFReport.AddColumn(ApplicationsTable.SSN.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${SSN}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 15)
+                pDFReport.AddColumn(ApplicationsTable.AvaliableToStart.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${AvaliableToStart}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 20)
+                pDFReport.AddColumn(ApplicationsTable.JobOpeningID.Name, ReportTools.Shared.ReportEnum.Align.RightAlign, "${JobOpeningID}", ReportTools.Shared.ReportEnum.Align.RightAlign, 15)
                 
                 Dim where As WhereClause = CreateWhereClause()
                 Dim sortOrder As OrderBy = CreateOrderBy()
@@ -2724,26 +2724,26 @@ Public Class BaseApplicationsTableControl
                         Dim rec As ApplicationsRecord
                         For each rec In _recordList
                           
-                            pDFReport.AddData("${FirstName}", rec.Format(ApplicationsTable.FirstName), ReportTools.Shared.ReportEnum.Align.Near, 300)
-                            pDFReport.AddData("${Address}", rec.Format(ApplicationsTable.Address), ReportTools.Shared.ReportEnum.Align.Near, 300)
-                            pDFReport.AddData("${City}", rec.Format(ApplicationsTable.City), ReportTools.Shared.ReportEnum.Align.Near, 300)
-                            pDFReport.AddData("${State}", rec.Format(ApplicationsTable.State), ReportTools.Shared.ReportEnum.Align.Near, 300)
-                            pDFReport.AddData("${ZIP}", rec.Format(ApplicationsTable.ZIP), ReportTools.Shared.ReportEnum.Align.Near, 300)
-                            pDFReport.AddData("${EmailAddress}", rec.Format(ApplicationsTable.EmailAddress), ReportTools.Shared.ReportEnum.Align.Near, 300)
-                            pDFReport.AddData("${HomePhone}", rec.Format(ApplicationsTable.HomePhone), ReportTools.Shared.ReportEnum.Align.Near, 300)
-                            pDFReport.AddData("${WorkPhone}", rec.Format(ApplicationsTable.WorkPhone), ReportTools.Shared.ReportEnum.Align.Near, 300)
-                            pDFReport.AddData("${SSN}", rec.Format(ApplicationsTable.SSN), ReportTools.Shared.ReportEnum.Align.Near, 300)
-                            pDFReport.AddData("${AvaliableToStart}", rec.Format(ApplicationsTable.AvaliableToStart), ReportTools.Shared.ReportEnum.Align.Near, 300)
+                            pDFReport.AddData("${FirstName}", rec.Format(ApplicationsTable.FirstName), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
+                            pDFReport.AddData("${Address}", rec.Format(ApplicationsTable.Address), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
+                            pDFReport.AddData("${City}", rec.Format(ApplicationsTable.City), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
+                            pDFReport.AddData("${State}", rec.Format(ApplicationsTable.State), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
+                            pDFReport.AddData("${ZIP}", rec.Format(ApplicationsTable.ZIP), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
+                            pDFReport.AddData("${EmailAddress}", rec.Format(ApplicationsTable.EmailAddress), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
+                            pDFReport.AddData("${HomePhone}", rec.Format(ApplicationsTable.HomePhone), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
+                            pDFReport.AddData("${WorkPhone}", rec.Format(ApplicationsTable.WorkPhone), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
+                            pDFReport.AddData("${SSN}", rec.Format(ApplicationsTable.SSN), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
+                            pDFReport.AddData("${AvaliableToStart}", rec.Format(ApplicationsTable.AvaliableToStart), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
                             If MiscUtils.IsNull(rec.JobOpeningID) Then
-                                pDFReport.AddData("${JobOpeningID}", "", ReportTools.Shared.ReportEnum.Align.Far)
+                                pDFReport.AddData("${JobOpeningID}", "", ReportTools.Shared.ReportEnum.Align.RightAlign)
                             Else
                                args3 = ""
                                 Dim isApplyDisplayAsForExport As Boolean = ApplicationsTable.Instance.TableDefinition.IsExpandableNonCompositeForeignKey(ApplicationsTable.JobOpeningID)
                                 args3 = BaseApplicationsTable.GetDFKA(rec.JobOpeningID.ToString(), ApplicationsTable.JobOpeningID, Nothing)
                                 If (isApplyDisplayAsForExport AndAlso args3 IsNot Nothing AndAlso ApplicationsTable.JobOpeningID.IsApplyDisplayAs) Then
-                                    pDFReport.AddData("${JobOpeningID}", args3, ReportTools.Shared.ReportEnum.Align.Far)
+                                    pDFReport.AddData("${JobOpeningID}", args3, ReportTools.Shared.ReportEnum.Align.RightAlign)
                                 Else 
-                                    pDFReport.AddData("${JobOpeningID}", rec.Format(BaseApplicationsTable.JobOpeningID), ReportTools.Shared.ReportEnum.Align.Far)
+                                    pDFReport.AddData("${JobOpeningID}", rec.Format(BaseApplicationsTable.JobOpeningID), ReportTools.Shared.ReportEnum.Align.RightAlign)
                                 End If
                             End If
                             

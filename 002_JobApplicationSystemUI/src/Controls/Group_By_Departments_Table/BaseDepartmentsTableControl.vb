@@ -1878,7 +1878,7 @@ Namespace Controls.Group_By_Departments_Table
                 Dim pcreator As ReportTools.ReportCreator.PDFReport = New ReportTools.ReportCreator.PDFReport()
                 pcreator.SpecificReportFileName = Me.Page.Server.MapPath("Group-By-Departments-Table.PDFButton.report")
                 pcreator.Title = "Departments"
-                pcreator.AddColumn(BaseDepartmentsTable.Name.Name, ReportTools.Shared.ReportEnum.Align.Left, "${Name}", ReportTools.Shared.ReportEnum.Align.Left,
+                pcreator.AddColumn(BaseDepartmentsTable.Name.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${Name}", ReportTools.Shared.ReportEnum.Align.LeftAlign,
                                    28)
 
                 ' Records are fetched 5000 at a time. recordNumber is a page index, not a row
@@ -1913,7 +1913,7 @@ Namespace Controls.Group_By_Departments_Table
                     ' where.RunQuery is True.
                     If (recordItems IsNot Nothing AndAlso recordItems.Length > 0 AndAlso where.RunQuery) Then
                         For Each rec As DepartmentsRecord In recordItems
-                            pcreator.AddData("${Name}", rec.Format(BaseDepartmentsTable.Name), ReportTools.Shared.ReportEnum.Align.Left, 300)
+                            pcreator.AddData("${Name}", rec.Format(BaseDepartmentsTable.Name), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
 
                             pcreator.WriteRow()
                         Next
@@ -1995,7 +1995,7 @@ Namespace Controls.Group_By_Departments_Table
                 Dim wordcreator As ReportTools.ReportCreator.WordReport = New ReportTools.ReportCreator.WordReport()
                 wordcreator.SpecificReportFileName = Me.Page.Server.MapPath("Group-By-Departments-Table.WordButton.word")
                 wordcreator.Title = "Departments"
-                wordcreator.AddColumn(BaseDepartmentsTable.Name.Name, ReportTools.Shared.ReportEnum.Align.Left, "${Name}", ReportTools.Shared.ReportEnum.Align.Left,
+                wordcreator.AddColumn(BaseDepartmentsTable.Name.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${Name}", ReportTools.Shared.ReportEnum.Align.LeftAlign,
                                       28)
 
                 Dim where As WhereClause = Me.CreateWhereClause()
@@ -2020,7 +2020,7 @@ Namespace Controls.Group_By_Departments_Table
                     allRecord = BaseDepartmentsTable.GetRecords(cft, where, sortOrder, pgIndex, pgSize)
                     If (allRecord IsNot Nothing AndAlso allRecord.Length > 0 AndAlso where.RunQuery) Then
                         For Each rec As DepartmentsRecord In allRecord
-                            wordcreator.AddData("${Name}", rec.Format(BaseDepartmentsTable.Name), ReportTools.Shared.ReportEnum.Align.Left, 300)
+                            wordcreator.AddData("${Name}", rec.Format(BaseDepartmentsTable.Name), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
 
                             wordcreator.WriteRow()
                         Next

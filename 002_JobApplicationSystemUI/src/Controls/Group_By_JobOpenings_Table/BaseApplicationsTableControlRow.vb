@@ -537,10 +537,10 @@ Public Class BaseApplicationsTableControlRow
 		' render time.
 		Me.LoadData()
 
-		Dim parentRow As JobOpenings.JobOpeningsTableControlRow = _
+		Dim parentRow As JobOpeningsTableControlRow = _
 				CType(BaseClasses.Utils.MiscUtils.GetParentControlObject(Me, _
 						"JobOpeningsTableControlRow"),  _
-					JobOpenings.JobOpeningsTableControlRow)
+					JobOpeningsTableControlRow)
 
 		' If the parent row has not loaded its record in this request, it is loaded here so that
 		' its ID can be read.

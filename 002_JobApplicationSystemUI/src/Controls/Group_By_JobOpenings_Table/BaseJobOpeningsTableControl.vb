@@ -2740,15 +2740,15 @@ Public Class BaseJobOpeningsTableControl
                 ' Add Columns to be exported. This method should be called for column to be 
                 ' included in the report.
                 
-                report.AddColumn(JobApplicationSystem.Business.JobOpeningsTable.JobPosition.Name, ReportTools.Shared.ReportEnum.Align.Left, "${JobPosition}", ReportTools.Shared.ReportEnum.Align.Left, 28)
+                report.AddColumn(JobApplicationSystem.Business.JobOpeningsTable.JobPosition.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${JobPosition}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 28)
                             
-                report.AddColumn(JobApplicationSystem.Business.JobOpeningsTable.OpenDate.Name, ReportTools.Shared.ReportEnum.Align.Left, "${OpenDate}", ReportTools.Shared.ReportEnum.Align.Left, 20)
+                report.AddColumn(JobApplicationSystem.Business.JobOpeningsTable.OpenDate.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${OpenDate}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 20)
                             
-                report.AddColumn(JobApplicationSystem.Business.JobOpeningsTable.ExpirationDate.Name, ReportTools.Shared.ReportEnum.Align.Left, "${ExpirationDate}", ReportTools.Shared.ReportEnum.Align.Left, 20)
+                report.AddColumn(JobApplicationSystem.Business.JobOpeningsTable.ExpirationDate.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${ExpirationDate}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 20)
                             
-                report.AddColumn(JobApplicationSystem.Business.JobOpeningsTable.Description.Name, ReportTools.Shared.ReportEnum.Align.Left, "${Description}", ReportTools.Shared.ReportEnum.Align.Left, 28)
+                report.AddColumn(JobApplicationSystem.Business.JobOpeningsTable.Description.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${Description}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 28)
                             
-                report.AddColumn(JobApplicationSystem.Business.JobOpeningsTable.DepartmentID.Name, ReportTools.Shared.ReportEnum.Align.Left, "${DepartmentID}", ReportTools.Shared.ReportEnum.Align.Left, 28)
+                report.AddColumn(JobApplicationSystem.Business.JobOpeningsTable.DepartmentID.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${DepartmentID}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 28)
                             
                 
                 ' Get the total number of records to be included in report
@@ -2781,7 +2781,7 @@ Public Class BaseJobOpeningsTableControl
                         For Each record In records
                             If MiscUtils.IsNull(record.JobPosition) Then
                                 ' Insert blank for empty foreign key column value.
-                                report.AddData("${JobPosition}", "", ReportTools.Shared.ReportEnum.Align.Left)
+                                report.AddData("${JobPosition}", "", ReportTools.Shared.ReportEnum.Align.LeftAlign)
                             Else
                                 tableLabelValue = ""
                                 Dim _isDfsColumnExist As Boolean = JobOpeningsTable.Instance.TableDefinition.IsExpandableNonCompositeForeignKey(JobOpeningsTable.JobPosition)
@@ -2789,17 +2789,17 @@ Public Class BaseJobOpeningsTableControl
 
                                 ' Check whether the column is a LOV or a Lookup column.
                                 If (_isDfsColumnExist = True) AndAlso tableLabelValue IsNot Nothing AndAlso JobOpeningsTable.JobPosition.IsApplyDisplayAs = True Then
-                                    report.AddData("${JobPosition}", tableLabelValue, ReportTools.Shared.ReportEnum.Align.Left)
+                                    report.AddData("${JobPosition}", tableLabelValue, ReportTools.Shared.ReportEnum.Align.LeftAlign)
                                 Else
-                                    report.AddData("${JobPosition}", record.Format(JobOpeningsTable.JobPosition), ReportTools.Shared.ReportEnum.Align.Left)
+                                    report.AddData("${JobPosition}", record.Format(JobOpeningsTable.JobPosition), ReportTools.Shared.ReportEnum.Align.LeftAlign)
                                 End If
                             End If
-                            report.AddData("${OpenDate}", record.Format(JobOpeningsTable.OpenDate), ReportTools.Shared.ReportEnum.Align.Left, 300)
-                            report.AddData("${ExpirationDate}", record.Format(JobOpeningsTable.ExpirationDate), ReportTools.Shared.ReportEnum.Align.Left, 300)
-                            report.AddData("${Description}", record.Format(JobOpeningsTable.Description), ReportTools.Shared.ReportEnum.Align.Left, 300)
+                            report.AddData("${OpenDate}", record.Format(JobOpeningsTable.OpenDate), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
+                            report.AddData("${ExpirationDate}", record.Format(JobOpeningsTable.ExpirationDate), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
+                            report.AddData("${Description}", record.Format(JobOpeningsTable.Description), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
                             If MiscUtils.IsNull(record.DepartmentID) Then
                                 ' Insert blank for empty foreign key column value.
-                                report.AddData("${DepartmentID}", "", ReportTools.Shared.ReportEnum.Align.Left)
+                                report.AddData("${DepartmentID}", "", ReportTools.Shared.ReportEnum.Align.LeftAlign)
                             Else
                                 tableLabelValue = ""
                                 Dim _isDfsColumnExist As Boolean = JobOpeningsTable.Instance.TableDefinition.IsExpandableNonCompositeForeignKey(JobOpeningsTable.DepartmentID)
@@ -2807,9 +2807,9 @@ Public Class BaseJobOpeningsTableControl
 
                                 ' Check whether the column is a LOV or a Lookup column.
                                 If (_isDfsColumnExist = True) AndAlso tableLabelValue IsNot Nothing AndAlso JobOpeningsTable.DepartmentID.IsApplyDisplayAs = True Then
-                                    report.AddData("${DepartmentID}", tableLabelValue, ReportTools.Shared.ReportEnum.Align.Left)
+                                    report.AddData("${DepartmentID}", tableLabelValue, ReportTools.Shared.ReportEnum.Align.LeftAlign)
                                 Else
-                                    report.AddData("${DepartmentID}", record.Format(JobOpeningsTable.DepartmentID), ReportTools.Shared.ReportEnum.Align.Left)
+                                    report.AddData("${DepartmentID}", record.Format(JobOpeningsTable.DepartmentID), ReportTools.Shared.ReportEnum.Align.LeftAlign)
                                 End If
                             End If
                             report.WriteRow()
@@ -2908,15 +2908,15 @@ Public Class BaseJobOpeningsTableControl
                 ' Add Columns. This method should be called in case of TableControl to be 
                 ' included in the report.
                 
-                report.AddColumn(JobApplicationSystem.Business.JobOpeningsTable.JobPosition.Name, ReportTools.Shared.ReportEnum.Align.Left, "${JobPosition}", ReportTools.Shared.ReportEnum.Align.Left, 28)
+                report.AddColumn(JobApplicationSystem.Business.JobOpeningsTable.JobPosition.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${JobPosition}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 28)
                         
-                report.AddColumn(JobApplicationSystem.Business.JobOpeningsTable.OpenDate.Name, ReportTools.Shared.ReportEnum.Align.Left, "${OpenDate}", ReportTools.Shared.ReportEnum.Align.Left, 20)
+                report.AddColumn(JobApplicationSystem.Business.JobOpeningsTable.OpenDate.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${OpenDate}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 20)
                         
-                report.AddColumn(JobApplicationSystem.Business.JobOpeningsTable.ExpirationDate.Name, ReportTools.Shared.ReportEnum.Align.Left, "${ExpirationDate}", ReportTools.Shared.ReportEnum.Align.Left, 20)
+                report.AddColumn(JobApplicationSystem.Business.JobOpeningsTable.ExpirationDate.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${ExpirationDate}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 20)
                         
-                report.AddColumn(JobApplicationSystem.Business.JobOpeningsTable.Description.Name, ReportTools.Shared.ReportEnum.Align.Left, "${Description}", ReportTools.Shared.ReportEnum.Align.Left, 28)
+                report.AddColumn(JobApplicationSystem.Business.JobOpeningsTable.Description.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${Description}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 28)
                         
-                report.AddColumn(JobApplicationSystem.Business.JobOpeningsTable.DepartmentID.Name, ReportTools.Shared.ReportEnum.Align.Left, "${DepartmentID}", ReportTools.Shared.ReportEnum.Align.Left, 28)
+                report.AddColumn(JobApplicationSystem.Business.JobOpeningsTable.DepartmentID.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${DepartmentID}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 28)
                         
                  
                 Dim wc As WhereClause = CreateWhereClause()
@@ -2949,7 +2949,7 @@ Public Class BaseJobOpeningsTableControl
                         For Each record In records
                             If MiscUtils.IsNull(record.JobPosition) Then
                                 ' Insert blank for empty foreign key column value.
-                                report.AddData("${JobPosition}", "", ReportTools.Shared.ReportEnum.Align.Left)
+                                report.AddData("${JobPosition}", "", ReportTools.Shared.ReportEnum.Align.LeftAlign)
                             Else
                                 tableLabelValue = ""
                                 Dim _isDfsColumnExist As Boolean = JobOpeningsTable.Instance.TableDefinition.IsExpandableNonCompositeForeignKey(JobOpeningsTable.JobPosition)
@@ -2957,17 +2957,17 @@ Public Class BaseJobOpeningsTableControl
 
                                 ' Check whether the column is a LOV or a Lookup column.
                                 If (_isDfsColumnExist = True) AndAlso tableLabelValue IsNot Nothing AndAlso JobOpeningsTable.JobPosition.IsApplyDisplayAs = True Then
-                                    report.AddData("${JobPosition}", tableLabelValue, ReportTools.Shared.ReportEnum.Align.Left)
+                                    report.AddData("${JobPosition}", tableLabelValue, ReportTools.Shared.ReportEnum.Align.LeftAlign)
                                 Else
-                                    report.AddData("${JobPosition}", record.Format(JobOpeningsTable.JobPosition), ReportTools.Shared.ReportEnum.Align.Left)
+                                    report.AddData("${JobPosition}", record.Format(JobOpeningsTable.JobPosition), ReportTools.Shared.ReportEnum.Align.LeftAlign)
                                 End If
                             End If
-                            report.AddData("${OpenDate}", record.Format(JobOpeningsTable.OpenDate), ReportTools.Shared.ReportEnum.Align.Left, 300)
-                            report.AddData("${ExpirationDate}", record.Format(JobOpeningsTable.ExpirationDate), ReportTools.Shared.ReportEnum.Align.Left, 300)
-                            report.AddData("${Description}", record.Format(JobOpeningsTable.Description), ReportTools.Shared.ReportEnum.Align.Left, 300)
+                            report.AddData("${OpenDate}", record.Format(JobOpeningsTable.OpenDate), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
+                            report.AddData("${ExpirationDate}", record.Format(JobOpeningsTable.ExpirationDate), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
+                            report.AddData("${Description}", record.Format(JobOpeningsTable.Description), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
                             If MiscUtils.IsNull(record.DepartmentID) Then
                                 ' Insert blank for empty foreign key column value.
-                                report.AddData("${DepartmentID}", "", ReportTools.Shared.ReportEnum.Align.Left)
+                                report.AddData("${DepartmentID}", "", ReportTools.Shared.ReportEnum.Align.LeftAlign)
                             Else
                                 tableLabelValue = ""
                                 Dim _isDfsColumnExist As Boolean = JobOpeningsTable.Instance.TableDefinition.IsExpandableNonCompositeForeignKey(JobOpeningsTable.DepartmentID)
@@ -2975,9 +2975,9 @@ Public Class BaseJobOpeningsTableControl
 
                                 ' Check whether the column is a LOV or a Lookup column.
                                 If (_isDfsColumnExist = True) AndAlso tableLabelValue IsNot Nothing AndAlso JobOpeningsTable.DepartmentID.IsApplyDisplayAs = True Then
-                                    report.AddData("${DepartmentID}", tableLabelValue, ReportTools.Shared.ReportEnum.Align.Left)
+                                    report.AddData("${DepartmentID}", tableLabelValue, ReportTools.Shared.ReportEnum.Align.LeftAlign)
                                 Else
-                                    report.AddData("${DepartmentID}", record.Format(JobOpeningsTable.DepartmentID), ReportTools.Shared.ReportEnum.Align.Left)
+                                    report.AddData("${DepartmentID}", record.Format(JobOpeningsTable.DepartmentID), ReportTools.Shared.ReportEnum.Align.LeftAlign)
                                 End If
                             End If
                             report.WriteRow()

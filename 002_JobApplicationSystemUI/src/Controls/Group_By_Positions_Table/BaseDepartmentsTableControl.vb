@@ -580,7 +580,7 @@ End Function
         ''' </summary>
         Protected Overridable Sub BindPaginationControls()
 
-        If Utils.DbUtils.GetCreatedRecords(MyBase.DataSource).Length > 0 Then
+        If Utils.DbUtils.GetCreatedRecords(Me.DataSource).Length > 0 Then
           ' Pages are shown 1-based. With no saved record on screen the counter reads 0.
           Me.Pagination1.CurrentPage.Text = (Me.PageIndex + 1).ToString()
         Else  

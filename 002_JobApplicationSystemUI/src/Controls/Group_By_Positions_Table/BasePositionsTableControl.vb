@@ -2285,7 +2285,7 @@ Public Class BasePositionsTableControl
                 rpt.Title = "Positions"
                 
                 
-                rpt.AddColumn(BasePositionsTable.Title0.Name, ReportEnum.Align.Left, "${Title0}", ReportEnum.Align.Left, 28)
+                rpt.AddColumn(BasePositionsTable.Title0.Name, ReportEnum.Align.LeftAlign, "${Title0}", ReportEnum.Align.LeftAlign, 28)
                 Dim paginSize As Integer = 5000
                 Dim recsRead As Integer = 0
                 rpt.Page = Page.GetResourceValue("Txt:Page", "JobApplicationSystem")
@@ -2305,7 +2305,7 @@ Public Class BasePositionsTableControl
                        
                         For Each rec As PositionsRecord In recs
             
-                        rpt.AddData("${Title0}", rec.Format(BasePositionsTable.Title0), ReportEnum.Align.Left, 300) 
+                        rpt.AddData("${Title0}", rec.Format(BasePositionsTable.Title0), ReportEnum.Align.LeftAlign, 300) 
                             rpt.WriteRow()
                         Next
                    
@@ -2404,7 +2404,7 @@ Public Class BasePositionsTableControl
                     rpt.SpecificReportFileName = Page.Server.MapPath("Group-By-Positions-Table.WordButton.word")
                     rpt.Title = "Positions"
                  
-                rpt.AddColumn(BasePositionsTable.Title0.Name, ReportEnum.Align.Left, "${Title0}", ReportEnum.Align.Left, 28)
+                rpt.AddColumn(BasePositionsTable.Title0.Name, ReportEnum.Align.LeftAlign, "${Title0}", ReportEnum.Align.LeftAlign, 28)
                 Dim where As WhereClause = CreateWhereClause()
                 Dim orderby As OrderBy = CreateOrderBy() 
                 Dim compound As CompoundFilter = CreateCompoundJoinFilter()
@@ -2424,7 +2424,7 @@ Public Class BasePositionsTableControl
                        
                         For Each rec As PositionsRecord In recs
             
-                        rpt.AddData("${Title0}", rec.Format(BasePositionsTable.Title0), ReportEnum.Align.Left, 300) 
+                        rpt.AddData("${Title0}", rec.Format(BasePositionsTable.Title0), ReportEnum.Align.LeftAlign, 300) 
                             rpt.WriteRow()
                         Next
                         pageIndx = pageIndx + 1
