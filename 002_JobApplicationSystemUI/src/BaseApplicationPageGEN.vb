@@ -370,4 +370,48 @@ Public Class BaseApplicationPageGEN
 
 #End Region
 
+#Region "Desktop pages"
+
+    Private _forceDBQuery As Boolean = False
+
+    ''' <summary>
+    ''' When set, table controls read the database during a callback too.
+    ''' </summary>
+    Public Property ForceDBQuery() As Boolean
+        Get
+            Return _forceDBQuery
+        End Get
+        Set(ByVal value As Boolean)
+            _forceDBQuery = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Makes the control post the whole page back, as a button that sends a file must.
+    ''' </summary>
+    Public Sub RegisterPostBackTrigger(ByVal control As Control)
+        Dim manager As ScriptManager = ScriptManager.GetCurrent(Me)
+        If manager IsNot Nothing AndAlso control IsNot Nothing Then
+            manager.RegisterPostBackControl(control)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The URL with the value of each of its query parameters encrypted.
+    ''' </summary>
+    Public Function EncryptUrlParameter(ByVal url As String) As String
+        Dim query As Integer = url.IndexOf("?"c)
+        If query < 0 Then Return url
+        Dim parts() As String = url.Substring(query + 1).Split("&"c)
+        For i As Integer = 0 To parts.Length - 1
+            Dim eq As Integer = parts(i).IndexOf("="c)
+            If eq > 0 Then
+                parts(i) = parts(i).Substring(0, eq + 1) & Me.Encrypt(HttpUtility.UrlDecode(parts(i).Substring(eq + 1)), True)
+            End If
+        Next
+        Return url.Substring(0, query + 1) & String.Join("&", parts)
+    End Function
+
+#End Region
+
 End Class

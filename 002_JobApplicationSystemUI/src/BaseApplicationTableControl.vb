@@ -295,4 +295,45 @@ Public Class BaseApplicationTableControl
 
 #End Region
 
+#Region "Desktop tables"
+
+    Private _duplicateItemIds As ArrayList
+
+    ''' <summary>
+    ''' Names the controls of a row whose text is not shown again where it repeats the row above
+    ''' (the grouped columns of a group-by table).
+    ''' </summary>
+    Protected Overridable Sub InitializeDuplicateItems(ByVal ids As ArrayList)
+        _duplicateItemIds = ids
+    End Sub
+
+    Protected Overrides Sub OnPreRender(ByVal e As EventArgs)
+        MyBase.OnPreRender(e)
+        If _duplicateItemIds Is Nothing Then Return
+        Dim id As String
+        For Each id In _duplicateItemIds
+            Dim previous As String = Nothing
+            Dim item As Control
+            For Each item In BaseClasses.Utils.MiscUtils.FindControlsRecursively(Me, id)
+                Dim text As ITextControl = TryCast(item, ITextControl)
+                If text IsNot Nothing Then
+                    If text.Text = previous Then item.Visible = False
+                    previous = text.Text
+                End If
+            Next
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The client script of a selector's Clear and Commit buttons belongs to the selector pages,
+    ''' which are not part of this program; the table controls call these where they set up.
+    ''' </summary>
+    Public Overridable Sub RegisterJSClearSelection()
+    End Sub
+
+    Public Overridable Sub RegisterJSCommitSelection()
+    End Sub
+
+#End Region
+
 End Class

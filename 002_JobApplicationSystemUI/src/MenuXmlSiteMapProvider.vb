@@ -22,4 +22,12 @@ Public Class MenuXmlSiteMapProvider
     Return SecurityControls.IsUserInRole(context, node.Roles)
   End Function
 
+  ' Mono's XmlSiteMapProvider makes its root node visible before the child nodes are added, so a
+  ' request arriving while the first one builds the site map would get a menu with nodes missing.
+  Public Overrides Function BuildSiteMap() As System.Web.SiteMapNode
+    SyncLock Me
+      Return MyBase.BuildSiteMap()
+    End SyncLock
+  End Function
+
 End Class

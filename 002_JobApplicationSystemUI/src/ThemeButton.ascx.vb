@@ -14,7 +14,7 @@ Imports System.Collections.Generic
 ' be overwritten by the code generator.
 
 
-Public Class ThemeButton
+Partial Public Class ThemeButton
               Inherits BaseApplicationUserControl
     implements IThemeButton
 #Region "Variables declaration"
