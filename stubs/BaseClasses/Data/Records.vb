@@ -122,7 +122,7 @@ Namespace BaseClasses.Data
             Dim parent As PrimaryKeyTable = TryCast(BaseTable.CreateInstance(fk.TableClassName), PrimaryKeyTable)
             If parent Is Nothing Then Return Nothing
             For Each parentCol As BaseColumn In parent.TableDefinition.Columns
-                If parentCol.CodeName = fk.PrimaryKeyDisplayColumns.Trim() Then
+                If parentCol.Name = fk.PrimaryKeyDisplayColumns.Trim() OrElse parentCol.CodeName = fk.PrimaryKeyDisplayColumns.Trim() Then
                     Try
                         Return parent.GetRecordData(Convert.ToString(value, Globalization.CultureInfo.InvariantCulture), False).Format(parentCol)
                     Catch ex As Exception
