@@ -329,7 +329,7 @@ Public Class BaseJobOpeningsTableControlRow
     End Function
 
     Public Overridable Overloads Function EvaluateFormula(formula As String, dataSourceForEvaluate As BaseClasses.Data.BaseRecord) As String
-        Return EvaluateFormula(formula, dataSourceForEvaluate, Nothing, Nothing)
+        Return EvaluateFormula(formula, dataSourceForEvaluate, Nothing, Nothing, True, Nothing)
     End Function
 
     Public Overridable Overloads Function EvaluateFormula(formula As String, includeDS As Boolean) As String
@@ -337,7 +337,7 @@ Public Class BaseJobOpeningsTableControlRow
     End Function
 
     Public Overridable Overloads Function EvaluateFormula(formula As String) As String
-        Return EvaluateFormula(formula, Nothing, Nothing, Nothing)
+        Return EvaluateFormula(formula, Nothing, Nothing, Nothing, True, Nothing)
     End Function
 
     Public Overridable Sub RegisterPostback()

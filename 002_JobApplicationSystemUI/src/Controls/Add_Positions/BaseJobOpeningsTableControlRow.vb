@@ -136,12 +136,12 @@ Public Class BaseJobOpeningsTableControlRow
       If selectedValue IsNot Nothing AndAlso selectedValue.Trim <> "" AndAlso Not MiscUtils.SetSelectedValue(Me.DepartmentID, selectedValue) AndAlso Not MiscUtils.SetSelectedDisplayText(Me.DepartmentID, selectedValue) Then
         Dim cf As New CompoundFilter()
         Dim wc As New WhereClause()
-        cf.AddFilter(New ColumnValueFilter(DepartmentsView.ID0, selectedValue, BaseFilter.ComparisonOperator.EqualsTo, False))
+        cf.AddFilter(New ColumnValueFilter(DepartmentsTable.ID0, selectedValue, BaseFilter.ComparisonOperator.EqualsTo, False))
         
         wc.AddFilter(cf, CompoundFilter.CompoundingOperators.And_Operator)
 
         Try
-          Dim DepartmentIDArr As DepartmentsRecord() = DepartmentsView.GetRecords(wc, New OrderBy(False, False), 0, 1)
+          Dim DepartmentIDArr As DepartmentsRecord() = DepartmentsTable.GetRecords(wc, New OrderBy(False, False), 0, 1)
           Dim selectedItem As New Dictionary(Of String, Object)()
                   
           If DepartmentIDArr IsNot Nothing AndAlso DepartmentIDArr.Length = 1 Then

@@ -613,7 +613,7 @@ Public Class BaseUserRecordControl
 
     Protected Overridable Sub Control_PreRender(ByVal sender As Object, ByVal e As EventArgs) Handles Me.PreRender
       Try
-        DbUtils.StartTransaction
+        BaseClasses.Utils.DbUtils.StartTransaction
         Me.RegisterPostback()
 
         ' Read data from database. Returns an object of data if available.
@@ -626,7 +626,7 @@ Public Class BaseUserRecordControl
       Catch ex As Exception
         BaseClasses.Utils.MiscUtils.RegisterJScriptAlert(Me, "BUTTON_CLICK_MESSAGE", ex.Message)
       Finally
-        DbUtils.EndTransaction
+        BaseClasses.Utils.DbUtils.EndTransaction
       End Try
     End Sub
 

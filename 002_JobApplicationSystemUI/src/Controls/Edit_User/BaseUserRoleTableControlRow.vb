@@ -538,31 +538,31 @@ Public Class BaseUserRoleTableControlRow
           ''' </summary>
           Public ReadOnly Property DeleteRowButton() As WebControls.ImageButton
              Get
-                 Return CType(Me.FindControlRecursively("DeleteRowButton"), WebControls.ImageButton)
+                 Return CType(BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "DeleteRowButton"), WebControls.ImageButton)
              End Get
           End Property
       
           Public ReadOnly Property EditRowButton() As WebControls.ImageButton
              Get
-                 Return CType(Me.FindControlRecursively("EditRowButton"), WebControls.ImageButton)
+                 Return CType(BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "EditRowButton"), WebControls.ImageButton)
              End Get
           End Property
       
           Public ReadOnly Property RoleID() As BaseClasses.Web.UI.WebControls.QuickSelector
              Get
-                 Return CType(Me.FindControlRecursively("RoleID"), BaseClasses.Web.UI.WebControls.QuickSelector)
+                 Return CType(BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "RoleID"), BaseClasses.Web.UI.WebControls.QuickSelector)
              End Get
           End Property
       
           Public ReadOnly Property RoleIDLabel() As WebControls.Literal
              Get
-                 Return CType(Me.FindControlRecursively("RoleIDLabel"), WebControls.Literal)
+                 Return CType(BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "RoleIDLabel"), WebControls.Literal)
              End Get
           End Property
       
           Public ReadOnly Property SelectRow1() As WebControls.CheckBox
              Get
-                 Return CType(Me.FindControlRecursively("SelectRow1"), WebControls.CheckBox)
+                 Return CType(BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "SelectRow1"), WebControls.CheckBox)
              End Get
           End Property
       

@@ -1335,14 +1335,14 @@ Public Class BaseEducationTableControl
             Dim report As ReportTools.ReportCreator.PDFReport = New ReportTools.ReportCreator.PDFReport
             report.SpecificReportFileName = Page.Server.MapPath( "Show-Applications.PDFButton.report")
             report.Title = "Education"
-            report.AddColumn(EducationTable.SchoolName.Name, ReportTools.Shared.ReportEnum.Align.Default, "${SchoolName}", ReportTools.Shared.ReportEnum.Align.Default, 28)
-            report.AddColumn(EducationTable.SchoolLocation.Name, ReportTools.Shared.ReportEnum.Align.Default, "${SchoolLocation}", ReportTools.Shared.ReportEnum.Align.Default, 28)
-            report.AddColumn(EducationTable.AttendedFrom.Name, ReportTools.Shared.ReportEnum.Align.Default, "${AttendedFrom}", ReportTools.Shared.ReportEnum.Align.Default, 20)
-            report.AddColumn(EducationTable.AttendedTo.Name, ReportTools.Shared.ReportEnum.Align.Default, "${AttendedTo}", ReportTools.Shared.ReportEnum.Align.Default, 20)
-            report.AddColumn(EducationTable.CreditHoursCompleted.Name, ReportTools.Shared.ReportEnum.Align.Right, "${CreditHoursCompleted}", ReportTools.Shared.ReportEnum.Align.Right, 20)
-            report.AddColumn(EducationTable.Graduate.Name, ReportTools.Shared.ReportEnum.Align.Default, "${Graduate}", ReportTools.Shared.ReportEnum.Align.Default, 15)
-            report.AddColumn(EducationTable.Major.Name, ReportTools.Shared.ReportEnum.Align.Default, "${Major}", ReportTools.Shared.ReportEnum.Align.Default, 28)
-            report.AddColumn(EducationTable.Minor.Name, ReportTools.Shared.ReportEnum.Align.Default, "${Minor}", ReportTools.Shared.ReportEnum.Align.Default, 28)
+            report.AddColumn(EducationTable.SchoolName.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${SchoolName}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 28)
+            report.AddColumn(EducationTable.SchoolLocation.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${SchoolLocation}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 28)
+            report.AddColumn(EducationTable.AttendedFrom.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${AttendedFrom}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 20)
+            report.AddColumn(EducationTable.AttendedTo.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${AttendedTo}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 20)
+            report.AddColumn(EducationTable.CreditHoursCompleted.Name, ReportTools.Shared.ReportEnum.Align.RightAlign, "${CreditHoursCompleted}", ReportTools.Shared.ReportEnum.Align.RightAlign, 20)
+            report.AddColumn(EducationTable.Graduate.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${Graduate}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 15)
+            report.AddColumn(EducationTable.Major.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${Major}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 28)
+            report.AddColumn(EducationTable.Minor.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${Minor}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 28)
     
             ' Setup the sorting and put the HTML result into the reportLabel
             Dim reportPageSize As Integer = 5000
@@ -1366,14 +1366,14 @@ Public Class BaseEducationTableControl
                 rList = EducationTable.GetRecords(join, wc, SortOrderObj, index, reportPageSize)
                 If (rList IsNot Nothing) AndAlso (rList.Length > 0) AndAlso (wc.RunQuery) Then
                     For Each rec As EducationRecord In rList
-                        report.AddData("${SchoolName}", rec.Format(EducationTable.SchoolName), ReportTools.Shared.ReportEnum.Align.Default, 300)
-                        report.AddData("${SchoolLocation}", rec.Format(EducationTable.SchoolLocation), ReportTools.Shared.ReportEnum.Align.Default, 300)
-                        report.AddData("${AttendedFrom}", rec.Format(EducationTable.AttendedFrom), ReportTools.Shared.ReportEnum.Align.Default, 300)
-                        report.AddData("${AttendedTo}", rec.Format(EducationTable.AttendedTo), ReportTools.Shared.ReportEnum.Align.Default, 300)
-                        report.AddData("${CreditHoursCompleted}", rec.Format(EducationTable.CreditHoursCompleted), ReportTools.Shared.ReportEnum.Align.Right, 300)
-                        report.AddData("${Graduate}", rec.Format(EducationTable.Graduate), ReportTools.Shared.ReportEnum.Align.Default, 300)
-                        report.AddData("${Major}", rec.Format(EducationTable.Major), ReportTools.Shared.ReportEnum.Align.Default, 300)
-                        report.AddData("${Minor}", rec.Format(EducationTable.Minor), ReportTools.Shared.ReportEnum.Align.Default, 300)
+                        report.AddData("${SchoolName}", rec.Format(EducationTable.SchoolName), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
+                        report.AddData("${SchoolLocation}", rec.Format(EducationTable.SchoolLocation), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
+                        report.AddData("${AttendedFrom}", rec.Format(EducationTable.AttendedFrom), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
+                        report.AddData("${AttendedTo}", rec.Format(EducationTable.AttendedTo), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
+                        report.AddData("${CreditHoursCompleted}", rec.Format(EducationTable.CreditHoursCompleted), ReportTools.Shared.ReportEnum.Align.RightAlign, 300)
+                        report.AddData("${Graduate}", rec.Format(EducationTable.Graduate), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
+                        report.AddData("${Major}", rec.Format(EducationTable.Major), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
+                        report.AddData("${Minor}", rec.Format(EducationTable.Minor), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
                         report.WriteRow()
                     Next
                     index += 1
@@ -1405,14 +1405,14 @@ Public Class BaseEducationTableControl
             Dim report As ReportTools.ReportCreator.WordReport = New ReportTools.ReportCreator.WordReport
             report.SpecificReportFileName = Page.Server.MapPath("Show-Applications.WordButton.word")
             report.Title = "Education"
-            report.AddColumn(EducationTable.SchoolName.Name, ReportTools.Shared.ReportEnum.Align.Default, "${SchoolName}", ReportTools.Shared.ReportEnum.Align.Default, 28)
-            report.AddColumn(EducationTable.SchoolLocation.Name, ReportTools.Shared.ReportEnum.Align.Default, "${SchoolLocation}", ReportTools.Shared.ReportEnum.Align.Default, 28)
-            report.AddColumn(EducationTable.AttendedFrom.Name, ReportTools.Shared.ReportEnum.Align.Default, "${AttendedFrom}", ReportTools.Shared.ReportEnum.Align.Default, 20)
-            report.AddColumn(EducationTable.AttendedTo.Name, ReportTools.Shared.ReportEnum.Align.Default, "${AttendedTo}", ReportTools.Shared.ReportEnum.Align.Default, 20)
-            report.AddColumn(EducationTable.CreditHoursCompleted.Name, ReportTools.Shared.ReportEnum.Align.Right, "${CreditHoursCompleted}", ReportTools.Shared.ReportEnum.Align.Right, 20)
-            report.AddColumn(EducationTable.Graduate.Name, ReportTools.Shared.ReportEnum.Align.Default, "${Graduate}", ReportTools.Shared.ReportEnum.Align.Default, 15)
-            report.AddColumn(EducationTable.Major.Name, ReportTools.Shared.ReportEnum.Align.Default, "${Major}", ReportTools.Shared.ReportEnum.Align.Default, 28)
-            report.AddColumn(EducationTable.Minor.Name, ReportTools.Shared.ReportEnum.Align.Default, "${Minor}", ReportTools.Shared.ReportEnum.Align.Default, 28)
+            report.AddColumn(EducationTable.SchoolName.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${SchoolName}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 28)
+            report.AddColumn(EducationTable.SchoolLocation.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${SchoolLocation}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 28)
+            report.AddColumn(EducationTable.AttendedFrom.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${AttendedFrom}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 20)
+            report.AddColumn(EducationTable.AttendedTo.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${AttendedTo}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 20)
+            report.AddColumn(EducationTable.CreditHoursCompleted.Name, ReportTools.Shared.ReportEnum.Align.RightAlign, "${CreditHoursCompleted}", ReportTools.Shared.ReportEnum.Align.RightAlign, 20)
+            report.AddColumn(EducationTable.Graduate.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${Graduate}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 15)
+            report.AddColumn(EducationTable.Major.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${Major}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 28)
+            report.AddColumn(EducationTable.Minor.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${Minor}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 28)
             ' Get SortOrder Collection if user has selected to sort some specific column
             ' otherwise get the default sort collection
             Dim wc As WhereClause = Me.CreateWhereClause()
@@ -1435,14 +1435,14 @@ Public Class BaseEducationTableControl
                 rList = EducationTable.GetRecords(join, wc, SortOrderObj, index, reportPageSize)
                 If (rList IsNot Nothing) AndAlso (rList.Length > 0) AndAlso (wc.RunQuery) Then
                     For Each rec As EducationRecord In rList
-                        report.AddData("${SchoolName}", rec.Format(EducationTable.SchoolName), ReportTools.Shared.ReportEnum.Align.Default, 300)
-                        report.AddData("${SchoolLocation}", rec.Format(EducationTable.SchoolLocation), ReportTools.Shared.ReportEnum.Align.Default, 300)
-                        report.AddData("${AttendedFrom}", rec.Format(EducationTable.AttendedFrom), ReportTools.Shared.ReportEnum.Align.Default, 300)
-                        report.AddData("${AttendedTo}", rec.Format(EducationTable.AttendedTo), ReportTools.Shared.ReportEnum.Align.Default, 300)
-                        report.AddData("${CreditHoursCompleted}", rec.Format(EducationTable.CreditHoursCompleted), ReportTools.Shared.ReportEnum.Align.Right, 300)
-                        report.AddData("${Graduate}", rec.Format(EducationTable.Graduate), ReportTools.Shared.ReportEnum.Align.Default, 300)
-                        report.AddData("${Major}", rec.Format(EducationTable.Major), ReportTools.Shared.ReportEnum.Align.Default, 300)
-                        report.AddData("${Minor}", rec.Format(EducationTable.Minor), ReportTools.Shared.ReportEnum.Align.Default, 300)
+                        report.AddData("${SchoolName}", rec.Format(EducationTable.SchoolName), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
+                        report.AddData("${SchoolLocation}", rec.Format(EducationTable.SchoolLocation), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
+                        report.AddData("${AttendedFrom}", rec.Format(EducationTable.AttendedFrom), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
+                        report.AddData("${AttendedTo}", rec.Format(EducationTable.AttendedTo), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
+                        report.AddData("${CreditHoursCompleted}", rec.Format(EducationTable.CreditHoursCompleted), ReportTools.Shared.ReportEnum.Align.RightAlign, 300)
+                        report.AddData("${Graduate}", rec.Format(EducationTable.Graduate), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
+                        report.AddData("${Major}", rec.Format(EducationTable.Major), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
+                        report.AddData("${Minor}", rec.Format(EducationTable.Minor), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
                         report.WriteRow()
                     Next
                     index += 1

@@ -1892,7 +1892,7 @@ Public Class BaseApplicationsTableControl
             rpt.Title = "Applications"
             ' Specify the columns to display.
 
-            rpt.AddColumn(BaseApplicationsTable.LastName.Name, ReportTools.Shared.ReportEnum.Align.Left, "${LastName}", ReportTools.Shared.ReportEnum.Align.Left, 28)
+            rpt.AddColumn(BaseApplicationsTable.LastName.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${LastName}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 28)
 
 
             Dim pageSize As Integer = 5000
@@ -1921,7 +1921,7 @@ Public Class BaseApplicationsTableControl
                 If origRecList IsNot Nothing AndAlso origRecList.Length > 0 AndAlso whereClause.RunQuery Then
 
                     For Each _LbRec As ApplicationsRecord In origRecList
-                        rpt.AddData("${LastName}", _LbRec.Format(BaseApplicationsTable.LastName), ReportTools.Shared.ReportEnum.Align.Left)
+                        rpt.AddData("${LastName}", _LbRec.Format(BaseApplicationsTable.LastName), ReportTools.Shared.ReportEnum.Align.LeftAlign)
                         rpt.WriteRow()
                     Next
 
@@ -1987,7 +1987,7 @@ Public Class BaseApplicationsTableControl
             rpt.SpecificReportFileName = Me.Page.Server.MapPath("Show-Applications-Gallery.WordButton.word")
 
             rpt.Title = "Applications"
-            rpt.AddColumn(BaseApplicationsTable.LastName.Name, ReportTools.Shared.ReportEnum.Align.Left, "${LastName}", ReportTools.Shared.ReportEnum.Align.Left, 28)
+            rpt.AddColumn(BaseApplicationsTable.LastName.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${LastName}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 28)
             ' Query the database given the join filter and the where clause
             Dim whereClause As WhereClause = CreateWhereClause()
 
@@ -2015,7 +2015,7 @@ Public Class BaseApplicationsTableControl
                 If origRecList IsNot Nothing AndAlso origRecList.Length > 0 AndAlso whereClause.RunQuery Then
 
                     For Each _LbRec As ApplicationsRecord In origRecList
-                        rpt.AddData("${LastName}", _LbRec.Format(BaseApplicationsTable.LastName), ReportTools.Shared.ReportEnum.Align.Left)
+                        rpt.AddData("${LastName}", _LbRec.Format(BaseApplicationsTable.LastName), ReportTools.Shared.ReportEnum.Align.LeftAlign)
                         rpt.WriteRow()
                     Next
 

@@ -1166,7 +1166,7 @@ Public Class BaseUserRoleTableControl
             url = Page.ModifyRedirectUrl(url,"",True)
             ' Adds RedirectStyle and Target parameters, both encrypted. Target is the client id of
             ' the postback tracker.
-            url = url & "&RedirectStyle=" & MyBase.Page.Encrypt("Popup",True) & "&Target=" & MyBase.Page.Encrypt(MiscUtils.FindControlRecursively(Me, "UserRoleTableControl_PostbackTracker").ClientID,True)
+            url = url & "&RedirectStyle=" & Me.Page.Encrypt("Popup",True) & "&Target=" & Me.Page.Encrypt(MiscUtils.FindControlRecursively(Me, "UserRoleTableControl_PostbackTracker").ClientID,True)
             
             Dim javascriptClick As String = ""
             
@@ -1494,7 +1494,7 @@ Public Class BaseUserRoleTableControl
             If ShouldRedirect Then
                 Page.ShouldSaveControlsToSession = True
                 
-            url = url & "&RedirectStyle=" & MyBase.Page.Encrypt("Popup",True) & "&Target=" & MyBase.Page.Encrypt(MiscUtils.FindControlRecursively(Me, "UserRoleTableControl_PostbackTracker").ClientID,True)
+            url = url & "&RedirectStyle=" & Me.Page.Encrypt("Popup",True) & "&Target=" & Me.Page.Encrypt(MiscUtils.FindControlRecursively(Me, "UserRoleTableControl_PostbackTracker").ClientID,True)
             
             Dim javascriptClick As String = ""
             
@@ -1515,7 +1515,7 @@ Public Class BaseUserRoleTableControl
                 Dim userGeneratedReport As ReportTools.ReportCreator.PDFReport = New ReportTools.ReportCreator.PDFReport()
                 userGeneratedReport.SpecificReportFileName = Page.Server.MapPath("Show-Role.PDFButton.report") 
                 userGeneratedReport.Title = "UserRole"
-                userGeneratedReport.AddColumn(UserRoleTable.UserId0.Name, ReportEnum.Align.NotSet, "${UserId0}", ReportEnum.Align.NotSet, 18)
+                userGeneratedReport.AddColumn(UserRoleTable.UserId0.Name, ReportEnum.Align.LeftAlign, "${UserId0}", ReportEnum.Align.LeftAlign, 18)
                 
                 Dim maxRows As Integer = 5000
                 Dim rowsFetched As Integer = 0
@@ -1545,7 +1545,7 @@ Public Class BaseUserRoleTableControl
                             ' A missing user id writes an empty cell, so every report row still
                             ' has all its columns.
                             If Utils.MiscUtils.IsNull(rec.UserId0) Then
-                                userGeneratedReport.AddData("${UserId0}", "", ReportEnum.Align.NotSet, 300)
+                                userGeneratedReport.AddData("${UserId0}", "", ReportEnum.Align.LeftAlign, 300)
                             
                             Else
                                 Dim FKValue As String = ""
@@ -1555,9 +1555,9 @@ Public Class BaseUserRoleTableControl
                                 ' expandable foreign key, a value was found and display-as is on.
                                 ' Otherwise the record's formatted value is shown.
                                 If (expandableFK AndAlso FKValue IsNot Nothing AndAlso BaseUserRoleTable.UserId0.IsApplyDisplayAs ) Then
-                                    userGeneratedReport.AddData("${UserId0}", FKValue, ReportEnum.Align.NotSet, 300)
+                                    userGeneratedReport.AddData("${UserId0}", FKValue, ReportEnum.Align.LeftAlign, 300)
                                 Else
-                                        userGeneratedReport.AddData("${UserId0}", rec.Format(BaseUserRoleTable.UserId0), ReportEnum.Align.NotSet, 300)
+                                        userGeneratedReport.AddData("${UserId0}", rec.Format(BaseUserRoleTable.UserId0), ReportEnum.Align.LeftAlign, 300)
                                 End If
                             End If
                             userGeneratedReport.WriteRow()
@@ -1595,7 +1595,7 @@ Public Class BaseUserRoleTableControl
                 Dim userGeneratedReport As ReportTools.ReportCreator.WordReport = New ReportTools.ReportCreator.WordReport()
                 userGeneratedReport.SpecificReportFileName = Page.Server.MapPath("Show-Role.WordButton.word") 
                 userGeneratedReport.Title = "UserRole"
-                userGeneratedReport.AddColumn(UserRoleTable.UserId0.Name, ReportEnum.Align.NotSet, "${UserId0}", ReportEnum.Align.NotSet, 18)
+                userGeneratedReport.AddColumn(UserRoleTable.UserId0.Name, ReportEnum.Align.LeftAlign, "${UserId0}", ReportEnum.Align.LeftAlign, 18)
                 Dim wc As WhereClause = CreateWhereClause()
                 
                 Dim orderByClause As OrderBy = CreateOrderBy()
@@ -1618,16 +1618,16 @@ Public Class BaseUserRoleTableControl
                         For Each rec As UserRoleRecord In arrList                         
                         
                             If Utils.MiscUtils.IsNull(rec.UserId0) Then
-                                userGeneratedReport.AddData("${UserId0}", "", ReportEnum.Align.NotSet, 300)
+                                userGeneratedReport.AddData("${UserId0}", "", ReportEnum.Align.LeftAlign, 300)
                             
                             Else
                                 Dim FKValue As String = ""
                                 Dim expandableFK As Boolean = UserRoleTable.Instance.TableDefinition.IsExpandableNonCompositeForeignKey(BaseUserRoleTable.UserId0)
                                 FKValue = BaseUserRoleTable.GetDFKA(rec.UserId0.ToString(), BaseUserRoleTable.UserId0, Nothing)
                                 If (expandableFK AndAlso FKValue IsNot Nothing AndAlso BaseUserRoleTable.UserId0.IsApplyDisplayAs ) Then
-                                    userGeneratedReport.AddData("${UserId0}", FKValue, ReportEnum.Align.NotSet, 300)
+                                    userGeneratedReport.AddData("${UserId0}", FKValue, ReportEnum.Align.LeftAlign, 300)
                                 Else
-                                        userGeneratedReport.AddData("${UserId0}", rec.Format(BaseUserRoleTable.UserId0), ReportEnum.Align.NotSet, 300)
+                                        userGeneratedReport.AddData("${UserId0}", rec.Format(BaseUserRoleTable.UserId0), ReportEnum.Align.LeftAlign, 300)
                                 End If
                             End If
                             userGeneratedReport.WriteRow()
@@ -1879,11 +1879,11 @@ Public Class BaseUserRoleTableControl
         
         
         Public Overrides Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean) As String
-            Return MyBase.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+            Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
         End Function
         
         Public Overrides Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, includeSession As Boolean) As String
-            Return MyBase.Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
+            Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
         End Function
         Public Overrides Function EvaluateExpressions(url As String, arg As String, bEncrypt As Boolean) As String
             Dim needToProcess As Boolean = AreAnyUrlParametersForMe(url, arg )

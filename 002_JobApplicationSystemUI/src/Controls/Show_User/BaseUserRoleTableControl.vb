@@ -1477,7 +1477,7 @@ Public Class BaseUserRoleTableControl
 
                 reportToPDF.SpecificReportFileName = Page.Server.MapPath("Show-User.PDFButton.report")
                 reportToPDF.Title = "UserRole"
-                reportToPDF.AddColumn(Business.UserRoleTable.RoleID.Name, ReportTools.Shared.ReportEnum.Align.NotSet, "${RoleID}", ReportTools.Shared.ReportEnum.Align.NotSet, 20)
+                reportToPDF.AddColumn(Business.UserRoleTable.RoleID.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${RoleID}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 20)
                 
                 
 
@@ -1536,7 +1536,7 @@ Public Class BaseUserRoleTableControl
                             ' A null RoleID is written as an empty cell, so the lookup is not
                             ' attempted.
                             If IsNull(rec.RoleID) Then
-                        reportToPDF.AddData("${RoleID}", "", ReportTools.Shared.ReportEnum.Align.NotSet)
+                        reportToPDF.AddData("${RoleID}", "", ReportTools.Shared.ReportEnum.Align.LeftAlign)
                             Else
                                 
                             _dfkaValue = ""
@@ -1548,10 +1548,10 @@ Public Class BaseUserRoleTableControl
                             ' column. Otherwise the formatted raw value is written.
                             If _isExpandableFK AndAlso  _dfkaValue IsNot Nothing AndAlso Business.UserRoleTable.RoleID.IsApplyDisplayAs Then
                         
-                        reportToPDF.AddData("${RoleID}", _dfkaValue, ReportTools.Shared.ReportEnum.Align.NotSet)
+                        reportToPDF.AddData("${RoleID}", _dfkaValue, ReportTools.Shared.ReportEnum.Align.LeftAlign)
                             
                             Else 
-                        reportToPDF.AddData("${RoleID}", rec.Format(Business.UserRoleTable.RoleID), ReportTools.Shared.ReportEnum.Align.NotSet)
+                        reportToPDF.AddData("${RoleID}", rec.Format(Business.UserRoleTable.RoleID), ReportTools.Shared.ReportEnum.Align.LeftAlign)
                             End If
                             End If
 
@@ -1605,7 +1605,7 @@ Public Class BaseUserRoleTableControl
 
 
                 reportToWord.Title = "UserRole"
-                reportToWord.AddColumn(Business.UserRoleTable.RoleID.Name, ReportTools.Shared.ReportEnum.Align.NotSet, "${RoleID}", ReportTools.Shared.ReportEnum.Align.NotSet, 20)
+                reportToWord.AddColumn(Business.UserRoleTable.RoleID.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${RoleID}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 20)
                 
                               
                 Dim [where] As WhereClause = CreateWhereClause()    
@@ -1658,7 +1658,7 @@ Public Class BaseUserRoleTableControl
                         For Each rec As JobApplicationSystem.Business.UserRoleRecord In itemList
                     
                             If IsNull(rec.RoleID) Then
-                                reportToWord.AddData("${RoleID}", "", ReportTools.Shared.ReportEnum.Align.NotSet)
+                                reportToWord.AddData("${RoleID}", "", ReportTools.Shared.ReportEnum.Align.LeftAlign)
                             Else
                                 
                                 _dfkaValue = ""
@@ -1666,9 +1666,9 @@ Public Class BaseUserRoleTableControl
                                 _isExpandableFK = Business.UserRoleTable.Instance.TableDefinition.IsExpandableNonCompositeForeignKey(Business.UserRoleTable.RoleID)
                                 _dfkaValue = Business.UserRoleTable.GetDFKA(rec.RoleID.ToString(),Business.UserRoleTable.RoleID, Nothing)
                                 If _isExpandableFK AndAlso _dfkaValue IsNot Nothing AndAlso Business.UserRoleTable.RoleID.IsApplyDisplayAs Then
-                                    reportToWord.AddData("${RoleID}", _dfkaValue, ReportTools.Shared.ReportEnum.Align.NotSet)
+                                    reportToWord.AddData("${RoleID}", _dfkaValue, ReportTools.Shared.ReportEnum.Align.LeftAlign)
                                 Else
-                                    reportToWord.AddData("${RoleID}", rec.Format(Business.UserRoleTable.RoleID), ReportTools.Shared.ReportEnum.Align.NotSet)
+                                    reportToWord.AddData("${RoleID}", rec.Format(Business.UserRoleTable.RoleID), ReportTools.Shared.ReportEnum.Align.LeftAlign)
                                 End If
                             End If
                         

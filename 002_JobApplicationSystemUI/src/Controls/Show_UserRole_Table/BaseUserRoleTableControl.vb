@@ -2220,8 +2220,8 @@ Public Overridable Sub LoadData()
           
         report.SpecificReportFileName = Me.Page.Server.MapPath("Show-UserRole-Table.PDFButton.report")
         report.Title = "UserRole"
-        report.AddColumn(JobApplicationSystem.Business.BaseUserRoleTable.UserId0.Name, ReportTools.Shared.ReportEnum.Align.Left, "${UserId0}", ReportTools.Shared.ReportEnum.Align.Left, 18)
-        report.AddColumn(JobApplicationSystem.Business.BaseUserRoleTable.RoleID.Name, ReportTools.Shared.ReportEnum.Align.Left, "${RoleID}", ReportTools.Shared.ReportEnum.Align.Left, 20)
+        report.AddColumn(JobApplicationSystem.Business.BaseUserRoleTable.UserId0.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${UserId0}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 18)
+        report.AddColumn(JobApplicationSystem.Business.BaseUserRoleTable.RoleID.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${RoleID}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 20)
         Dim wc As WhereClause
         wc = CreateWhereClause()
         Dim orderBy As OrderBy
@@ -2252,7 +2252,7 @@ Public Overridable Sub LoadData()
             ' Add UserId0.
             If (Utils.MiscUtils.IsNull( 
           record.UserId0)) Then
-              report.AddData("${UserId0}", "", ReportTools.Shared.ReportEnum.Align.Left)
+              report.AddData("${UserId0}", "", ReportTools.Shared.ReportEnum.Align.LeftAlign)
             Else
               Dim valueDataSourceItem_string as String = ""
               Dim valueDataSourceItem_dfkaSpecified as Boolean = false
@@ -2264,15 +2264,15 @@ Public Overridable Sub LoadData()
     If valueDataSourceItem_dfkaSpecified AndAlso 
               Not valueDataSourceItem_string Is Nothing AndAlso 
               JobApplicationSystem.Business.BaseUserRoleTable.UserId0.IsApplyDisplayAs Then
-                report.AddData("${UserId0}", valueDataSourceItem_string, ReportTools.Shared.ReportEnum.Align.Left) 
+                report.AddData("${UserId0}", valueDataSourceItem_string, ReportTools.Shared.ReportEnum.Align.LeftAlign) 
               Else
-                report.AddData("${UserId0}", record.Format(JobApplicationSystem.Business.BaseUserRoleTable.UserId0), ReportTools.Shared.ReportEnum.Align.Left)
+                report.AddData("${UserId0}", record.Format(JobApplicationSystem.Business.BaseUserRoleTable.UserId0), ReportTools.Shared.ReportEnum.Align.LeftAlign)
               End If    
             End If
             ' Add RoleID.
             If (Utils.MiscUtils.IsNull( 
           record.RoleID)) Then
-              report.AddData("${RoleID}", "", ReportTools.Shared.ReportEnum.Align.Left)
+              report.AddData("${RoleID}", "", ReportTools.Shared.ReportEnum.Align.LeftAlign)
             Else
               Dim valueDataSourceItem_string as String = ""
               Dim valueDataSourceItem_dfkaSpecified as Boolean = false
@@ -2282,9 +2282,9 @@ Public Overridable Sub LoadData()
     If valueDataSourceItem_dfkaSpecified AndAlso 
               Not valueDataSourceItem_string Is Nothing AndAlso 
               JobApplicationSystem.Business.BaseUserRoleTable.RoleID.IsApplyDisplayAs Then
-                report.AddData("${RoleID}", valueDataSourceItem_string, ReportTools.Shared.ReportEnum.Align.Left) 
+                report.AddData("${RoleID}", valueDataSourceItem_string, ReportTools.Shared.ReportEnum.Align.LeftAlign) 
               Else
-                report.AddData("${RoleID}", record.Format(JobApplicationSystem.Business.BaseUserRoleTable.RoleID), ReportTools.Shared.ReportEnum.Align.Left)
+                report.AddData("${RoleID}", record.Format(JobApplicationSystem.Business.BaseUserRoleTable.RoleID), ReportTools.Shared.ReportEnum.Align.LeftAlign)
               End If    
             End If
             report.WriteRow()
@@ -2361,8 +2361,8 @@ Public Overridable Sub LoadData()
           
         report.SpecificReportFileName = Me.Page.Server.MapPath("Show-UserRole-Table.WordButton.word")
         report.Title = "UserRole"
-        report.AddColumn(JobApplicationSystem.Business.BaseUserRoleTable.UserId0.Name, ReportTools.Shared.ReportEnum.Align.Left, "${UserId0}", ReportTools.Shared.ReportEnum.Align.Left, 18)
-        report.AddColumn(JobApplicationSystem.Business.BaseUserRoleTable.RoleID.Name, ReportTools.Shared.ReportEnum.Align.Left, "${RoleID}", ReportTools.Shared.ReportEnum.Align.Left, 20)
+        report.AddColumn(JobApplicationSystem.Business.BaseUserRoleTable.UserId0.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${UserId0}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 18)
+        report.AddColumn(JobApplicationSystem.Business.BaseUserRoleTable.RoleID.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${RoleID}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 20)
         Dim wc As WhereClause
         wc = CreateWhereClause()
         Dim orderBy As OrderBy
@@ -2392,7 +2392,7 @@ Public Overridable Sub LoadData()
             ' Add UserId0.
             If (Utils.MiscUtils.IsNull( 
           record.UserId0)) Then
-              report.AddData("${UserId0}", "", ReportTools.Shared.ReportEnum.Align.Left)
+              report.AddData("${UserId0}", "", ReportTools.Shared.ReportEnum.Align.LeftAlign)
             Else
               Dim valueDataSourceItem_string as String = ""
               Dim valueDataSourceItem_dfkaSpecified as Boolean = false
@@ -2402,15 +2402,15 @@ Public Overridable Sub LoadData()
     If valueDataSourceItem_dfkaSpecified AndAlso 
               Not valueDataSourceItem_string Is Nothing AndAlso 
               JobApplicationSystem.Business.BaseUserRoleTable.UserId0.IsApplyDisplayAs Then
-                report.AddData("${UserId0}", valueDataSourceItem_string, ReportTools.Shared.ReportEnum.Align.Left) 
+                report.AddData("${UserId0}", valueDataSourceItem_string, ReportTools.Shared.ReportEnum.Align.LeftAlign) 
               Else
-                report.AddData("${UserId0}", record.Format(JobApplicationSystem.Business.BaseUserRoleTable.UserId0), ReportTools.Shared.ReportEnum.Align.Left)
+                report.AddData("${UserId0}", record.Format(JobApplicationSystem.Business.BaseUserRoleTable.UserId0), ReportTools.Shared.ReportEnum.Align.LeftAlign)
               End If    
             End If
             ' Add RoleID.
             If (Utils.MiscUtils.IsNull( 
           record.RoleID)) Then
-              report.AddData("${RoleID}", "", ReportTools.Shared.ReportEnum.Align.Left)
+              report.AddData("${RoleID}", "", ReportTools.Shared.ReportEnum.Align.LeftAlign)
             Else
               Dim valueDataSourceItem_string as String = ""
               Dim valueDataSourceItem_dfkaSpecified as Boolean = false
@@ -2420,9 +2420,9 @@ Public Overridable Sub LoadData()
     If valueDataSourceItem_dfkaSpecified AndAlso 
               Not valueDataSourceItem_string Is Nothing AndAlso 
               JobApplicationSystem.Business.BaseUserRoleTable.RoleID.IsApplyDisplayAs Then
-                report.AddData("${RoleID}", valueDataSourceItem_string, ReportTools.Shared.ReportEnum.Align.Left) 
+                report.AddData("${RoleID}", valueDataSourceItem_string, ReportTools.Shared.ReportEnum.Align.LeftAlign) 
               Else
-                report.AddData("${RoleID}", record.Format(JobApplicationSystem.Business.BaseUserRoleTable.RoleID), ReportTools.Shared.ReportEnum.Align.Left)
+                report.AddData("${RoleID}", record.Format(JobApplicationSystem.Business.BaseUserRoleTable.RoleID), ReportTools.Shared.ReportEnum.Align.LeftAlign)
               End If    
             End If
             report.WriteRow()

@@ -1829,15 +1829,15 @@ End Function
         Dim pdfdata As ReportTools.ReportCreator.PDFReport =  New ReportTools.ReportCreator.PDFReport()
         pdfdata.SpecificReportFileName = Page.Server.MapPath("Show-User-Table.PDFButton.report")
         pdfdata.Title = "User"
-                pdfdata.AddColumn(BaseUserTable.UserName0.Name, ReportTools.Shared.ReportEnum.Align.Left, "${UserName0}", ReportTools.Shared.ReportEnum.Align.Left, 20F)
+                pdfdata.AddColumn(BaseUserTable.UserName0.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${UserName0}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 20F)
         
-                pdfdata.AddColumn(BaseUserTable.Firstname.Name, ReportTools.Shared.ReportEnum.Align.Left, "${Firstname}", ReportTools.Shared.ReportEnum.Align.Left, 20F)
+                pdfdata.AddColumn(BaseUserTable.Firstname.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${Firstname}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 20F)
         
-                pdfdata.AddColumn(BaseUserTable.Lastname.Name, ReportTools.Shared.ReportEnum.Align.Left, "${Lastname}", ReportTools.Shared.ReportEnum.Align.Left, 20F)
+                pdfdata.AddColumn(BaseUserTable.Lastname.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${Lastname}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 20F)
         
-                pdfdata.AddColumn(BaseUserTable.Email.Name, ReportTools.Shared.ReportEnum.Align.Left, "${Email}", ReportTools.Shared.ReportEnum.Align.Left, 28F)
+                pdfdata.AddColumn(BaseUserTable.Email.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${Email}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 28F)
         
-                pdfdata.AddColumn(BaseUserTable.Phone.Name, ReportTools.Shared.ReportEnum.Align.Left, "${Phone}", ReportTools.Shared.ReportEnum.Align.Left, 20F)
+                pdfdata.AddColumn(BaseUserTable.Phone.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${Phone}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 20F)
         
         Dim blockSize As Integer = 5000
         Dim totalRows As Integer = 0
@@ -1866,15 +1866,15 @@ End Function
           ' if wc.RunQuery Then...this logic is added if user didnt selected any checkboxcell in ANY table.
             If wc.RunQuery Then
                 For Each rec As UserRecord In _recordList
-                    pdfdata.AddData("${UserName0}", rec.Format(BaseUserTable.UserName0), ReportTools.Shared.ReportEnum.Align.Left, 300)
+                    pdfdata.AddData("${UserName0}", rec.Format(BaseUserTable.UserName0), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
             
-                    pdfdata.AddData("${Firstname}", rec.Format(BaseUserTable.Firstname), ReportTools.Shared.ReportEnum.Align.Left, 300)
+                    pdfdata.AddData("${Firstname}", rec.Format(BaseUserTable.Firstname), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
             
-                    pdfdata.AddData("${Lastname}", rec.Format(BaseUserTable.Lastname), ReportTools.Shared.ReportEnum.Align.Left, 300)
+                    pdfdata.AddData("${Lastname}", rec.Format(BaseUserTable.Lastname), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
             
-                    pdfdata.AddData("${Email}", rec.Format(BaseUserTable.Email), ReportTools.Shared.ReportEnum.Align.Left, 300)
+                    pdfdata.AddData("${Email}", rec.Format(BaseUserTable.Email), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
             
-                    pdfdata.AddData("${Phone}", rec.Format(BaseUserTable.Phone), ReportTools.Shared.ReportEnum.Align.Left, 300)
+                    pdfdata.AddData("${Phone}", rec.Format(BaseUserTable.Phone), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
             
                     pdfdata.WriteRow()
                 Next
@@ -1948,15 +1948,15 @@ End Function
         Dim worddata As ReportTools.ReportCreator.WordReport =  New ReportTools.ReportCreator.WordReport()
         worddata.SpecificReportFileName = Page.Server.MapPath("Show-User-Table.WordButton.word")
         worddata.Title = "User"
-                worddata.AddColumn(BaseUserTable.UserName0.Name, ReportTools.Shared.ReportEnum.Align.Left, "${UserName0}", ReportTools.Shared.ReportEnum.Align.Left, 20F)
+                worddata.AddColumn(BaseUserTable.UserName0.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${UserName0}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 20F)
         
-                worddata.AddColumn(BaseUserTable.Firstname.Name, ReportTools.Shared.ReportEnum.Align.Left, "${Firstname}", ReportTools.Shared.ReportEnum.Align.Left, 20F)
+                worddata.AddColumn(BaseUserTable.Firstname.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${Firstname}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 20F)
         
-                worddata.AddColumn(BaseUserTable.Lastname.Name, ReportTools.Shared.ReportEnum.Align.Left, "${Lastname}", ReportTools.Shared.ReportEnum.Align.Left, 20F)
+                worddata.AddColumn(BaseUserTable.Lastname.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${Lastname}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 20F)
         
-                worddata.AddColumn(BaseUserTable.Email.Name, ReportTools.Shared.ReportEnum.Align.Left, "${Email}", ReportTools.Shared.ReportEnum.Align.Left, 28F)
+                worddata.AddColumn(BaseUserTable.Email.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${Email}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 28F)
         
-                worddata.AddColumn(BaseUserTable.Phone.Name, ReportTools.Shared.ReportEnum.Align.Left, "${Phone}", ReportTools.Shared.ReportEnum.Align.Left, 20F)
+                worddata.AddColumn(BaseUserTable.Phone.Name, ReportTools.Shared.ReportEnum.Align.LeftAlign, "${Phone}", ReportTools.Shared.ReportEnum.Align.LeftAlign, 20F)
         
         
         Dim wc As WhereClause = CreateWhereClause()
@@ -1983,15 +1983,15 @@ End Function
           If _recordList IsNot Nothing AndAlso _recordList.Length > 0 Then
             If wc.RunQuery Then
                 For Each rec As UserRecord In _recordList
-                    worddata.AddData("${UserName0}", rec.Format(BaseUserTable.UserName0), ReportTools.Shared.ReportEnum.Align.Left, 300)
+                    worddata.AddData("${UserName0}", rec.Format(BaseUserTable.UserName0), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
             
-                    worddata.AddData("${Firstname}", rec.Format(BaseUserTable.Firstname), ReportTools.Shared.ReportEnum.Align.Left, 300)
+                    worddata.AddData("${Firstname}", rec.Format(BaseUserTable.Firstname), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
             
-                    worddata.AddData("${Lastname}", rec.Format(BaseUserTable.Lastname), ReportTools.Shared.ReportEnum.Align.Left, 300)
+                    worddata.AddData("${Lastname}", rec.Format(BaseUserTable.Lastname), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
             
-                    worddata.AddData("${Email}", rec.Format(BaseUserTable.Email), ReportTools.Shared.ReportEnum.Align.Left, 300)
+                    worddata.AddData("${Email}", rec.Format(BaseUserTable.Email), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
             
-                    worddata.AddData("${Phone}", rec.Format(BaseUserTable.Phone), ReportTools.Shared.ReportEnum.Align.Left, 300)
+                    worddata.AddData("${Phone}", rec.Format(BaseUserTable.Phone), ReportTools.Shared.ReportEnum.Align.LeftAlign, 300)
             
                     worddata.WriteRow()
                 Next
