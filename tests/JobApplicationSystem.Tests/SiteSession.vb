@@ -5,6 +5,8 @@ Imports System.Net.Sockets
 Imports System.Text
 Imports System.Text.RegularExpressions
 Imports System.Web
+' The page tests share one site and one database: test classes run one after another.
+<Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
 ''' Drives the running site as a browser would: GET a page, fill its fields, post its form back with

@@ -1,9 +1,10 @@
 Namespace Controls.Add_Applications
 
 ''' <summary>
-''' Declares no members, so rows behave exactly as BaseEmploymentHistoryTableControlRow.
+''' Rows of EmploymentHistoryTableControl; the piece in EmploymentHistoryTableControlRow.2.vb overrides
+''' LoadData, EvaluateFormula and RegisterPostback.
 ''' </summary>
-Public Class EmploymentHistoryTableControlRow
+Partial Public Class EmploymentHistoryTableControlRow
     Inherits BaseEmploymentHistoryTableControlRow
 
 End Class

@@ -889,7 +889,7 @@ Public Class BaseUserRoleTableControl
         Overridable Sub SetOrderSort1 ()
             
             ' The posted selection takes priority, and the session value is the fallback.
-            PopulateOrderSort1(GetSelectedValue(Me.OrderSort1, GetFromSession(Me.OrderSort1)), 500)
+            PopulateOrderSort1(MiscUtils.GetSelectedValue(Me.OrderSort1, GetFromSession(Me.OrderSort1)), 500)
         
         End Sub
  
@@ -906,7 +906,7 @@ Public Class BaseUserRoleTableControl
             ' A selected value that cannot be set is ignored, and the check below clears a
             ' selection that is not in the list.
             Try 
-              SetSelectedValue(Me.OrderSort1, selectedValue)
+              MiscUtils.SetSelectedValue(Me.OrderSort1, selectedValue)
             Catch 
   
             End Try 
@@ -1535,7 +1535,7 @@ Public Class BaseUserRoleTableControl
                         For Each rec As JobApplicationSystem.Business.UserRoleRecord In itemList
                             ' A null RoleID is written as an empty cell, so the lookup is not
                             ' attempted.
-                            If IsNull(rec.RoleID) Then
+                            If MiscUtils.IsNull(rec.RoleID) Then
                         reportToPDF.AddData("${RoleID}", "", ReportTools.Shared.ReportEnum.Align.LeftAlign)
                             Else
                                 
@@ -1657,7 +1657,7 @@ Public Class BaseUserRoleTableControl
         
                         For Each rec As JobApplicationSystem.Business.UserRoleRecord In itemList
                     
-                            If IsNull(rec.RoleID) Then
+                            If MiscUtils.IsNull(rec.RoleID) Then
                                 reportToWord.AddData("${RoleID}", "", ReportTools.Shared.ReportEnum.Align.LeftAlign)
                             Else
                                 
