@@ -157,6 +157,59 @@ Public Class BaseApplicationPageGEN
     End Function
 
     ''' <summary>
+    ''' A gallery tile: the image kept in a field of the record, with the text of other fields laid
+    ''' over it, linking to the URL given. otherFieldName is one field name or a list of them.
+    ''' </summary>
+    Public Function GetImageWithOverlaidText(ByVal imgFieldName As String, ByVal record As BaseRecord, ByVal otherFieldName As Object, ByVal redirectURL As String) As String
+        If record Is Nothing Then Return ""
+        Dim columns As ColumnList = record.TableAccess.TableDefinition.ColumnList
+        Dim names As New List(Of String)()
+        If TypeOf otherFieldName Is String Then
+            names.Add(CStr(otherFieldName))
+        ElseIf TypeOf otherFieldName Is IEnumerable Then
+            Dim name As Object
+            For Each name In CType(otherFieldName, IEnumerable)
+                names.Add(CStr(name))
+            Next
+        End If
+        Dim text As New System.Text.StringBuilder()
+        Dim fieldName As String
+        For Each fieldName In names
+            Dim col As BaseColumn = columns.GetByAnyName(fieldName)
+            If col IsNot Nothing Then text.Append(HttpUtility.HtmlEncode(record.Format(col))).Append("<br/>")
+        Next
+        Dim image As ImageColumn = TryCast(columns.GetByAnyName(imgFieldName), ImageColumn)
+        Dim src As String = ""
+        If image IsNot Nothing Then
+            src = CType(record, PrimaryKeyRecord).FormatImageUrl(image, record.TableAccess.TableDefinition.TableCodeName, imgFieldName, CType(record, PrimaryKeyRecord).GetID().ToXmlString(), Nothing)
+        End If
+        Return "<a href=""" & HttpUtility.HtmlAttributeEncode(redirectURL) & """ style=""position:relative;display:inline-block"">" & _
+            "<img src=""" & HttpUtility.HtmlAttributeEncode(src) & """ alt="""" />" & _
+            "<span style=""position:absolute;left:0;bottom:0"">" & text.ToString() & "</span></a>"
+    End Function
+
+    ''' <summary>
+    ''' Whether the user can enter or pick a value in the control: an enabled text box that is not
+    ''' read-only, list, check box or file upload. With recursive, a control that holds such a
+    ''' control counts too.
+    ''' </summary>
+    Public Function IsControlEditable(ByVal ctl As Control, ByVal recursive As Boolean) As Boolean
+        Dim web As WebControl = TryCast(ctl, WebControl)
+        If web IsNot Nothing AndAlso web.Enabled Then
+            Dim box As TextBox = TryCast(ctl, TextBox)
+            If box IsNot Nothing Then Return Not box.ReadOnly
+            If TypeOf ctl Is ListControl OrElse TypeOf ctl Is CheckBox OrElse TypeOf ctl Is FileUpload Then Return True
+        End If
+        If recursive Then
+            Dim c As Control
+            For Each c In ctl.Controls
+                If IsControlEditable(c, True) Then Return True
+            Next
+        End If
+        Return False
+    End Function
+
+    ''' <summary>
     ''' Puts the focus on the first visible, enabled text box of the page.
     ''' </summary>
     Public Sub SetFocusOnLoad()

@@ -380,4 +380,25 @@ Public Class BaseApplicationRecordControl
 
 #End Region
 
+#Region "Postbacks"
+
+    ''' <summary>
+    ''' Makes the buttons inside the record post the whole page back (not a partial postback).
+    ''' </summary>
+    Public Overridable Sub RegisterChildPostbacks()
+        Dim manager As ScriptManager = ScriptManager.GetCurrent(Me.Page)
+        If manager Is Nothing Then Return
+        RegisterButtons(manager, Me)
+    End Sub
+
+    Private Shared Sub RegisterButtons(ByVal manager As ScriptManager, ByVal parent As Control)
+        Dim c As Control
+        For Each c In parent.Controls
+            If TypeOf c Is IButtonControl Then manager.RegisterPostBackControl(c)
+            RegisterButtons(manager, c)
+        Next
+    End Sub
+
+#End Region
+
 End Class

@@ -11,9 +11,12 @@
       <tr><th><asp:Literal ID="DepartmentIDLabel" runat="server" Text="Department" /></th><td><asp:DropDownList ID="DepartmentID" runat="server" /></td></tr>
       <tr><th><asp:Literal ID="OpenDateLabel" runat="server" Text="Open Date" /></th><td><asp:TextBox ID="OpenDate" runat="server" /></td></tr>
       <tr><th><asp:Literal ID="ExpirationDateLabel" runat="server" Text="Expiration Date" /></th><td><asp:TextBox ID="ExpirationDate" runat="server" /></td></tr>
-      <tr><th><asp:Literal ID="DescriptionLabel" runat="server" Text="Description" /></th><td><asp:TextBox ID="Description" runat="server" TextMode="MultiLine" Rows="6" Width="95%" /></td></tr>
     </table>
     </asp:Panel>
+    <%-- Outside the panel: a text area inside it (a div) gets an indenting tab before its text under Mono. --%>
+    <table class="record">
+      <tr><th><asp:Literal ID="DescriptionLabel" runat="server" Text="Description" /></th><td><asp:TextBox ID="Description" runat="server" TextMode="MultiLine" Rows="6" Width="95%" /></td></tr>
+    </table>
     <div class="toolbar">
       <asp:ImageButton ID="SaveButton" runat="server" AlternateText="Save" ToolTip="Save" ImageUrl="~/Shared/Images/Save.png" />
       <asp:ImageButton ID="CancelButton" runat="server" AlternateText="Cancel" ToolTip="Cancel" CausesValidation="false" ImageUrl="~/Shared/Images/Cancel.png" />

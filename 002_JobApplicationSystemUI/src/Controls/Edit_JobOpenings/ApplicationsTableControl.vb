@@ -1,6 +1,6 @@
 #Region "Imports statements"
 
-Imports JobApplicationSystem.UI.Controls.Edit_JobOpenings.Base
+Imports JobApplicationSystem.UI.Controls.Edit_JobOpenings
 Imports JobApplicationSystem.BusinessLogicLayer
 
 #End Region

@@ -1,6 +1,6 @@
 #Region "Imports statements"
 
-Imports JobApplicationSystem.UI.Controls.Edit_JobOpenings.Base
+Imports JobApplicationSystem.UI.Controls.Edit_JobOpenings
 Imports Recaptcha
 Imports JobApplicationSystem.BusinessLogicLayer
 
