@@ -113,9 +113,9 @@ Namespace BaseClasses.Data
             Dim ref As String = ctx.ColumnRef(col)
             Select Case op
                 Case ComparisonOperator.Contains
-                    Return ref & " LIKE " & ctx.AddParameter("%" & value & "%")
+                    Return TextMatchSql(ref, col, ctx.AddParameter("%" & value & "%"))
                 Case ComparisonOperator.Starts_With
-                    Return ref & " LIKE " & ctx.AddParameter(value & "%")
+                    Return TextMatchSql(ref, col, ctx.AddParameter(value & "%"))
                 Case Else
                     If value Is Nothing Then Return ref & " IS NULL"
                     Dim comparison As String = " = "
@@ -123,6 +123,20 @@ Namespace BaseClasses.Data
                     If op = ComparisonOperator.Less_Than_Or_Equal Then comparison = " <= "
                     Return ref & comparison & ctx.AddParameter(TypedValue(col, value))
             End Select
+        End Function
+
+        ''' <summary>
+        ''' A text match on the column; on a foreign key shown as a plain column of its parent table,
+        ''' also a match on that column, as the user sees the value.
+        ''' </summary>
+        Private Shared Function TextMatchSql(ByVal ref As String, ByVal col As BaseColumn, ByVal pattern As String) As String
+            Dim fk As ForeignKey = Nothing
+            If col.TableDefinition IsNot Nothing Then fk = col.TableDefinition.GetExpandableNonCompositeForeignKey(col)
+            If fk Is Nothing OrElse fk.PrimaryKeyDisplayColumns.Trim().StartsWith("=") OrElse fk.PrimaryKeyTableDefinition Is Nothing Then
+                Return ref & " LIKE " & pattern
+            End If
+            Return "(" & ref & " LIKE " & pattern & " OR " & ref & " IN (SELECT [" & fk.PrimaryKeyColumnName & "] FROM [" & _
+                fk.PrimaryKeyTableDefinition.TableName & "] WHERE [" & fk.PrimaryKeyDisplayColumns.Trim() & "] LIKE " & pattern & "))"
         End Function
 
         ''' <summary>The stored form of a value given as text (the text itself when it does not parse).</summary>
