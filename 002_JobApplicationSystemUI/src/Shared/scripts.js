@@ -41,3 +41,9 @@ function closePopupPage() {
         window.history.back();
     }
 }
+
+// Date boxes call this on every key press with the culture's short date pattern. The server
+// parses and checks the date when the form is saved; nothing is changed while typing.
+function DateFormat(field, value, e, pattern) {
+    return true;
+}
