@@ -266,23 +266,7 @@ Public Class BaseApplicationPageGEN
         If text Is Nothing Then
             Return Nothing
         End If
-        Dim result As New System.Text.StringBuilder()
-        Dim pos As Integer = 0
-        While pos < text.Length
-            Dim openAt As Integer = text.IndexOf("{"c, pos)
-            Dim closeAt As Integer = -1
-            If openAt >= 0 Then
-                closeAt = text.IndexOf("}"c, openAt + 1)
-            End If
-            If openAt < 0 OrElse closeAt < 0 Then
-                result.Append(text.Substring(pos))
-                Exit While
-            End If
-            result.Append(text.Substring(pos, openAt - pos))
-            result.Append(Me.GetResourceValue(text.Substring(openAt + 1, closeAt - openAt - 1), AppName))
-            pos = closeAt + 1
-        End While
-        Return result.ToString()
+        Return BaseApplicationControl.ReplaceTokens(text, Function(key As String) If(Me.GetResourceValue(key, AppName), ""))
     End Function
 
 #End Region

@@ -13,7 +13,7 @@ Imports BaseClasses.Data
 ''' </summary>
 <ParseChildren(False)> _
 Public Class BaseApplicationRecordControl
-    Inherits System.Web.UI.Control
+    Inherits BaseApplicationControl
 
     ''' <summary>
     ''' The record shown by the control; subclasses type it through their DataSource property.
@@ -30,8 +30,6 @@ Public Class BaseApplicationRecordControl
     End Property
 
     Private _isNewRecord As Boolean = True
-    Private _dataChanged As Boolean = False
-    Private _resetData As Boolean = False
 
     Public Property IsNewRecord() As Boolean
         Get
@@ -41,37 +39,6 @@ Public Class BaseApplicationRecordControl
             _isNewRecord = value
         End Set
     End Property
-
-    ''' <summary>
-    ''' Set when the record was saved or deleted, so the control reloads it at PreRender.
-    ''' </summary>
-    Public Property DataChanged() As Boolean
-        Get
-            Return _dataChanged
-        End Get
-        Set(ByVal value As Boolean)
-            _dataChanged = value
-        End Set
-    End Property
-
-    ''' <summary>
-    ''' Set when the control must reload and rebind its data at PreRender.
-    ''' </summary>
-    Public Property ResetData() As Boolean
-        Get
-            Return _resetData
-        End Get
-        Set(ByVal value As Boolean)
-            _resetData = value
-        End Set
-    End Property
-
-    ''' <summary>
-    ''' The first control with the given ID under parent, depth first.
-    ''' </summary>
-    Public Shared Function FindControlRecursively(ByVal parent As Control, ByVal id As String) As Control
-        Return BaseClasses.Utils.MiscUtils.FindControlRecursively(parent, id)
-    End Function
 
     ''' <summary>
     ''' The table control this row belongs to: the nearest table control among its parents.
@@ -132,116 +99,18 @@ Public Class BaseApplicationRecordControl
         Next
     End Sub
 
-#Region "Session"
-
-    ' Values are kept per session and per page, like the menu controls keep theirs.
-
-    Public Overridable Sub SaveToSession(ByVal control As Control, ByVal value As String)
-        SaveToSession(control.UniqueID, value)
-    End Sub
-
-    Public Overridable Sub SaveToSession(ByVal control As Control, ByVal variable As String, ByVal value As String)
-        SaveToSession(control.UniqueID & variable, value)
-    End Sub
-
-    Public Overridable Sub SaveToSession(ByVal name As String, ByVal value As String)
-        Me.Page.Session.Item(GetValueKey(name)) = value
-    End Sub
-
-    Public Overridable Function GetFromSession(ByVal control As Control) As String
-        Return GetFromSession(control.UniqueID, Nothing)
-    End Function
-
-    Public Overridable Function GetFromSession(ByVal control As Control, ByVal defaultValue As String) As String
-        Return GetFromSession(control.UniqueID, defaultValue)
-    End Function
-
-    Public Overridable Function GetFromSession(ByVal control As Control, ByVal variable As String, ByVal defaultValue As String) As String
-        Return GetFromSession(control.UniqueID & variable, defaultValue)
-    End Function
-
-    Public Overridable Function GetFromSession(ByVal name As String) As String
-        Return GetFromSession(name, Nothing)
-    End Function
-
-    Public Overridable Function GetFromSession(ByVal name As String, ByVal defaultValue As String) As String
-        Dim value As String = CStr(Me.Page.Session.Item(GetValueKey(name)))
-        If value Is Nothing OrElse value.Trim = "" Then
-            value = defaultValue
-        End If
-        Return value
-    End Function
-
-    Public Overridable Sub RemoveFromSession(ByVal control As Control)
-        RemoveFromSession(control.UniqueID)
-    End Sub
-
-    Public Overridable Sub RemoveFromSession(ByVal control As Control, ByVal variable As String)
-        RemoveFromSession(control.UniqueID & variable)
-    End Sub
-
-    Public Overridable Sub RemoveFromSession(ByVal name As String)
-        Me.Page.Session.Remove(GetValueKey(name))
-    End Sub
-
-    Public Overridable Function InSession(ByVal control As Control) As Boolean
-        Return InSession(control.UniqueID)
-    End Function
-
-    Public Overridable Function InSession(ByVal control As Control, ByVal variable As String) As Boolean
-        Return InSession(control.UniqueID & variable)
-    End Function
-
-    Public Overridable Function InSession(ByVal name As String) As Boolean
-        Return Me.Page.Session.Item(GetValueKey(name)) IsNot Nothing
-    End Function
-
-    Public Overridable Function GetValueKey(ByVal name As String) As String
-        Return Me.Page.Session.SessionID & Me.Page.AppRelativeVirtualPath & name
-    End Function
-
-    ''' <summary>
-    ''' Saves the control's values when the page asks for it, as the page is unloaded.
-    ''' </summary>
-    Private Sub Control_SaveControls_Unload(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Unload
-        Dim thisPage As BaseApplicationPage = TryCast(Me.Page, BaseApplicationPage)
-        If thisPage IsNot Nothing AndAlso thisPage.ShouldSaveControlsToSession Then
-            SaveControlsToSession()
-        End If
-    End Sub
-
-    Protected Overridable Sub SaveControlsToSession()
-    End Sub
-
-    Protected Overridable Sub ClearControlsFromSession()
-    End Sub
-
-#End Region
-
 #Region "Expressions"
-
-    Public Overridable Function ModifyRedirectUrl(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean) As String
-        Return EvaluateExpressions(url, arg, bEncrypt)
-    End Function
-
-    Public Overridable Function ModifyRedirectUrl(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean, ByVal includeSession As Boolean) As String
-        Return EvaluateExpressions(url, arg, bEncrypt, includeSession)
-    End Function
 
     ''' <summary>
     ''' Expands the URL's expressions from the control's record; subclasses pass their record to the
     ''' four-argument form.
     ''' </summary>
-    Public Overridable Function EvaluateExpressions(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean) As String
+    Public Overrides Function EvaluateExpressions(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean) As String
         Return EvaluateExpressions(url, arg, _DataSource, bEncrypt)
     End Function
 
-    Public Overridable Function EvaluateExpressions(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean, ByVal includeSession As Boolean) As String
+    Public Overrides Function EvaluateExpressions(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean, ByVal includeSession As Boolean) As String
         Return EvaluateExpressions(url, arg, _DataSource, bEncrypt, includeSession)
-    End Function
-
-    Public Overridable Function EvaluateExpressions(ByVal url As String, ByVal arg As String, ByVal rec As IRecord, ByVal bEncrypt As Boolean) As String
-        Return EvaluateExpressions(url, arg, rec, bEncrypt, True)
     End Function
 
     ''' <summary>
@@ -249,7 +118,7 @@ Public Class BaseApplicationRecordControl
     ''' control's ID ({ID:PK}), with the value from rec, encrypted when bEncrypt is set. No
     ''' expression the code builds reads the session, so includeSession changes nothing here.
     ''' </summary>
-    Public Overridable Function EvaluateExpressions(ByVal url As String, ByVal arg As String, ByVal rec As IRecord, ByVal bEncrypt As Boolean, ByVal includeSession As Boolean) As String
+    Public Overrides Function EvaluateExpressions(ByVal url As String, ByVal arg As String, ByVal rec As IRecord, ByVal bEncrypt As Boolean, ByVal includeSession As Boolean) As String
         Return ExpandRecordExpressions(url, arg, rec, bEncrypt, Me.ID, TryCast(Me.Page, BaseApplicationPage))
     End Function
 
@@ -262,43 +131,23 @@ Public Class BaseApplicationRecordControl
         If url Is Nothing OrElse url.IndexOf("{"c) < 0 Then
             Return url
         End If
-        If Len(arg) > 0 Then
-            Dim args As String() = Split(arg, ",")
-            For i As Integer = 0 To args.Length - 1
-                url = url.Replace("{" & i.ToString() & "}", "{" & args(i).Trim() & "}")
-            Next
-        End If
+        url = FillNumberedPlaceholders(url, arg)
         Dim record As BaseRecord = TryCast(rec, BaseRecord)
         If record Is Nothing Then
             Return url
         End If
+        Return ReplaceTokens(url, Function(token As String) ExpandedValue(token, record, controlId, bEncrypt, page))
+    End Function
 
-        Dim result As New System.Text.StringBuilder()
-        Dim pos As Integer = 0
-        While pos < url.Length
-            Dim openAt As Integer = url.IndexOf("{"c, pos)
-            Dim closeAt As Integer = -1
-            If openAt >= 0 Then
-                closeAt = url.IndexOf("}"c, openAt + 1)
-            End If
-            If openAt < 0 OrElse closeAt < 0 Then
-                result.Append(url.Substring(pos))
-                Exit While
-            End If
-            result.Append(url.Substring(pos, openAt - pos))
-            Dim token As String = url.Substring(openAt + 1, closeAt - openAt - 1)
-            Dim value As String = GetExpressionValue(token, record, controlId)
-            If value Is Nothing Then
-                result.Append(url.Substring(openAt, closeAt - openAt + 1))
-            Else
-                If bEncrypt AndAlso page IsNot Nothing Then
-                    value = page.Encrypt(value, True)
-                End If
-                result.Append(HttpUtility.UrlEncode(value))
-            End If
-            pos = closeAt + 1
-        End While
-        Return result.ToString()
+    Private Shared Function ExpandedValue(ByVal token As String, ByVal record As BaseRecord, ByVal controlId As String, ByVal bEncrypt As Boolean, ByVal page As BaseApplicationPage) As String
+        Dim value As String = GetExpressionValue(token, record, controlId)
+        If value Is Nothing Then
+            Return Nothing
+        End If
+        If bEncrypt AndAlso page IsNot Nothing Then
+            value = page.Encrypt(value, True)
+        End If
+        Return HttpUtility.UrlEncode(value)
     End Function
 
     ''' <summary>

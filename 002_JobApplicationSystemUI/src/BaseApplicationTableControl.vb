@@ -13,7 +13,7 @@ Imports BaseClasses.Data
 ''' </summary>
 <ParseChildren(False)> _
 Public Class BaseApplicationTableControl
-    Inherits System.Web.UI.Control
+    Inherits BaseApplicationControl
 
     ''' <summary>
     ''' The records shown, in the order of the rows; subclasses type it through their DataSource
@@ -23,8 +23,6 @@ Public Class BaseApplicationTableControl
 
     Private _pageIndex As Integer = 0
     Private _pageSize As Integer = 0
-    Private _dataChanged As Boolean = False
-    Private _resetData As Boolean = False
     Private _addNewRecord As Integer = 0
     Private _uiData As New List(Of Hashtable)()
 
@@ -46,30 +44,6 @@ Public Class BaseApplicationTableControl
         End Get
         Set(ByVal value As Integer)
             _pageSize = value
-        End Set
-    End Property
-
-    ''' <summary>
-    ''' Set when records were saved or deleted, so the control reloads them at PreRender.
-    ''' </summary>
-    Public Property DataChanged() As Boolean
-        Get
-            Return _dataChanged
-        End Get
-        Set(ByVal value As Boolean)
-            _dataChanged = value
-        End Set
-    End Property
-
-    ''' <summary>
-    ''' Set when the control must reload and rebind its data at PreRender.
-    ''' </summary>
-    Public Property ResetData() As Boolean
-        Get
-            Return _resetData
-        End Get
-        Set(ByVal value As Boolean)
-            _resetData = value
         End Set
     End Property
 
@@ -98,13 +72,6 @@ Public Class BaseApplicationTableControl
     End Property
 
     ''' <summary>
-    ''' The first control with the given ID under parent, depth first.
-    ''' </summary>
-    Public Shared Function FindControlRecursively(ByVal parent As Control, ByVal id As String) As Control
-        Return BaseClasses.Utils.MiscUtils.FindControlRecursively(parent, id)
-    End Function
-
-    ''' <summary>
     ''' The response of the page's request.
     ''' </summary>
     Protected ReadOnly Property Response() As HttpResponse
@@ -127,12 +94,7 @@ Public Class BaseApplicationTableControl
         If url Is Nothing Then
             Return False
         End If
-        If Len(arg) > 0 Then
-            Dim args As String() = Split(arg, ",")
-            For i As Integer = 0 To args.Length - 1
-                url = url.Replace("{" & i.ToString() & "}", "{" & args(i).Trim() & "}")
-            Next
-        End If
+        url = FillNumberedPlaceholders(url, arg)
         If url.IndexOf("{"c) < 0 Then
             Return False
         End If
@@ -163,117 +125,7 @@ Public Class BaseApplicationTableControl
         Next
     End Sub
 
-#Region "Session"
-
-    ' Values are kept per session and per page, like the menu controls keep theirs.
-
-    Public Overridable Sub SaveToSession(ByVal control As Control, ByVal value As String)
-        SaveToSession(control.UniqueID, value)
-    End Sub
-
-    Public Overridable Sub SaveToSession(ByVal control As Control, ByVal variable As String, ByVal value As String)
-        SaveToSession(control.UniqueID & variable, value)
-    End Sub
-
-    Public Overridable Sub SaveToSession(ByVal name As String, ByVal value As String)
-        Me.Page.Session.Item(GetValueKey(name)) = value
-    End Sub
-
-    Public Overridable Function GetFromSession(ByVal control As Control) As String
-        Return GetFromSession(control.UniqueID, Nothing)
-    End Function
-
-    Public Overridable Function GetFromSession(ByVal control As Control, ByVal defaultValue As String) As String
-        Return GetFromSession(control.UniqueID, defaultValue)
-    End Function
-
-    Public Overridable Function GetFromSession(ByVal control As Control, ByVal variable As String, ByVal defaultValue As String) As String
-        Return GetFromSession(control.UniqueID & variable, defaultValue)
-    End Function
-
-    Public Overridable Function GetFromSession(ByVal name As String) As String
-        Return GetFromSession(name, Nothing)
-    End Function
-
-    Public Overridable Function GetFromSession(ByVal name As String, ByVal defaultValue As String) As String
-        Dim value As String = CStr(Me.Page.Session.Item(GetValueKey(name)))
-        If value Is Nothing OrElse value.Trim = "" Then
-            value = defaultValue
-        End If
-        Return value
-    End Function
-
-    Public Overridable Sub RemoveFromSession(ByVal control As Control)
-        RemoveFromSession(control.UniqueID)
-    End Sub
-
-    Public Overridable Sub RemoveFromSession(ByVal control As Control, ByVal variable As String)
-        RemoveFromSession(control.UniqueID & variable)
-    End Sub
-
-    Public Overridable Sub RemoveFromSession(ByVal name As String)
-        Me.Page.Session.Remove(GetValueKey(name))
-    End Sub
-
-    Public Overridable Function InSession(ByVal control As Control) As Boolean
-        Return InSession(control.UniqueID)
-    End Function
-
-    Public Overridable Function InSession(ByVal control As Control, ByVal variable As String) As Boolean
-        Return InSession(control.UniqueID & variable)
-    End Function
-
-    Public Overridable Function InSession(ByVal name As String) As Boolean
-        Return Me.Page.Session.Item(GetValueKey(name)) IsNot Nothing
-    End Function
-
-    Public Overridable Function GetValueKey(ByVal name As String) As String
-        Return Me.Page.Session.SessionID & Me.Page.AppRelativeVirtualPath & name
-    End Function
-
-    ''' <summary>
-    ''' Saves the control's values when the page asks for it, as the page is unloaded.
-    ''' </summary>
-    Private Sub Control_SaveControls_Unload(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Unload
-        Dim thisPage As BaseApplicationPage = TryCast(Me.Page, BaseApplicationPage)
-        If thisPage IsNot Nothing AndAlso thisPage.ShouldSaveControlsToSession Then
-            SaveControlsToSession()
-        End If
-    End Sub
-
-    Protected Overridable Sub SaveControlsToSession()
-    End Sub
-
-    Protected Overridable Sub ClearControlsFromSession()
-    End Sub
-
-#End Region
-
 #Region "Expressions"
-
-    Public Overridable Function ModifyRedirectUrl(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean) As String
-        Return EvaluateExpressions(url, arg, bEncrypt)
-    End Function
-
-    Public Overridable Function ModifyRedirectUrl(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean, ByVal includeSession As Boolean) As String
-        Return EvaluateExpressions(url, arg, bEncrypt, includeSession)
-    End Function
-
-    ''' <summary>
-    ''' Subclasses pass the record of the selected row to the four-argument form; without one only
-    ''' the numbered placeholders are filled.
-    ''' </summary>
-    Public Overridable Function EvaluateExpressions(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean) As String
-        Return EvaluateExpressions(url, arg, CType(Nothing, IRecord), bEncrypt)
-    End Function
-
-    Public Overridable Function EvaluateExpressions(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean, ByVal includeSession As Boolean) As String
-        Return EvaluateExpressions(url, arg, CType(Nothing, IRecord), bEncrypt, includeSession)
-    End Function
-
-    Public Overridable Function EvaluateExpressions(ByVal url As String, ByVal arg As String, ByVal rec As IRecord, ByVal bEncrypt As Boolean) As String
-        Return EvaluateExpressions(url, arg, rec, bEncrypt, True)
-    End Function
 
     ''' <summary>
     ''' Replaces each {PK}, {FV:Field} and {FK:ForeignKey} of the URL, bare or prefixed with this
@@ -281,7 +133,7 @@ Public Class BaseApplicationTableControl
     ''' is set. No expression the code builds reads the session, so includeSession changes nothing
     ''' here.
     ''' </summary>
-    Public Overridable Function EvaluateExpressions(ByVal url As String, ByVal arg As String, ByVal rec As IRecord, ByVal bEncrypt As Boolean, ByVal includeSession As Boolean) As String
+    Public Overrides Function EvaluateExpressions(ByVal url As String, ByVal arg As String, ByVal rec As IRecord, ByVal bEncrypt As Boolean, ByVal includeSession As Boolean) As String
         Dim names As New List(Of String)()
         names.Add(Me.ID)
         CollectRowIds(Me, names)
