@@ -9,16 +9,6 @@ Public Class ApplicationsEducationEmploymentTests
     Private Const EducationList As String = "Education/Show-Education-Table-Mobile.aspx"
     Private Const EmploymentList As String = "EmploymentHistory/Show-EmploymentHistory-Table-Mobile.aspx"
 
-    ' Text of the labels (spans) whose ID ends with "_" & id (and a row number), in page order; the
-    ' word breaks (<wbr/>) the pages put into long words are left out.
-    Private Shared Function Cells(html As String, id As String) As List(Of String)
-        Dim result As New List(Of String)
-        For Each m As Match In Regex.Matches(html, "<span id=""[^""]*_" & id & "(_\d+)?""[^>]*>(.*?)</span>")
-            result.Add(System.Net.WebUtility.HtmlDecode(Regex.Replace(m.Groups(2).Value, "<[^>]*>", "")).Trim())
-        Next
-        Return result
-    End Function
-
     ' Searches a list page and returns its HTML.
     Private Shared Function Search(s As SiteSession, listPath As String, text As String) As String
         s.Open(listPath)
@@ -40,18 +30,18 @@ Public Class ApplicationsEducationEmploymentTests
     Public Sub Applications_ListSearchPageAndShow()
         Dim s = SiteSession.SignedIn()
         Dim html = s.Open(ApplicationsList)
-        Assert.Contains("Smith", Cells(html, "LastName"))
-        Assert.Contains("Brown", Cells(html, "LastName"))
+        Assert.Contains("Smith", SiteSession.Cells(html, "LastName"))
+        Assert.Contains("Brown", SiteSession.Cells(html, "LastName"))
 
         s.SetField("_PageSize", "2")
-        Assert.Equal(2, Cells(s.Click("_PageSizeButton"), "LastName").Count)
-        Assert.True(Cells(s.Click("_NextPage"), "LastName").Count > 2)
+        Assert.Equal(2, SiteSession.Cells(s.Click("_PageSizeButton"), "LastName").Count)
+        Assert.True(SiteSession.Cells(s.Click("_NextPage"), "LastName").Count > 2)
 
-        Assert.Equal({"Jones"}, Cells(Search(s, ApplicationsList, "Jones"), "LastName"))
+        Assert.Equal({"Jones"}, SiteSession.Cells(Search(s, ApplicationsList, "Jones"), "LastName"))
         html = s.Click("ViewRowButton")
         Assert.Contains("7 Oak Avenue", html)
-        Assert.Contains("City College", Cells(html, "SchoolName"))
-        Assert.Contains("Northwind Traders", Cells(html, "EmployerName"))
+        Assert.Contains("City College", SiteSession.Cells(html, "SchoolName"))
+        Assert.Contains("Northwind Traders", SiteSession.Cells(html, "EmployerName"))
     End Sub
 
     <Fact>
@@ -77,22 +67,22 @@ Public Class ApplicationsEducationEmploymentTests
         Assert.Contains("Carson City", ShowFound(s, ApplicationsList, second))
 
         s.Click("DeleteButton")
-        Assert.Empty(Cells(Search(s, ApplicationsList, second), "LastName"))
-        Assert.Equal({first}, Cells(Search(s, ApplicationsList, first), "LastName"))
+        Assert.Empty(SiteSession.Cells(Search(s, ApplicationsList, second), "LastName"))
+        Assert.Equal({first}, SiteSession.Cells(Search(s, ApplicationsList, first), "LastName"))
     End Sub
 
     <Fact>
     Public Sub Education_ListSearchPageAndShow()
         Dim s = SiteSession.SignedIn()
         Dim html = s.Open(EducationList)
-        Assert.Contains("State University", Cells(html, "SchoolName"))
-        Assert.Contains("Tech Institute", Cells(html, "SchoolName"))
+        Assert.Contains("State University", SiteSession.Cells(html, "SchoolName"))
+        Assert.Contains("Tech Institute", SiteSession.Cells(html, "SchoolName"))
 
         s.SetField("_PageSize", "2")
-        Assert.Equal(2, Cells(s.Click("_PageSizeButton"), "SchoolName").Count)
-        Assert.True(Cells(s.Click("_NextPage"), "SchoolName").Count > 2)
+        Assert.Equal(2, SiteSession.Cells(s.Click("_PageSizeButton"), "SchoolName").Count)
+        Assert.True(SiteSession.Cells(s.Click("_NextPage"), "SchoolName").Count > 2)
 
-        Assert.Equal({"City College"}, Cells(Search(s, EducationList, "City College"), "SchoolName"))
+        Assert.Equal({"City College"}, SiteSession.Cells(Search(s, EducationList, "City College"), "SchoolName"))
         html = s.Click("ViewRowButton")
         Assert.Contains("Jones, Mary", html)
         Assert.Contains("Marketing", html)
@@ -111,8 +101,8 @@ Public Class ApplicationsEducationEmploymentTests
             s.SetField("Major", "History")
             s.Click("SaveButton")
         Next
-        Assert.Contains(first, Cells(ShowFound(s, ApplicationsList, "Smith"), "SchoolName"))
-        Assert.Contains(second, Cells(ShowFound(s, ApplicationsList, "Brown"), "SchoolName"))
+        Assert.Contains(first, SiteSession.Cells(ShowFound(s, ApplicationsList, "Smith"), "SchoolName"))
+        Assert.Contains(second, SiteSession.Cells(ShowFound(s, ApplicationsList, "Brown"), "SchoolName"))
 
         ShowFound(s, EducationList, second)
         s.Click("EditButton")
@@ -121,22 +111,22 @@ Public Class ApplicationsEducationEmploymentTests
         Assert.Contains("Geography", ShowFound(s, EducationList, second))
 
         s.Click("DeleteButton")
-        Assert.Empty(Cells(Search(s, EducationList, second), "SchoolName"))
-        Assert.Equal({first}, Cells(Search(s, EducationList, first), "SchoolName"))
+        Assert.Empty(SiteSession.Cells(Search(s, EducationList, second), "SchoolName"))
+        Assert.Equal({first}, SiteSession.Cells(Search(s, EducationList, first), "SchoolName"))
     End Sub
 
     <Fact>
     Public Sub EmploymentHistory_ListSearchPageAndShow()
         Dim s = SiteSession.SignedIn()
         Dim html = s.Open(EmploymentList)
-        Assert.Contains("Acme Software", Cells(html, "EmployerName"))
-        Assert.Contains("Contoso Ltd", Cells(html, "EmployerName"))
+        Assert.Contains("Acme Software", SiteSession.Cells(html, "EmployerName"))
+        Assert.Contains("Contoso Ltd", SiteSession.Cells(html, "EmployerName"))
 
         s.SetField("_PageSize", "2")
-        Assert.Equal(2, Cells(s.Click("_PageSizeButton"), "EmployerName").Count)
-        Assert.True(Cells(s.Click("_NextPage"), "EmployerName").Count > 2)
+        Assert.Equal(2, SiteSession.Cells(s.Click("_PageSizeButton"), "EmployerName").Count)
+        Assert.True(SiteSession.Cells(s.Click("_NextPage"), "EmployerName").Count > 2)
 
-        Assert.Equal({"Northwind Traders"}, Cells(Search(s, EmploymentList, "Northwind"), "EmployerName"))
+        Assert.Equal({"Northwind Traders"}, SiteSession.Cells(Search(s, EmploymentList, "Northwind"), "EmployerName"))
         html = s.Click("ViewRowButton")
         Assert.Contains("Jones, Mary", html)
         Assert.Contains("Sales Associate", html)
@@ -155,8 +145,8 @@ Public Class ApplicationsEducationEmploymentTests
             s.SetField("JobTitle", "Clerk")
             s.Click("SaveButton")
         Next
-        Assert.Contains(first, Cells(ShowFound(s, ApplicationsList, "Smith"), "EmployerName"))
-        Assert.Contains(second, Cells(ShowFound(s, ApplicationsList, "Jones"), "EmployerName"))
+        Assert.Contains(first, SiteSession.Cells(ShowFound(s, ApplicationsList, "Smith"), "EmployerName"))
+        Assert.Contains(second, SiteSession.Cells(ShowFound(s, ApplicationsList, "Jones"), "EmployerName"))
 
         ShowFound(s, EmploymentList, second)
         s.Click("EditButton")
@@ -165,8 +155,8 @@ Public Class ApplicationsEducationEmploymentTests
         Assert.Contains("Manager", ShowFound(s, EmploymentList, second))
 
         s.Click("DeleteButton")
-        Assert.Empty(Cells(Search(s, EmploymentList, second), "EmployerName"))
-        Assert.Equal({first}, Cells(Search(s, EmploymentList, first), "EmployerName"))
+        Assert.Empty(SiteSession.Cells(Search(s, EmploymentList, second), "EmployerName"))
+        Assert.Equal({first}, SiteSession.Cells(Search(s, EmploymentList, first), "EmployerName"))
     End Sub
 
 End Class

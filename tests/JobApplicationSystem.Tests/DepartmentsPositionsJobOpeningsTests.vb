@@ -4,15 +4,6 @@ Imports Xunit
 ' The mobile pages of Departments, Positions and JobOpenings, driven through the running site.
 Public Class DepartmentsPositionsJobOpeningsTests
 
-    ' Text of the row labels (spans) with the given ID, in page order.
-    Private Shared Function Cells(html As String, id As String) As List(Of String)
-        Dim result As New List(Of String)
-        For Each m As Match In Regex.Matches(html, "<span id=""[^""]*_" & id & "(?:_\d+)?""[^>]*>(.*?)</span>", RegexOptions.Singleline)
-            result.Add(System.Net.WebUtility.HtmlDecode(Regex.Replace(m.Groups(1).Value, "<[^>]+>", "")).Trim())
-        Next
-        Return result
-    End Function
-
     ' Opens a list page and shows the row that holds text.
     Private Shared Function ShowRow(s As SiteSession, listPath As String, text As String) As String
         Dim m = Regex.Match(s.Open(listPath), "<tr>(?:(?!</tr>).)*?" & Regex.Escape(text) & "(?:(?!</tr>).)*?name=""([^""]*ViewRowButton)""", RegexOptions.Singleline)
@@ -28,18 +19,18 @@ Public Class DepartmentsPositionsJobOpeningsTests
     Public Sub Departments_ListSearchPageAndShow()
         Dim s = SiteSession.SignedIn()
         Dim html = s.Open("Departments/Show-Departments-Table-Mobile.aspx")
-        Assert.Contains("Engineering", Cells(html, "Name"))
-        Assert.Contains("Sales", Cells(html, "Name"))
+        Assert.Contains("Engineering", SiteSession.Cells(html, "Name"))
+        Assert.Contains("Sales", SiteSession.Cells(html, "Name"))
 
         s.SetField("_PageSize", "2")
-        Assert.Equal(2, Cells(s.Click("_PageSizeButton"), "Name").Count)
-        Assert.True(Cells(s.Click("_NextPage"), "Name").Count > 2)
+        Assert.Equal(2, SiteSession.Cells(s.Click("_PageSizeButton"), "Name").Count)
+        Assert.True(SiteSession.Cells(s.Click("_NextPage"), "Name").Count > 2)
 
         s.SetField("SearchText", "Fin")
-        Assert.Equal({"Finance"}, Cells(s.Click("SearchButton"), "Name"))
+        Assert.Equal({"Finance"}, SiteSession.Cells(s.Click("SearchButton"), "Name"))
         html = s.Click("ViewRowButton")
         Assert.Contains("Finance", html)
-        Assert.Contains("Accountant", Cells(html, "JobPosition"))
+        Assert.Contains("Accountant", SiteSession.Cells(html, "JobPosition"))
     End Sub
 
     <Fact>
@@ -52,7 +43,7 @@ Public Class DepartmentsPositionsJobOpeningsTests
             s.SetField("Name", name)
             s.Click("SaveButton")
         Next
-        Dim names = Cells(s.Open("Departments/Show-Departments-Table-Mobile.aspx"), "Name")
+        Dim names = SiteSession.Cells(s.Open("Departments/Show-Departments-Table-Mobile.aspx"), "Name")
         Assert.Contains(first, names)
         Assert.Contains(second, names)
 
@@ -63,25 +54,25 @@ Public Class DepartmentsPositionsJobOpeningsTests
         Assert.Contains(first & " Affairs", ShowRow(s, "Departments/Show-Departments-Table-Mobile.aspx", first))
 
         s.Click("DeleteButton")
-        Assert.DoesNotContain(first & " Affairs", Cells(s.Open("Departments/Show-Departments-Table-Mobile.aspx"), "Name"))
+        Assert.DoesNotContain(first & " Affairs", SiteSession.Cells(s.Open("Departments/Show-Departments-Table-Mobile.aspx"), "Name"))
     End Sub
 
     <Fact>
     Public Sub Positions_ListSearchPageAndShow()
         Dim s = SiteSession.SignedIn()
         Dim html = s.Open("Positions/Show-Positions-Table-Mobile.aspx")
-        Assert.Contains("Software Developer", Cells(html, "Title"))
-        Assert.Contains("Account Manager", Cells(html, "Title"))
+        Assert.Contains("Software Developer", SiteSession.Cells(html, "Title"))
+        Assert.Contains("Account Manager", SiteSession.Cells(html, "Title"))
 
         s.SetField("_PageSize", "2")
-        Assert.Equal(2, Cells(s.Click("_PageSizeButton"), "Title").Count)
-        Assert.True(Cells(s.Click("_NextPage"), "Title").Count > 2)
+        Assert.Equal(2, SiteSession.Cells(s.Click("_PageSizeButton"), "Title").Count)
+        Assert.True(SiteSession.Cells(s.Click("_NextPage"), "Title").Count > 2)
 
         s.SetField("SearchText", "Accountant")
-        Assert.Equal({"Accountant"}, Cells(s.Click("SearchButton"), "Title"))
+        Assert.Equal({"Accountant"}, SiteSession.Cells(s.Click("SearchButton"), "Title"))
         html = s.Click("ViewRowButton")
         Assert.Contains("Accountant", html)
-        Assert.Contains("Finance", Cells(html, "DepartmentID"))
+        Assert.Contains("Finance", SiteSession.Cells(html, "DepartmentID"))
     End Sub
 
     <Fact>
@@ -94,7 +85,7 @@ Public Class DepartmentsPositionsJobOpeningsTests
             s.SetField("Title", title)
             s.Click("SaveButton")
         Next
-        Dim titles = Cells(s.Open("Positions/Show-Positions-Table-Mobile.aspx"), "Title")
+        Dim titles = SiteSession.Cells(s.Open("Positions/Show-Positions-Table-Mobile.aspx"), "Title")
         Assert.Contains(first, titles)
         Assert.Contains(second, titles)
 
@@ -105,26 +96,26 @@ Public Class DepartmentsPositionsJobOpeningsTests
         Assert.Contains(first & " Lead", ShowRow(s, "Positions/Show-Positions-Table-Mobile.aspx", first))
 
         s.Click("DeleteButton")
-        Assert.DoesNotContain(first & " Lead", Cells(s.Open("Positions/Show-Positions-Table-Mobile.aspx"), "Title"))
+        Assert.DoesNotContain(first & " Lead", SiteSession.Cells(s.Open("Positions/Show-Positions-Table-Mobile.aspx"), "Title"))
     End Sub
 
     <Fact>
     Public Sub JobOpenings_ListSearchPageAndShow()
         Dim s = SiteSession.SignedIn()
         Dim html = s.Open("JobOpenings/Show-JobOpenings-Table-Mobile.aspx")
-        Assert.Contains("Software Developer", Cells(html, "JobPosition"))
-        Assert.Contains("Account Manager", Cells(html, "JobPosition"))
+        Assert.Contains("Software Developer", SiteSession.Cells(html, "JobPosition"))
+        Assert.Contains("Account Manager", SiteSession.Cells(html, "JobPosition"))
 
         s.SetField("_PageSize", "2")
-        Assert.Equal(2, Cells(s.Click("_PageSizeButton"), "JobPosition").Count)
-        Assert.True(Cells(s.Click("_NextPage"), "JobPosition").Count > 2)
+        Assert.Equal(2, SiteSession.Cells(s.Click("_PageSizeButton"), "JobPosition").Count)
+        Assert.True(SiteSession.Cells(s.Click("_NextPage"), "JobPosition").Count > 2)
 
         s.SetField("SearchText", "Accountant")
-        Assert.Equal({"Accountant"}, Cells(s.Click("SearchButton"), "JobPosition"))
+        Assert.Equal({"Accountant"}, SiteSession.Cells(s.Click("SearchButton"), "JobPosition"))
         html = s.Click("ViewRowButton")
         Assert.Contains("Keep the books", html)
         Assert.Contains("Finance", html)
-        Assert.Contains("Peter", Cells(html, "FirstName"))
+        Assert.Contains("Peter", SiteSession.Cells(html, "FirstName"))
     End Sub
 
     <Fact>

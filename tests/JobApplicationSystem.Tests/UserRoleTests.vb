@@ -4,15 +4,6 @@ Imports Xunit
 ' The mobile pages of User, Role and UserRole, driven through the running site.
 Public Class UserRoleTests
 
-    ' Text of the labels (spans) with the given ID, in page order, without the <wbr/> breaks the pages insert.
-    Private Shared Function Cells(html As String, id As String) As List(Of String)
-        Dim result As New List(Of String)
-        For Each m As Match In Regex.Matches(html, "<span id=""[^""]*_" & id & "(?:_\d+)?""[^>]*>(.*?)</span>", RegexOptions.Singleline)
-            result.Add(System.Net.WebUtility.HtmlDecode(Regex.Replace(m.Groups(1).Value, "<[^>]+>", "")).Trim())
-        Next
-        Return result
-    End Function
-
     ' The page's HTML without the <wbr/> breaks, so field values read whole.
     Private Shared Function Plain(html As String) As String
         Return html.Replace("<wbr/>", "")
@@ -70,19 +61,19 @@ Public Class UserRoleTests
     Public Sub User_ListSearchPageAndShow()
         Dim s = SiteSession.SignedIn()
         Dim html = s.Open("User/Show-User-Table-Mobile.aspx")
-        Assert.Contains("admin", Cells(html, "UserName0"))
-        Assert.Contains("rita", Cells(html, "UserName0"))
+        Assert.Contains("admin", SiteSession.Cells(html, "UserName0"))
+        Assert.Contains("rita", SiteSession.Cells(html, "UserName0"))
 
         s.SetField("_PageSize", "1")
-        Assert.Equal(1, Cells(s.Click("_PageSizeButton"), "UserName0").Count)
-        Assert.True(Cells(s.Click("_NextPage"), "UserName0").Count > 1)
+        Assert.Equal(1, SiteSession.Cells(s.Click("_PageSizeButton"), "UserName0").Count)
+        Assert.True(SiteSession.Cells(s.Click("_NextPage"), "UserName0").Count > 1)
 
         s.SetField("SearchText", "Rivera")
-        Assert.Equal({"rita"}, Cells(s.Click("SearchButton"), "UserName0"))
+        Assert.Equal({"rita"}, SiteSession.Cells(s.Click("SearchButton"), "UserName0"))
         html = Plain(s.Click("ViewRowButton"))
         Assert.Contains("/User/Show-User-Mobile.aspx", s.Url)
         Assert.Contains("rita@example.com", html)
-        Assert.Equal({"Recruiter"}, Cells(html, "RoleID"))
+        Assert.Equal({"Recruiter"}, SiteSession.Cells(html, "RoleID"))
     End Sub
 
     <Fact>
@@ -92,8 +83,8 @@ Public Class UserRoleTests
         AddUser(s, first, "pw1", "Anna")
         AddUser(s, second, "pw2", "Bert")
         Dim html = s.Open("User/Show-User-Table-Mobile.aspx")
-        Assert.Contains(first, Cells(html, "UserName0"))
-        Assert.Contains(second, Cells(html, "UserName0"))
+        Assert.Contains(first, SiteSession.Cells(html, "UserName0"))
+        Assert.Contains(second, SiteSession.Cells(html, "UserName0"))
 
         ShowUser(s, first)
         s.Click("EditButton")
@@ -103,7 +94,7 @@ Public Class UserRoleTests
 
         s.Click("DeleteButton")
         s.SetField("SearchText", first)
-        Assert.Empty(Cells(s.Click("SearchButton"), "UserName0"))
+        Assert.Empty(SiteSession.Cells(s.Click("SearchButton"), "UserName0"))
     End Sub
 
     <Fact>
@@ -122,7 +113,7 @@ Public Class UserRoleTests
 
         s.Open("User/Show-User-Table-Mobile.aspx")
         s.SetField("SearchText", name)
-        Assert.Empty(Cells(s.Click("SearchButton"), "UserName0"))
+        Assert.Empty(SiteSession.Cells(s.Click("SearchButton"), "UserName0"))
     End Sub
 
     <Fact>
@@ -138,26 +129,26 @@ Public Class UserRoleTests
         s.SetField("Password", "secret1")
         s.Click("OKButton")
         Assert.DoesNotContain("SignInMobile", s.Url)
-        Assert.Equal({name}, Cells(s.Html, "_UserStatusLbl"))
+        Assert.Equal({name}, SiteSession.Cells(s.Html, "_UserStatusLbl"))
     End Sub
 
     <Fact>
     Public Sub Role_ListSearchPageAndShow()
         Dim s = SiteSession.SignedIn()
         Dim html = s.Open("Role/Show-Role-Table-Mobile.aspx")
-        Assert.Contains("Administrator", Cells(html, "RoleName"))
-        Assert.Contains("Recruiter", Cells(html, "RoleName"))
+        Assert.Contains("Administrator", SiteSession.Cells(html, "RoleName"))
+        Assert.Contains("Recruiter", SiteSession.Cells(html, "RoleName"))
 
         s.SetField("_PageSize", "1")
-        Assert.Equal(1, Cells(s.Click("_PageSizeButton"), "RoleName").Count)
-        Assert.True(Cells(s.Click("_NextPage"), "RoleName").Count > 1)
+        Assert.Equal(1, SiteSession.Cells(s.Click("_PageSizeButton"), "RoleName").Count)
+        Assert.True(SiteSession.Cells(s.Click("_NextPage"), "RoleName").Count > 1)
 
         s.SetField("SearchText", "Admin")
-        Assert.Equal({"Administrator"}, Cells(s.Click("SearchButton"), "RoleName"))
+        Assert.Equal({"Administrator"}, SiteSession.Cells(s.Click("SearchButton"), "RoleName"))
         html = s.Click("ViewRowButton")
         Assert.Contains("/Role/Show-Role-Mobile.aspx", s.Url)
         Assert.Contains("Administrator", Plain(html))
-        Assert.Contains("Admin, Ada", Cells(html, "UserId0"))
+        Assert.Contains("Admin, Ada", SiteSession.Cells(html, "UserId0"))
     End Sub
 
     <Fact>
@@ -170,7 +161,7 @@ Public Class UserRoleTests
             s.SetField("RoleName", name)
             s.Click("SaveButton")
         Next
-        Dim names = Cells(s.Open("Role/Show-Role-Table-Mobile.aspx"), "RoleName")
+        Dim names = SiteSession.Cells(s.Open("Role/Show-Role-Table-Mobile.aspx"), "RoleName")
         Assert.Contains(first, names)
         Assert.Contains(second, names)
 
@@ -181,22 +172,22 @@ Public Class UserRoleTests
 
         s.Click("DeleteButton")
         s.SetField("SearchText", first)
-        Assert.Empty(Cells(s.Click("SearchButton"), "RoleName"))
+        Assert.Empty(SiteSession.Cells(s.Click("SearchButton"), "RoleName"))
     End Sub
 
     <Fact>
     Public Sub UserRole_ListFilterPageAndShow()
         Dim s = SiteSession.SignedIn()
         Dim html = s.Open("UserRole/Show-UserRole-Table-Mobile.aspx")
-        Assert.Contains("Admin, Ada", Cells(html, "UserId0"))
-        Assert.Contains("Rivera, Rita", Cells(html, "UserId0"))
+        Assert.Contains("Admin, Ada", SiteSession.Cells(html, "UserId0"))
+        Assert.Contains("Rivera, Rita", SiteSession.Cells(html, "UserId0"))
 
         s.SetField("_PageSize", "1")
-        Assert.Equal(1, Cells(s.Click("_PageSizeButton"), "UserId0").Count)
-        Assert.True(Cells(s.Click("_NextPage"), "UserId0").Count > 1)
+        Assert.Equal(1, SiteSession.Cells(s.Click("_PageSizeButton"), "UserId0").Count)
+        Assert.True(SiteSession.Cells(s.Click("_NextPage"), "UserId0").Count > 1)
 
         s.SetField("UserIDFilter", OptionValue(s.Html, "UserIDFilter", "Rivera, Rita"))
-        Assert.Equal({"Rivera, Rita"}, Cells(s.Click("FilterButton"), "UserId0"))
+        Assert.Equal({"Rivera, Rita"}, SiteSession.Cells(s.Click("FilterButton"), "UserId0"))
         html = s.Click("ViewRowButton")
         Assert.Contains("/UserRole/Show-UserRole-Mobile.aspx", s.Url)
         Assert.Contains(">Rivera, Rita</a>", html)
@@ -215,8 +206,8 @@ Public Class UserRoleTests
         AddUserRole(s, first & ", Dora", "Recruiter")
         AddUserRole(s, second & ", Eli", "Administrator")
         Dim html = s.Open("UserRole/Show-UserRole-Table-Mobile.aspx")
-        Assert.Contains(first & ", Dora", Cells(html, "UserId0"))
-        Assert.Contains(second & ", Eli", Cells(html, "UserId0"))
+        Assert.Contains(first & ", Dora", SiteSession.Cells(html, "UserId0"))
+        Assert.Contains(second & ", Eli", SiteSession.Cells(html, "UserId0"))
 
         s.SetField("UserIDFilter", OptionValue(html, "UserIDFilter", first & ", Dora"))
         s.Click("FilterButton")
@@ -226,12 +217,12 @@ Public Class UserRoleTests
         s.Click("SaveButton")
         Assert.Contains("/UserRole/Show-UserRole-Mobile.aspx", s.Url)
         s.Click("RoleID")
-        Assert.Contains(first & ", Dora", Cells(s.Html, "UserId0"))
+        Assert.Contains(first & ", Dora", SiteSession.Cells(s.Html, "UserId0"))
 
         ShowUser(s, first)
         s.Click("ViewRowButton")
         s.Click("DeleteButton")
-        Assert.Empty(Cells(ShowUser(s, first), "RoleID"))
+        Assert.Empty(SiteSession.Cells(ShowUser(s, first), "RoleID"))
     End Sub
 
 End Class
