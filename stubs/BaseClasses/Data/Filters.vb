@@ -131,8 +131,8 @@ Namespace BaseClasses.Data
         ''' </summary>
         Private Shared Function TextMatchSql(ByVal ref As String, ByVal col As BaseColumn, ByVal pattern As String) As String
             Dim fk As ForeignKey = Nothing
-            If col.TableDefinition IsNot Nothing Then fk = col.TableDefinition.GetExpandableNonCompositeForeignKey(col)
-            If fk Is Nothing OrElse fk.PrimaryKeyDisplayColumns.Trim().StartsWith("=") OrElse fk.PrimaryKeyTableDefinition Is Nothing Then
+            If col.TableDefinition IsNot Nothing Then fk = col.TableDefinition.GetPlainDisplayForeignKey(col)
+            If fk Is Nothing Then
                 Return ref & " LIKE " & pattern
             End If
             Return "(" & ref & " LIKE " & pattern & " OR " & ref & " IN (SELECT [" & fk.PrimaryKeyColumnName & "] FROM [" & _

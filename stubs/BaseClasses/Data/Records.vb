@@ -117,12 +117,13 @@ Namespace BaseClasses.Data
         ''' <summary>For a foreign key shown as a plain column of its parent table (not a "=" formula), that column of the parent record.</summary>
         Private Shared Function ForeignDisplayText(ByVal col As BaseColumn, ByVal value As Object) As String
             If col Is Nothing OrElse value Is Nothing OrElse col.TableDefinition Is Nothing Then Return Nothing
-            Dim fk As ForeignKey = col.TableDefinition.GetExpandableNonCompositeForeignKey(col)
-            If fk Is Nothing OrElse fk.PrimaryKeyDisplayColumns.Trim().StartsWith("=") Then Return Nothing
+            Dim fk As ForeignKey = col.TableDefinition.GetPlainDisplayForeignKey(col)
+            If fk Is Nothing Then Return Nothing
+            Dim display As String = fk.PrimaryKeyDisplayColumns.Trim()
             Dim parent As PrimaryKeyTable = TryCast(BaseTable.CreateInstance(fk.TableClassName), PrimaryKeyTable)
             If parent Is Nothing Then Return Nothing
             For Each parentCol As BaseColumn In parent.TableDefinition.Columns
-                If parentCol.Name = fk.PrimaryKeyDisplayColumns.Trim() OrElse parentCol.CodeName = fk.PrimaryKeyDisplayColumns.Trim() Then
+                If parentCol.Name = display OrElse parentCol.CodeName = display Then
                     Try
                         Return parent.GetRecordData(Convert.ToString(value, Globalization.CultureInfo.InvariantCulture), False).Format(parentCol)
                     Catch ex As Exception

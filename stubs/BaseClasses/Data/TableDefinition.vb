@@ -55,6 +55,13 @@ Namespace BaseClasses.Data
             Return col.ForeignKey
         End Function
 
+        ''' <summary>The column's foreign key when it is shown as a plain column of its parent table (not a "=" formula).</summary>
+        Friend Function GetPlainDisplayForeignKey(ByVal col As BaseColumn) As ForeignKey
+            Dim fk As ForeignKey = GetExpandableNonCompositeForeignKey(col)
+            If fk Is Nothing OrElse fk.PrimaryKeyDisplayColumns.Trim().StartsWith("=") OrElse fk.PrimaryKeyTableDefinition Is Nothing Then Return Nothing
+            Return fk
+        End Function
+
         Friend Sub Register()
             If Not String.IsNullOrEmpty(TableClassName) Then
                 SyncLock _byClassName
