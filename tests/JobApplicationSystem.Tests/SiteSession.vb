@@ -45,13 +45,14 @@ Public Class SiteSession
     End Function
 
     ''' <summary>
-    ''' Text of the labels (spans) whose ID ends with "_" & id (and a row number), in page order, without
-    ''' the word breaks (<wbr/>) the pages put into long words.
+    ''' Text of the labels (spans) whose ID ends with "_" & id (and a row number), or of the cells of class id
+    ''' (the desktop pages' literals), in page order, without the word breaks (<wbr/>) the pages put into
+    ''' long words.
     ''' </summary>
     Public Shared Function Cells(html As String, id As String) As List(Of String)
         Dim result As New List(Of String)
-        For Each m As Match In Regex.Matches(html, "<span id=""[^""]*_" & id & "(?:_\d+)?""[^>]*>(.*?)</span>", RegexOptions.Singleline)
-            result.Add(WebUtility.HtmlDecode(Regex.Replace(m.Groups(1).Value, "<[^>]+>", "")).Trim())
+        For Each m As Match In Regex.Matches(html, "<span id=""[^""]*_" & id & "(?:_\d+)?""[^>]*>(.*?)</span>|<td class=""" & id & """>(.*?)</td>", RegexOptions.Singleline)
+            result.Add(WebUtility.HtmlDecode(Regex.Replace(m.Groups(1).Value & m.Groups(2).Value, "<[^>]+>", "")).Trim())
         Next
         Return result
     End Function

@@ -47,3 +47,41 @@ function closePopupPage() {
 function DateFormat(field, value, e, pattern) {
     return true;
 }
+
+// Many-to-many check boxes of the desktop tables: each tick or untick is kept in the add or remove
+// list (a JSON list of items in the table's hidden fields) until the table is saved; undoing a
+// change takes the value back out of the other list.
+function AddRemoveValuesForMTM(checkId, addId, removeId, value) {
+    var add = document.getElementById(addId), remove = document.getElementById(removeId);
+    var to = document.getElementById(checkId).checked ? add : remove, from = to === add ? remove : add;
+    var read = function (field) { return field.value ? JSON.parse(field.value).Items : []; };
+    var write = function (field, items) { field.value = items.length ? JSON.stringify({ Items: items }) : ""; };
+    var others = read(from).filter(function (item) { return item.Value !== value; });
+    if (others.length < read(from).length) {
+        write(from, others);
+    } else {
+        write(to, read(to).concat([{ Text: value, Value: value, Selected: true }]));
+    }
+}
+
+// Images of the desktop tables: the hover preview is not shown, the image stands in the row itself.
+var gPersist = false;
+function SaveMousePosition(e) { }
+function delayRolloverPopup(code, delay) { }
+function detailRolloverPopupClose() { }
+
+// Opens url in a pop-up window for the element (a field, or a table's postback tracker); with
+// postBack, the page posts back as "ChildWindowPostBack" once the pop-up is closed, so that its
+// tables show what the pop-up saved.
+function initializePopupPage2(element, url, postBack, e) {
+    var popup = window.open(url, "_blank", "width=700,height=500,resizable=yes,scrollbars=yes");
+    if (postBack && popup) {
+        var timer = setInterval(function () {
+            if (popup.closed) {
+                clearInterval(timer);
+                __doPostBack("ChildWindowPostBack", "");
+            }
+        }, 500);
+    }
+    return false;
+}

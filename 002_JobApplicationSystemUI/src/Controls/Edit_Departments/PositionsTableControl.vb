@@ -22,7 +22,7 @@ Namespace Controls.Edit_Departments
 ''' <summary>
 ''' The PositionsTableControl control displays a list of records from the table.
 ''' </summary>
-Partial Class PositionsTableControl
+Partial Public Class PositionsTableControl
 	Inherits BasePositionsTableControl
 		
   ' The BaseTableControl implements the LoadData, and other

@@ -18,6 +18,22 @@ Namespace BaseClasses.Web.UI.WebControls
             _fieldMaxLength = maxLength
         End Sub
 
+        ''' <summary>
+        ''' A value picked in the selector page is added to the list on the client: the posted values that
+        ''' are not items yet become items, so that they can be selected.
+        ''' </summary>
+        Protected Overrides Function LoadPostData(ByVal postDataKey As String, ByVal postCollection As System.Collections.Specialized.NameValueCollection) As Boolean
+            Dim posted() As String = postCollection.GetValues(postDataKey)
+            If posted IsNot Nothing Then
+                For Each value As String In posted
+                    If Me.Items.FindByValue(value) Is Nothing Then
+                        Me.Items.Add(New ListItem(value, value))
+                    End If
+                Next
+            End If
+            Return MyBase.LoadPostData(postDataKey, postCollection)
+        End Function
+
         Protected Overrides Sub OnPreRender(ByVal e As System.EventArgs)
             If _fieldMaxLength > 0 Then
                 For Each item As ListItem In Me.Items

@@ -1,0 +1,2 @@
+<%@ Control AutoEventWireup="false" Inherits="JobApplicationSystem.UI.ThemeButton" %>
+<asp:LinkButton ID="_Button" runat="server" CssClass="button" />

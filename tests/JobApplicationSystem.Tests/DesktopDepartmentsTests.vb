@@ -1,0 +1,94 @@
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+' The desktop pages of Departments (on the desktop master page and page class), driven through the running site.
+Public Class DesktopDepartmentsTests
+
+    Private Const List As String = "Departments/Group-By-Departments-Table.aspx"
+
+    ' The name of the row button (EditRowButton, DeleteRowButton, ExpandRowButton) of the department named name.
+    Private Shared Function RowButton(html As String, button As String, name As String) As String
+        Dim m = Regex.Match(html, "name=""([^""]*\$" & button & ")""(?:(?!</tr>).)*?<td class=""Name"">" & Regex.Escape(name) & "</td>", RegexOptions.Singleline)
+        Assert.True(m.Success, name & " has no " & button)
+        Return m.Groups(1).Value
+    End Function
+
+    <Fact>
+    Public Sub GroupBy_ListsSearchesFiltersSortsPagesAndExpands()
+        Dim s = SiteSession.SignedIn()
+        Dim html = s.Open(List)
+        Assert.Equal({"Engineering", "Sales", "Finance"}, SiteSession.Cells(html, "Name").GetRange(0, 3))
+        ' The first department opens with its positions; the others open with the expand button.
+        Assert.Contains("Software Developer", SiteSession.Cells(html, "Title1"))
+        Assert.Contains("Account Manager", SiteSession.Cells(s.Click(RowButton(html, "ExpandRowButton", "Sales")), "Title1"))
+
+        s.SetField("SearchText", "Fin")
+        Assert.Equal({"Finance"}, SiteSession.Cells(s.Click("SearchButton"), "Name"))
+        s.SetField("SearchText", "")
+        s.SetField("NameFilter", "Sales")
+        Assert.Equal({"Sales"}, SiteSession.Cells(s.Click("FilterButton"), "Name"))
+        s.SetField("NameFilter", "--ANY--")
+        s.SetField("OrderSort", "Name Desc")
+        html = s.Click("OrderSort")
+        Assert.Equal({"Sales", "Finance", "Engineering"}, SiteSession.Cells(html, "Name").FindAll(Function(n) n = "Sales" OrElse n = "Finance" OrElse n = "Engineering"))
+
+        s.SetField("Pagination$_PageSize", "2")
+        Assert.Equal(2, SiteSession.Cells(s.Click("Pagination$_PageSizeButton"), "Name").Count)
+        Assert.DoesNotContain("Sales", SiteSession.Cells(s.Click("Pagination$_NextPage"), "Name"))
+    End Sub
+
+    <Fact>
+    Public Sub GroupBy_ExcelHoldsTheListedRows()
+        Dim s = SiteSession.SignedIn()
+        s.Open(List)
+        s.SetField("SearchText", "Fin")
+        s.Click("SearchButton")
+        Dim file = s.Click("ExcelButton")
+        Assert.Contains("Finance", file)
+        Assert.DoesNotContain("Engineering", file)
+    End Sub
+
+    <Fact>
+    Public Sub Departments_NewEditShowAndDelete()
+        Dim s = SiteSession.SignedIn()
+        Dim name = "Legal " & Guid.NewGuid().ToString("N").Substring(0, 6)
+        ' New opens the Add page in a pop-up through a startup script.
+        s.Open(List)
+        Dim script = Regex.Match(s.Click("NewButton"), "initializePopupPage2\([^,]*, '([^']*)'")
+        Assert.True(script.Success, "New opened no Add page")
+        Assert.Contains("Add-Departments.aspx", s.Open(Regex.Unescape(script.Groups(1).Value).Replace("../", "/")))
+        s.SetField("Name", name)
+        s.Click("SaveButton")
+        Dim html = s.Open(List)
+        Assert.Contains(name, SiteSession.Cells(html, "Name"))
+
+        s.Click(RowButton(html, "EditRowButton", name))
+        Assert.Contains("Edit-Departments.aspx", s.Url)
+        Dim showUrl = s.Url.Replace("Edit-Departments", "Show-Departments")
+        s.SetField("Name", name & " Affairs")
+        s.Click("SaveButton")
+        Assert.Equal({name & " Affairs"}, SiteSession.Cells(s.Open(showUrl), "Name"))
+
+        html = s.Open(List)
+        html = s.Click(RowButton(html, "DeleteRowButton", name & " Affairs"))
+        Assert.DoesNotContain(name & " Affairs", SiteSession.Cells(html, "Name"))
+    End Sub
+
+    <Fact>
+    Public Sub Show_WithoutItsRecordParameterSaysSo()
+        Dim s = SiteSession.SignedIn()
+        Assert.Contains("The URL parameter Departments is missing.", s.Open("Departments/Show-Departments.aspx"))
+    End Sub
+
+    <Fact>
+    Public Sub DesktopPage_SignedOutGoesToSignInAndBack()
+        Dim s As New SiteSession()
+        s.Open(List)
+        Assert.Contains("SignInMobile.aspx", s.Url)
+        s.SetField("UserName", "admin")
+        s.SetField("Password", "admin")
+        s.Click("OKButton")
+        Assert.Contains("Group-By-Departments-Table.aspx", s.Url)
+    End Sub
+
+End Class
