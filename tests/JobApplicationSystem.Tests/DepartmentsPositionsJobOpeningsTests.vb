@@ -1,4 +1,5 @@
 Imports System.Text.RegularExpressions
+Imports Mono.Data.Sqlite
 Imports Xunit
 
 ' The mobile pages of Departments, Positions and JobOpenings, driven through the running site.
@@ -55,6 +56,29 @@ Public Class DepartmentsPositionsJobOpeningsTests
 
         s.Click("DeleteButton")
         Assert.DoesNotContain(first & " Affairs", SiteSession.Cells(s.Open("Departments/Show-Departments-Table-Mobile.aspx"), "Name"))
+    End Sub
+
+    <Fact>
+    Public Sub Departments_ShowPhoto()
+        Dim s = SiteSession.SignedIn()
+        Dim name = Unique("Design")
+        Dim png = Convert.FromBase64String("iVBORw0KGgoAAAANSUhEUgAAAAQAAAAECAIAAAAmkwkpAAAAEElEQVR4nGP4z8AARwzEcQCukw/x0F8jngAAAABJRU5ErkJggg==")
+        ' The mobile pages offer no upload: the photo goes into the site's database directly.
+        Using conn As New SqliteConnection("Data Source=" & SiteSession.DatabaseFile & ";Version=3"), cmd = conn.CreateCommand()
+            conn.Open()
+            cmd.CommandText = "INSERT INTO Departments (Name, Photo) VALUES (@name, @photo)"
+            cmd.Parameters.AddWithValue("@name", name)
+            cmd.Parameters.AddWithValue("@photo", png)
+            cmd.ExecuteNonQuery()
+        End Using
+        s.Open("Departments/Show-Departments-Table-Mobile.aspx")
+        s.SetField("SearchText", name)
+        s.Click("SearchButton")
+        Dim src = Regex.Match(s.Click("ViewRowButton"), "<img id=""[^""]*_Photo"" src=""([^""]*)""").Groups(1).Value
+        Assert.Contains("Shared/ExportFieldValue.aspx?Table=", src)
+        s.Open(src)
+        Assert.Equal("image/png", s.ContentType)
+        Assert.Equal(png, s.Bytes)
     End Sub
 
     <Fact>

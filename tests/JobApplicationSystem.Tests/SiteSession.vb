@@ -62,6 +62,18 @@ Public Class SiteSession
         End Get
     End Property
 
+    ''' <summary>The body and Content-Type of the last response as sent (an image, a file).</summary>
+    Public ReadOnly Property Bytes As Byte()
+    Public ReadOnly Property ContentType As String
+
+    ''' <summary>The site's database file (in the data folder of its own); starts the site on first use.</summary>
+    Public Shared ReadOnly Property DatabaseFile As String
+        Get
+            Dim started As String = BaseUrl
+            Return Path.Combine(_data, "JobApplication.db")
+        End Get
+    End Property
+
     Public ReadOnly Property Url As String
         Get
             Return If(_url Is Nothing, "", _url.ToString())
@@ -192,9 +204,12 @@ Public Class SiteSession
                     postBody = Nothing
                     Continue For
                 End If
-                Using reader As New StreamReader(response.GetResponseStream(), Encoding.UTF8)
-                    _html = reader.ReadToEnd()
+                Using body As New MemoryStream()
+                    response.GetResponseStream().CopyTo(body)
+                    _Bytes = body.ToArray()
                 End Using
+                _ContentType = response.ContentType
+                _html = New StreamReader(New MemoryStream(_Bytes), Encoding.UTF8).ReadToEnd()
                 _url = address
                 _form = Nothing
                 If status >= 400 Then
