@@ -75,6 +75,9 @@ Public Class DepartmentsPositionsJobOpeningsTests
         s.SetField("SearchText", name)
         s.Click("SearchButton")
         Dim src = Regex.Match(s.Click("ViewRowButton"), "<img id=""[^""]*_Photo"" src=""([^""]*)""").Groups(1).Value
+        ' The desktop Show page takes the same record parameter and shows the same image.
+        Dim desktopSrc = Regex.Match(s.Open(s.Url.Replace("Show-Departments-Mobile", "Show-Departments")), "<img id=""[^""]*_Photo""[^>]* src=""([^""]*)""").Groups(1).Value
+        Assert.Equal(src, desktopSrc)
         Assert.Contains("Shared/ExportFieldValue.aspx?Table=", src)
         s.Open(src)
         Assert.Equal("image/png", s.ContentType)
