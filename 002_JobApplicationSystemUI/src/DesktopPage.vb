@@ -103,7 +103,7 @@ Public Class DesktopPage
 
     Public Sub EditButton_Click(ByVal sender As Object, ByVal args As EventArgs)
         Me.ShouldSaveControlsToSession = True
-        Me.Response.Redirect(SiblingPage("Edit") & "?" & Me.ClientQueryString)
+        Me.Response.Redirect(SiblingPage("Edit") & Me.Request.Url.Query)
     End Sub
 
     ''' <summary>

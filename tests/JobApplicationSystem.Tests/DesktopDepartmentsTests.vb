@@ -68,6 +68,8 @@ Public Class DesktopDepartmentsTests
         s.SetField("Name", name & " Affairs")
         s.Click("SaveButton")
         Assert.Equal({name & " Affairs"}, SiteSession.Cells(s.Open(showUrl), "Name"))
+        s.Click("EditButton")
+        Assert.Equal(showUrl.Replace("Show-Departments", "Edit-Departments"), s.Url)
 
         html = s.Open(List)
         html = s.Click(RowButton(html, "DeleteRowButton", name & " Affairs"))
