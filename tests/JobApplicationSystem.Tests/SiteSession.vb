@@ -45,13 +45,14 @@ Public Class SiteSession
     End Function
 
     ''' <summary>
-    ''' Text of the labels (spans) whose ID ends with "_" & id (and a row number), in page order, without
-    ''' the word breaks (<wbr/>) the pages put into long words.
+    ''' Text of the labels (spans) whose ID ends with "_" & id (and a row number), or of the cells of class id
+    ''' (the desktop pages' literals), in page order, without the word breaks (<wbr/>) the pages put into
+    ''' long words.
     ''' </summary>
     Public Shared Function Cells(html As String, id As String) As List(Of String)
         Dim result As New List(Of String)
-        For Each m As Match In Regex.Matches(html, "<span id=""[^""]*_" & id & "(?:_\d+)?""[^>]*>(.*?)</span>", RegexOptions.Singleline)
-            result.Add(WebUtility.HtmlDecode(Regex.Replace(m.Groups(1).Value, "<[^>]+>", "")).Trim())
+        For Each m As Match In Regex.Matches(html, "<span id=""[^""]*_" & id & "(?:_\d+)?""[^>]*>(.*?)</span>|<td class=""" & id & """>(.*?)</td>", RegexOptions.Singleline)
+            result.Add(WebUtility.HtmlDecode(Regex.Replace(m.Groups(1).Value & m.Groups(2).Value, "<[^>]+>", "")).Trim())
         Next
         Return result
     End Function
@@ -59,6 +60,18 @@ Public Class SiteSession
     Public ReadOnly Property Html As String
         Get
             Return _html
+        End Get
+    End Property
+
+    ''' <summary>The body and Content-Type of the last response as sent (an image, a file).</summary>
+    Public ReadOnly Property Bytes As Byte()
+    Public ReadOnly Property ContentType As String
+
+    ''' <summary>The site's database file (in the data folder of its own); starts the site on first use.</summary>
+    Public Shared ReadOnly Property DatabaseFile As String
+        Get
+            Dim started As String = BaseUrl
+            Return Path.Combine(_data, "JobApplication.db")
         End Get
     End Property
 
@@ -192,9 +205,12 @@ Public Class SiteSession
                     postBody = Nothing
                     Continue For
                 End If
-                Using reader As New StreamReader(response.GetResponseStream(), Encoding.UTF8)
-                    _html = reader.ReadToEnd()
+                Using body As New MemoryStream()
+                    response.GetResponseStream().CopyTo(body)
+                    _Bytes = body.ToArray()
                 End Using
+                _ContentType = response.ContentType
+                _html = New StreamReader(New MemoryStream(_Bytes), Encoding.UTF8).ReadToEnd()
                 _url = address
                 _form = Nothing
                 If status >= 400 Then
