@@ -111,6 +111,14 @@ Namespace Data
             End If
             Dim name As String = text.Substring(start, pos - start)
             SkipSpaces(text, pos)
+            Dim number As Integer
+            If Integer.TryParse(name, number) Then
+                Return number
+            ElseIf String.Equals(name, "null", StringComparison.OrdinalIgnoreCase) Then
+                Return Nothing
+            ElseIf pos < text.Length AndAlso text(pos) = "("c AndAlso Not String.Equals(name, "URL", StringComparison.OrdinalIgnoreCase) Then
+                Return Me.CallFunction(name, text, pos)
+            End If
             If pos < text.Length AndAlso text(pos) = "("c AndAlso String.Equals(name, "URL", StringComparison.OrdinalIgnoreCase) Then
                 pos += 1
                 SkipSpaces(text, pos)
@@ -140,6 +148,46 @@ Namespace Data
                 Return Me.Variables(name)
             End If
             Throw New FormatException("Unknown name '" & name & "' in formula.")
+        End Function
+
+        ''' <summary>
+        ''' A term name(argument, ...): the shared function of that name of BaseFormulaUtils (e.g.
+        ''' GoogleMap(Address + "," + City, 300, 150, null, null)); each argument is terms joined by "+",
+        ''' as a formula is, where a term may also be a whole number or null.
+        ''' </summary>
+        Private Function CallFunction(ByVal name As String, ByVal text As String, ByRef pos As Integer) As Object
+            pos += 1
+            Dim args As New List(Of Object)
+            SkipSpaces(text, pos)
+            While pos < text.Length AndAlso text(pos) <> ")"c
+                Dim parts As New List(Of Object) From {Me.ReadTerm(text, pos)}
+                SkipSpaces(text, pos)
+                While pos < text.Length AndAlso text(pos) = "+"c
+                    pos += 1
+                    parts.Add(Me.ReadTerm(text, pos))
+                    SkipSpaces(text, pos)
+                End While
+                args.Add(If(parts.Count = 1, parts(0), String.Concat(parts.ToArray())))
+                If pos < text.Length AndAlso text(pos) = ","c Then
+                    pos += 1
+                    SkipSpaces(text, pos)
+                End If
+            End While
+            If pos >= text.Length Then
+                Throw New FormatException("')' expected in formula: " & text)
+            End If
+            pos += 1
+            Dim method As System.Reflection.MethodInfo = GetType(BaseFormulaUtils).GetMethod(name, System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.Static Or System.Reflection.BindingFlags.IgnoreCase Or System.Reflection.BindingFlags.FlattenHierarchy)
+            If method Is Nothing OrElse method.GetParameters().Length <> args.Count Then
+                Throw New FormatException("Unknown function '" & name & "' in formula.")
+            End If
+            For i As Integer = 0 To args.Count - 1
+                Dim type As Type = method.GetParameters()(i).ParameterType
+                If args(i) IsNot Nothing AndAlso Not type.IsInstanceOfType(args(i)) Then
+                    args(i) = Convert.ChangeType(args(i), type)
+                End If
+            Next
+            Return method.Invoke(Nothing, args.ToArray())
         End Function
 
         Private Shared Function ReadString(ByVal text As String, ByRef pos As Integer) As String

@@ -34,5 +34,21 @@ Namespace Data
             Return result.ToString()
         End Function
 
+        ''' <summary>
+        ''' A map of the location (an address), width by height pixels: the maps site's embedded map of
+        ''' it, at the zoom level (1 to 21) and of the map type ("m" map, "k" satellite, "h" hybrid,
+        ''' "p" terrain) when given.
+        ''' </summary>
+        Public Shared Function GoogleMap(ByVal location As String, ByVal width As Integer, ByVal height As Integer, ByVal zoom As Object, ByVal mapType As Object) As String
+            Dim url As String = "https://maps.google.com/maps?output=embed&q=" & System.Web.HttpUtility.UrlEncode(location)
+            If zoom IsNot Nothing Then
+                url &= "&z=" & System.Web.HttpUtility.UrlEncode(zoom.ToString())
+            End If
+            If mapType IsNot Nothing Then
+                url &= "&t=" & System.Web.HttpUtility.UrlEncode(mapType.ToString())
+            End If
+            Return "<iframe class=""map"" width=""" & width & """ height=""" & height & """ frameborder=""0"" src=""" & System.Web.HttpUtility.HtmlAttributeEncode(url) & """></iframe>"
+        End Function
+
     End Class
 End Namespace
