@@ -177,13 +177,40 @@ Public Class BaseApplicationTableControl
     End Sub
 
     ''' <summary>
-    ''' The client script of a selector's Clear and Commit buttons belongs to the selector pages,
-    ''' which are not part of this program; the table controls call these where they set up.
+    ''' On a quick selector page (one holding the QSSelection list of the records picked), registers
+    ''' the client function ClearSelection, which empties that list (and in single selection hands
+    ''' the opener's field its EmptyValue), and makes the ClearButton call it.
     ''' </summary>
     Public Overridable Sub RegisterJSClearSelection()
+        RegisterSelectionScript("ClearSelection", "clearQuickSelection", "ClearButton")
     End Sub
 
+    ''' <summary>
+    ''' Registers the client function CommitSelection, which hands the records in QSSelection to
+    ''' the opener's field named by the URL's Target (its EmptyValue when there are none) and closes
+    ''' the selector, and makes the CommitButton call it. In FieldFilterMultiSelection mode the list
+    ''' holds several records; otherwise a row click replaces the one it holds.
+    ''' </summary>
     Public Overridable Sub RegisterJSCommitSelection()
+        RegisterSelectionScript("CommitSelection", "commitQuickSelection", "CommitButton")
+    End Sub
+
+    Private Sub RegisterSelectionScript(ByVal name As String, ByVal helper As String, ByVal buttonId As String)
+        Dim thisPage As BaseApplicationPage = DirectCast(Me.Page, BaseApplicationPage)
+        Dim selection As BaseClasses.Web.UI.WebControls.QuickSelector = TryCast(thisPage.FindControlRecursively("QSSelection"), BaseClasses.Web.UI.WebControls.QuickSelector)
+        If selection Is Nothing Then Return
+        If thisPage.GetDecryptedURLParameter("Mode") = "FieldFilterMultiSelection" Then
+            selection.SelectionMode = ListSelectionMode.Multiple
+        End If
+        Dim args As String = HttpUtility.JavaScriptStringEncode(selection.ClientID, True)
+        For Each param As String In New String() {"Target", "EmptyValue", "EmptyDisplayText"}
+            args &= ", " & HttpUtility.JavaScriptStringEncode(If(thisPage.GetDecryptedURLParameter(param), ""), True)
+        Next
+        ScriptManager.RegisterStartupScript(Me, GetType(BaseApplicationTableControl), name, "window." & name & " = function () { " & helper & "(" & args & "); };", True)
+        Dim button As IThemeButton = TryCast(FindControlRecursively(Me, buttonId), IThemeButton)
+        If button IsNot Nothing Then
+            button.Button.OnClientClick = name & "(); return false;"
+        End If
     End Sub
 
 #End Region

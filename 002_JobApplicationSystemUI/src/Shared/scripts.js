@@ -47,3 +47,81 @@ function closePopupPage() {
 function DateFormat(field, value, e, pattern) {
     return true;
 }
+
+// Quick selectors. A list field of a page opens its selector page as a pop-up window; the
+// selector keeps the records picked in its QSSelection list and hands them back to the field.
+function initializePopupPage(field, url, autoPostBack, e) {
+    window.quickSelectorPostBack = window.quickSelectorPostBack || {};
+    window.quickSelectorPostBack[field.id] = autoPostBack;
+    var popup = window.open(url, "QuickSelector", "width=640,height=600,resizable=yes,scrollbars=yes");
+    if (popup) { popup.focus(); }
+    if (e && e.preventDefault) { e.preventDefault(); }
+    return false;
+}
+
+// Shows the hint in an empty search box.
+function setSearchBoxText(hint, id) {
+    var box = document.getElementById(id);
+    if (box && box.value === "") {
+        box.value = hint;
+        box.className = "Search_InputHint";
+    }
+}
+
+// A row of the selector: in a multiple selection list the row's record is added or removed,
+// in a single one it replaces the record picked.
+function selectorMultiSelectRowClick(row, listId, value, text) {
+    var list = document.getElementById(listId);
+    if (!list.multiple) { clearQuickSelection(listId); }
+    for (var i = 0; i < list.options.length; i++) {
+        if (list.options[i].value === value) {
+            list.remove(i);
+            row.className = "";
+            return;
+        }
+    }
+    list.options[list.options.length] = new Option(text, value, true, true);
+    row.className = "QStrSelected";
+}
+
+// Empties the records picked; a single selection then hands the opener the empty value.
+function clearQuickSelection(listId, targetId, emptyValue, emptyText) {
+    var list = document.getElementById(listId);
+    list.options.length = 0;
+    var rows = document.getElementsByClassName("QStrSelected");
+    for (var i = rows.length - 1; i >= 0; i--) { rows[i].className = ""; }
+    if (targetId && !list.multiple) { commitQuickSelection(listId, targetId, emptyValue, emptyText); }
+}
+
+// Selects the records picked (the empty value when there are none) in the opener's field,
+// adding those it lacks; fires the field's change when its page asked for AutoPostBack; closes.
+function commitQuickSelection(listId, targetId, emptyValue, emptyText) {
+    var list = document.getElementById(listId);
+    var w = window.opener;
+    var field = w && !w.closed ? w.document.getElementById(targetId) : null;
+    if (field) {
+        var picked = [];
+        for (var i = 0; i < list.options.length; i++) { picked.push([list.options[i].value, list.options[i].text]); }
+        if (picked.length === 0 && emptyValue) { picked.push([emptyValue, emptyText]); }
+        for (i = 0; i < field.options.length; i++) { field.options[i].selected = false; }
+        for (var p = 0; p < picked.length; p++) {
+            var option = null;
+            for (i = 0; i < field.options.length; i++) {
+                if (field.options[i].value === picked[p][0]) { option = field.options[i]; }
+            }
+            if (!option) {
+                option = w.document.createElement("option");
+                option.value = picked[p][0];
+                option.text = picked[p][1];
+                field.appendChild(option);
+            }
+            option.selected = true;
+        }
+        if (w.quickSelectorPostBack && w.quickSelectorPostBack[targetId]) {
+            var change = w.document.createEvent("HTMLEvents");
+            change.initEvent("change", true, false);
+            field.dispatchEvent(change);
+        }
+    }
+    closePopupPage();
+}

@@ -11,8 +11,10 @@ Namespace Data
     ''' A formula, after an optional leading "=", is one or more terms joined by "+", which
     ''' concatenates their text. A term is a string literal in double quotes, URL("name") (that
     ''' parameter of the current request's query string), or a name: a column of DataSource by its
-    ''' code name, else a variable. Names match without regard to case. A single term gives its
-    ''' value, several give a String.
+    ''' code name, else a variable, else the calling control or the one of its parents with that ID.
+    ''' A name may be followed by .Method(term, ...), which calls that method of its value (e.g.
+    ''' SelectorTableControl.GetQuickSelectorDisplayText(SelectorTableControlRow)). Names match
+    ''' without regard to case. A single term gives its value, several give a String.
     ''' </summary>
     Public Class BaseFormulaEvaluator
 
@@ -122,7 +124,33 @@ Namespace Data
                 pos += 1
                 Return HttpContext.Current.Request.QueryString(parameter)
             End If
-            Return Me.GetNamedValue(name)
+            Dim value As Object = Me.GetNamedValue(name)
+            If pos < text.Length AndAlso text(pos) = "."c Then
+                pos += 1
+                Dim start2 As Integer = pos
+                While pos < text.Length AndAlso (Char.IsLetterOrDigit(text(pos)) OrElse text(pos) = "_"c)
+                    pos += 1
+                End While
+                Dim method As String = text.Substring(start2, pos - start2)
+                SkipSpaces(text, pos)
+                If method = "" OrElse pos >= text.Length OrElse text(pos) <> "("c Then
+                    Throw New FormatException("Method call expected after '" & name & ".' in formula: " & text)
+                End If
+                pos += 1
+                Dim args As New List(Of Object)
+                SkipSpaces(text, pos)
+                While pos < text.Length AndAlso text(pos) <> ")"c
+                    args.Add(Me.ReadTerm(text, pos))
+                    SkipSpaces(text, pos)
+                    If pos < text.Length AndAlso text(pos) = ","c Then pos += 1
+                End While
+                If pos >= text.Length Then
+                    Throw New FormatException("')' expected in formula: " & text)
+                End If
+                pos += 1
+                Return CallByName(value, method, CallType.Method, args.ToArray())
+            End If
+            Return value
         End Function
 
         ''' <summary>
@@ -139,6 +167,13 @@ Namespace Data
             If Me.Variables.ContainsKey(name) Then
                 Return Me.Variables(name)
             End If
+            Dim c As Control = Me.CallingControl
+            While c IsNot Nothing
+                If String.Equals(c.ID, name, StringComparison.OrdinalIgnoreCase) Then
+                    Return c
+                End If
+                c = c.Parent
+            End While
             Throw New FormatException("Unknown name '" & name & "' in formula.")
         End Function
 
