@@ -177,39 +177,38 @@ Public Class BaseApplicationTableControl
     End Sub
 
     ''' <summary>
-    ''' On a quick selector page (one holding the QSSelection list of the records picked), registers
-    ''' the client function ClearSelection, which empties that list (and in single selection hands
-    ''' the opener's field its EmptyValue), and makes the ClearButton call it.
+    ''' On a quick selector page (one holding the QSSelection list of the records picked), makes the
+    ''' ClearButton call the client function ClearSelection, which empties that list (and in single
+    ''' selection hands the opener's field its EmptyValue).
     ''' </summary>
     Public Overridable Sub RegisterJSClearSelection()
-        RegisterSelectionScript("ClearSelection", "clearQuickSelection", "ClearButton")
+        RegisterSelection("ClearButton", "ClearSelection(); return false;")
     End Sub
 
     ''' <summary>
-    ''' Registers the client function CommitSelection, which hands the records in QSSelection to
-    ''' the opener's field named by the URL's Target (its EmptyValue when there are none) and closes
-    ''' the selector, and makes the CommitButton call it. In FieldFilterMultiSelection mode the list
-    ''' holds several records; otherwise a row click replaces the one it holds.
+    ''' Makes the CommitButton call the client function CommitSelection, which hands the records in
+    ''' QSSelection to the opener's field (its EmptyValue when there are none) and closes the
+    ''' selector. The list carries the URL's Target, EmptyValue and EmptyDisplayText for these
+    ''' functions; in FieldFilterMultiSelection mode it holds several records, otherwise a row click
+    ''' replaces the one it holds.
     ''' </summary>
     Public Overridable Sub RegisterJSCommitSelection()
-        RegisterSelectionScript("CommitSelection", "commitQuickSelection", "CommitButton")
+        RegisterSelection("CommitButton", "CommitSelection(); return false;")
     End Sub
 
-    Private Sub RegisterSelectionScript(ByVal name As String, ByVal helper As String, ByVal buttonId As String)
+    Private Sub RegisterSelection(ByVal buttonId As String, ByVal script As String)
         Dim thisPage As BaseApplicationPage = DirectCast(Me.Page, BaseApplicationPage)
         Dim selection As BaseClasses.Web.UI.WebControls.QuickSelector = TryCast(thisPage.FindControlRecursively("QSSelection"), BaseClasses.Web.UI.WebControls.QuickSelector)
         If selection Is Nothing Then Return
         If thisPage.GetDecryptedURLParameter("Mode") = "FieldFilterMultiSelection" Then
             selection.SelectionMode = ListSelectionMode.Multiple
         End If
-        Dim args As String = HttpUtility.JavaScriptStringEncode(selection.ClientID, True)
         For Each param As String In New String() {"Target", "EmptyValue", "EmptyDisplayText"}
-            args &= ", " & HttpUtility.JavaScriptStringEncode(If(thisPage.GetDecryptedURLParameter(param), ""), True)
+            selection.Attributes("data-" & param.ToLowerInvariant()) = If(thisPage.GetDecryptedURLParameter(param), "")
         Next
-        ScriptManager.RegisterStartupScript(Me, GetType(BaseApplicationTableControl), name, "window." & name & " = function () { " & helper & "(" & args & "); };", True)
         Dim button As IThemeButton = TryCast(FindControlRecursively(Me, buttonId), IThemeButton)
         If button IsNot Nothing Then
-            button.Button.OnClientClick = name & "(); return false;"
+            button.Button.OnClientClick = script
         End If
     End Sub
 

@@ -85,6 +85,7 @@ function initializePopupPage2(element, url, postBack, e) {
     }
     return false;
 }
+
 // Quick selectors. A list field of a page opens its selector page as a pop-up window; the
 // selector keeps the records picked in its QSSelection list and hands them back to the field.
 function initializePopupPage(field, url, autoPostBack, e) {
@@ -105,11 +106,23 @@ function setSearchBoxText(hint, id) {
     }
 }
 
+// The selector page's list of the records picked (QSSelection); it names the opener's field.
+function quickSelectionList() {
+    return document.querySelector("select[data-target]");
+}
+
+// Empties the list of the records picked and unmarks their rows.
+function emptyQuickSelection(list) {
+    list.options.length = 0;
+    var rows = document.getElementsByClassName("QStrSelected");
+    for (var i = rows.length - 1; i >= 0; i--) { rows[i].className = ""; }
+}
+
 // A row of the selector: in a multiple selection list the row's record is added or removed,
 // in a single one it replaces the record picked.
 function selectorMultiSelectRowClick(row, listId, value, text) {
     var list = document.getElementById(listId);
-    if (!list.multiple) { clearQuickSelection(listId); }
+    if (!list.multiple) { emptyQuickSelection(list); }
     for (var i = 0; i < list.options.length; i++) {
         if (list.options[i].value === value) {
             list.remove(i);
@@ -121,25 +134,24 @@ function selectorMultiSelectRowClick(row, listId, value, text) {
     row.className = "QStrSelected";
 }
 
-// Empties the records picked; a single selection then hands the opener the empty value.
-function clearQuickSelection(listId, targetId, emptyValue, emptyText) {
-    var list = document.getElementById(listId);
-    list.options.length = 0;
-    var rows = document.getElementsByClassName("QStrSelected");
-    for (var i = rows.length - 1; i >= 0; i--) { rows[i].className = ""; }
-    if (targetId && !list.multiple) { commitQuickSelection(listId, targetId, emptyValue, emptyText); }
+// Clear: empties the records picked; a single selection then hands the opener the empty value.
+function ClearSelection() {
+    var list = quickSelectionList();
+    emptyQuickSelection(list);
+    if (!list.multiple) { CommitSelection(); }
 }
 
 // Selects the records picked (the empty value when there are none) in the opener's field,
 // adding those it lacks; fires the field's change when its page asked for AutoPostBack; closes.
-function commitQuickSelection(listId, targetId, emptyValue, emptyText) {
-    var list = document.getElementById(listId);
+function CommitSelection() {
+    var list = quickSelectionList();
+    var targetId = list.getAttribute("data-target"), emptyValue = list.getAttribute("data-emptyvalue");
     var w = window.opener;
     var field = w && !w.closed ? w.document.getElementById(targetId) : null;
     if (field) {
         var picked = [];
         for (var i = 0; i < list.options.length; i++) { picked.push([list.options[i].value, list.options[i].text]); }
-        if (picked.length === 0 && emptyValue) { picked.push([emptyValue, emptyText]); }
+        if (picked.length === 0 && emptyValue) { picked.push([emptyValue, list.getAttribute("data-emptydisplaytext")]); }
         for (i = 0; i < field.options.length; i++) { field.options[i].selected = false; }
         for (var p = 0; p < picked.length; p++) {
             var option = null;
