@@ -80,6 +80,7 @@ Public Class BaseSelectorTableControl
         If Me.PageIndex < 0 Then Me.PageIndex = 0
 
         Me.DataSource = DepartmentsTable.GetRecords(join, wc, Me.CurrentSortOrder, Me.PageIndex, Me.PageSize)
+        Me._QuickSelectorDisplayText = Nothing
     End Sub
 
     ''' <summary>
@@ -207,6 +208,7 @@ Public Class BaseSelectorTableControl
     ''' <summary>
     ''' The display text of a row: the Formula parameter, else the DFKA column, else the IndexField
     ''' value. Rows sharing a display text get their IndexField value appended, e.g. "Sales (3)".
+    ''' The texts are made once for each page of records loaded.
     ''' </summary>
     Public Function GetQuickSelectorDisplayText(ByVal row As BaseSelectorTableControlRow) As String
         If Me._QuickSelectorDisplayText Is Nothing Then
@@ -237,8 +239,11 @@ Public Class BaseSelectorTableControl
                 Next
             End If
         End If
-        Dim rowIndex As Integer = Array.IndexOf(Me.DataSource, row.DataSource)
-        If rowIndex < 0 Then rowIndex = 0
+        ' A row reloads its record before it is shown, so its record is found by its key.
+        Dim rowIndex As Integer = 0
+        For i As Integer = 0 To Me.DataSource.Length - 1
+            If Me.DataSource(i) Is row.DataSource OrElse Me.DataSource(i).GetID().ToXmlString() = row.RecordUniqueId Then rowIndex = i
+        Next
         Return Me._QuickSelectorDisplayText(rowIndex)
     End Function
     Dim _QuickSelectorDisplayText As List(Of String)
