@@ -211,6 +211,9 @@ Public Class BaseSelectorTableControl
     ''' The texts are made once for each page of records loaded.
     ''' </summary>
     Public Function GetQuickSelectorDisplayText(ByVal row As BaseSelectorTableControlRow) As String
+        ' On a postback that leaves the table as it was, the rows reload their records but the
+        ' table has none loaded.
+        If Me.DataSource Is Nothing Then Me.LoadData()
         If Me._QuickSelectorDisplayText Is Nothing Then
             Me._QuickSelectorDisplayText = New List(Of String)
             Dim indexColumn As BaseColumn = Nothing
