@@ -1,3 +1,4 @@
+Imports System.Net
 Imports System.Text.RegularExpressions
 Imports Xunit
 
@@ -74,6 +75,29 @@ Public Class DesktopDepartmentsTests
         html = s.Open(List)
         html = s.Click(RowButton(html, "DeleteRowButton", name & " Affairs"))
         Assert.DoesNotContain(name & " Affairs", SiteSession.Cells(html, "Name"))
+    End Sub
+
+    ' Ticks or unticks the position on a department's Show page as its check box's script does, and saves.
+    Private Shared Function TickPosition(s As SiteSession, position As String, tick As Boolean) As String
+        s.SetField("ShowSelectedFilter", "--ANY--")
+        Dim m = Regex.Match(s.Click("ShowSelectedFilter"), "name=""([^""]*SelectRow1)""[^>]*AddRemoveValuesForMTM\([^)]*, &#39;([^&]*(?:&(?!#39;)[^&]*)*)&#39;\);""(?:(?!</tr>).)*?<td class=""Title1"">" & position & "</td>", RegexOptions.Singleline)
+        Assert.True(m.Success, position & " has no check box")
+        Dim key = """" & WebUtility.HtmlDecode(m.Groups(2).Value).Replace("""", "\""") & """"
+        s.SetField(m.Groups(1).Value, If(tick, "on", ""))
+        s.SetField(If(tick, "_AddValuesPositionsTableControl", "_RemoveValuesPositionsTableControl"), "{""Items"":[{""Text"":" & key & ",""Value"":" & key & ",""Selected"":true}]}")
+        s.Click("SaveButton")
+        s.SetField("ShowSelectedFilter", "--Included--")
+        Return s.Click("ShowSelectedFilter")
+    End Function
+
+    <Fact>
+    Public Sub Show_TickedPositionsBecomeTheDepartmentsOpenings()
+        Dim s = SiteSession.SignedIn()
+        Dim html = s.Open(List)
+        s.Click(RowButton(html, "EditRowButton", "Sales"))
+        s.Open(s.Url.Replace("Edit-Departments", "Show-Departments"))
+        Assert.Contains("Software Developer", SiteSession.Cells(TickPosition(s, "Software Developer", True), "Title1"))
+        Assert.DoesNotContain("Software Developer", SiteSession.Cells(TickPosition(s, "Software Developer", False), "Title1"))
     End Sub
 
     <Fact>

@@ -263,7 +263,8 @@ Public Class SiteSession
         form.Html = m.Groups("body").Value
         form.Action = System.Net.WebUtility.HtmlDecode(Attr(Attributes("<form " & m.Groups("attrs").Value & ">"), "action"))
 
-        Dim tags As String = "<input\b[^>]*>|<textarea\b[^>]*>(?<text>.*?)</textarea>|<select\b[^>]*>(?<options>.*?)</select>"
+        ' A quoted attribute value may hold '>' (the pages' hidden fields hold XML keys).
+        Dim tags As String = "<input\b(?:[^>""]|""[^""]*"")*>|<textarea\b[^>]*>(?<text>.*?)</textarea>|<select\b[^>]*>(?<options>.*?)</select>"
         For Each t As Match In Regex.Matches(form.Html, tags, RegexOptions.Singleline Or RegexOptions.IgnoreCase)
             Dim attrs As Dictionary(Of String, String) = Attributes(t.Value)
             Dim name As String = Attr(attrs, "name")
@@ -301,7 +302,7 @@ Public Class SiteSession
     ''' <summary>A submit or image input whose name is id, ends with "$" &amp; id, or is a theme button's.</summary>
     Private Shared Function FindButton(html As String, id As String) As Match
         Dim buttons As New List(Of Match)
-        For Each t As Match In Regex.Matches(html, "<input\b[^>]*>", RegexOptions.IgnoreCase)
+        For Each t As Match In Regex.Matches(html, "<input\b(?:[^>""]|""[^""]*"")*>", RegexOptions.IgnoreCase)
             Dim type As String = Attr(Attributes(t.Value), "type").ToLowerInvariant()
             If type = "submit" OrElse type = "image" OrElse type = "button" Then buttons.Add(t)
         Next

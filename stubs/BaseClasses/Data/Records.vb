@@ -213,9 +213,9 @@ Namespace BaseClasses.Data
                 Dim v As Object = Nothing
                 Values.TryGetValue(col.InternalName, v)
                 If v Is Nothing Then
-                    kv.AddElement(col.InternalName, Nothing)
+                    kv.AddElement(col.Name, Nothing)
                 Else
-                    kv.AddElement(col.InternalName, Convert.ToString(col.ToDb(v), Globalization.CultureInfo.InvariantCulture))
+                    kv.AddElement(col.Name, Convert.ToString(col.ToDb(v), Globalization.CultureInfo.InvariantCulture))
                 End If
             Next
             Return kv

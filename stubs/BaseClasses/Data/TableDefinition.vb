@@ -102,7 +102,7 @@ Namespace BaseClasses.Data
         Public Function ParseValue(ByVal text As String) As KeyValue
             If KeyValue.IsXmlKey(text) Then Return KeyValue.XmlToKey(text)
             Dim kv As New KeyValue()
-            If _columns.Count > 0 Then kv.AddElement(_columns(0).InternalName, text)
+            If _columns.Count > 0 Then kv.AddElement(_columns(0).Name, text)
             Return kv
         End Function
     End Class
