@@ -102,7 +102,7 @@ Public Class SignInState
 
     Public Property IsAutoLogin() As Boolean
         Get
-            Return Flag("IsAutoLogin")
+            Return Item("IsAutoLogin") Is Nothing OrElse Flag("IsAutoLogin")
         End Get
         Set(ByVal value As Boolean)
             Item("IsAutoLogin") = value
