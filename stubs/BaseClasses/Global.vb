@@ -1,5 +1,6 @@
 ' Stand-in for the runtime library BaseClasses, which is not to be had: the application class. A request
-' for the signed-out page (SignedOutPageUrl / MobileSignedOutPageUrl in the settings) signs the user out.
+' for the signed-out page (SignedOutPageUrl / MobileSignedOutPageUrl in the settings) signs the user out and
+' turns the automatic sign-in off.
 Imports System.Web
 Imports BaseClasses.Configuration
 Imports BaseClasses.Utils
@@ -22,6 +23,7 @@ Namespace BaseClasses
             If IsRequestFor(settings.SignedOutPageUrl) OrElse IsRequestFor(settings.MobileSignedOutPageUrl) Then
                 Dim security As New SecurityControls()
                 security.SignOut()
+                NetUtils.SetCookie(NetUtils.CookieAutoLogin(), "False")
             End If
         End Sub
 

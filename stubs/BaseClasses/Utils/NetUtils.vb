@@ -35,12 +35,13 @@ Namespace BaseClasses.Utils
             Return HttpUtility.UrlDecode(cookie.Value)
         End Function
 
-        ''' <summary>Sends a cookie that lasts a year.</summary>
+        ''' <summary>Sends a cookie that lasts a year; the rest of the request reads the new value, as under ASP.NET.</summary>
         Public Shared Sub SetCookie(ByVal name As String, ByVal value As String)
             Dim cookie As New HttpCookie(name, HttpUtility.UrlEncode(If(value, "")))
             cookie.Expires = DateTime.Now.AddYears(1)
             cookie.HttpOnly = True
             HttpContext.Current.Response.Cookies.Set(cookie)
+            HttpContext.Current.Request.Cookies.Set(New HttpCookie(name, cookie.Value))
         End Sub
 
         ''' <summary>HTML-encoded text with its line breaks as &lt;br/&gt;.</summary>
