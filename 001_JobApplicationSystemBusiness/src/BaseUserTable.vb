@@ -101,9 +101,7 @@ Inherits PrimaryKeyTable
 
   Public ReadOnly Property UserEmailColumn() As BaseClasses.Data.BaseColumn Implements BaseClasses.IUserTable.UserEmailColumn
     Get
-      ' Callers that reach the email column through IUserTable get Nothing here, not EmailColumn
-      ' (position 5). They must check for Nothing before using it.
-      Return Nothing
+      Return Me.EmailColumn
     End Get
   End Property
 
