@@ -57,4 +57,64 @@ Public Class SignInTests
         Next
     End Sub
 
+    ''' <summary>A new session signed in as rita with "Remember user name", "Remember password" and "Sign me in automatically".</summary>
+    Private Shared Function SignedInAutomatically() As SiteSession
+        Dim s As New SiteSession()
+        s.Open("Security/SignInMobile.aspx")
+        s.SetField("UserName", "rita")
+        s.SetField("Password", "recruit")
+        s.SetField("RememberUserName", "on")
+        s.Click("RememberUserName")
+        s.SetField("RememberPassword", "on")
+        s.Click("RememberPassword")
+        s.SetField("AutomaticallySignIn", "on")
+        s.Click("OKButton")
+        Assert.Equal("rita", LabelText(s.Html, "_UserStatusLbl"))
+        Return s
+    End Function
+
+    <Fact>
+    Public Sub AutomaticSignInHoldsInANewBrowserSession()
+        Dim s As SiteSession = SignedInAutomatically()
+        s.NewBrowserSession()
+        s.Open("Departments/Show-Departments-Table-Mobile.aspx")
+        Assert.EndsWith("/Departments/Show-Departments-Table-Mobile.aspx", s.Url)
+        Assert.Equal("rita", LabelText(s.Html, "_UserStatusLbl"))
+    End Sub
+
+    <Fact>
+    Public Sub SignOutStaysSignedOutAndTurnsAutomaticSignInOff()
+        Dim greeting As String = LabelText(New SiteSession().Open("Security/SignInMobile.aspx"), "LoginMessage")
+        Dim s As SiteSession = SignedInAutomatically()
+        s.Click("_SignIn")
+        Assert.Contains("Security/SignInMobile.aspx", s.Url)
+        Assert.Equal(greeting, LabelText(s.Html, "LoginMessage"))
+        s.NewBrowserSession()
+        s.Open("Departments/Show-Departments-Table-Mobile.aspx")
+        Assert.Contains("Security/SignInMobile.aspx", s.Url)
+    End Sub
+
+    <Fact>
+    Public Sub ForgotUserMailsTheSignInOfAKnownNameOrAddressOnly()
+        Dim mail As String = IO.Path.Combine(SiteSession.DataFolder, "Mail")
+        Dim sent As Func(Of String()) = Function() If(IO.Directory.Exists(mail), IO.Directory.GetFiles(mail), New String() {})
+        Dim before As String() = sent()
+        Dim s As New SiteSession()
+        s.Open("Security/SignInMobile.aspx")
+        s.SetField("UserName", "nobody")
+        s.Click("EmailLinkButton")
+        Assert.Contains("Security/ForgotUserMobile.aspx", s.Url)
+        s.Click("SendButton")
+        Assert.Contains("Security/ForgotUserMobile.aspx", s.Url)
+        Assert.False(String.IsNullOrEmpty(LabelText(s.Html, "_Message")))
+        Assert.Empty(sent().Except(before))
+
+        s.SetField("UserName", "rita@example.com")
+        s.Click("SendButton")
+        Assert.Contains("Security/SignInMobile.aspx", s.Url)
+        Dim text As String = IO.File.ReadAllText(sent().Except(before).Single())
+        Assert.Contains("To: rita@example.com", text)
+        Assert.Contains("recruit", text)
+    End Sub
+
 End Class

@@ -31,6 +31,20 @@ Public Class SiteSession
         End Get
     End Property
 
+    ''' <summary>The site's App_Data folder (this test run's own).</summary>
+    Public Shared ReadOnly Property DataFolder As String
+        Get
+            Return If(BaseUrl Is Nothing, Nothing, _data)
+        End Get
+    End Property
+
+    ''' <summary>Drops the session cookie and keeps the others, as a browser opened anew does.</summary>
+    Public Sub NewBrowserSession()
+        For Each c As Cookie In _cookies.GetCookies(New Uri(BaseUrl))
+            If c.Name = "ASP.NET_SessionId" Then c.Expired = True
+        Next
+    End Sub
+
     ''' <summary>A new session signed in as admin/admin.</summary>
     Public Shared Function SignedIn() As SiteSession
         Dim s As New SiteSession()
