@@ -11,7 +11,7 @@
     </div>
     <div class="filters">
       <asp:TextBox ID="SearchText" runat="server" />
-      <asp:ImageButton ID="SearchButton" runat="server" ImageUrl="~/Shared/Images/Show.png" AlternateText="Search" ToolTip="Search" CausesValidation="false" />
+      <asp:ImageButton ID="SearchButton" runat="server" ImageUrl="~/Shared/Images/Search.png" AlternateText="Search" ToolTip="Search" CausesValidation="false" />
     </div>
     <table class="list">
       <tr><th></th><th>Applicant</th><th>Employer Name</th><th>Employer Location</th><th>Job Title</th><th>Date Started</th><th>Date Left</th></tr>
