@@ -38,8 +38,10 @@
                   <ItemTemplate>
                     <td>
                       <rc:ApplicationsTableControlRow ID="ApplicationsTableControlRow" runat="server">
-                        <asp:ImageButton ID="Photo" runat="server" AlternateText="" CausesValidation="false" /><br />
-                        <span class="LastName"><asp:LinkButton ID="LastName" runat="server" CausesValidation="false" /></span>
+                        <table>
+                          <tr><td><asp:ImageButton ID="Photo" runat="server" AlternateText="" CausesValidation="false" /></td></tr>
+                          <tr><td class="LastName"><asp:LinkButton ID="LastName" runat="server" CausesValidation="false" /></td></tr>
+                        </table>
                       </rc:ApplicationsTableControlRow>
                     </td>
                   </ItemTemplate>
