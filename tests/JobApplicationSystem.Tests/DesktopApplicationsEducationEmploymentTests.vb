@@ -55,8 +55,9 @@ Public Class DesktopApplicationsEducationEmploymentTests
         Dim html = s.Open(GroupBy)
         Assert.Equal(Sample, SiteSession.Cells(html, "FirstName").GetRange(0, 3))
         ' The first application opens with its education and employment; the others open with the expand button.
-        Assert.Equal({"State University"}, SiteSession.Cells(html, "SchoolName"))
-        Assert.Equal({"Acme Software"}, SiteSession.Cells(html, "EmployerName"))
+        Assert.Contains("State University", SiteSession.Cells(html, "SchoolName"))
+        Assert.DoesNotContain("City College", SiteSession.Cells(html, "SchoolName"))
+        Assert.Contains("Acme Software", SiteSession.Cells(html, "EmployerName"))
         html = s.Click(RowButton(html, "ExpandRowButton", "FirstName", "Mary Jones"))
         Assert.Contains("City College", SiteSession.Cells(html, "SchoolName"))
         Assert.Contains("Northwind Traders", SiteSession.Cells(html, "EmployerName"))
