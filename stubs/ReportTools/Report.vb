@@ -253,10 +253,10 @@ Namespace ReportTools.ReportCreator
             footer.CreateRun().GetCTR().AddNewFldChar().fldCharType = ST_FldCharType.begin
             footer.CreateRun().GetCTR().AddNewInstrText().Value = "PAGE"
             footer.CreateRun().GetCTR().AddNewFldChar().fldCharType = ST_FldCharType.end
-            Dim policy As New XWPFHeaderFooterPolicy(doc)
+            Dim section As New CT_SectPr With {.headerReference = New List(Of CT_HdrFtrRef), .footerReference = New List(Of CT_HdrFtrRef)}
+            doc.Document.body.sectPr = section
+            Dim policy As New XWPFHeaderFooterPolicy(doc, section)
             policy.CreateFooter(ST_HdrFtr.[default], New XWPFParagraph() {footer})
-
-            Dim section As CT_SectPr = doc.Document.body.sectPr
             section.pgSz = New CT_PageSz With {.w = CULng(pageWidth), .h = CULng(If(Landscape, ShortSide, LongSide))}
             If Landscape Then section.pgSz.orient = ST_PageOrientation.landscape
             section.pgMar = New CT_PageMar With {.top = CStr(Margin), .bottom = CStr(Margin), .left = CULng(Margin), .right = CULng(Margin), .header = 709, .footer = 709}
