@@ -9,6 +9,8 @@ PORT=${PORT:-8080}
 FCGI_PORT=${FCGI_PORT:-$((PORT + 1000))}
 SITE=$ROOT/002_JobApplicationSystemUI/src
 RUN=$ROOT/.run/$PORT
+# The PDF reports take their font from fonts-dejavu-core.
+dpkg -s fonts-dejavu-core >/dev/null 2>&1 || { apt-get update -qq && DEBIAN_FRONTEND=noninteractive apt-get install -y -qq fonts-dejavu-core >/dev/null; }
 [ "$SKIP_BUILD" = 1 ] || dotnet build 002_JobApplicationSystemUI/src/JobApplicationSystemUI.vbproj -nologo -v q >/dev/null
 mkdir -p "$SITE/bin" "$RUN/tmp"
 cp 002_JobApplicationSystemUI/src/bin/Debug/net48/*.dll "$SITE/bin/"

@@ -1,9 +1,10 @@
 #!/bin/bash
-# Installs what is missing from Debian, builds the solution and runs the tests.
+# Installs what is missing from Debian (fonts-dejavu-core for the PDF reports, poppler-utils for the
+# tests that read them), builds the solution and runs the tests.
 set -e
 cd "$(dirname "$0")"
 need=""
-for p in mono-complete mono-fastcgi-server4 nginx-light sqlite3; do
+for p in mono-complete mono-fastcgi-server4 nginx-light sqlite3 fonts-dejavu-core poppler-utils; do
   dpkg -s "$p" >/dev/null 2>&1 || need="$need $p"
 done
 if [ -n "$need" ]; then
