@@ -22,6 +22,7 @@ Public Class SiteSession
 
     Private ReadOnly _cookies As New CookieContainer()
     Private _html As String = ""
+    Private _bytes As Byte()
     Private _url As Uri
 
     ''' <summary>The site's address ("http://127.0.0.1:port/"); starts the site on first use.</summary>
@@ -63,6 +64,13 @@ Public Class SiteSession
         End Get
     End Property
 
+    ''' <summary>The body of the last answer as it came (a downloaded file).</summary>
+    Public ReadOnly Property Bytes As Byte()
+        Get
+            Return _bytes
+        End Get
+    End Property
+
     Public ReadOnly Property Url As String
         Get
             Return If(_url Is Nothing, "", _url.ToString())
@@ -98,9 +106,10 @@ Public Class SiteSession
 
     ''' <summary>
     ''' Posts the form back as the control whose name or ID ends with id was pressed (submit button, image
-    ''' button, or link button through __EVENTTARGET); follows redirects and returns the HTML.
+    ''' button, or link button through __EVENTTARGET); follows redirects and returns the HTML. With fileField,
+    ''' posts multipart form data, fileText as the file chosen in the file input whose name ends with fileField.
     ''' </summary>
-    Public Function Click(id As String) As String
+    Public Function Click(id As String, Optional fileField As String = Nothing, Optional fileText As String = Nothing) As String
         Dim form As FormState = ReadForm()
         Dim values As New List(Of KeyValuePair(Of String, String))
         Dim target As String = Nothing
@@ -139,6 +148,17 @@ Public Class SiteSession
             End If
         End If
 
+        If fileField IsNot Nothing Then
+            Dim boundary As String = "SiteSession" & Guid.NewGuid().ToString("N")
+            Dim parts As New StringBuilder()
+            For Each kv As KeyValuePair(Of String, String) In values
+                parts.Append("--" & boundary & vbCrLf & "Content-Disposition: form-data; name=""" & kv.Key & """" & vbCrLf & vbCrLf & kv.Value & vbCrLf)
+            Next
+            Dim input As String = Regex.Match(form.Html, "name=""([^""]*\$" & fileField & ")""").Groups(1).Value
+            parts.Append("--" & boundary & vbCrLf & "Content-Disposition: form-data; name=""" & input & """; filename=""upload""" & vbCrLf & vbCrLf)
+            parts.Append(fileText & vbCrLf & "--" & boundary & "--" & vbCrLf)
+            Return Send(Resolve(If(form.Action, "")), parts.ToString(), "multipart/form-data; boundary=" & boundary)
+        End If
         Dim body As New StringBuilder()
         For Each kv As KeyValuePair(Of String, String) In values
             If body.Length > 0 Then body.Append("&"c)
@@ -160,7 +180,7 @@ Public Class SiteSession
         Return New Uri(root, path)
     End Function
 
-    Private Function Send(address As Uri, postBody As String) As String
+    Private Function Send(address As Uri, postBody As String, Optional contentType As String = "application/x-www-form-urlencoded") As String
         For hop As Integer = 0 To 20
             Dim request As HttpWebRequest = CType(WebRequest.Create(address), HttpWebRequest)
             request.CookieContainer = _cookies
@@ -170,7 +190,7 @@ Public Class SiteSession
             request.UserAgent = "Mozilla/5.0 (Linux; Android 10; Mobile) SiteSession"
             If postBody IsNot Nothing Then
                 request.Method = "POST"
-                request.ContentType = "application/x-www-form-urlencoded"
+                request.ContentType = contentType
                 Dim bytes As Byte() = Encoding.UTF8.GetBytes(postBody)
                 request.ContentLength = bytes.Length
                 Using stream As Stream = request.GetRequestStream()
@@ -193,9 +213,11 @@ Public Class SiteSession
                     postBody = Nothing
                     Continue For
                 End If
-                Using reader As New StreamReader(response.GetResponseStream(), Encoding.UTF8)
-                    _html = reader.ReadToEnd()
+                Using body As New MemoryStream()
+                    response.GetResponseStream().CopyTo(body)
+                    _bytes = body.ToArray()
                 End Using
+                _html = New StreamReader(New MemoryStream(_bytes), Encoding.UTF8).ReadToEnd()
                 _url = address
                 _form = Nothing
                 If status >= 400 Then
