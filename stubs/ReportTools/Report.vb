@@ -130,7 +130,7 @@ Namespace ReportTools.ReportCreator
                     Dim cells As Cell() = If(i < 0, HeaderCells(), Rows(i))
                     Dim lines As List(Of String)() = Nothing
                     Dim height As Double = 0
-                    If gfx IsNot Nothing Then height = Measure(gfx, cells, widths, lines)
+                    If gfx IsNot Nothing Then height = Measure(gfx, cells, widths, lines, _font)
                     If gfx Is Nothing OrElse y + height > bottom Then
                         ' A new page: the title and the column headers on top.
                         If gfx IsNot Nothing Then gfx.Dispose()
@@ -143,11 +143,11 @@ Namespace ReportTools.ReportCreator
                         gfx.DrawString(If(Title, ""), _titleFont, XBrushes.Black, Margin, Margin, XStringFormats.TopLeft)
                         y = Margin + 28
                         Dim headerLines As List(Of String)() = Nothing
-                        Dim headerHeight As Double = Measure(gfx, HeaderCells(), widths, headerLines)
+                        Dim headerHeight As Double = Measure(gfx, HeaderCells(), widths, headerLines, _bold)
                         gfx.DrawRectangle(XBrushes.LightGray, Margin, y, pdfPage.Width.Point - 2 * Margin, headerHeight)
                         y = DrawRow(gfx, HeaderCells(), widths, headerLines, _bold, y, headerHeight)
                         If i < 0 Then Continue For
-                        height = Measure(gfx, cells, widths, lines)
+                        height = Measure(gfx, cells, widths, lines, _font)
                     End If
                     y = DrawRow(gfx, cells, widths, lines, _font, y, height)
                 Next
@@ -167,11 +167,11 @@ Namespace ReportTools.ReportCreator
         End Sub
 
         ''' <summary>Wraps each cell's text into its column; returns the row's height.</summary>
-        Private Function Measure(ByVal gfx As XGraphics, ByVal cells As Cell(), ByVal widths As Double(), ByRef lines As List(Of String)()) As Double
+        Private Function Measure(ByVal gfx As XGraphics, ByVal cells As Cell(), ByVal widths As Double(), ByRef lines As List(Of String)(), ByVal font As XFont) As Double
             Dim most As Integer = 1
             ReDim lines(cells.Length - 1)
             For c As Integer = 0 To cells.Length - 1
-                lines(c) = Wrap(gfx, cells(c).Text, widths(c) - 2 * Pad)
+                lines(c) = Wrap(gfx, cells(c).Text, widths(c) - 2 * Pad, font)
                 most = Math.Max(most, lines(c).Count)
             Next
             Return most * _font.GetHeight() + 2 * Pad
@@ -192,20 +192,20 @@ Namespace ReportTools.ReportCreator
         End Function
 
         ''' <summary>The text in lines that fit width: broken at spaces, and inside words longer than a line.</summary>
-        Private Function Wrap(ByVal gfx As XGraphics, ByVal text As String, ByVal width As Double) As List(Of String)
+        Private Shared Function Wrap(ByVal gfx As XGraphics, ByVal text As String, ByVal width As Double, ByVal font As XFont) As List(Of String)
             Dim lines As New List(Of String)
             For Each paragraph As String In text.Replace(vbCr, "").Split(ControlChars.Lf)
                 Dim line As String = ""
                 For Each word As String In paragraph.Split(" "c)
                     Dim candidate As String = If(line = "", word, line & " " & word)
-                    If line <> "" AndAlso gfx.MeasureString(candidate, _font).Width > width Then
+                    If line <> "" AndAlso gfx.MeasureString(candidate, font).Width > width Then
                         lines.Add(line)
                         candidate = word
                     End If
                     line = candidate
-                    While line.Length > 1 AndAlso gfx.MeasureString(line, _font).Width > width
+                    While line.Length > 1 AndAlso gfx.MeasureString(line, font).Width > width
                         Dim n As Integer = line.Length - 1
-                        While n > 1 AndAlso gfx.MeasureString(line.Substring(0, n), _font).Width > width
+                        While n > 1 AndAlso gfx.MeasureString(line.Substring(0, n), font).Width > width
                             n -= 1
                         End While
                         lines.Add(line.Substring(0, n))
