@@ -19,7 +19,7 @@ Imports JobApplicationSystem.Data
   
 Namespace Controls.Edit_User
 
-Public Class BaseUserRoleTableControl
+Partial Public Class BaseUserRoleTableControl
         Inherits JobApplicationSystem.UI.BaseApplicationTableControl
     
         ''' <summary>
