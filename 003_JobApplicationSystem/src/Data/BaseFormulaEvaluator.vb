@@ -10,7 +10,7 @@ Namespace Data
     ''' (e.g. "= Lastname + "", "" + Firstname") and the formulas of the pages (e.g. URL("Name")).
     ''' A formula, after an optional leading "=", is one or more terms joined by "+", which
     ''' concatenates their text. A term is a string literal in double quotes, URL("name") (that
-    ''' parameter of the current request's query string), or a name: a column of DataSource by its
+    ''' parameter of the current request's query string, decrypted), or a name: a column of DataSource by its
     ''' code name, else a variable. Names match without regard to case. A single term gives its
     ''' value, several give a String.
     ''' </summary>
@@ -120,7 +120,9 @@ Namespace Data
                     Throw New FormatException("')' expected in formula: " & text)
                 End If
                 pos += 1
-                Return HttpContext.Current.Request.QueryString(parameter)
+                ' The pages encrypt the values they put into links (e.g. Add-UserRole.aspx?UserId0=...).
+                Dim page As BaseClasses.Web.UI.BasePage = TryCast(HttpContext.Current.Handler, BaseClasses.Web.UI.BasePage)
+                Return If(page Is Nothing, HttpContext.Current.Request.QueryString(parameter), page.GetDecryptedURLParameter(parameter))
             End If
             Return Me.GetNamedValue(name)
         End Function
