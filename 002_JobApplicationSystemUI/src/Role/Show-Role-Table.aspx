@@ -1,0 +1,49 @@
+<%@ Page AutoEventWireup="false" Inherits="JobApplicationSystem.UI.DesktopPage" MasterPageFile="~/Master Pages/Desktop.master" %>
+<%@ Register TagPrefix="rc" Namespace="JobApplicationSystem.UI.Controls.Show_Role_Table" Assembly="JobApplicationSystemUI" %>
+<%@ Register TagPrefix="BaseClasses" Namespace="BaseClasses.Web.UI.WebControls" Assembly="BaseClasses" %>
+<%@ Register TagPrefix="uc" TagName="ThemeButton" Src="~/Shared/ThemeButton.ascx" %>
+<%@ Register TagPrefix="uc" TagName="ThemeButtonWithArrow" Src="~/Shared/ThemeButtonWithArrow.ascx" %>
+<%@ Register TagPrefix="uc" TagName="PaginationModern" Src="~/Shared/PaginationModern.ascx" %>
+<asp:Content ContentPlaceHolderID="PageContent" runat="server">
+  <asp:ValidationSummary ID="ValidationSummary1" runat="server" />
+  <rc:RoleTableControl ID="RoleTableControl" runat="server">
+    <h1><asp:Literal ID="Title" runat="server" Text="Roles" /></h1>
+    <input type="hidden" id="RoleTableControl_PostbackTracker" runat="server" />
+    <div class="toolbar">
+      <asp:ImageButton ID="NewButton" runat="server" ImageUrl="~/Shared/Images/New.png" AlternateText="New" ToolTip="New role" CausesValidation="false" />
+      <asp:ImageButton ID="ExcelButton" runat="server" ImageUrl="~/Shared/Images/Save.png" AlternateText="Excel" ToolTip="Export to Excel" CausesValidation="false" />
+      <asp:ImageButton ID="PDFButton" runat="server" ImageUrl="~/Shared/Images/Save.png" AlternateText="PDF" ToolTip="Export to PDF" CausesValidation="false" />
+      <asp:ImageButton ID="WordButton" runat="server" ImageUrl="~/Shared/Images/Save.png" AlternateText="Word" ToolTip="Export to Word" CausesValidation="false" />
+      <asp:ImageButton ID="ImportButton" runat="server" ImageUrl="~/Shared/Images/New.png" AlternateText="Import" ToolTip="Import" CausesValidation="false" />
+      <asp:ImageButton ID="ResetButton" runat="server" ImageUrl="~/Shared/Images/Cancel.png" AlternateText="Reset" ToolTip="Reset the filters" CausesValidation="false" />
+      <uc:ThemeButtonWithArrow ID="ActionsButton" runat="server" Button-Text="Actions" />
+      <uc:ThemeButtonWithArrow ID="FiltersButton" runat="server" Button-Text="Filters" />
+    </div>
+    <div class="filters">
+      <asp:TextBox ID="SearchText" runat="server" />
+      <asp:ImageButton ID="SearchButton" runat="server" ImageUrl="~/Shared/Images/Show.png" AlternateText="Search" ToolTip="Search" CausesValidation="false" />
+      <asp:Literal ID="RoleNameLabel1" runat="server" Text="Role Name" />
+      <BaseClasses:QuickSelector ID="RoleNameFilter" runat="server" />
+      <uc:ThemeButton ID="FilterButton" runat="server" Button-Text="Filter" Button-CausesValidation="false" />
+      <asp:Label ID="SortByLabel" runat="server" Text="Sort by" />
+      <asp:DropDownList ID="OrderSort" runat="server" AutoPostBack="true" />
+    </div>
+    <table class="list">
+      <tr><th></th><th>Role Name</th></tr>
+      <asp:Repeater ID="RoleTableControlRepeater" runat="server">
+        <ItemTemplate>
+          <rc:RoleTableControlRow ID="RoleTableControlRow" runat="server">
+            <tr>
+              <td>
+                <asp:ImageButton ID="EditRowButton" runat="server" ImageUrl="~/Shared/Images/Edit.png" AlternateText="Edit" ToolTip="Edit" CausesValidation="false" />
+                <asp:ImageButton ID="DeleteRowButton" runat="server" ImageUrl="~/Shared/Images/Delete.png" AlternateText="Delete" ToolTip="Delete" CausesValidation="false" />
+              </td>
+              <td class="RoleName"><asp:Literal ID="RoleName" runat="server" /></td><asp:Literal ID="RoleNameLabel" runat="server" Visible="false" Text="Role Name" />
+            </tr>
+          </rc:RoleTableControlRow>
+        </ItemTemplate>
+      </asp:Repeater>
+    </table>
+    <uc:PaginationModern ID="Pagination" runat="server" />
+  </rc:RoleTableControl>
+</asp:Content>
