@@ -9,7 +9,7 @@
   <rc:RoleRecordControl ID="RoleRecordControl" runat="server">
     <h1><asp:Literal ID="Title" runat="server" Text="Add Role" /></h1>
     <table class="record">
-      <tr><th><asp:Literal ID="RoleNameLabel" runat="server" Text="Role Name" /></th><td><asp:TextBox ID="RoleName" runat="server" MaxLength="50" /></td></tr>
+      <tr><th><asp:Literal ID="RoleNameLabel" runat="server" Text="Role Name" /></th><td><asp:TextBox ID="RoleName" runat="server" MaxLength="25" /></td></tr>
     </table>
     <rc:UserRoleTableControl ID="UserRoleTableControl" runat="server">
       <h2>Users</h2>

@@ -10,7 +10,7 @@
     <asp:Panel ID="RoleRecordControlPanel" runat="server">
       <h1><asp:Literal ID="Title" runat="server" Text="Edit Role" /></h1>
       <table class="record">
-        <tr><th><asp:Literal ID="RoleNameLabel" runat="server" Text="Role Name" /></th><td><asp:TextBox ID="RoleName" runat="server" MaxLength="50" /></td></tr>
+        <tr><th><asp:Literal ID="RoleNameLabel" runat="server" Text="Role Name" /></th><td><asp:TextBox ID="RoleName" runat="server" MaxLength="25" /></td></tr>
       </table>
     </asp:Panel>
   </rc:RoleRecordControl>
