@@ -173,6 +173,13 @@ Public Class SiteSession
         Return Send(Resolve(If(form.Action, "")), body.ToString())
     End Function
 
+    ''' <summary>Clicks id and opens the page of the pop-up that its answer starts (initializePopupPage2); returns its HTML.</summary>
+    Public Function ClickPopup(id As String) As String
+        Dim popup As Match = Regex.Match(Click(id), "initializePopupPage2\([^,]*, '([^']*)'")
+        If Not popup.Success Then Throw New InvalidOperationException(id & " opened no pop-up on " & Url)
+        Return Open(Regex.Unescape(popup.Groups(1).Value))
+    End Function
+
 #Region "HTTP"
 
     Private Function Resolve(path As String) As Uri
