@@ -177,13 +177,39 @@ Public Class BaseApplicationTableControl
     End Sub
 
     ''' <summary>
-    ''' The client script of a selector's Clear and Commit buttons belongs to the selector pages,
-    ''' which are not part of this program; the table controls call these where they set up.
+    ''' On a quick selector page (one holding the QSSelection list of the records picked), makes the
+    ''' ClearButton call the client function ClearSelection, which empties that list (and in single
+    ''' selection hands the opener's field its EmptyValue).
     ''' </summary>
     Public Overridable Sub RegisterJSClearSelection()
+        RegisterSelection("ClearButton", "ClearSelection(); return false;")
     End Sub
 
+    ''' <summary>
+    ''' Makes the CommitButton call the client function CommitSelection, which hands the records in
+    ''' QSSelection to the opener's field (its EmptyValue when there are none) and closes the
+    ''' selector. The list carries the URL's Target, EmptyValue and EmptyDisplayText for these
+    ''' functions; in FieldFilterMultiSelection mode it holds several records, otherwise a row click
+    ''' replaces the one it holds.
+    ''' </summary>
     Public Overridable Sub RegisterJSCommitSelection()
+        RegisterSelection("CommitButton", "CommitSelection(); return false;")
+    End Sub
+
+    Private Sub RegisterSelection(ByVal buttonId As String, ByVal script As String)
+        Dim thisPage As BaseApplicationPage = DirectCast(Me.Page, BaseApplicationPage)
+        Dim selection As BaseClasses.Web.UI.WebControls.QuickSelector = TryCast(thisPage.FindControlRecursively("QSSelection"), BaseClasses.Web.UI.WebControls.QuickSelector)
+        If selection Is Nothing Then Return
+        If thisPage.GetDecryptedURLParameter("Mode") = "FieldFilterMultiSelection" Then
+            selection.SelectionMode = ListSelectionMode.Multiple
+        End If
+        For Each param As String In New String() {"Target", "EmptyValue", "EmptyDisplayText"}
+            selection.Attributes("data-" & param.ToLowerInvariant()) = If(thisPage.GetDecryptedURLParameter(param), "")
+        Next
+        Dim button As IThemeButton = TryCast(FindControlRecursively(Me, buttonId), IThemeButton)
+        If button IsNot Nothing Then
+            button.Button.OnClientClick = script
+        End If
     End Sub
 
 #End Region
