@@ -246,8 +246,9 @@ Namespace BaseClasses.Data
             Return _items(index)
         End Function
 
+        ''' <summary>The column of that internal name, else of that name (the quick selectors ask by IndexField and DFKA).</summary>
         Public Function GetByInternalName(ByVal name As String) As BaseColumn
-            Return _items.Find(Function(c) String.Equals(c.InternalName, name, StringComparison.OrdinalIgnoreCase))
+            Return If(_items.Find(Function(c) String.Equals(c.InternalName, name, StringComparison.OrdinalIgnoreCase)), GetByAnyName(name))
         End Function
 
         Public Function GetByUniqueName(ByVal name As String) As BaseColumn

@@ -23,7 +23,8 @@ Namespace BaseClasses.Data
         Public Function ColumnRef(ByVal col As BaseColumn) As String
             Dim td As TableDefinition = col.TableDefinition
             If td Is Nothing Then Return "[" & col.Name & "]"
-            If Not Tables.Contains(td) Then Tables.Add(td)
+            ' Another object of the same table class (e.g. New UserTable() for a column selection) names the same table.
+            If Not Tables.Exists(Function(t) t.TableAliasName = td.TableAliasName) Then Tables.Add(td)
             Return "[" & td.TableAliasName & "].[" & col.Name & "]"
         End Function
 
