@@ -5,13 +5,13 @@
 <%@ Register TagPrefix="uc" TagName="PaginationModern" Src="~/Shared/PaginationModern.ascx" %>
 <asp:Content ContentPlaceHolderID="PageContent" runat="server">
   <asp:ValidationSummary ID="ValidationSummary1" runat="server" />
-  <BaseClasses:QuickSelector ID="QSSelection" runat="server" SelectionMode="Multiple" style="display:none" />
+  <BaseClasses:QuickSelector ID="QSSelection" runat="server" style="display:none" />
   <rc:SelectorTableControl ID="SelectorTableControl" runat="server">
-    <div class="filters">
-      <asp:TextBox ID="Search" runat="server" />
-      <asp:ImageButton ID="SearchButton" runat="server" ImageUrl="~/Shared/Images/Show.png" AlternateText="Search" ToolTip="Search" CausesValidation="false" />
+    <div class="search">
+      <asp:TextBox ID="Search" runat="server" CssClass="Search_Input" />
+      <asp:ImageButton ID="SearchButton" runat="server" ImageUrl="~/Shared/Images/Search.png" AlternateText="Search" ToolTip="Search" CausesValidation="false" />
     </div>
-    <table class="list">
+    <table class="QStable">
       <asp:Repeater ID="SelectorTableControlRepeater" runat="server">
         <ItemTemplate>
           <rc:SelectorTableControlRow ID="SelectorTableControlRow" runat="server">
