@@ -1,3 +1,5 @@
+Imports System.Net
+Imports System.Text.RegularExpressions
 Imports Xunit
 
 ' The desktop pages of User, Role and UserRole (on the desktop master page and page class), driven through the running site.
@@ -27,6 +29,15 @@ Public Class DesktopUserRoleTests
         s.Click("SearchButton")
         s.ClickPopup("EditRowButton")
     End Sub
+
+    ' Opens the quick selector of the field id on the page in s, searches it, and returns the key that its one row hands back.
+    Private Shared Function Pick(s As SiteSession, id As String, search As String) As String
+        Dim opener = Regex.Match(WebUtility.HtmlDecode(s.Html), "id=""\w*" & id & """ onClick=""initializePopupPage\(this, '([^']*)'")
+        Assert.True(opener.Success, id & " opens no selector")
+        s.Open(opener.Groups(1).Value)
+        s.SetField("Search", search)
+        Return Regex.Match(WebUtility.HtmlDecode(s.Click("SearchButton")), "selectorMultiSelectRowClick\(this, '\w*', '([^']*)'").Groups(1).Value
+    End Function
 
     <Fact>
     Public Sub Users_ListSearchesFiltersSortsPagesAndExports()
@@ -142,6 +153,36 @@ Public Class DesktopUserRoleTests
     End Sub
 
     <Fact>
+    Public Sub UserRoles_NewEditShowAndDelete()
+        Dim s = SiteSession.SignedIn()
+        Dim name = "Tate" & Guid.NewGuid().ToString("N").Substring(0, 6)
+        AddUser(s, name, "pw")
+        s.Open(UserRoles)
+        s.ClickPopup("NewButton")
+        Dim addUrl = s.Url
+        Dim userId = Pick(s, "UserId0", name)
+        s.Open(addUrl)
+        s.SetField("UserId0", userId)
+        s.SetField("RoleID", "2")
+        s.Click("SaveButton")
+        s.Open(UserRoles)
+        s.SetField("UserIDFilter", userId)
+        Assert.Equal({name & ", Quinn"}, SiteSession.Cells(s.Click("FilterButton"), "UserId0"))
+
+        s.ClickPopup("EditRowButton")
+        Assert.Contains("/UserRole/Edit-UserRole.aspx", s.Url)
+        Dim showUrl = s.Url.Replace("Edit-UserRole", "Show-UserRole")
+        s.SetField("RoleID", "1")
+        s.Click("SaveButton")
+        Assert.Equal({"Administrator"}, SiteSession.Cells(s.Open(showUrl), "RoleID"))
+
+        s.Open(UserRoles)
+        s.SetField("UserIDFilter", userId)
+        s.Click("FilterButton")
+        Assert.Empty(SiteSession.Cells(s.Click("DeleteRowButton"), "UserId0"))
+    End Sub
+
+    <Fact>
     Public Sub User_RolesAddedFromTheUsersPage()
         Dim s = SiteSession.SignedIn()
         Dim name = "Rowe" & Guid.NewGuid().ToString("N").Substring(0, 6)
@@ -158,6 +199,29 @@ Public Class DesktopUserRoleTests
     End Sub
 
     <Fact>
+    Public Sub Role_UsersAddedFromTheRolesPage()
+        Dim s = SiteSession.SignedIn()
+        Dim role = "Ward" & Guid.NewGuid().ToString("N").Substring(0, 6), name = "Ulm" & Guid.NewGuid().ToString("N").Substring(0, 6)
+        AddUser(s, name, "pw")
+        s.Open(Roles)
+        s.ClickPopup("NewButton")
+        s.SetField("RoleName", role)
+        s.Click("SaveButton")
+        EditRow(s, Roles, role)
+        Dim showUrl = s.Url.Replace("Edit-Role", "Show-Role")
+        s.Open(showUrl)
+        ' The Add page comes with the role chosen (Add-UserRole.aspx?RoleID=...).
+        s.ClickPopup("NewButton")
+        Dim addUrl = s.Url
+        Assert.Contains(">" & role & "</option>", s.Html)
+        Dim userId = Pick(s, "UserId0", name)
+        s.Open(addUrl)
+        s.SetField("UserId0", userId)
+        s.Click("SaveButton")
+        Assert.Equal({name & ", Quinn"}, SiteSession.Cells(s.Open(showUrl), "UserId0"))
+    End Sub
+
+    <Fact>
     Public Sub SecondRoleOfAUser_IsRefusedAndNothingSaved()
         Dim s = SiteSession.SignedIn()
         s.Open(UserRoles)
@@ -169,6 +233,23 @@ Public Class DesktopUserRoleTests
         s.Open(UserRoles)
         s.SetField("UserIDFilter", "2")
         Assert.Equal({"Recruiter"}, SiteSession.Cells(s.Click("FilterButton"), "RoleID"))
+    End Sub
+
+    <Fact>
+    Public Sub QuickSelectors_ListSearchAndHandThePickBackToTheirOpeners()
+        Dim s = SiteSession.SignedIn()
+        s.Open(UserRoles)
+        Assert.Equal("2", Pick(s, "UserIDFilter", "Rivera"))
+        Assert.Equal({"Rivera, Rita"}, SiteSession.Cells(s.Html, "QuickSelectorItem"))
+        Assert.Matches("<select [^>]*id=""\w*QSSelection"" [^>]*data-target=""\w*UserIDFilter""", s.Html)
+        s.Open(UserRoles)
+        Assert.Equal("1", Pick(s, "RoleIDFilter", "Admin"))
+        Assert.Equal({"Administrator"}, SiteSession.Cells(s.Html, "QuickSelectorItem"))
+        Assert.Contains("'1', 'Administrator', '');CommitSelection();", WebUtility.HtmlDecode(s.Html))
+        s.Open(Roles)
+        Assert.Equal("Recruiter", Pick(s, "RoleNameFilter", "Recruit"))
+        s.Open(Users)
+        Assert.Equal("Rivera", Pick(s, "LastnameFilter", "Rivera"))
     End Sub
 
     <Fact>
