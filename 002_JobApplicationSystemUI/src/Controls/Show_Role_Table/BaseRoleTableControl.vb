@@ -851,7 +851,7 @@ End Function
         ' A culture-aware uppercase search. The result is -1 when the prefix does not occur and 0
         ' when the item starts with it.
         Dim firstMatchLocation As Integer = resultItem.ToUpper(System.Threading.Thread.CurrentThread.CurrentCulture).IndexOf(prefixText.ToUpper(System.Threading.Thread.CurrentThread.CurrentCulture))
-        Dim indexLastNameMatch As Integer        
+        Dim indexMatch As Integer        
         Dim matchedString As String = ""
         Dim matchFound As Boolean = False
         Dim atLeastOneMatchExists As Boolean = False
@@ -941,29 +941,29 @@ End Function
 
             ' Trimming to whole words can cut the prefix out of the window, and such a suggestion
             ' is dropped.
-            indexLastNameMatch = matchedString.IndexOf(prefixText, StringComparison.CurrentCultureIgnoreCase)
-            If (indexLastNameMatch < 0) Then
+            indexMatch = matchedString.IndexOf(prefixText, StringComparison.CurrentCultureIgnoreCase)
+            If (indexMatch < 0) Then
                 Return False
             End If
             ' Only the line holding the match is kept. First the text after the next line break is
             ' cut off, then the text up to the previous line break. The forward cut is after the
-            ' match, so indexLastNameMatch stays valid for the backward search.
+            ' match, so indexMatch stays valid for the backward search.
             Dim rgExNewLine As Regex = New Regex("(\r\n|\n)", RegexOptions.IgnoreCase)
             Dim forwardNewLineLocation As Integer = -1
-            If (rgExNewLine.IsMatch(matchedString, indexLastNameMatch)) Then
-                forwardNewLineLocation = rgExNewLine.Match(matchedString, indexLastNameMatch).Index
+            If (rgExNewLine.IsMatch(matchedString, indexMatch)) Then
+                forwardNewLineLocation = rgExNewLine.Match(matchedString, indexMatch).Index
             End If
             If (forwardNewLineLocation > -1) Then
                 matchedString = matchedString.Substring(0, forwardNewLineLocation)
             End If
             Dim backwardNewLineLocation As Integer = -1
             Dim rgExNewLineBackward As Regex = New Regex("(\r\n|\n)", RegexOptions.IgnoreCase Or RegexOptions.RightToLeft)
-            If (rgExNewLineBackward.IsMatch(matchedString, indexLastNameMatch)) Then
-                backwardNewLineLocation = rgExNewLineBackward.Match(matchedString, indexLastNameMatch).Index
+            If (rgExNewLineBackward.IsMatch(matchedString, indexMatch)) Then
+                backwardNewLineLocation = rgExNewLineBackward.Match(matchedString, indexMatch).Index
             End If
             If (backwardNewLineLocation > -1) Then
                 ' Skips the line break itself, which is one or two characters long.
-                matchedString = matchedString.Substring(backwardNewLineLocation + rgExNewLineBackward.Match(matchedString, indexLastNameMatch).Length)
+                matchedString = matchedString.Substring(backwardNewLineLocation + rgExNewLineBackward.Match(matchedString, indexMatch).Length)
             End If
             ' Equal suggestions from different records appear only once.
             If Not String.IsNullOrEmpty(matchedString) AndAlso Not resultList.Contains(matchedString)
