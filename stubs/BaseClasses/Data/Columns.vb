@@ -148,7 +148,9 @@ Namespace BaseClasses.Data
             If text Is Nothing OrElse text.Trim() = "" Then Return Nothing
             Dim d As DateTime
             If DateTime.TryParseExact(text.Trim(), DateStorageFormat, CultureInfo.InvariantCulture, DateTimeStyles.None, d) Then Return d
-            Return DateTime.Parse(text.Trim(), CultureInfo.CurrentCulture)
+            ' Text that is no date is refused with the library's own message.
+            If Not DateTime.TryParse(text.Trim(), CultureInfo.CurrentCulture, DateTimeStyles.None, d) Then Throw New FormatException(BaseClasses.Resources.AppResources.GetResourceValue("Err:ValidDate"))
+            Return d
         End Function
 
         Friend Overrides Function FormatValue(ByVal value As Object) As String
