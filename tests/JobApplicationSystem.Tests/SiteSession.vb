@@ -31,6 +31,20 @@ Public Class SiteSession
         End Get
     End Property
 
+    ''' <summary>The site's App_Data folder (this test run's own).</summary>
+    Public Shared ReadOnly Property DataFolder As String
+        Get
+            Return If(BaseUrl Is Nothing, Nothing, _data)
+        End Get
+    End Property
+
+    ''' <summary>Drops the session cookie and keeps the others, as a browser opened anew does.</summary>
+    Public Sub NewBrowserSession()
+        For Each c As Cookie In _cookies.GetCookies(New Uri(BaseUrl))
+            If c.Name = "ASP.NET_SessionId" Then c.Expired = True
+        Next
+    End Sub
+
     ''' <summary>A new session signed in as admin/admin.</summary>
     Public Shared Function SignedIn() As SiteSession
         Dim s As New SiteSession()
@@ -60,6 +74,18 @@ Public Class SiteSession
     Public ReadOnly Property Html As String
         Get
             Return _html
+        End Get
+    End Property
+
+    ''' <summary>The body and Content-Type of the last response as sent (an image, a file).</summary>
+    Public ReadOnly Property Bytes As Byte()
+    Public ReadOnly Property ContentType As String
+
+    ''' <summary>The site's database file (in the data folder of its own); starts the site on first use.</summary>
+    Public Shared ReadOnly Property DatabaseFile As String
+        Get
+            Dim started As String = BaseUrl
+            Return Path.Combine(_data, "JobApplication.db")
         End Get
     End Property
 
@@ -193,9 +219,12 @@ Public Class SiteSession
                     postBody = Nothing
                     Continue For
                 End If
-                Using reader As New StreamReader(response.GetResponseStream(), Encoding.UTF8)
-                    _html = reader.ReadToEnd()
+                Using body As New MemoryStream()
+                    response.GetResponseStream().CopyTo(body)
+                    _Bytes = body.ToArray()
                 End Using
+                _ContentType = response.ContentType
+                _html = New StreamReader(New MemoryStream(_Bytes), Encoding.UTF8).ReadToEnd()
                 _url = address
                 _form = Nothing
                 If status >= 400 Then
@@ -248,7 +277,8 @@ Public Class SiteSession
         form.Html = m.Groups("body").Value
         form.Action = System.Net.WebUtility.HtmlDecode(Attr(Attributes("<form " & m.Groups("attrs").Value & ">"), "action"))
 
-        Dim tags As String = "<input\b[^>]*>|<textarea\b[^>]*>(?<text>.*?)</textarea>|<select\b[^>]*>(?<options>.*?)</select>"
+        ' A quoted attribute value may hold '>' (the pages' hidden fields hold XML keys).
+        Dim tags As String = "<input\b(?:[^>""]|""[^""]*"")*>|<textarea\b[^>]*>(?<text>.*?)</textarea>|<select\b[^>]*>(?<options>.*?)</select>"
         For Each t As Match In Regex.Matches(form.Html, tags, RegexOptions.Singleline Or RegexOptions.IgnoreCase)
             Dim attrs As Dictionary(Of String, String) = Attributes(t.Value)
             Dim name As String = Attr(attrs, "name")
@@ -286,7 +316,7 @@ Public Class SiteSession
     ''' <summary>A submit or image input whose name is id, ends with "$" &amp; id, or is a theme button's.</summary>
     Private Shared Function FindButton(html As String, id As String) As Match
         Dim buttons As New List(Of Match)
-        For Each t As Match In Regex.Matches(html, "<input\b[^>]*>", RegexOptions.IgnoreCase)
+        For Each t As Match In Regex.Matches(html, "<input\b(?:[^>""]|""[^""]*"")*>", RegexOptions.IgnoreCase)
             Dim type As String = Attr(Attributes(t.Value), "type").ToLowerInvariant()
             If type = "submit" OrElse type = "image" OrElse type = "button" Then buttons.Add(t)
         Next
