@@ -18,5 +18,14 @@ Namespace AjaxControlToolkit.HTMLEditor
                 Me.Text = value
             End Set
         End Property
+
+        ' The box with its text after one line break, without the indent Mono writes after it: a
+        ' browser drops the line break but would post the indent back as part of the text.
+        Protected Overrides Sub Render(ByVal writer As System.Web.UI.HtmlTextWriter)
+            Me.RenderBeginTag(writer)
+            writer.InnerWriter.Write(vbCrLf)
+            System.Web.HttpUtility.HtmlEncode(Me.Text, writer)
+            Me.RenderEndTag(writer)
+        End Sub
     End Class
 End Namespace
