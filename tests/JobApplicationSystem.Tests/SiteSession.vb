@@ -285,7 +285,7 @@ Public Class SiteSession
             If name = "" OrElse attrs.ContainsKey("disabled") Then Continue For
             Dim field As New FormField With {.Name = name}
             If t.Value.StartsWith("<textarea", StringComparison.OrdinalIgnoreCase) Then
-                field.Value = System.Net.WebUtility.HtmlDecode(t.Groups("text").Value)
+                field.Value = System.Net.WebUtility.HtmlDecode(Regex.Replace(t.Groups("text").Value, "^\r?\n", "")) ' as a browser, without the line break that opens the box
             ElseIf t.Value.StartsWith("<select", StringComparison.OrdinalIgnoreCase) Then
                 field.Value = Nothing
                 For Each o As Match In Regex.Matches(t.Groups("options").Value, "<option\b(?<attrs>[^>]*)>(?<text>[^<]*)", RegexOptions.IgnoreCase)
