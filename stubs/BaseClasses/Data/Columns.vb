@@ -248,8 +248,11 @@ Namespace BaseClasses.Data
             Return _items(index)
         End Function
 
+        ''' <summary>The column of that internal name; callers also hand it the column name a URL
+        ''' parameter holds (DFKA, IndexField), found by the column's other names.</summary>
         Public Function GetByInternalName(ByVal name As String) As BaseColumn
-            Return _items.Find(Function(c) String.Equals(c.InternalName, name, StringComparison.OrdinalIgnoreCase))
+            Dim col As BaseColumn = _items.Find(Function(c) String.Equals(c.InternalName, name, StringComparison.OrdinalIgnoreCase))
+            Return If(col, GetByAnyName(name))
         End Function
 
         Public Function GetByUniqueName(ByVal name As String) As BaseColumn
