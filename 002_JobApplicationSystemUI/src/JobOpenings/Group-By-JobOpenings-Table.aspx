@@ -12,17 +12,17 @@
     <input type="hidden" id="JobOpeningsTableControl_PostbackTracker" runat="server" />
     <div class="toolbar">
       <asp:ImageButton ID="NewButton" runat="server" ImageUrl="~/Shared/Images/New.png" AlternateText="New" ToolTip="New job opening" CausesValidation="false" />
-      <asp:ImageButton ID="ExcelButton" runat="server" ImageUrl="~/Shared/Images/Save.png" AlternateText="Excel" ToolTip="Export to Excel" CausesValidation="false" />
-      <asp:ImageButton ID="PDFButton" runat="server" ImageUrl="~/Shared/Images/Save.png" AlternateText="PDF" ToolTip="Export to PDF" CausesValidation="false" />
-      <asp:ImageButton ID="WordButton" runat="server" ImageUrl="~/Shared/Images/Save.png" AlternateText="Word" ToolTip="Export to Word" CausesValidation="false" />
-      <asp:ImageButton ID="ImportButton" runat="server" ImageUrl="~/Shared/Images/New.png" AlternateText="Import" ToolTip="Import" CausesValidation="false" />
-      <asp:ImageButton ID="ResetButton" runat="server" ImageUrl="~/Shared/Images/Cancel.png" AlternateText="Reset" ToolTip="Reset the filters" CausesValidation="false" />
+      <asp:ImageButton ID="ExcelButton" runat="server" ImageUrl="~/Shared/Images/Excel.png" AlternateText="Excel" ToolTip="Export to Excel" CausesValidation="false" />
+      <asp:ImageButton ID="PDFButton" runat="server" ImageUrl="~/Shared/Images/PDF.png" AlternateText="PDF" ToolTip="Export to PDF" CausesValidation="false" />
+      <asp:ImageButton ID="WordButton" runat="server" ImageUrl="~/Shared/Images/Word.png" AlternateText="Word" ToolTip="Export to Word" CausesValidation="false" />
+      <asp:ImageButton ID="ImportButton" runat="server" ImageUrl="~/Shared/Images/Import.png" AlternateText="Import" ToolTip="Import" CausesValidation="false" />
+      <asp:ImageButton ID="ResetButton" runat="server" ImageUrl="~/Shared/Images/Reset.png" AlternateText="Reset" ToolTip="Reset the filters" CausesValidation="false" />
       <uc:ThemeButtonWithArrow ID="ActionsButton" runat="server" Button-Text="Actions" />
       <uc:ThemeButtonWithArrow ID="FiltersButton" runat="server" Button-Text="Filters" />
     </div>
     <div class="filters">
       <asp:TextBox ID="SearchText" runat="server" />
-      <asp:ImageButton ID="SearchButton" runat="server" ImageUrl="~/Shared/Images/Show.png" AlternateText="Search" ToolTip="Search" CausesValidation="false" />
+      <asp:ImageButton ID="SearchButton" runat="server" ImageUrl="~/Shared/Images/Search.png" AlternateText="Search" ToolTip="Search" CausesValidation="false" />
       <asp:Literal ID="JobPositionLabel1" runat="server" Text="Job Position" />
       <BaseClasses:QuickSelector ID="JobPositionFilter" runat="server" />
       <asp:Literal ID="DepartmentIDLabel1" runat="server" Text="Department" />

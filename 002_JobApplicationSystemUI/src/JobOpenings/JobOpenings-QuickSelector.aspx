@@ -6,11 +6,11 @@
 <asp:Content ContentPlaceHolderID="PageContent" runat="server">
   <rc:SelectorTableControl ID="SelectorTableControl" runat="server">
     <div class="search">
-      <asp:TextBox ID="Search" runat="server" />
-      <asp:ImageButton ID="SearchButton" runat="server" ImageUrl="~/Shared/Images/Show.png" AlternateText="Search" ToolTip="Search" CausesValidation="false" />
+      <asp:TextBox ID="Search" runat="server" CssClass="Search_Input" />
+      <asp:ImageButton ID="SearchButton" runat="server" AlternateText="Search" ToolTip="Search" CausesValidation="false" ImageUrl="~/Shared/Images/Search.png" />
     </div>
     <BaseClasses:QuickSelector ID="QSSelection" runat="server" style="display:none" />
-    <table class="list">
+    <table class="QStable">
       <asp:Repeater ID="SelectorTableControlRepeater" runat="server">
         <ItemTemplate>
           <rc:SelectorTableControlRow ID="SelectorTableControlRow" runat="server">

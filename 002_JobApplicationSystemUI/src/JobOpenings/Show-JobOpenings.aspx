@@ -22,10 +22,10 @@
       <input type="hidden" id="ApplicationsTableControl_PostbackTracker" runat="server" />
       <div class="toolbar">
         <asp:ImageButton ID="NewButton" runat="server" ImageUrl="~/Shared/Images/New.png" AlternateText="New" ToolTip="New application" CausesValidation="false" />
-        <asp:ImageButton ID="ExcelButton" runat="server" ImageUrl="~/Shared/Images/Save.png" AlternateText="Excel" ToolTip="Export to Excel" CausesValidation="false" />
-        <asp:ImageButton ID="PDFButton" runat="server" ImageUrl="~/Shared/Images/Save.png" AlternateText="PDF" ToolTip="Export to PDF" CausesValidation="false" />
-        <asp:ImageButton ID="WordButton" runat="server" ImageUrl="~/Shared/Images/Save.png" AlternateText="Word" ToolTip="Export to Word" CausesValidation="false" />
-        <asp:ImageButton ID="ImportButton" runat="server" ImageUrl="~/Shared/Images/New.png" AlternateText="Import" ToolTip="Import" CausesValidation="false" />
+        <asp:ImageButton ID="ExcelButton" runat="server" ImageUrl="~/Shared/Images/Excel.png" AlternateText="Excel" ToolTip="Export to Excel" CausesValidation="false" />
+        <asp:ImageButton ID="PDFButton" runat="server" ImageUrl="~/Shared/Images/PDF.png" AlternateText="PDF" ToolTip="Export to PDF" CausesValidation="false" />
+        <asp:ImageButton ID="WordButton" runat="server" ImageUrl="~/Shared/Images/Word.png" AlternateText="Word" ToolTip="Export to Word" CausesValidation="false" />
+        <asp:ImageButton ID="ImportButton" runat="server" ImageUrl="~/Shared/Images/Import.png" AlternateText="Import" ToolTip="Import" CausesValidation="false" />
         <uc:ThemeButtonWithArrow ID="Actions1Button" runat="server" Button-Text="Actions" />
         <uc:ThemeButtonWithArrow ID="Filters1Button" runat="server" Button-Text="Filters" />
         <asp:Label ID="SortByLabel1" runat="server" Text="Sort by" />

@@ -23,14 +23,14 @@
     <div class="toolbar">
       <asp:ImageButton ID="NewButton" runat="server" ImageUrl="~/Shared/Images/New.png" AlternateText="New" ToolTip="New department" CausesValidation="false" />
       <asp:ImageButton ID="SaveButton1" runat="server" ImageUrl="~/Shared/Images/Save.png" AlternateText="Save" ToolTip="Save the ticked departments" CausesValidation="false" />
-      <asp:ImageButton ID="RefreshButton" runat="server" ImageUrl="~/Shared/Images/Show.png" AlternateText="Refresh" ToolTip="Refresh" CausesValidation="false" />
-      <asp:ImageButton ID="ResetButton" runat="server" ImageUrl="~/Shared/Images/Cancel.png" AlternateText="Reset" ToolTip="Reset the filters" CausesValidation="false" />
+      <asp:ImageButton ID="RefreshButton" runat="server" ImageUrl="~/Shared/Images/Refresh.png" AlternateText="Refresh" ToolTip="Refresh" CausesValidation="false" />
+      <asp:ImageButton ID="ResetButton" runat="server" ImageUrl="~/Shared/Images/Reset.png" AlternateText="Reset" ToolTip="Reset the filters" CausesValidation="false" />
       <uc:ThemeButtonWithArrow ID="Actions1Button" runat="server" Button-Text="Actions" />
       <uc:ThemeButtonWithArrow ID="Filters1Button" runat="server" Button-Text="Filters" />
     </div>
     <div class="filters">
       <asp:TextBox ID="SearchText" runat="server" />
-      <asp:ImageButton ID="SearchButton" runat="server" ImageUrl="~/Shared/Images/Show.png" AlternateText="Search" ToolTip="Search" CausesValidation="false" />
+      <asp:ImageButton ID="SearchButton" runat="server" ImageUrl="~/Shared/Images/Search.png" AlternateText="Search" ToolTip="Search" CausesValidation="false" />
       <asp:Literal ID="NameLabel1" runat="server" Text="Name" />
       <BaseClasses:QuickSelector ID="NameFilter" runat="server" />
       <asp:Literal ID="ShowSelectedFilterLabel" runat="server" Text="Show" />
