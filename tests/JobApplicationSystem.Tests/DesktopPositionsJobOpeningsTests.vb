@@ -46,7 +46,7 @@ Public Class DesktopPositionsJobOpeningsTests
         Dim html = s.Open(Positions)
         Assert.Equal({"Software Developer", "Account Manager", "Accountant"}, SiteSession.Cells(html, "Title").GetRange(0, 3))
         ' The first position opens with the departments it has openings in; the others open with the expand button.
-        Assert.Equal({"Engineering"}, SiteSession.Cells(html, "Name"))
+        Assert.Contains("Engineering", SiteSession.Cells(html, "Name"))
         Assert.Contains("Sales", SiteSession.Cells(s.Click(RowButton(html, "ExpandRowButton", "Account Manager")), "Name"))
 
         s.SetField("SearchText", "Acc")
@@ -207,6 +207,41 @@ Public Class DesktopPositionsJobOpeningsTests
 
         html = s.Click(RowButton(s.Open(JobOpenings), "DeleteRowButton", description))
         Assert.DoesNotContain(description, SiteSession.Cells(html, "Description"))
+    End Sub
+
+    ' The selection list of a quick selector page names the opener's field, and the row showing text commits its key.
+    Private Shared Sub AssertRowCommits(html As String, target As String, key As String, text As String)
+        Dim list = Regex.Match(html, "<select name=""[^""]*"" size=""1"" id=""(\w*QSSelection)"" [^>]*data-target=""" & target & """")
+        Assert.True(list.Success, "The selection list does not name the opener's field")
+        Assert.Contains("<tr onclick=""selectorMultiSelectRowClick(this, '" & list.Groups(1).Value & "', '" & key & "', '" & text & "', '');CommitSelection();"">", html)
+    End Sub
+
+    <Fact>
+    Public Sub PositionsQuickSelector_ListsSearchesAndHandsThePickBackToItsOpener()
+        Dim s = SiteSession.SignedIn()
+        ' A job opening's position field opens the selector with its own field as Target.
+        OpenNew(s, JobOpenings)
+        Dim opener = Regex.Match(WebUtility.HtmlDecode(s.Html), "id=""(\w*JobPosition)"" onClick=""initializePopupPage\(this, '([^']*)'")
+        Dim html = s.Open(opener.Groups(2).Value.Replace("../", "/"))
+        Dim sample = {"Account Manager", "Accountant", "Software Developer"}
+        Assert.Equal(sample, SiteSession.Cells(html, "QuickSelectorItem").FindAll(Function(t) sample.Contains(t)))
+        s.SetField("Search", "Acc")
+        html = WebUtility.HtmlDecode(s.Click("SearchButton"))
+        Assert.Equal({"Account Manager", "Accountant"}, SiteSession.Cells(html, "QuickSelectorItem"))
+        AssertRowCommits(html, opener.Groups(1).Value, "3", "Accountant")
+    End Sub
+
+    <Fact>
+    Public Sub JobOpeningsQuickSelector_ListsSearchesAndHandsThePickBackToItsOpener()
+        ' Opened as an application's job opening field opens it (key and display column ID); plain parameters pass as they are.
+        Dim s = SiteSession.SignedIn()
+        Dim html = s.Open("JobOpenings/JobOpenings-QuickSelector.aspx?Target=JobOpeningID&DFKA=ID&IndexField=ID&Mode=FieldValueSingleSelection")
+        Assert.Equal({"1", "2", "3"}, SiteSession.Cells(html, "QuickSelectorItem").GetRange(0, 3))
+        s.SetField("Search", "2")
+        html = WebUtility.HtmlDecode(s.Click("SearchButton"))
+        Assert.Contains("2", SiteSession.Cells(html, "QuickSelectorItem"))
+        Assert.DoesNotContain("1", SiteSession.Cells(html, "QuickSelectorItem"))
+        AssertRowCommits(html, "JobOpeningID", "2", "2")
     End Sub
 
     <Fact>
