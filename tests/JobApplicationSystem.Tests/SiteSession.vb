@@ -235,8 +235,9 @@ Public Class SiteSession
                 _url = address
                 _form = Nothing
                 If status >= 400 Then
-                    ' An error page fails the test with the server's own words.
-                    Dim text As String = HttpUtility.HtmlDecode(Regex.Replace(Regex.Replace(_html, "<(script|style)\b.*?</\1>", "", RegexOptions.Singleline), "<[^>]*>", " "))
+                    ' An error page fails the test with the server's own words. (WebUtility: under Mono, System.Web's HttpUtility
+                    ' swaps the web configuration in for this process's own, and the business tests lose their connection.)
+                    Dim text As String = WebUtility.HtmlDecode(Regex.Replace(Regex.Replace(_html, "<(script|style)\b.*?</\1>", "", RegexOptions.Singleline), "<[^>]*>", " "))
                     text = Regex.Replace(text, "\s+", " ").Trim()
                     Throw New InvalidOperationException(status & " from " & Url & ": " & text.Substring(0, Math.Min(text.Length, 1500)))
                 End If
