@@ -247,8 +247,9 @@ Public Class SiteSession
                 _url = address
                 _form = Nothing
                 If status >= 400 Then
-                    ' An error page fails the test with the server's own words.
-                    Dim text As String = HttpUtility.HtmlDecode(Regex.Replace(Regex.Replace(_html, "<(script|style)\b.*?</\1>", "", RegexOptions.Singleline), "<[^>]*>", " "))
+                    ' An error page fails the test with the server's own words. (WebUtility: under Mono, System.Web's HttpUtility
+                    ' swaps the web configuration in for this process's own, and the business tests lose their connection.)
+                    Dim text As String = WebUtility.HtmlDecode(Regex.Replace(Regex.Replace(_html, "<(script|style)\b.*?</\1>", "", RegexOptions.Singleline), "<[^>]*>", " "))
                     text = Regex.Replace(text, "\s+", " ").Trim()
                     Throw New InvalidOperationException(status & " from " & Url & ": " & text.Substring(0, Math.Min(text.Length, 1500)))
                 End If
@@ -304,7 +305,7 @@ Public Class SiteSession
             If name = "" OrElse attrs.ContainsKey("disabled") Then Continue For
             Dim field As New FormField With {.Name = name}
             If t.Value.StartsWith("<textarea", StringComparison.OrdinalIgnoreCase) Then
-                field.Value = System.Net.WebUtility.HtmlDecode(t.Groups("text").Value)
+                field.Value = System.Net.WebUtility.HtmlDecode(Regex.Replace(t.Groups("text").Value, "^\r?\n", "")) ' as a browser, without the line break that opens the box
             ElseIf t.Value.StartsWith("<select", StringComparison.OrdinalIgnoreCase) Then
                 field.Value = Nothing
                 For Each o As Match In Regex.Matches(t.Groups("options").Value, "<option\b(?<attrs>[^>]*)>(?<text>[^<]*)", RegexOptions.IgnoreCase)
