@@ -124,9 +124,10 @@ Public Class SiteSession
 
     ''' <summary>
     ''' Posts the form back as the control whose name or ID ends with id was pressed (submit button, image
-    ''' button, or link button through __EVENTTARGET); follows redirects and returns the HTML.
+    ''' button, or link button through __EVENTTARGET); follows redirects and returns the HTML. With fileField,
+    ''' posts multipart form data, fileText as the file chosen in the file input whose name ends with fileField.
     ''' </summary>
-    Public Function Click(id As String) As String
+    Public Function Click(id As String, Optional fileField As String = Nothing, Optional fileText As String = Nothing) As String
         Dim form As FormState = ReadForm()
         Dim values As New List(Of KeyValuePair(Of String, String))
         Dim target As String = Nothing
@@ -165,12 +166,30 @@ Public Class SiteSession
             End If
         End If
 
+        If fileField IsNot Nothing Then
+            Dim boundary As String = "SiteSession" & Guid.NewGuid().ToString("N")
+            Dim parts As New StringBuilder()
+            For Each kv As KeyValuePair(Of String, String) In values
+                parts.Append("--" & boundary & vbCrLf & "Content-Disposition: form-data; name=""" & kv.Key & """" & vbCrLf & vbCrLf & kv.Value & vbCrLf)
+            Next
+            Dim input As String = Regex.Match(form.Html, "name=""([^""]*\$" & fileField & ")""").Groups(1).Value
+            parts.Append("--" & boundary & vbCrLf & "Content-Disposition: form-data; name=""" & input & """; filename=""upload""" & vbCrLf & vbCrLf)
+            parts.Append(fileText & vbCrLf & "--" & boundary & "--" & vbCrLf)
+            Return Send(Resolve(If(form.Action, "")), parts.ToString(), "multipart/form-data; boundary=" & boundary)
+        End If
         Dim body As New StringBuilder()
         For Each kv As KeyValuePair(Of String, String) In values
             If body.Length > 0 Then body.Append("&"c)
             body.Append(System.Net.WebUtility.UrlEncode(kv.Key)).Append("="c).Append(System.Net.WebUtility.UrlEncode(kv.Value))
         Next
         Return Send(Resolve(If(form.Action, "")), body.ToString())
+    End Function
+
+    ''' <summary>Clicks id and opens the page of the pop-up that its answer starts (initializePopupPage2); returns its HTML.</summary>
+    Public Function ClickPopup(id As String) As String
+        Dim popup As Match = Regex.Match(Click(id), "initializePopupPage2\([^,]*, '([^']*)'")
+        If Not popup.Success Then Throw New InvalidOperationException(id & " opened no pop-up on " & Url)
+        Return Open(Regex.Unescape(popup.Groups(1).Value))
     End Function
 
 #Region "HTTP"
@@ -186,7 +205,7 @@ Public Class SiteSession
         Return New Uri(root, path)
     End Function
 
-    Private Function Send(address As Uri, postBody As String) As String
+    Private Function Send(address As Uri, postBody As String, Optional contentType As String = "application/x-www-form-urlencoded") As String
         For hop As Integer = 0 To 20
             Dim request As HttpWebRequest = CType(WebRequest.Create(address), HttpWebRequest)
             request.CookieContainer = _cookies
@@ -196,7 +215,7 @@ Public Class SiteSession
             request.UserAgent = "Mozilla/5.0 (Linux; Android 10; Mobile) SiteSession"
             If postBody IsNot Nothing Then
                 request.Method = "POST"
-                request.ContentType = "application/x-www-form-urlencoded"
+                request.ContentType = contentType
                 Dim bytes As Byte() = Encoding.UTF8.GetBytes(postBody)
                 request.ContentLength = bytes.Length
                 Using stream As Stream = request.GetRequestStream()
@@ -228,8 +247,9 @@ Public Class SiteSession
                 _url = address
                 _form = Nothing
                 If status >= 400 Then
-                    ' An error page fails the test with the server's own words.
-                    Dim text As String = HttpUtility.HtmlDecode(Regex.Replace(Regex.Replace(_html, "<(script|style)\b.*?</\1>", "", RegexOptions.Singleline), "<[^>]*>", " "))
+                    ' An error page fails the test with the server's own words. (WebUtility: under Mono, System.Web's HttpUtility
+                    ' swaps the web configuration in for this process's own, and the business tests lose their connection.)
+                    Dim text As String = WebUtility.HtmlDecode(Regex.Replace(Regex.Replace(_html, "<(script|style)\b.*?</\1>", "", RegexOptions.Singleline), "<[^>]*>", " "))
                     text = Regex.Replace(text, "\s+", " ").Trim()
                     Throw New InvalidOperationException(status & " from " & Url & ": " & text.Substring(0, Math.Min(text.Length, 1500)))
                 End If
@@ -285,7 +305,7 @@ Public Class SiteSession
             If name = "" OrElse attrs.ContainsKey("disabled") Then Continue For
             Dim field As New FormField With {.Name = name}
             If t.Value.StartsWith("<textarea", StringComparison.OrdinalIgnoreCase) Then
-                field.Value = System.Net.WebUtility.HtmlDecode(t.Groups("text").Value)
+                field.Value = System.Net.WebUtility.HtmlDecode(Regex.Replace(t.Groups("text").Value, "^\r?\n", "")) ' as a browser, without the line break that opens the box
             ElseIf t.Value.StartsWith("<select", StringComparison.OrdinalIgnoreCase) Then
                 field.Value = Nothing
                 For Each o As Match In Regex.Matches(t.Groups("options").Value, "<option\b(?<attrs>[^>]*)>(?<text>[^<]*)", RegexOptions.IgnoreCase)

@@ -148,7 +148,9 @@ Namespace BaseClasses.Data
             If text Is Nothing OrElse text.Trim() = "" Then Return Nothing
             Dim d As DateTime
             If DateTime.TryParseExact(text.Trim(), DateStorageFormat, CultureInfo.InvariantCulture, DateTimeStyles.None, d) Then Return d
-            Return DateTime.Parse(text.Trim(), CultureInfo.CurrentCulture)
+            ' Text that is no date is refused with the library's own message.
+            If Not DateTime.TryParse(text.Trim(), CultureInfo.CurrentCulture, DateTimeStyles.None, d) Then Throw New FormatException(BaseClasses.Resources.AppResources.GetResourceValue("Err:ValidDate"))
+            Return d
         End Function
 
         Friend Overrides Function FormatValue(ByVal value As Object) As String
@@ -246,8 +248,9 @@ Namespace BaseClasses.Data
             Return _items(index)
         End Function
 
+        ''' <summary>The column of that internal name, else of that name (the quick selectors ask by IndexField and DFKA).</summary>
         Public Function GetByInternalName(ByVal name As String) As BaseColumn
-            Return _items.Find(Function(c) String.Equals(c.InternalName, name, StringComparison.OrdinalIgnoreCase))
+            Return If(_items.Find(Function(c) String.Equals(c.InternalName, name, StringComparison.OrdinalIgnoreCase)), GetByAnyName(name))
         End Function
 
         Public Function GetByUniqueName(ByVal name As String) As BaseColumn

@@ -23,6 +23,7 @@ Namespace BaseClasses.Data
         Public Function ColumnRef(ByVal col As BaseColumn) As String
             Dim td As TableDefinition = col.TableDefinition
             If td Is Nothing Then Return "[" & col.Name & "]"
+            ' Another object of the same table class (e.g. New UserTable() for a column selection) names the same table.
             If Not Tables.Exists(Function(t) t.TableAliasName = td.TableAliasName) Then Tables.Add(td)
             Return "[" & td.TableAliasName & "].[" & col.Name & "]"
         End Function
