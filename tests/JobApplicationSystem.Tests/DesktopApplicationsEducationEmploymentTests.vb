@@ -271,8 +271,8 @@ Public Class DesktopApplicationsEducationEmploymentTests
         s.Open("EmploymentHistory/Add-EmploymentHistory.aspx")
         s.SetField("ApplicantID", "1")
         s.SetField("EmployerName", employer)
-        s.SetField("DateStarted", "31/31/2020")
-        Assert.Contains("String was not recognized as a valid DateTime.", s.Click("SaveButton"))
+        s.SetField("DateStarted", "no date")
+        Assert.Contains("Please enter a valid date.", s.Click("SaveButton"))
         Assert.Contains("Add-EmploymentHistory.aspx", s.Url)
         Assert.Empty(SiteSession.Cells(Search(s, EmploymentList, employer), "EmployerName"))
     End Sub
