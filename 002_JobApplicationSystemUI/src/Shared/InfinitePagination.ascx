@@ -7,5 +7,5 @@
   <asp:ImageButton ID="_LastPage" runat="server" ImageUrl="~/Images/MobileButtonLastPage.png" AlternateText="Last" ToolTip="Last page" CausesValidation="false" />
   <asp:TextBox ID="_PageSize" runat="server" Text="10" Columns="3" CssClass="pagesize" />
   <asp:LinkButton ID="_PageSizeButton" runat="server" Text="Page size" CausesValidation="false" />
-  <asp:TextBox ID="_Summary" runat="server" ReadOnly="true" CssClass="summary" />
+  <asp:TextBox ID="_Summary" runat="server" style="display:none" />
 </div>
