@@ -290,12 +290,6 @@ Public Class BaseSelectorTableControl
         End Get
     End Property
 
-    Public ReadOnly Property ClearButton() As IThemeButton
-        Get
-            Return CType(MiscUtils.FindControlRecursively(Me, "ClearButton"), IThemeButton)
-        End Get
-    End Property
-
     Public ReadOnly Property CommitButton() As IThemeButton
         Get
             Return CType(MiscUtils.FindControlRecursively(Me, "CommitButton"), IThemeButton)

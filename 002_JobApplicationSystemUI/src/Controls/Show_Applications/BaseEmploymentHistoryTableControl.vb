@@ -326,10 +326,6 @@ Public Class BaseEmploymentHistoryTableControl
         Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
     End Function
 
-    Public Overloads Overrides Function ModifyRedirectUrl(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean, ByVal includeSession As Boolean) As String
-        Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
-    End Function
-
     Public Property TotalRecords() As Integer
         Get
             If Me._TotalRecords < 0 Then

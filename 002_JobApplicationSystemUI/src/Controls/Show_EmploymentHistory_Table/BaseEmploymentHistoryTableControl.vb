@@ -384,10 +384,6 @@ Public Class BaseEmploymentHistoryTableControl
           Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
         End Function
 
-        Public Overrides Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, includeSession As Boolean) As String
-          Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
-        End Function
-
         Public Shadows ReadOnly Property Page() As BaseApplicationPage
           Get
               Return DirectCast(MyBase.Page, BaseApplicationPage)
