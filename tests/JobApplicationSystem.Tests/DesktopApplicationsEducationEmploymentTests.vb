@@ -17,20 +17,6 @@ Public Class DesktopApplicationsEducationEmploymentTests
         Return prefix & Guid.NewGuid().ToString("N").Substring(0, 6)
     End Function
 
-    ' The name of the button (EditRowButton, DeleteRowButton1, ...) in the row whose cell of class cell holds text.
-    Private Shared Function RowButton(html As String, button As String, cell As String, text As String) As String
-        Dim m = Regex.Match(html, "name=""([^""]*\$" & button & ")""(?:(?!</tr>).)*?<td class=""" & cell & """>" & Regex.Escape(text) & "</td>", RegexOptions.Singleline)
-        Assert.True(m.Success, text & " has no " & button)
-        Return m.Groups(1).Value
-    End Function
-
-    ' Clicks a button that opens a pop-up (its startup script) and opens the pop-up's page.
-    Private Shared Function OpenPopup(s As SiteSession, button As String) As String
-        Dim m = Regex.Match(s.Click(button), "initializePopupPage2\([^,]*, '([^']*)'")
-        Assert.True(m.Success, button & " opened no pop-up")
-        Return s.Open(Regex.Unescape(m.Groups(1).Value).Replace("../", "/"))
-    End Function
-
     ' Runs SQL on the site's database.
     Private Shared Sub Sql(text As String, ParamArray values As Object())
         Using conn As New SqliteConnection("Data Source=" & SiteSession.DatabaseFile & ";Version=3"), cmd = conn.CreateCommand()
@@ -58,7 +44,7 @@ Public Class DesktopApplicationsEducationEmploymentTests
         Assert.Contains("State University", SiteSession.Cells(html, "SchoolName"))
         Assert.DoesNotContain("City College", SiteSession.Cells(html, "SchoolName"))
         Assert.Contains("Acme Software", SiteSession.Cells(html, "EmployerName"))
-        html = s.Click(RowButton(html, "ExpandRowButton", "FirstName", "Mary Jones"))
+        html = s.Click(SiteSession.RowButton(html, "ExpandRowButton", "FirstName", "Mary Jones"))
         Assert.Contains("City College", SiteSession.Cells(html, "SchoolName"))
         Assert.Contains("Northwind Traders", SiteSession.Cells(html, "EmployerName"))
 
@@ -136,7 +122,7 @@ Public Class DesktopApplicationsEducationEmploymentTests
         Dim s = SiteSession.SignedIn()
         Dim name = Unique("Quinn")
         s.Open(GroupBy)
-        Assert.Contains("Add Application", OpenPopup(s, "NewButton"))
+        Assert.Contains("Add Application", s.ClickPopup("NewButton"))
         s.SetField("FirstName", "Ann")
         s.SetField("LastName", name)
         s.SetField("City", "Salem")
@@ -150,7 +136,7 @@ Public Class DesktopApplicationsEducationEmploymentTests
 
         Dim html = Search(s, GroupBy, name)
         Assert.Equal({"Ann " & name}, SiteSession.Cells(html, "FirstName"))
-        s.Click(RowButton(html, "EditRowButton", "FirstName", "Ann " & name))
+        s.Click(SiteSession.RowButton(html, "EditRowButton", "FirstName", "Ann " & name))
         Dim showUrl = s.Url.Replace("Edit-Applications", "Show-Applications")
         s.SetField("City", "Eugene")
         s.Click("SaveButton")
@@ -161,7 +147,7 @@ Public Class DesktopApplicationsEducationEmploymentTests
 
         ' The database keeps an application that still has education or employment rows.
         Sql("DELETE FROM Education WHERE SchoolName = 'Lake College'; DELETE FROM EmploymentHistory WHERE EmployerName = 'Lake Mills'")
-        s.Click(RowButton(Search(s, GroupBy, name), "DeleteRowButton", "FirstName", "Ann " & name))
+        s.Click(SiteSession.RowButton(Search(s, GroupBy, name), "DeleteRowButton", "FirstName", "Ann " & name))
         Assert.Empty(SiteSession.Cells(Search(s, GroupBy, name), "FirstName"))
     End Sub
 
@@ -170,31 +156,31 @@ Public Class DesktopApplicationsEducationEmploymentTests
         Dim s = SiteSession.SignedIn()
         Dim name = Unique("Rhodes")
         Sql("INSERT INTO Applications (FirstName, LastName) VALUES ('Rae', @p0)", name)
-        s.Click(RowButton(Search(s, GroupBy, name), "EditRowButton", "FirstName", "Rae " & name))
+        s.Click(SiteSession.RowButton(Search(s, GroupBy, name), "EditRowButton", "FirstName", "Rae " & name))
         Dim showUrl = s.Url.Replace("Edit-Applications", "Show-Applications")
 
         ' New opens the Add page for this application.
         s.Open(showUrl)
-        OpenPopup(s, "NewButton")
+        s.ClickPopup("NewButton")
         s.SetField("SchoolName", "Hill School")
         s.Click("SaveButton")
         s.Open(showUrl)
-        OpenPopup(s, "NewButton1")
+        s.ClickPopup("NewButton1")
         s.SetField("EmployerName", "Hill Works")
         s.Click("SaveButton")
         Dim html = s.Open(showUrl)
         Assert.Equal({"Hill School"}, SiteSession.Cells(html, "SchoolName"))
         Assert.Equal({"Hill Works"}, SiteSession.Cells(html, "EmployerName"))
 
-        s.Click(RowButton(html, "EditRowButton1", "EmployerName", "Hill Works"))
+        s.Click(SiteSession.RowButton(html, "EditRowButton1", "EmployerName", "Hill Works"))
         Assert.Contains("Edit-EmploymentHistory.aspx", s.Url)
         s.SetField("JobTitle", "Foreman")
         s.Click("SaveButton")
         html = s.Open(showUrl)
         Assert.Equal({"Foreman"}, SiteSession.Cells(html, "JobTitle"))
-        html = s.Click(RowButton(html, "DeleteRowButton", "SchoolName", "Hill School"))
+        html = s.Click(SiteSession.RowButton(html, "DeleteRowButton", "SchoolName", "Hill School"))
         Assert.Empty(SiteSession.Cells(html, "SchoolName"))
-        html = s.Click(RowButton(html, "DeleteRowButton1", "EmployerName", "Hill Works"))
+        html = s.Click(SiteSession.RowButton(html, "DeleteRowButton1", "EmployerName", "Hill Works"))
         Assert.Empty(SiteSession.Cells(html, "EmployerName"))
         Sql("DELETE FROM Applications WHERE LastName = @p0", name)
     End Sub
@@ -204,7 +190,7 @@ Public Class DesktopApplicationsEducationEmploymentTests
         Dim s = SiteSession.SignedIn()
         Dim school = Unique("Academy")
         s.Open(EducationList)
-        OpenPopup(s, "NewButton")
+        s.ClickPopup("NewButton")
         s.SetField("ApplicationID", "3")
         s.SetField("SchoolName", school)
         s.SetField("AttendedFrom", "09/01/2020")
@@ -212,12 +198,12 @@ Public Class DesktopApplicationsEducationEmploymentTests
         Dim html = Search(s, EducationList, school)
         Assert.Equal({"Brown, Peter"}, SiteSession.Cells(html, "ApplicationID"))
 
-        Assert.Contains("Edit-Education.aspx", OpenPopup(s, RowButton(html, "EditRowButton", "SchoolName", school)))
+        Assert.Contains("Edit-Education.aspx", s.ClickPopup(SiteSession.RowButton(html, "EditRowButton", "SchoolName", school)))
         s.SetField("Major", "History")
         s.Click("SaveButton")
         html = Search(s, EducationList, school)
         Assert.Equal({"History"}, SiteSession.Cells(html, "Major"))
-        s.Click(RowButton(html, "DeleteRowButton", "SchoolName", school))
+        s.Click(SiteSession.RowButton(html, "DeleteRowButton", "SchoolName", school))
         Assert.Empty(SiteSession.Cells(Search(s, EducationList, school), "SchoolName"))
     End Sub
 
@@ -226,7 +212,7 @@ Public Class DesktopApplicationsEducationEmploymentTests
         Dim s = SiteSession.SignedIn()
         Dim employer = Unique("Foundry")
         s.Open(EmploymentList)
-        OpenPopup(s, "NewButton")
+        s.ClickPopup("NewButton")
         s.SetField("ApplicantID", "2")
         s.SetField("EmployerName", employer)
         s.SetField("DateStarted", "03/01/2021")
@@ -234,12 +220,12 @@ Public Class DesktopApplicationsEducationEmploymentTests
         Dim html = Search(s, EmploymentList, employer)
         Assert.Equal({"Jones, Mary"}, SiteSession.Cells(html, "ApplicantID"))
 
-        Assert.Contains("Edit-EmploymentHistory.aspx", OpenPopup(s, RowButton(html, "EditRowButton", "EmployerName", employer)))
+        Assert.Contains("Edit-EmploymentHistory.aspx", s.ClickPopup(SiteSession.RowButton(html, "EditRowButton", "EmployerName", employer)))
         s.SetField("JobTitle", "Caster")
         s.Click("SaveButton")
         html = Search(s, EmploymentList, employer)
         Assert.Equal({"Caster"}, SiteSession.Cells(html, "JobTitle"))
-        s.Click(RowButton(html, "DeleteRowButton", "EmployerName", employer))
+        s.Click(SiteSession.RowButton(html, "DeleteRowButton", "EmployerName", employer))
         Assert.Empty(SiteSession.Cells(Search(s, EmploymentList, employer), "EmployerName"))
     End Sub
 

@@ -1,4 +1,3 @@
-Imports System.Net
 Imports System.Text.RegularExpressions
 Imports Xunit
 
@@ -7,13 +6,6 @@ Public Class DesktopDepartmentsTests
 
     Private Const List As String = "Departments/Group-By-Departments-Table.aspx"
 
-    ' The name of the row button (EditRowButton, DeleteRowButton, ExpandRowButton) of the department named name.
-    Private Shared Function RowButton(html As String, button As String, name As String) As String
-        Dim m = Regex.Match(html, "name=""([^""]*\$" & button & ")""(?:(?!</tr>).)*?<td class=""Name"">" & Regex.Escape(name) & "</td>", RegexOptions.Singleline)
-        Assert.True(m.Success, name & " has no " & button)
-        Return m.Groups(1).Value
-    End Function
-
     <Fact>
     Public Sub GroupBy_ListsSearchesFiltersSortsPagesAndExpands()
         Dim s = SiteSession.SignedIn()
@@ -21,7 +13,7 @@ Public Class DesktopDepartmentsTests
         Assert.Equal({"Engineering", "Sales", "Finance"}, SiteSession.Cells(html, "Name").GetRange(0, 3))
         ' The first department opens with its positions; the others open with the expand button.
         Assert.Contains("Software Developer", SiteSession.Cells(html, "Title1"))
-        Assert.Contains("Account Manager", SiteSession.Cells(s.Click(RowButton(html, "ExpandRowButton", "Sales")), "Title1"))
+        Assert.Contains("Account Manager", SiteSession.Cells(s.Click(SiteSession.RowButton(html, "ExpandRowButton", "Name", "Sales")), "Title1"))
 
         s.SetField("SearchText", "Fin")
         Assert.Equal({"Finance"}, SiteSession.Cells(s.Click("SearchButton"), "Name"))
@@ -55,15 +47,13 @@ Public Class DesktopDepartmentsTests
         Dim name = "Legal " & Guid.NewGuid().ToString("N").Substring(0, 6)
         ' New opens the Add page in a pop-up through a startup script.
         s.Open(List)
-        Dim script = Regex.Match(s.Click("NewButton"), "initializePopupPage2\([^,]*, '([^']*)'")
-        Assert.True(script.Success, "New opened no Add page")
-        Assert.Contains("Add-Departments.aspx", s.Open(Regex.Unescape(script.Groups(1).Value).Replace("../", "/")))
+        Assert.Contains("Add-Departments.aspx", s.ClickPopup("NewButton"))
         s.SetField("Name", name)
         s.Click("SaveButton")
         Dim html = s.Open(List)
         Assert.Contains(name, SiteSession.Cells(html, "Name"))
 
-        s.Click(RowButton(html, "EditRowButton", name))
+        s.Click(SiteSession.RowButton(html, "EditRowButton", "Name", name))
         Assert.Contains("Edit-Departments.aspx", s.Url)
         Dim showUrl = s.Url.Replace("Edit-Departments", "Show-Departments")
         s.SetField("Name", name & " Affairs")
@@ -73,19 +63,13 @@ Public Class DesktopDepartmentsTests
         Assert.Equal(showUrl.Replace("Show-Departments", "Edit-Departments"), s.Url)
 
         html = s.Open(List)
-        html = s.Click(RowButton(html, "DeleteRowButton", name & " Affairs"))
+        html = s.Click(SiteSession.RowButton(html, "DeleteRowButton", "Name", name & " Affairs"))
         Assert.DoesNotContain(name & " Affairs", SiteSession.Cells(html, "Name"))
     End Sub
 
-    ' Ticks or unticks the position on a department's Show page as its check box's script does, and saves.
+    ' Ticks or unticks the position on a department's Show page, saves, and shows the positions included.
     Private Shared Function TickPosition(s As SiteSession, position As String, tick As Boolean) As String
-        s.SetField("ShowSelectedFilter", "--ANY--")
-        Dim m = Regex.Match(s.Click("ShowSelectedFilter"), "name=""([^""]*SelectRow1)""[^>]*AddRemoveValuesForMTM\([^)]*, &#39;([^&]*(?:&(?!#39;)[^&]*)*)&#39;\);""(?:(?!</tr>).)*?<td class=""Title1"">" & position & "</td>", RegexOptions.Singleline)
-        Assert.True(m.Success, position & " has no check box")
-        Dim key = """" & WebUtility.HtmlDecode(m.Groups(2).Value).Replace("""", "\""") & """"
-        s.SetField(m.Groups(1).Value, If(tick, "on", ""))
-        s.SetField(If(tick, "_AddValuesPositionsTableControl", "_RemoveValuesPositionsTableControl"), "{""Items"":[{""Text"":" & key & ",""Value"":" & key & ",""Selected"":true}]}")
-        s.Click("SaveButton")
+        s.TickRow("PositionsTableControl", "Title1", position, tick, "SaveButton")
         s.SetField("ShowSelectedFilter", "--Included--")
         Return s.Click("ShowSelectedFilter")
     End Function
@@ -94,7 +78,7 @@ Public Class DesktopDepartmentsTests
     Public Sub Show_TickedPositionsBecomeTheDepartmentsOpenings()
         Dim s = SiteSession.SignedIn()
         Dim html = s.Open(List)
-        s.Click(RowButton(html, "EditRowButton", "Sales"))
+        s.Click(SiteSession.RowButton(html, "EditRowButton", "Name", "Sales"))
         s.Open(s.Url.Replace("Edit-Departments", "Show-Departments"))
         Assert.Contains("Software Developer", SiteSession.Cells(TickPosition(s, "Software Developer", True), "Title1"))
         Assert.DoesNotContain("Software Developer", SiteSession.Cells(TickPosition(s, "Software Developer", False), "Title1"))

@@ -21,25 +21,6 @@ Public Class DesktopPositionsJobOpeningsTests
         Return Regex.Matches(html, "<a id=""[^""]*_" & id & "(?:_\d+)?""[^>]*>(.*?)</a>").Cast(Of Match).Select(Function(m) WebUtility.HtmlDecode(m.Groups(1).Value)).ToList()
     End Function
 
-    ' Opens the Add page that the list's New button opens in a pop-up.
-    Private Shared Sub OpenNew(s As SiteSession, list As String)
-        s.Open(list)
-        Dim script = Regex.Match(s.Click("NewButton"), "initializePopupPage2\([^,]*, '([^']*)'")
-        Assert.True(script.Success, "New opened no Add page")
-        s.Open(Regex.Unescape(script.Groups(1).Value).Replace("../", "/"))
-    End Sub
-
-    ' Ticks or unticks a department on a position's Edit page as its check box's script does, and saves.
-    Private Shared Sub TickDepartment(s As SiteSession, department As String, tick As Boolean)
-        s.SetField("ShowSelectedFilter", "--ANY--")
-        Dim m = Regex.Match(s.Click("ShowSelectedFilter"), "name=""([^""]*SelectRow1)""[^>]*AddRemoveValuesForMTM\([^)]*, &#39;([^&]*(?:&(?!#39;)[^&]*)*)&#39;\);""(?:(?!</tr>).)*?<td class=""Name"">" & department & "</td>", RegexOptions.Singleline)
-        Assert.True(m.Success, department & " has no check box")
-        Dim key = """" & WebUtility.HtmlDecode(m.Groups(2).Value).Replace("""", "\""") & """"
-        s.SetField(m.Groups(1).Value, If(tick, "on", ""))
-        s.SetField(If(tick, "_AddValuesDepartmentsTableControl", "_RemoveValuesDepartmentsTableControl"), "{""Items"":[{""Text"":" & key & ",""Value"":" & key & ",""Selected"":true}]}")
-        s.Click("SaveButton1")
-    End Sub
-
     <Fact>
     Public Sub GroupByPositions_ListsSearchesFiltersSortsPagesAndExpands()
         Dim s = SiteSession.SignedIn()
@@ -77,7 +58,7 @@ Public Class DesktopPositionsJobOpeningsTests
 
     <Fact>
     Public Sub GroupByPositions_MoreThanTenThousandRowsExportAsCsv()
-        Using db As New SqliteConnection("Data Source=" & IO.Path.Combine(SiteSession.DataFolder, "JobApplication.db") & ";Version=3")
+        Using db As New SqliteConnection("Data Source=" & SiteSession.DatabaseFile & ";Version=3")
             db.Open()
             Dim run = Sub(sql As String)
                           Using cmd = db.CreateCommand()
@@ -105,7 +86,8 @@ Public Class DesktopPositionsJobOpeningsTests
     Public Sub Positions_NewWithAnOpeningEditTickShowAndDelete()
         Dim s = SiteSession.SignedIn()
         Dim title = "Auditor " & Guid.NewGuid().ToString("N").Substring(0, 6)
-        OpenNew(s, Positions)
+        s.Open(Positions)
+        s.ClickPopup("NewButton")
         Assert.Contains("Add-Positions.aspx", s.Url)
         s.SetField("Title", title)
         ' The Add page's job openings table: one new opening in Finance.
@@ -120,7 +102,7 @@ Public Class DesktopPositionsJobOpeningsTests
         s.Click(RowButton(s.Open(Positions), "EditRowButton", title))
         Assert.Contains("Edit-Positions.aspx", s.Url)
         Dim showUrl = s.Url.Replace("Edit-Positions", "Show-Positions")
-        TickDepartment(s, "Sales", True)
+        s.TickRow("DepartmentsTableControl", "Name", "Sales", True, "SaveButton1")
         s.SetField("Title", title & " II")
         s.Click("SaveButton")
         html = s.Open(showUrl)
@@ -129,8 +111,8 @@ Public Class DesktopPositionsJobOpeningsTests
 
         ' Its openings hold the position: unticked on the Edit page, it can be deleted.
         s.Open(showUrl.Replace("Show-Positions", "Edit-Positions"))
-        TickDepartment(s, "Sales", False)
-        TickDepartment(s, "Finance", False)
+        s.TickRow("DepartmentsTableControl", "Name", "Sales", False, "SaveButton1")
+        s.TickRow("DepartmentsTableControl", "Name", "Finance", False, "SaveButton1")
         html = s.Click(RowButton(s.Open(Positions), "DeleteRowButton", title & " II"))
         Assert.DoesNotContain(title & " II", SiteSession.Cells(html, "Title"))
     End Sub
@@ -179,7 +161,8 @@ Public Class DesktopPositionsJobOpeningsTests
     Public Sub JobOpenings_NewEditShowAndDelete()
         Dim s = SiteSession.SignedIn()
         Dim description = "Opening " & Guid.NewGuid().ToString("N").Substring(0, 6)
-        OpenNew(s, JobOpenings)
+        s.Open(JobOpenings)
+        s.ClickPopup("NewButton")
         Assert.Contains("Add-JobOpenings.aspx", s.Url)
         ' The position and department lists are filled by their quick selectors, which the fields open.
         Dim html = WebUtility.HtmlDecode(s.Html)
@@ -220,7 +203,8 @@ Public Class DesktopPositionsJobOpeningsTests
     Public Sub PositionsQuickSelector_ListsSearchesAndHandsThePickBackToItsOpener()
         Dim s = SiteSession.SignedIn()
         ' A job opening's position field opens the selector with its own field as Target.
-        OpenNew(s, JobOpenings)
+        s.Open(JobOpenings)
+        s.ClickPopup("NewButton")
         Dim opener = Regex.Match(WebUtility.HtmlDecode(s.Html), "id=""(\w*JobPosition)"" onClick=""initializePopupPage\(this, '([^']*)'")
         Dim html = s.Open(opener.Groups(2).Value.Replace("../", "/"))
         Dim sample = {"Account Manager", "Accountant", "Software Developer"}
@@ -248,7 +232,8 @@ Public Class DesktopPositionsJobOpeningsTests
     Public Sub JobOpenings_AddWithAnOpenDateThatIsNoDateIsRefused()
         Dim s = SiteSession.SignedIn()
         Dim description = "Undated " & Guid.NewGuid().ToString("N").Substring(0, 6)
-        OpenNew(s, JobOpenings)
+        s.Open(JobOpenings)
+        s.ClickPopup("NewButton")
         s.SetField("JobPosition", "1")
         s.SetField("OpenDate", "next spring")
         s.SetField("Description", description)

@@ -71,6 +71,13 @@ Public Class SiteSession
         Return result
     End Function
 
+    ''' <summary>The name of the button (EditRowButton, DeleteRowButton1, ...) in the table row whose cell of class cell holds text.</summary>
+    Public Shared Function RowButton(html As String, button As String, cell As String, text As String) As String
+        Dim m As Match = Regex.Match(html, "name=""([^""]*\$" & button & ")""(?:(?!</tr>).)*?<td class=""" & cell & """>" & Regex.Escape(text) & "</td>", RegexOptions.Singleline)
+        If Not m.Success Then Throw New ArgumentException(text & " has no " & button)
+        Return m.Groups(1).Value
+    End Function
+
     Public ReadOnly Property Html As String
         Get
             Return _html
@@ -84,8 +91,7 @@ Public Class SiteSession
     ''' <summary>The site's database file (in the data folder of its own); starts the site on first use.</summary>
     Public Shared ReadOnly Property DatabaseFile As String
         Get
-            Dim started As String = BaseUrl
-            Return Path.Combine(_data, "JobApplication.db")
+            Return Path.Combine(DataFolder, "JobApplication.db")
         End Get
     End Property
 
@@ -190,6 +196,21 @@ Public Class SiteSession
         Dim popup As Match = Regex.Match(Click(id), "initializePopupPage2\([^,]*, '([^']*)'")
         If Not popup.Success Then Throw New InvalidOperationException(id & " opened no pop-up on " & Url)
         Return Open(Regex.Unescape(popup.Groups(1).Value))
+    End Function
+
+    ''' <summary>
+    ''' Ticks or unticks, in the many-to-many table tableControl (e.g. "PositionsTableControl") shown with all its
+    ''' rows, the row whose cell of class cell holds text, as its check box's script (AddRemoveValuesForMTM)
+    ''' does, and saves with saveButton; returns the HTML.
+    ''' </summary>
+    Public Function TickRow(tableControl As String, cell As String, text As String, tick As Boolean, saveButton As String) As String
+        SetField("ShowSelectedFilter", "--ANY--")
+        Dim m As Match = Regex.Match(Click("ShowSelectedFilter"), "name=""([^""]*SelectRow1)""[^>]*AddRemoveValuesForMTM\([^)]*, &#39;([^&]*(?:&(?!#39;)[^&]*)*)&#39;\);""(?:(?!</tr>).)*?<td class=""" & cell & """>" & Regex.Escape(text) & "</td>", RegexOptions.Singleline)
+        If Not m.Success Then Throw New ArgumentException(text & " has no check box on " & Url)
+        Dim key As String = """" & WebUtility.HtmlDecode(m.Groups(2).Value).Replace("""", "\""") & """"
+        SetField(m.Groups(1).Value, If(tick, "on", ""))
+        SetField(If(tick, "_AddValues", "_RemoveValues") & tableControl, "{""Items"":[{""Text"":" & key & ",""Value"":" & key & ",""Selected"":true}]}")
+        Return Click(saveButton)
     End Function
 
 #Region "HTTP"
