@@ -192,6 +192,17 @@ Public Class DesktopPositionsJobOpeningsTests
         Assert.DoesNotContain(description, SiteSession.Cells(html, "Description"))
     End Sub
 
+    <Fact>
+    Public Sub JobOpenings_EditSavedAfterOpeningThePositionsQuickSelectorGoesBackToTheList()
+        Dim s = SiteSession.SignedIn()
+        s.Click(RowButton(s.Open(JobOpenings), "EditRowButton", "Account Manager"))
+        ' The position field opens its quick selector in a pop-up window before the Edit page is saved.
+        Dim selector = Regex.Match(WebUtility.HtmlDecode(s.Html), "id=""\w*JobPosition"" onClick=""initializePopupPage\(this, '([^']*)'").Groups(1).Value
+        Assert.Contains("Accountant", SiteSession.Cells(s.OpenPopup(selector), "QuickSelectorItem"))
+        s.Click("SaveButton")
+        Assert.Contains("JobOpenings/Group-By-JobOpenings-Table.aspx", s.Url)
+    End Sub
+
     ' The selection list of a quick selector page names the opener's field, and the row showing text commits its key.
     Private Shared Sub AssertRowCommits(html As String, target As String, key As String, text As String)
         Dim list = Regex.Match(html, "<select name=""[^""]*"" size=""1"" id=""(\w*QSSelection)"" [^>]*data-target=""" & target & """")

@@ -198,6 +198,16 @@ Public Class SiteSession
         Return Open(Regex.Unescape(popup.Groups(1).Value))
     End Function
 
+    ''' <summary>GETs path in a pop-up window of the page (same session), which stays the page the next Click posts; returns the pop-up's HTML.</summary>
+    Public Function OpenPopup(path As String) As String
+        Dim page As String = _html, pageUrl As Uri = _url
+        Dim popup As String = Open(path)
+        _html = page
+        _url = pageUrl
+        _form = Nothing
+        Return popup
+    End Function
+
     ''' <summary>
     ''' Ticks or unticks, in the many-to-many table tableControl (e.g. "PositionsTableControl") shown with all its
     ''' rows, the row whose cell of class cell holds text, as its check box's script (AddRemoveValuesForMTM)

@@ -113,7 +113,8 @@ Namespace BaseClasses.Web.UI
 #Region "Navigation history"
 
         ' The pages visited in this session, oldest first (URLs as requested). RedirectBack goes to
-        ' the one before the current page.
+        ' the one before the current page. The pages opened in pop-up windows (RedirectStyle=Popup) stay
+        ' in it only until the main window opens or leaves a page: they are not pages of its history.
 
         Private Sub BasePage_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
             If Not Me.IsPostBack Then
@@ -130,7 +131,16 @@ Namespace BaseClasses.Web.UI
                 history = New List(Of String)()
                 Me.Session(NavigationHistoryKey) = history
             End If
+            If Not IsPopupPage(Me.Request.RawUrl) Then
+                While history.Count > 0 AndAlso IsPopupPage(history(history.Count - 1))
+                    history.RemoveAt(history.Count - 1)
+                End While
+            End If
             Return history
+        End Function
+
+        Private Function IsPopupPage(ByVal url As String) As Boolean
+            Return Decrypt(HttpUtility.ParseQueryString(url.Substring(url.IndexOf("?"c) + 1))("RedirectStyle")) = "Popup"
         End Function
 
         ''' <summary>
