@@ -39,6 +39,10 @@ Public Class DesktopPage
         If Me.GetDecryptedURLParameter("RedirectStyle") = "Popup" Then
             System.Web.UI.ScriptManager.RegisterStartupScript(Me, Me.GetType(), "QPopupCreateHeader", "QPopupCreateHeader();", True)
         End If
+        Dim saveAndNew As Control = Me.FindControlRecursively("SaveAndNewButton")
+        If saveAndNew IsNot Nothing AndAlso Me.GetDecryptedURLParameter("SaveAndNewVisible") = "False" Then
+            saveAndNew.Visible = False
+        End If
     End Sub
 
     ''' <summary>

@@ -75,6 +75,14 @@ Public Class DesktopDepartmentsTests
     End Function
 
     <Fact>
+    Public Sub New_OpensTheAddPageWithoutSaveAndNew()
+        Dim s = SiteSession.SignedIn()
+        s.Open(List)
+        Assert.DoesNotContain("SaveAndNewButton", s.ClickPopup("NewButton"))
+        Assert.Contains("SaveAndNewButton", s.Open("Departments/Add-Departments.aspx"))
+    End Sub
+
+    <Fact>
     Public Sub Show_TickedPositionsBecomeTheDepartmentsOpenings()
         Dim s = SiteSession.SignedIn()
         Dim html = s.Open(List)

@@ -23,4 +23,17 @@ Public Class DesktopQuickSelectorTests
         Assert.Contains("<tr onclick=""selectorMultiSelectRowClick(this, '" & list.Groups(1).Value & "', 'Finance', 'Finance', '');CommitSelection();"">", html)
     End Sub
 
+    <Fact>
+    Public Sub Departments_EnterInTheSearchBoxLeavesEachRowItsOwnText()
+        Dim s = SiteSession.SignedIn()
+        Dim opener = Regex.Match(WebUtility.HtmlDecode(s.Open("JobOpenings/Group-By-JobOpenings-Table.aspx")), "onClick=""initializePopupPage\(this, '([^']*Departments-QuickSelector[^']*)'")
+        s.Open(opener.Groups(1).Value)
+        s.SetField("Search", "Fin")
+        ' Enter posts the form through its first submit button, the header's, not through Search.
+        Dim html = WebUtility.HtmlDecode(s.Click("_HeaderSettings"))
+        For Each name In {"Engineering", "Finance", "Sales"}
+            Assert.Matches("'" & name & "', ''\);CommitSelection\(\);"">\s*<td class=""QuickSelectorItem"">" & name & "</td>", html)
+        Next
+    End Sub
+
 End Class

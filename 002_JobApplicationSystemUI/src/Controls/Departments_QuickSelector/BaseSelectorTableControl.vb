@@ -212,8 +212,8 @@ Public Class BaseSelectorTableControl
     ''' </summary>
     Public Function GetQuickSelectorDisplayText(ByVal row As BaseSelectorTableControlRow) As String
         ' On a postback that leaves the table as it was, the rows reload their records but the
-        ' table has none loaded.
-        If Me.DataSource Is Nothing Then Me.LoadData()
+        ' table has none loaded: a row keeps the text it shows.
+        If Me.DataSource Is Nothing Then Return row.QuickSelectorItem.Text
         If Me._QuickSelectorDisplayText Is Nothing Then
             Me._QuickSelectorDisplayText = New List(Of String)
             Dim indexColumn As BaseColumn = Nothing
