@@ -42,6 +42,24 @@ Public Class DesktopPage
     End Sub
 
     ''' <summary>
+    ''' The page methods of the controls' hover previews (PopupDisplayWindowCallBackWith20): title, close
+    ''' button text, content (the image of a record's field, or the whole text of a shortened field),
+    ''' persist, width, height and scroll bar of the box.
+    ''' </summary>
+    <System.Web.Services.WebMethod()> _
+    Public Shared Function GetImage(ByVal tableName As String, ByVal recordID As String, ByVal columnName As String, ByVal title As String, ByVal closeBtnText As String, ByVal persist As Boolean, ByVal popupWindowHeight As Integer, ByVal popupWindowWidth As Integer, ByVal popupWindowScrollBar As Boolean) As Object()
+        Dim imageUrl As String = "../Shared/ExportFieldValue.aspx?Table=" & tableName & "&Field=" & columnName & "&Record=" & recordID
+        Dim content As String = "<IMG alt =""" & System.Web.HttpUtility.HtmlAttributeEncode(title) & """ src =""" & System.Web.HttpUtility.HtmlAttributeEncode(imageUrl) & """/>"
+        Return New Object() {title, closeBtnText, content, persist, popupWindowWidth, popupWindowHeight, popupWindowScrollBar}
+    End Function
+
+    <System.Web.Services.WebMethod()> _
+    Public Shared Function GetRecordFieldValue(ByVal tableName As String, ByVal recordID As String, ByVal columnName As String, ByVal fieldName As String, ByVal title As String, ByVal closeBtnText As String, ByVal persist As Boolean, ByVal popupWindowHeight As Integer, ByVal popupWindowWidth As Integer, ByVal popupWindowScrollBar As Boolean) As Object()
+        Dim content As String = MiscUtils.GetFieldData(tableName, System.Web.HttpUtility.UrlDecode(recordID), columnName)
+        Return New Object() {title, closeBtnText, NetUtils.EncodeStringForHtmlDisplay(content), persist, popupWindowWidth, popupWindowHeight, popupWindowScrollBar}
+    End Function
+
+    ''' <summary>
     ''' Loads and binds, in one transaction, each record and table control of the page that is not inside
     ''' another one (those are loaded by their parent).
     ''' </summary>

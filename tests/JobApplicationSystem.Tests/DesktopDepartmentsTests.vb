@@ -1,4 +1,6 @@
+Imports System.Net
 Imports System.Text.RegularExpressions
+Imports Mono.Data.Sqlite
 Imports Xunit
 
 ' The desktop pages of Departments (on the desktop master page and page class), driven through the running site.
@@ -82,6 +84,34 @@ Public Class DesktopDepartmentsTests
         s.Open(s.Url.Replace("Edit-Departments", "Show-Departments"))
         Assert.Contains("Software Developer", SiteSession.Cells(TickPosition(s, "Software Developer", True), "Title1"))
         Assert.DoesNotContain("Software Developer", SiteSession.Cells(TickPosition(s, "Software Developer", False), "Title1"))
+    End Sub
+
+    <Fact>
+    Public Sub GroupBy_PhotoHoverAsksThePageForThePhoto()
+        Dim name = "Pictured " & Guid.NewGuid().ToString("N").Substring(0, 6)
+        Dim png = Convert.FromBase64String("iVBORw0KGgoAAAANSUhEUgAAAAQAAAAECAIAAAAmkwkpAAAAEElEQVR4nGP4z8AARwzEcQCukw/x0F8jngAAAABJRU5ErkJggg==")
+        Using conn As New SqliteConnection("Data Source=" & SiteSession.DatabaseFile & ";Version=3"), cmd = conn.CreateCommand()
+            conn.Open()
+            cmd.CommandText = "INSERT INTO Departments (Name, Photo) VALUES (@name, @photo)"
+            cmd.Parameters.AddWithValue("@name", name)
+            cmd.Parameters.AddWithValue("@photo", png)
+            cmd.ExecuteNonQuery()
+        End Using
+        Dim s = SiteSession.SignedIn()
+        s.Open(List)
+        s.SetField("SearchText", name)
+        ' The photo's mouse-over calls PageMethods.GetImage(table, record, field, title, close text, ...), which the page's script defines.
+        Dim html = WebUtility.HtmlDecode(s.Click("SearchButton"))
+        Assert.Contains("PageMethods.get_path(), 'GetImage'", html)
+        Dim args = Regex.Match(html, "PageMethods\.GetImage\((?:\\""([^\\]*)\\"", ){5}")
+        Assert.True(args.Success, "The photo asks for no preview")
+        Dim a = args.Groups(1).Captures
+        Dim answer = s.CallPageMethod(List & "/GetImage", String.Format("{{""tableName"":""{0}"",""recordID"":""{1}"",""columnName"":""{2}"",""title"":""{3}"",""closeBtnText"":""{4}"",""persist"":false,""popupWindowHeight"":200,""popupWindowWidth"":300,""popupWindowScrollBar"":true}}", a(0), a(1), a(2), a(3), a(4)))
+        ' The answer's content is the image tag of the department's photo.
+        Dim src = Regex.Match(answer, "\\u003cIMG alt =\\""Photo\\"" src =\\""\.\./(Shared/ExportFieldValue\.aspx\?[^\\]*)\\""/\\u003e")
+        Assert.True(src.Success, answer)
+        s.Open(WebUtility.HtmlDecode(src.Groups(1).Value))
+        Assert.Equal(png, s.Bytes)
     End Sub
 
     <Fact>

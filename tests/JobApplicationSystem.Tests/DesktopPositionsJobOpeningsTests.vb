@@ -158,6 +158,29 @@ Public Class DesktopPositionsJobOpeningsTests
     End Sub
 
     <Fact>
+    Public Sub GroupByJobOpenings_ShortenedDescriptionHoverAsksThePageForTheWholeText()
+        Dim description = "Duties " & Guid.NewGuid().ToString("N") & String.Concat(Enumerable.Repeat(" Plan the work and see it done.", 12)) & " The end."
+        Using db As New SqliteConnection("Data Source=" & SiteSession.DatabaseFile & ";Version=3"), cmd = db.CreateCommand()
+            db.Open()
+            cmd.CommandText = "INSERT INTO [JobOpenings] ([JobPosition], [OpenDate], [Description], [DepartmentID]) VALUES (1, '2099-06-01 00:00:00', @description, 1)"
+            cmd.Parameters.AddWithValue("@description", description)
+            cmd.ExecuteNonQuery()
+        End Using
+        Dim s = SiteSession.SignedIn()
+        s.Open(JobOpenings)
+        s.SetField("OpenDateFromFilter", "06/01/2099")
+        ' The list shows the first 300 characters; their mouse-over calls PageMethods.GetRecordFieldValue(table, record,
+        ' column, field, title, close text, ...) of the page.
+        Dim html = WebUtility.HtmlDecode(s.Click("FilterButton"))
+        Assert.DoesNotContain(description, html)
+        Dim args = Regex.Match(html, "PageMethods\.GetRecordFieldValue\((?:\\""([^\\]*)\\"", ?){6}")
+        Assert.True(args.Success, "The description asks for no preview")
+        Dim a = args.Groups(1).Captures
+        Dim answer = s.CallPageMethod(JobOpenings & "/GetRecordFieldValue", String.Format("{{""tableName"":""{0}"",""recordID"":""{1}"",""columnName"":""{2}"",""fieldName"":""{3}"",""title"":""{4}"",""closeBtnText"":""{5}"",""persist"":false,""popupWindowHeight"":200,""popupWindowWidth"":300,""popupWindowScrollBar"":true}}", a(0), a(1), a(2), a(3), a(4), a(5)))
+        Assert.StartsWith("{""d"":[""Description"",""Close"",""" & description & """", answer)
+    End Sub
+
+    <Fact>
     Public Sub JobOpenings_NewEditShowAndDelete()
         Dim s = SiteSession.SignedIn()
         Dim description = "Opening " & Guid.NewGuid().ToString("N").Substring(0, 6)

@@ -199,6 +199,14 @@ Public Class SiteSession
     End Function
 
     ''' <summary>
+    ''' Calls a page method (path as Open takes it: "Departments/Group-By-Departments-Table.aspx/GetImage") with its
+    ''' arguments as JSON, as the page's script posts them; returns the JSON answer.
+    ''' </summary>
+    Public Function CallPageMethod(path As String, json As String) As String
+        Return Send(Resolve(path), json, "application/json; charset=utf-8")
+    End Function
+
+    ''' <summary>
     ''' Ticks or unticks, in the many-to-many table tableControl (e.g. "PositionsTableControl") shown with all its
     ''' rows, the row whose cell of class cell holds text, as its check box's script (AddRemoveValuesForMTM)
     ''' does, and saves with saveButton; returns the HTML.

@@ -64,11 +64,41 @@ function AddRemoveValuesForMTM(checkId, addId, removeId, value) {
     }
 }
 
-// Images of the desktop tables: the hover preview is not shown, the image stands in the row itself.
+// Hover previews of the desktop controls (a record's image, the whole text of a shortened field): the
+// mouse-over saves the mouse position and calls the page method after the delay; its answer (title,
+// close text, content, persist, width, height, scroll bar) shows in a box near the mouse. Mouse-out
+// closes the box unless the element was clicked (gPersist); the box's close link always does.
 var gPersist = false;
-function SaveMousePosition(e) { }
-function delayRolloverPopup(code, delay) { }
-function detailRolloverPopupClose() { }
+var gMouseX = 0, gMouseY = 0, gRolloverTimer = null;
+function SaveMousePosition(e) {
+    gMouseX = e.pageX;
+    gMouseY = e.pageY;
+}
+function delayRolloverPopup(code, delay) {
+    clearTimeout(gRolloverTimer);
+    gRolloverTimer = setTimeout(code, delay);
+}
+function detailRolloverPopupClose() {
+    clearTimeout(gRolloverTimer);
+    var box = document.getElementById("RolloverPopup");
+    if (box && !gPersist) { box.parentNode.removeChild(box); }
+}
+function PopupDisplayWindowCallBackWith20(result) {
+    var old = document.getElementById("RolloverPopup");
+    if (old) { old.parentNode.removeChild(old); }
+    gPersist = gPersist || result[3];
+    var box = document.createElement("div");
+    box.id = "RolloverPopup";
+    // 20 pixels right of and below the mouse, or left of it where the window ends.
+    var left = gMouseX + 20 + result[4] > window.pageXOffset + document.documentElement.clientWidth ? gMouseX - 20 - result[4] : gMouseX + 20;
+    box.style.cssText = "position:absolute;z-index:1000;background:#fff;border:1px solid #888;padding:4px;left:" + Math.max(left, 0) +
+        "px;top:" + (gMouseY + 20) + "px;width:" + result[4] + "px;max-height:" + result[5] + "px;overflow:" + (result[6] ? "auto" : "hidden");
+    box.innerHTML = "<div class=\"popupheader\"><b style=\"float:left\">" + result[0] + "</b><a href=\"#\"></a></div><div>" + result[2] + "</div>";
+    var close = box.getElementsByTagName("a")[0];
+    close.appendChild(document.createTextNode(result[1]));
+    close.onclick = function () { gPersist = false; detailRolloverPopupClose(); return false; };
+    document.body.appendChild(box);
+}
 
 // Opens url in a pop-up window for the element (a field, or a table's postback tracker); with
 // postBack, the page posts back as "ChildWindowPostBack" once the pop-up is closed, so that its

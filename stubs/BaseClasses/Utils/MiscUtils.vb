@@ -198,37 +198,18 @@ Namespace BaseClasses.Utils
 #Region "Data"
 
         ''' <summary>
-        ''' The display text of one column of one record: the table is the application's table class
-        ''' named tableName &amp; "Table" (its shared Instance), the record the one with key recordID.
+        ''' The display text of one column of one record: the table is the table class that tableName names
+        ''' (assembly-qualified, as the controls' hover previews give it; its shared Instance), the record
+        ''' the one with key recordID.
         ''' </summary>
         Public Shared Function GetFieldData(ByVal tableName As String, ByVal recordID As String, ByVal columnName As String) As String
-            Dim table As BaseClasses.Data.PrimaryKeyTable = GetTableInstance(tableName)
-            If table Is Nothing Then Return ""
+            Dim t As Type = Type.GetType(tableName, True)
+            Dim table As BaseClasses.Data.PrimaryKeyTable = CType(t.GetField("Instance", Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static).GetValue(Nothing), BaseClasses.Data.PrimaryKeyTable)
             Dim record As BaseClasses.Data.PrimaryKeyRecord = table.GetRecordData(recordID, False)
             If record Is Nothing Then Return ""
             Dim column As BaseClasses.Data.BaseColumn = table.TableDefinition.ColumnList.GetByAnyName(columnName)
             If column Is Nothing Then Return ""
             Return record.Format(column)
-        End Function
-
-        Private Shared Function GetTableInstance(ByVal tableName As String) As BaseClasses.Data.PrimaryKeyTable
-            Dim className As String = tableName & "Table"
-            For Each asm As Reflection.Assembly In AppDomain.CurrentDomain.GetAssemblies()
-                If asm.IsDynamic Then Continue For
-                Dim types As Type()
-                Try
-                    types = asm.GetTypes()
-                Catch ex As Reflection.ReflectionTypeLoadException
-                    Continue For
-                End Try
-                For Each t As Type In types
-                    If String.Equals(t.Name, className, StringComparison.OrdinalIgnoreCase) AndAlso GetType(BaseClasses.Data.PrimaryKeyTable).IsAssignableFrom(t) Then
-                        Dim field As Reflection.FieldInfo = t.GetField("Instance", Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static)
-                        If field IsNot Nothing Then Return CType(field.GetValue(Nothing), BaseClasses.Data.PrimaryKeyTable)
-                    End If
-                Next
-            Next
-            Return Nothing
         End Function
 
         ''' <summary>The columns of the table that the formula names (by code name or column name).</summary>
