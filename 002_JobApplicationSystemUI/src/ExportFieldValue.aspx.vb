@@ -23,6 +23,9 @@ Public Class ExportFieldValue
         Me.Response.Clear()
         Me.Response.ContentType = ContentTypeOf(data)
         If data IsNot Nothing Then Me.Response.OutputStream.Write(data, 0, data.Length)
+        ' The bytes are sent, and nothing the page might write after End follows them.
+        Me.Response.Flush()
+        Me.Response.SuppressContent = True
         Me.Response.End()
     End Sub
 

@@ -39,6 +39,7 @@ Public Class DesktopDepartmentsTests
         Dim file = s.Click("ExcelButton")
         Assert.Contains("Finance", file)
         Assert.DoesNotContain("Engineering", file)
+        Assert.DoesNotContain("<html", file)
     End Sub
 
     <Fact>

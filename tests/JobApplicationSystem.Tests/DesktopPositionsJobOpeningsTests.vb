@@ -76,6 +76,7 @@ Public Class DesktopPositionsJobOpeningsTests
                 Assert.Contains("csv", s.ContentType & s.Url, StringComparison.OrdinalIgnoreCase)
                 Assert.Contains("""Bulk 10001""", file)
                 Assert.True(file.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Length > 10000, "The CSV file lacks rows")
+                Assert.DoesNotContain("<html", file)
             Finally
                 run("DELETE FROM [Positions] WHERE [Title] LIKE 'Bulk %'")
             End Try

@@ -23,7 +23,10 @@ Public Class DesktopReportsImportTests
     <Fact>
     Public Sub GroupBy_PdfHoldsTheListedRows()
         Dim pdf = Path.GetTempFileName()
-        File.WriteAllBytes(pdf, Report("PDFButton"))
+        Dim bytes = Report("PDFButton")
+        ' The body ends where the PDF ends, with no page after it.
+        Assert.EndsWith("%%EOF", System.Text.Encoding.ASCII.GetString(bytes).TrimEnd())
+        File.WriteAllBytes(pdf, bytes)
         Dim pdftotext = Process.Start(New ProcessStartInfo("pdftotext", pdf & " -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
         Dim text = pdftotext.StandardOutput.ReadToEnd()
         pdftotext.WaitForExit()
@@ -35,7 +38,10 @@ Public Class DesktopReportsImportTests
 
     <Fact>
     Public Sub GroupBy_WordHoldsTheListedRows()
-        Using docx As New ZipArchive(New MemoryStream(Report("WordButton")))
+        Dim bytes = Report("WordButton")
+        ' The body ends with the zip's end record (22 bytes, no comment), with no page after it.
+        Assert.Equal(New Byte() {&H50, &H4B, 5, 6}, bytes.Skip(bytes.Length - 22).Take(4))
+        Using docx As New ZipArchive(New MemoryStream(bytes))
             Dim text = New StreamReader(docx.GetEntry("word/document.xml").Open()).ReadToEnd()
             Assert.Contains(">Finance<", text)
             Assert.DoesNotContain("Engineering", text)

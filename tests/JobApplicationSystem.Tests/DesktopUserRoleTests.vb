@@ -48,6 +48,7 @@ Public Class DesktopUserRoleTests
         Dim file = s.Click("ExcelButton")
         Assert.Contains("rita@example.com", file)
         Assert.DoesNotContain("admin@example.com", file)
+        Assert.DoesNotContain("<html", file)
 
         s.Open(Users)
         s.SetField("SearchText", "")

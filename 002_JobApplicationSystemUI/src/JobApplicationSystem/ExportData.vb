@@ -202,7 +202,10 @@ Public MustInherit Class ExportToExcelBaseClass
         Catch ex As Exception
             Throw ex
         End Try
-        ' response.End stops the request, so no code after SaveExcelBook runs.
+        ' The workbook is sent, and whatever the page writes afterwards is dropped: a Catch that takes
+        ' the exception of response.End may let the page go on (under Mono).
+        response.Flush()
+        response.SuppressContent = True
         response.End()
 
     End Sub

@@ -55,9 +55,11 @@ Namespace Global.JobApplicationSystem
             Me._columnsInRow = 0
         End Sub
 
-        ' Sends what was written and ends the request.
+        ' Sends what was written and ends the request; whatever the page writes afterwards is dropped, as a
+        ' Catch that takes the exception of response.End may let the page go on (under Mono).
         Public Sub FinishExport(ByVal response As HttpResponse)
             response.Flush()
+            response.SuppressContent = True
             response.End()
         End Sub
 

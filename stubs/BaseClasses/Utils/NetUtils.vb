@@ -52,7 +52,8 @@ Namespace BaseClasses.Utils
 
         ''' <summary>
         ''' Sends data (from offset onward) as a file download named fileName; the response ends
-        ''' afterwards when endResponse is True.
+        ''' afterwards when endResponse is True, and whatever the page writes after it is dropped (a Catch
+        ''' that takes the exception of End may let the page go on under Mono).
         ''' </summary>
         Public Shared Sub WriteResponseBinaryAttachment(ByVal response As HttpResponse, ByVal fileName As String, ByVal data As Byte(), ByVal offset As Integer, ByVal endResponse As Boolean)
             response.Clear()
@@ -62,7 +63,10 @@ Namespace BaseClasses.Utils
                 response.OutputStream.Write(data, offset, data.Length - offset)
             End If
             response.Flush()
-            If endResponse Then response.End()
+            If endResponse Then
+                response.SuppressContent = True
+                response.End()
+            End If
         End Sub
 
     End Class
