@@ -58,10 +58,8 @@ Public Class DepartmentsPositionsJobOpeningsTests
         Assert.DoesNotContain(first & " Affairs", SiteSession.Cells(s.Open("Departments/Show-Departments-Table-Mobile.aspx"), "Name"))
     End Sub
 
-    <Fact>
-    Public Sub Departments_ShowPhoto()
-        Dim s = SiteSession.SignedIn()
-        Dim name = Unique("Design")
+    ''' <summary>Adds a department named name whose Photo is a small PNG, and returns the PNG's bytes.</summary>
+    Friend Shared Function AddDepartmentWithPhoto(name As String) As Byte()
         Dim png = Convert.FromBase64String("iVBORw0KGgoAAAANSUhEUgAAAAQAAAAECAIAAAAmkwkpAAAAEElEQVR4nGP4z8AARwzEcQCukw/x0F8jngAAAABJRU5ErkJggg==")
         ' The mobile pages offer no upload: the photo goes into the site's database directly.
         Using conn As New SqliteConnection("Data Source=" & SiteSession.DatabaseFile & ";Version=3"), cmd = conn.CreateCommand()
@@ -71,6 +69,14 @@ Public Class DepartmentsPositionsJobOpeningsTests
             cmd.Parameters.AddWithValue("@photo", png)
             cmd.ExecuteNonQuery()
         End Using
+        Return png
+    End Function
+
+    <Fact>
+    Public Sub Departments_ShowPhoto()
+        Dim s = SiteSession.SignedIn()
+        Dim name = Unique("Design")
+        Dim png = AddDepartmentWithPhoto(name)
         s.Open("Departments/Show-Departments-Table-Mobile.aspx")
         s.SetField("SearchText", name)
         s.Click("SearchButton")

@@ -1,6 +1,5 @@
 Imports System.Net
 Imports System.Text.RegularExpressions
-Imports Mono.Data.Sqlite
 Imports Xunit
 
 ' The desktop pages of Departments (on the desktop master page and page class), driven through the running site.
@@ -98,14 +97,7 @@ Public Class DesktopDepartmentsTests
     <Fact>
     Public Sub GroupBy_PhotoHoverAsksThePageForThePhoto()
         Dim name = "Pictured " & Guid.NewGuid().ToString("N").Substring(0, 6)
-        Dim png = Convert.FromBase64String("iVBORw0KGgoAAAANSUhEUgAAAAQAAAAECAIAAAAmkwkpAAAAEElEQVR4nGP4z8AARwzEcQCukw/x0F8jngAAAABJRU5ErkJggg==")
-        Using conn As New SqliteConnection("Data Source=" & SiteSession.DatabaseFile & ";Version=3"), cmd = conn.CreateCommand()
-            conn.Open()
-            cmd.CommandText = "INSERT INTO Departments (Name, Photo) VALUES (@name, @photo)"
-            cmd.Parameters.AddWithValue("@name", name)
-            cmd.Parameters.AddWithValue("@photo", png)
-            cmd.ExecuteNonQuery()
-        End Using
+        Dim png = DepartmentsPositionsJobOpeningsTests.AddDepartmentWithPhoto(name)
         Dim s = SiteSession.SignedIn()
         s.Open(List)
         s.SetField("SearchText", name)
