@@ -48,19 +48,16 @@ Public Class DesktopPage
     ''' <summary>
     ''' The page methods of the controls' hover previews (PopupDisplayWindowCallBackWith20): title, close
     ''' button text, content (the image of a record's field, or the whole text of a shortened field),
-    ''' persist, width, height and scroll bar of the box.
+    ''' persist, width, height and scroll bar of the box, as the desktop header control (on every desktop page) makes them.
     ''' </summary>
     <System.Web.Services.WebMethod()> _
     Public Shared Function GetImage(ByVal tableName As String, ByVal recordID As String, ByVal columnName As String, ByVal title As String, ByVal closeBtnText As String, ByVal persist As Boolean, ByVal popupWindowHeight As Integer, ByVal popupWindowWidth As Integer, ByVal popupWindowScrollBar As Boolean) As Object()
-        Dim imageUrl As String = "../Shared/ExportFieldValue.aspx?Table=" & tableName & "&Field=" & columnName & "&Record=" & recordID
-        Dim content As String = "<IMG alt =""" & System.Web.HttpUtility.HtmlAttributeEncode(title) & """ src =""" & System.Web.HttpUtility.HtmlAttributeEncode(imageUrl) & """/>"
-        Return New Object() {title, closeBtnText, content, persist, popupWindowWidth, popupWindowHeight, popupWindowScrollBar}
+        Return Global.JobApplicationSystem.UI.Header.GetImage_Base(tableName, recordID, columnName, title, closeBtnText, persist, popupWindowHeight, popupWindowWidth, popupWindowScrollBar)
     End Function
 
     <System.Web.Services.WebMethod()> _
     Public Shared Function GetRecordFieldValue(ByVal tableName As String, ByVal recordID As String, ByVal columnName As String, ByVal fieldName As String, ByVal title As String, ByVal closeBtnText As String, ByVal persist As Boolean, ByVal popupWindowHeight As Integer, ByVal popupWindowWidth As Integer, ByVal popupWindowScrollBar As Boolean) As Object()
-        Dim content As String = MiscUtils.GetFieldData(tableName, System.Web.HttpUtility.UrlDecode(recordID), columnName)
-        Return New Object() {title, closeBtnText, NetUtils.EncodeStringForHtmlDisplay(content), persist, popupWindowWidth, popupWindowHeight, popupWindowScrollBar}
+        Return Global.JobApplicationSystem.UI.Header.GetRecordFieldValue_Base(tableName, recordID, columnName, fieldName, title, closeBtnText, persist, popupWindowHeight, popupWindowWidth, popupWindowScrollBar)
     End Function
 
     ''' <summary>
