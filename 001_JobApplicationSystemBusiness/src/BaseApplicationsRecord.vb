@@ -151,17 +151,16 @@ Public Overridable Function EvaluateFormula(ByVal formula As String, Optional By
 	' A new evaluator is created on every call, so no evaluation state carries over between
 	' formulas.
 	Dim converter As New BaseFormulaEvaluator(Nothing)
-	' dataSourceForEvaluate defaults to Nothing, so a formula evaluated without a record gets
-	' no data source.
-	converter.DataSource = dataSourceForEvaluate
+	' dataSourceForEvaluate defaults to Nothing, in which case this record is the data source.
+	converter.DataSource = If(dataSourceForEvaluate, Me)
 	Dim result As Object = converter.Evaluate(formula)
 	' A formula that evaluates to Nothing returns an empty string, so callers never receive
 	' Nothing from this method.
 	If result is Nothing Then return ""
 	
-	' Any non-null result is returned through its own ToString. Numbers and dates therefore
-	' come back in that type's default text form.
-	Return result.ToString()
+	' A non-null result goes through BaseFormulaUtilsGEN.Format, which applies the format when
+	' one is given. Without one, numbers and dates come back in that type's default text form.
+	Return BaseFormulaUtilsGEN.Format(result, format)
 End Function
 
 ''' <summary>
