@@ -127,14 +127,14 @@ Public class BaseDepartmentsRecord
 		Public Overridable Function EvaluateFormula(formula as String, Optional dataSourceForEvaluate as BaseClasses.Data.BaseRecord = Nothing, Optional format as String = Nothing) As String
 			
 			Dim fe As BaseFormulaEvaluator = New BaseFormulaEvaluator(Nothing)
-			' The data source is whatever the caller passes, which is Nothing when the argument is
-			' omitted. It is not set to this record.
-			fe.DataSource = dataSourceForEvaluate
+			' The data source is whatever the caller passes, or this record when the argument is
+			' omitted.
+			fe.DataSource = If(dataSourceForEvaluate, Me)
 			Dim result As Object = fe.Evaluate(formula)
 			' A Nothing result becomes an empty string, so callers always receive a String.
 			If result Is Nothing Then Return ""
 
-			return result.ToString()
+			return BaseFormulaUtilsGEN.Format(result, format)
 		End Function
 		
 		#Region "Convenience methods to get/set values of fields"
