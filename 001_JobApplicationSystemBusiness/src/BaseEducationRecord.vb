@@ -141,17 +141,17 @@ Public Class BaseEducationRecord
 	' This applies a formula (passed as a string) and returns the string value.
 	Public Overridable Function EvaluateFormula(ByVal formula As String, Optional ByVal dataSourceForEvaluate As BaseClasses.Data.BaseRecord = Nothing, Optional ByVal format As String = Nothing) As String
 		' A new evaluator is built on each call, so no data source carries over between calls.
-		' When dataSourceForEvaluate is omitted, the formula is evaluated with a Nothing data
-		' source.
+		' When dataSourceForEvaluate is omitted, the formula is evaluated against this record.
 		Dim evaluator As BaseFormulaEvaluator = New BaseFormulaEvaluator(Nothing)
-		evaluator.DataSource = dataSourceForEvaluate
+		evaluator.DataSource = If(dataSourceForEvaluate, Me)
 		Dim value As Object = evaluator.Evaluate(formula)
 		' A Nothing result becomes "" so callers never get Nothing back. Any other result goes
-		' through ToString, so numbers and dates follow the current culture's format.
+		' through BaseFormulaUtilsGEN.Format, which applies the format when one is given, so
+		' numbers and dates follow the current culture's format.
 		If value Is Nothing Then
 			Return ""
 		Else
-			Return value.ToString()
+			Return BaseFormulaUtilsGEN.Format(value, format)
 		End If
 	End Function
 				
