@@ -138,12 +138,12 @@ Public Class BaseEmploymentHistoryRecord
 		''' </summary>
 		Public Overridable Function EvaluateFormula(ByVal formula As String, Optional ByVal dataSourceForEvaluate As BaseRecord = Nothing, Optional ByVal format As String = Nothing) As String
 			Dim formulaEvaluator As BaseFormulaEvaluator = New BaseFormulaEvaluator(Nothing)
-			formulaEvaluator.DataSource = dataSourceForEvaluate
+			formulaEvaluator.DataSource = If(dataSourceForEvaluate, Me)
 			Dim value As Object = formulaEvaluator.Evaluate(formula)
 			If (value Is Nothing) Then
 				Return ""
 			End If
-			Return value.ToString()
+			Return BaseFormulaUtilsGEN.Format(value, format)
 		End Function
 
 		Public Function GetID0Value() As ColumnValue
