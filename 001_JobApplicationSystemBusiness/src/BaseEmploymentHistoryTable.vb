@@ -958,7 +958,7 @@ End If
         End If
       Next
        
-      Return EvaluateFormula(keyDKAColumns, keyRecord, Nothing, tableCodeName)        
+      Return EvaluateFormula(keyDKAColumns, keyRecord, formatPattern, tableCodeName)        
     End If      
     Return Nothing                                     
   End Function
