@@ -27,16 +27,16 @@ Public Class BaseJobOpeningsRecord
     ''' </summary>
 		Public Overridable Function EvaluateFormula(ByVal formula As String, Optional ByVal dataSourceForEvaluate As BaseRecord = Nothing, Optional ByVal format As String = Nothing) As String
 		Dim formulaEvaluator As BaseFormulaEvaluator = New BaseFormulaEvaluator(Nothing)
-		' The caller's record, not this one, is the evaluation source. When the argument is
-		' omitted, the evaluator's DataSource is Nothing.
-		formulaEvaluator.DataSource = dataSourceForEvaluate
+		' The caller's record is the evaluation source, or this record when the argument is
+		' omitted.
+		formulaEvaluator.DataSource = If(dataSourceForEvaluate, Me)
 		Dim value As Object = formulaEvaluator.Evaluate(formula)
 		' A Nothing result becomes an empty string, so callers always get a String back. Any other
-		' result is rendered with its own ToString.
+		' result is rendered with the given format when one is supplied, else with its own ToString.
 		If value Is Nothing Then
 		Return ""
 		End If
-		return value.ToString()
+		return BaseFormulaUtilsGEN.Format(value, format)
 		End Function
 
 ''' <summary>
