@@ -1234,7 +1234,7 @@ For Each column As BaseColumn In fk.PrimaryKeyTableDefinition().Columns
 Next column
 ' Same handling as the record overload. A bare column reference is formatted
 ' directly, and any other expression is evaluated against the foreign record.
-Return EvaluateFormula(result, rec, Nothing, tableCodeName)
+Return EvaluateFormula(result, rec, formatPattern, tableCodeName)
 End If
 Return Nothing
 End Function	
