@@ -247,7 +247,7 @@ Partial Public Class Add_UserRole_Mobile
             ByVal title As String, ByVal closeBtnText As String, ByVal persist As Boolean, ByVal popupWindowHeight As Integer, _
             ByVal popupWindowWidth As Integer, ByVal popupWindowScrollBar As Boolean) As Object()
 
-        Dim content As String = "<IMG alt =""" & title & """ src =""../Shared/ExportFieldValue.aspx?Table=" & tableName & "&Field=" & columnName & "&Record=" & recordID & """/>"
+        Dim content As String = "<IMG alt =""" & System.Web.HttpUtility.HtmlAttributeEncode(title) & """ src =""../Shared/ExportFieldValue.aspx?Table=" & System.Web.HttpUtility.HtmlAttributeEncode(tableName) & "&Field=" & System.Web.HttpUtility.HtmlAttributeEncode(columnName) & "&Record=" & System.Web.HttpUtility.HtmlAttributeEncode(recordID) & """/>"
         Dim returnValue(7) As Object
         returnValue(0) = title
         returnValue(1) = closeBtnText
