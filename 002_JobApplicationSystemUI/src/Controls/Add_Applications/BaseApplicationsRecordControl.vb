@@ -1099,7 +1099,7 @@ SSNLabel.Text = EvaluateFormula("""Social Security""")
     ' Iteration2: If word seperator is not there then search if the Search string occurs at begning of a word.Set the startPosition to the beginning of the word
     ' I teration3: If search string is not found at the begning of word then (Iteration 2 is applied. This behaviour is applied for the extended scenario)
     ' Iteration1.
-    Dim exprToFindFirstPossibleWordSeperator As New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+    Dim exprToFindFirstPossibleWordSeperator As New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
     ' Iteration2:
     If exprToFindFirstPossibleWordSeperator.IsMatch(resultItem) Then
       ' AutoTypeAheadWordSeparators is regular-expression text placed directly in front of
@@ -1109,9 +1109,9 @@ SSNLabel.Text = EvaluateFormula("""Social Security""")
       startPosition = exprToFindFirstPossibleWordSeperator.Match(resultItem).Index
       searchPatternFoundAtStartOfWord  = True
     End If
-    If Not resultItem(startPosition).ToString() = " "  Then
+    If startPosition >= 0 AndAlso Not resultItem(startPosition).ToString() = " "  Then
             'Iteration3:
-            Dim exprToFindBeginingOfWordForWholeWordMatches As New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+            Dim exprToFindBeginingOfWordForWholeWordMatches As New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
             If exprToFindBeginingOfWordForWholeWordMatches.IsMatch(resultItem) Then
                 startPosition = exprToFindBeginingOfWordForWholeWordMatches.Match(resultItem).Index
                 searchPatternFoundAtStartOfWord = True
@@ -1128,7 +1128,7 @@ SSNLabel.Text = EvaluateFormula("""Social Security""")
       ' Create a regular expression pattern with the word seperators and prefetText passed and find the first index for the pattern
             ' If searchPatternFoundAtStartWord flag is true since search attern is found after whitespace all fields that start with a word that contain the search pattern
       ' If AutoTypeAheadDisplayFoundText is "AnwhereInString" then find the pattern if exists from start of the word,or from search string
-      Dim exprToFindStartOfWord As New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+      Dim exprToFindStartOfWord As New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
       ' Handling the WholeWord AutoType Search based on Autotype Search Property of Column
       ' If searchPatternFoundAtStartOfWord flag is true since search attern is found after whitespace all fields that start with a word that contain the search pattern
       If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso exprToFindStartOfWord.IsMatch(resultItem) Then
@@ -1183,11 +1183,13 @@ SSNLabel.Text = EvaluateFormula("""Social Security""")
       'Then calculate the substring form that position
         
       Dim exprToFindEndOfWord As New Regex("\s", RegexOptions.IgnoreCase)
-      ' The word end is the first whitespace after the first matched character. For "Senior
+      ' The word end is the first whitespace at or after the end of the match. For "Senior
       ' Developer Role" with "dev" at 7, this is index 16, and with columnLength 20 the result is
       ' "Senior Developer".
-      If exprToFindEndOfWord.IsMatch(resultItem, startPosition + 1) Then
-        startPosition = exprToFindEndOfWord.Match(resultItem,startPosition + 1).Index
+      Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(startPosition, 0), StringComparison.CurrentCultureIgnoreCase)
+      If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), startPosition + 1) Else endOfMatch = startPosition + 1
+      If exprToFindEndOfWord.IsMatch(resultItem, endOfMatch) Then
+        startPosition = exprToFindEndOfWord.Match(resultItem,endOfMatch).Index
       Else
         ' If the serach String is at the end of the resultItem and no white space is found after that, then set the start a the length of the resultItem
         startPosition = resultItem.Length
@@ -1896,7 +1898,7 @@ Public Overridable Function CreateWhereClause_StateDropDownList() As WhereClause
     End Function
 
     Public Overrides Overloads Function ModifyRedirectUrl(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean, ByVal includeSession As Boolean) As String
-    Return Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+    Return Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
     End Function
 
     ''' <summary>
@@ -1940,10 +1942,13 @@ Public Overridable Function CreateWhereClause_StateDropDownList() As WhereClause
     
     Public Overridable Function GetRecord() As ApplicationsRecord
     
-       ' Never returns Nothing. Without a DataSource a new empty record is returned, and it is not
-       ' stored.
+       ' Never returns Nothing. Without a DataSource the record of a kept RecordUniqueId is loaded,
+       ' and otherwise a new empty record is returned, and it is not stored.
        If Not DataSource Is Nothing Then
          Return DataSource
+       End If
+       If RecordUniqueId IsNot Nothing AndAlso Not (RecordUniqueId.Trim = "") Then
+         Return ApplicationsTable.GetRecord(RecordUniqueId, True)
        End If
        
       Return New ApplicationsRecord()
