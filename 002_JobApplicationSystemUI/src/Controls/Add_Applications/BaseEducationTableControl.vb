@@ -554,15 +554,15 @@ Public Class BaseEducationTableControl
             ' case-insensitive.
             If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And nIndexStartMatchedText <> 0 Then
                 'check if the prefixText matches a word within the string.
-                Dim regXPhrase As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & prefixText, Text.RegularExpressions.RegexOptions.IgnoreCase)
+                Dim regXPhrase As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If regXPhrase.IsMatch(resultItem) Then
                     nIndexStartMatchedText = regXPhrase.Match(resultItem).Index
                     foundRegExp = True
                 End If
                 
                 'Check if there's no space before the matched text
-                If resultItem(nIndexStartMatchedText).ToString() <> " " Then
-                    Dim regXWordFound As New System.Text.RegularExpressions.Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, Text.RegularExpressions.RegexOptions.IgnoreCase)
+                If nIndexStartMatchedText >= 0 AndAlso resultItem(nIndexStartMatchedText).ToString() <> " " Then
+                    Dim regXWordFound As New System.Text.RegularExpressions.Regex("\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), Text.RegularExpressions.RegexOptions.IgnoreCase)
                     If regXWordFound.IsMatch(resultItem) Then
                         nIndexStartMatchedText = regXWordFound.Match(resultItem).Index
                         
@@ -576,7 +576,7 @@ Public Class BaseEducationTableControl
             If nIndexStartMatchedText = 0 Or foundRegExp Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
                 
                 If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                    Dim regXWordsStartingwithPhrase As New System.Text.RegularExpressions.Regex("\\S*" & prefixText, Text.RegularExpressions.RegexOptions.IgnoreCase)
+                    Dim regXWordsStartingwithPhrase As New System.Text.RegularExpressions.Regex("\S*" & System.Text.RegularExpressions.Regex.Escape(prefixText), Text.RegularExpressions.RegexOptions.IgnoreCase)
                     If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso regXWordsStartingwithPhrase.IsMatch(resultItem) Then
                         nIndexStartMatchedText = regXWordsStartingwithPhrase.Match(resultItem).Index
                         foundRegExp = True
@@ -620,11 +620,13 @@ Public Class BaseEducationTableControl
                     ' found index (nIndexStartMatchedText) to the next space at the end of the found word.
 
                     Dim regXWordEnded = New System.Text.RegularExpressions.Regex("\s", Text.RegularExpressions.RegexOptions.IgnoreCase)
-                    ' The end point moves to the first whitespace after the match start, or to the
+                    ' The end point moves to the first whitespace after the end of the match, or to the
                     ' end of the string. Example: "Computer Science" with a match at 0 ends at 8,
                     ' giving "Computer".
-                    If regXWordEnded.IsMatch(resultItem, nIndexStartMatchedText + 1) Then
-                        nIndexStartMatchedText = regXWordEnded.Match(resultItem, nIndexStartMatchedText + 1).Index
+                    Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(nIndexStartMatchedText, 0), StringComparison.CurrentCultureIgnoreCase)
+                    If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), nIndexStartMatchedText + 1) Else endOfMatch = nIndexStartMatchedText + 1
+                    If regXWordEnded.IsMatch(resultItem, endOfMatch) Then
+                        nIndexStartMatchedText = regXWordEnded.Match(resultItem, endOfMatch).Index
                     Else
                         nIndexStartMatchedText = resultItem.Length
                     End If
@@ -952,7 +954,7 @@ Public Class BaseEducationTableControl
             
             Me.SaveToSession(Me.OrderSort1, Me.OrderSort1.SelectedValue)
             
-            If Me.CurrentSortOrder IsNot Nothing AndAlso TypeOf Me.CurrentSortOrder Is GeoOrderBy Then
+            If Me.CurrentSortOrder IsNot Nothing Then
                 Me.SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString())
             End If
             
