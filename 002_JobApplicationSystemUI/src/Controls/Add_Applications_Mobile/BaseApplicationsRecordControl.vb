@@ -634,13 +634,13 @@ Me.SetCancelButton()
                 ' In "wordsstartingwithsearchstring" mode, a match that is not at the start is
                 ' looked for again just after a word separator.
                 If (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring")) And (searchWithinStringIndex <> 0) Then
-                    Dim wordsStartingWithSearchString As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                    Dim wordsStartingWithSearchString As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                     If (wordsStartingWithSearchString.IsMatch(resultItem)) Then
                         searchWithinStringIndex = wordsStartingWithSearchString.Match(resultItem).Index
                         wordFoundFlag = True
                     End If
-                    If (resultItem.Chars(searchWithinStringIndex).ToString() <> " ") Then
-                        Dim stringStartingWithSearchString As New System.Text.RegularExpressions.Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                    If searchWithinStringIndex >= 0 AndAlso (resultItem.Chars(searchWithinStringIndex).ToString() <> " ") Then
+                        Dim stringStartingWithSearchString As New System.Text.RegularExpressions.Regex("\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                         If (stringStartingWithSearchString.IsMatch(resultItem)) Then
                             searchWithinStringIndex = stringStartingWithSearchString.Match(resultItem).Index
                             wordFoundFlag = True
@@ -654,7 +654,7 @@ Me.SetCancelButton()
                    
                     If (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring")) Then
                         
-                            Dim stringStartingWithSearchString As New System.Text.RegularExpressions.Regex("\\S*" & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                            Dim stringStartingWithSearchString As New System.Text.RegularExpressions.Regex("\S*" & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                             If (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring")) Then
                                 If (stringStartingWithSearchString.IsMatch(resultItem)) Then
                                     searchWithinStringIndex = stringStartingWithSearchString.Match(resultItem).Index
@@ -698,10 +698,12 @@ Me.SetCancelButton()
                         End If
                     ElseIf (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring")) Then
                         Dim firstSpaceAfterString As New System.Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                        ' The suggestion is extended to the first whitespace after the match
-                        ' start, or to the end of the item.
-                        If (firstSpaceAfterString.IsMatch(resultItem, searchWithinStringIndex + 1)) Then
-                            searchWithinStringIndex = firstSpaceAfterString.Match(resultItem, searchWithinStringIndex + 1).Index
+                        ' The suggestion is extended to the first whitespace after the end of
+                        ' the match, or to the end of the item.
+                        Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(searchWithinStringIndex, 0), StringComparison.CurrentCultureIgnoreCase)
+                        If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), searchWithinStringIndex + 1) Else endOfMatch = searchWithinStringIndex + 1
+                        If (firstSpaceAfterString.IsMatch(resultItem, endOfMatch)) Then
+                            searchWithinStringIndex = firstSpaceAfterString.Match(resultItem, endOfMatch).Index
                         Else
                             searchWithinStringIndex = resultItem.Length
                         End If
@@ -1112,7 +1114,7 @@ End Sub
 
     ' event handler for system defined event
     Public Overrides Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, includeSession As Boolean) As String
-        return Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+        return Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
     End Function 'ModifyRedirectUrl
 
     Public Overrides Function EvaluateExpressions(url As String, arg As String, bEncrypt As Boolean) As String
@@ -1150,9 +1152,12 @@ End Sub
         
     Public Overridable Function GetRecord() As ApplicationsRecord
     
-        ' When there is no DataSource, an empty record is returned, not Nothing.
+        ' When there is no DataSource and no kept RecordUniqueId, an empty record is returned, not Nothing.
         If Not Me.DataSource Is Nothing Then
             Return Me.DataSource
+        End If
+        If Not Me.RecordUniqueId Is Nothing AndAlso Not Me.RecordUniqueId.Trim = "" Then
+            Return BaseApplicationsTable.GetRecord(Me.RecordUniqueId, True)
         End If
         
         Return New ApplicationsRecord() 
