@@ -163,11 +163,10 @@ Public Class BaseJobOpeningsTableControlRow
         Dim selectedValue As String = Nothing
         If Me.PreviousUIData.ContainsKey(Me.JobPosition.ID) Then
             selectedValue = If(Me.PreviousUIData(Me.JobPosition.ID) Is Nothing, Nothing, Me.PreviousUIData(Me.JobPosition.ID).ToString())
-        End If
-        ' This branch always replaces selectedValue. A record that holds a JobPosition shows it. A
+        ' With no cached value, these branches set selectedValue. A record that holds a JobPosition shows it. A
         ' saved record without one shows nothing. A record that was never saved gets the column
         ' default.
-        If Not DataSource Is Nothing AndAlso Me.DataSource.JobPositionSpecified Then
+        ElseIf Not DataSource Is Nothing AndAlso Me.DataSource.JobPositionSpecified Then
             selectedValue = Me.DataSource.JobPosition.ToString()
         Else
             If Not DataSource Is Nothing AndAlso Me.DataSource.IsCreated Then
@@ -723,7 +722,7 @@ Public Class BaseJobOpeningsTableControlRow
     End Function
 
     Public Overrides Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, includeSession As Boolean) As String
-        Return Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+        Return Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
     End Function
     Public Overrides Function EvaluateExpressions(url As String, arg As String, bEncrypt As Boolean) As String
         Dim rec As JobOpeningsRecord = Nothing
