@@ -397,15 +397,15 @@ Namespace Controls.Add_Departments
       
       If (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring")) And Not (pos = 0) Then
         
-        Dim spaceSearch As New System.Text.RegularExpressions.Regex((AutoTypeAheadWordSeparators + prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+        Dim spaceSearch As New System.Text.RegularExpressions.Regex((AutoTypeAheadWordSeparators + System.Text.RegularExpressions.Regex.Escape(prefixText)), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
         
         If spaceSearch.IsMatch(resultItem) Then
           pos = spaceSearch.Match(resultItem).Index
           atMatchedString = True
         End If
 
-        If Not (resultItem(pos).ToString = " ") Then
-          Dim spaceSearch2 As New System.Text.RegularExpressions.Regex(("\\S*" + (AutoTypeAheadWordSeparators + prefixText)), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+        If pos >= 0 AndAlso Not (resultItem(pos).ToString = " ") Then
+          Dim spaceSearch2 As New System.Text.RegularExpressions.Regex(("\S*" + (AutoTypeAheadWordSeparators + System.Text.RegularExpressions.Regex.Escape(prefixText))), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
           If spaceSearch2.IsMatch(resultItem) Then
             pos = spaceSearch2.Match(resultItem).Index
             atMatchedString = True
@@ -418,7 +418,7 @@ Namespace Controls.Add_Departments
       ' position is allowed.
       If (pos = 0) Or atMatchedString Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
         If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-          Dim spaceSearch3 As New System.Text.RegularExpressions.Regex(("\\S*" + prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+          Dim spaceSearch3 As New System.Text.RegularExpressions.Regex(("\S*" + System.Text.RegularExpressions.Regex.Escape(prefixText)), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
           If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso spaceSearch3.IsMatch(resultItem) Then
             pos = spaceSearch3.Match(resultItem).Index
             atMatchedString = True
@@ -469,12 +469,14 @@ Namespace Controls.Add_Departments
 
         ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
 
-          ' Moves pos to the first whitespace after pos + 1, or to the end of the item. Example:
+          ' Moves pos to the first whitespace after the match, or to the end of the item. Example:
           ' "Human Resources" with prefix "hum" and columnLength 10 moves pos to 5 and yields
           ' "Human".
           Dim spaceSearch4 As New System.Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-          If (spaceSearch4.IsMatch(resultItem, (pos + 1))) Then
-            pos = spaceSearch4.Match(resultItem, (pos + 1)).Index
+          Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(pos, 0), StringComparison.CurrentCultureIgnoreCase)
+          If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), pos + 1) Else endOfMatch = pos + 1
+          If (spaceSearch4.IsMatch(resultItem, endOfMatch)) Then
+            pos = spaceSearch4.Match(resultItem, endOfMatch).Index
           Else
             pos = resultItem.Length
           End If
@@ -788,7 +790,7 @@ Namespace Controls.Add_Departments
     End Function
 
     Public Overrides Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, includeSession As Boolean) As String
-      Return Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+      Return Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
     End Function
 
     ''' <summary>
@@ -827,10 +829,13 @@ Namespace Controls.Add_Departments
     End Function
 
     ''' <summary>
-    ''' Never returns Nothing. When no data source is set, a new blank record is returned.
+    ''' Never returns Nothing. When no data source is set, the record of a kept RecordUniqueId
+    ''' is loaded, and otherwise a new blank record is returned.
     ''' </summary>
     Public Overridable Function GetRecord() As DepartmentsRecord
-      If Me.DataSource IS Nothing Then
+      If Me.DataSource IS Nothing AndAlso RecordUniqueId IsNot Nothing AndAlso RecordUniqueId.Trim <> "" Then
+        return DepartmentsTable.GetRecord(Me.RecordUniqueId, True)
+      ElseIf Me.DataSource IS Nothing Then
         return new Business.DepartmentsRecord()
       Else
        return Me.DataSource
