@@ -582,15 +582,15 @@ Public Class BaseJobOpeningsTableControl
                 ' followed by the prefix, so only matches at a word boundary count.
                 If (BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And finalMatchIndex <> 0)
 
-                    Dim regWordMatch As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators + prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                    Dim regWordMatch As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators + System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                     If (regWordMatch.IsMatch(resultItem))
                         finalMatchIndex = regWordMatch.Match(resultItem).Index
                         
                         wordsFound = True
                     End If
 
-                    If (resultItem.Chars(finalMatchIndex).ToString() <> " ")
-                        Dim wordMatch As New System.Text.RegularExpressions.Regex("\\S*" + AutoTypeAheadWordSeparators + prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                    If finalMatchIndex >= 0 AndAlso (resultItem.Chars(finalMatchIndex).ToString() <> " ")
+                        Dim wordMatch As New System.Text.RegularExpressions.Regex("\S*" + AutoTypeAheadWordSeparators + System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                         If (wordMatch.IsMatch(resultItem))
                             finalMatchIndex = wordMatch.Match(resultItem).Index
                             
@@ -604,7 +604,7 @@ Public Class BaseJobOpeningsTableControl
                 ' nothing.
                 If (finalMatchIndex = 0 Or wordsFound Or (BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring")))
                     If (BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring"))
-                        Dim regAnywhereInString as new System.Text.RegularExpressions.Regex("\\S*"+ prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                        Dim regAnywhereInString as new System.Text.RegularExpressions.Regex("\S*"+ System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                     If (BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring")) Then
                         If (regAnywhereInString.IsMatch(resultItem))
                             finalMatchIndex=regAnywhereInString.Match(resultItem).Index
@@ -644,10 +644,12 @@ Public Class BaseJobOpeningsTableControl
                         End If
                     ElseIf (BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring"))
                         Dim regEndOfMatchedString As New System.Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                        ' The display ends at the first whitespace after the match start, or at
+                        ' The display ends at the first whitespace after the end of the match, or at
                         ' the end of the item when there is none.
-                        If (regEndOfMatchedString.IsMatch(resultItem, finalMatchIndex + 1)) Then
-                            finalMatchIndex = regEndOfMatchedString.Match(resultItem, finalMatchIndex + 1).Index
+                        Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(finalMatchIndex, 0), System.StringComparison.CurrentCultureIgnoreCase)
+                        If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), finalMatchIndex + 1) Else endOfMatch = finalMatchIndex + 1
+                        If (regEndOfMatchedString.IsMatch(resultItem, endOfMatch)) Then
+                            finalMatchIndex = regEndOfMatchedString.Match(resultItem, endOfMatch).Index
                         Else
                             finalMatchIndex = resultItem.Length
                         End If
@@ -950,9 +952,7 @@ Public Class BaseJobOpeningsTableControl
             Me.SaveToSession(OrderSort1, Me.OrderSort1.SelectedValue)
         
 
-    ' Only a GeoOrderBy sort is written to session. Other sorts travel in view state through
-    ' SaveViewState.
-    If Me.CurrentSortOrder IsNot Nothing AndAlso TypeOf Me.CurrentSortOrder Is BaseClasses.Data.GeoOrderBy Then
+    If Me.CurrentSortOrder IsNot Nothing Then
         Me.SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString())
     End If
             Me.SaveToSession(Me, "Page_Index", Me.PageIndex.ToString())
