@@ -393,16 +393,16 @@ Public Class BaseDepartmentsRecordControl
 
             ' If the match is found at the beginning of the string and AutoTypeAheadSearch is set to "wordsstartingwithsearchstring"
             If ((StringUtils.InvariantLCase(AutoTypeAheadSearch).Equals("wordsstartingwithsearchstring")) And (Not (matchIndex = 0))) Then
-                ' The word separators and prefixText go into the pattern without escaping. Any
-                ' regex characters in them act as pattern syntax.
-                Dim re2 As New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                ' The word separators go into the pattern as regex text; prefixText is escaped and
+                ' matched literally.
+                Dim re2 As New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If re2.IsMatch(resultItem) Then
                     matchIndex = re2.Match(resultItem).Index
                     bIsMatchFound = True
                 End If
                 ' If the found matching word is a substring of a longer string, remove remaining letters of the string.				
-                If Not resultItem(matchIndex).ToString() = " " Then
-                    Dim re As New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                If matchIndex >= 0 AndAlso Not resultItem(matchIndex).ToString() = " " Then
+                    Dim re As New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     If re.IsMatch(resultItem) Then
                         matchIndex = re.Match(resultItem).Index
                         bIsMatchFound = True
@@ -415,7 +415,7 @@ Public Class BaseDepartmentsRecordControl
             If (matchIndex = 0) Or bIsMatchFound Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
 
                 If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                    Dim re As New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+                    Dim re As New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
                         If re.IsMatch(resultItem) Then
                             matchIndex = re.Match(resultItem).Index
@@ -458,12 +458,14 @@ Public Class BaseDepartmentsRecordControl
                     End If
                 ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                     ' In atendofmatchedstring mode, the match is extended to the next whitespace
-                    ' after matchIndex, or to the end of the text. For example, "Human Resources"
+                    ' after the match, or to the end of the text. For example, "Human Resources"
                     ' with prefix "hum" gives matchIndex 5 and displayText "Human" when
                     ' columnLength is at least 5.
                     Dim re2 As New Regex("\s", RegexOptions.IgnoreCase)
-                    If re2.IsMatch(resultItem, matchIndex + 1) Then
-                        matchIndex = re2.Match(resultItem, matchIndex + 1).Index
+                    Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(matchIndex, 0), System.StringComparison.CurrentCultureIgnoreCase)
+                    If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), matchIndex + 1) Else endOfMatch = matchIndex + 1
+                    If re2.IsMatch(resultItem, endOfMatch) Then
+                        matchIndex = re2.Match(resultItem, endOfMatch).Index
                     Else
                         matchIndex = resultItem.Length
                     End If
@@ -823,7 +825,7 @@ Public Class BaseDepartmentsRecordControl
 		Public Overrides Function ModifyRedirectUrl(url As String, arg As String, ByVal bEncrypt As Boolean, ByVal includeSession as Boolean) As String
             ' Call EvaluateExpressions from forms.js to handle pulling data from the current record.
             ' The "arg" parameter is not used in this function, since the current record is known.
-            Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+            Return Me.EvaluateExpressions(url, arg, bEncrypt, includeSession)
         End Function
 
         Public Overrides Function EvaluateExpressions(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean) As String
@@ -879,6 +881,9 @@ Public Class BaseDepartmentsRecordControl
             if Me.DataSource IsNot Nothing then
 				Return Me.DataSource
 			End If
+            If Me.RecordUniqueId IsNot Nothing AndAlso Me.RecordUniqueId.Trim() <> "" Then
+				Return DepartmentsTable.GetRecord(Me.RecordUniqueId, True)
+            End If
 			
             ' Return a new record containing values likely to evaluate expressions in static redirects in links or Redirect.aspx.
             Return New DepartmentsRecord()
