@@ -633,14 +633,14 @@ Namespace Controls.Add_Education_Mobile
             If (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And indexOfSearchText <> 0) Then
                 ' AutoTypeAheadWordSeparators is used as a regex fragment placed in front of
                 ' prefixText, so a match marks where the prefix follows a separator.
-                Dim wordRegex As Regex = New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                Dim wordRegex As Regex = New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If wordRegex.IsMatch(resultItem) Then
                     indexOfSearchText = wordRegex.Match(resultItem).Index
                     isMatchFound = True 'to handle multiple match conditions
 
                 End If
-                If resultItem(indexOfSearchText).ToString() <> " " Then
-                    Dim regex2 As Regex = New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                If indexOfSearchText >= 0 AndAlso resultItem(indexOfSearchText).ToString() <> " " Then
+                    Dim regex2 As Regex = New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     If regex2.IsMatch(resultItem) Then
                         indexOfSearchText = regex2.Match(resultItem).Index
                         isMatchFound = True 'to handle multiple match conditions
@@ -657,7 +657,7 @@ Namespace Controls.Add_Education_Mobile
                 'Display text station is at the beginning of the matched string
                 If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
 
-                    regexDisplayTextStartsWith = New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+                    regexDisplayTextStartsWith = New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
                         If regexDisplayTextStartsWith.IsMatch(resultItem) Then
                             indexOfSearchText = regexDisplayTextStartsWith.Match(resultItem).Index
@@ -714,12 +714,14 @@ Namespace Controls.Add_Education_Mobile
                     End If
                 ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
 
-                    ' The end of the match is moved to the first whitespace after its start, or to
+                    ' The end point is moved to the first whitespace after the end of the match, or to
                     ' the end of the text. For "Central State University" with a match at 8, the
                     ' next space is at 13, so the result is "Central State".
                     Dim regexEndingText As Regex = New Regex("\s", RegexOptions.IgnoreCase)
-                    If regexEndingText.IsMatch(resultItem, indexOfSearchText + 1) Then
-                        indexOfSearchText = regexEndingText.Match(resultItem, indexOfSearchText + 1).Index
+                    Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(indexOfSearchText, 0), StringComparison.CurrentCultureIgnoreCase)
+                    If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), indexOfSearchText + 1) Else endOfMatch = indexOfSearchText + 1
+                    If regexEndingText.IsMatch(resultItem, endOfMatch) Then
+                        indexOfSearchText = regexEndingText.Match(resultItem, endOfMatch).Index
                     Else
                         indexOfSearchText = resultItem.Length
                     End If
@@ -1417,7 +1419,7 @@ Namespace Controls.Add_Education_Mobile
         End Function
 
         Public Overrides Function ModifyRedirectUrl(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean, ByVal includeSession As Boolean) As String
-            Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+            Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
         End Function
 
         Public Overrides Function EvaluateExpressions(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean) As String
@@ -1462,11 +1464,14 @@ Namespace Controls.Add_Education_Mobile
         End Function
 
         ''' <summary>
-        ''' This never returns Nothing. When nothing is bound, a blank record stands in.
+        ''' This never returns Nothing. When nothing is bound or kept in RecordUniqueId, a blank record stands in.
         ''' </summary>
         Public Overridable Function GetRecord() As EducationRecord
             If Not Me.DataSource Is Nothing Then
                 Return Me.DataSource
+            End If
+            If Not RecordUniqueId Is Nothing AndAlso RecordUniqueId.Trim <> "" Then
+                Return EducationTable.GetRecord(Me.RecordUniqueId, True)
             End If
 
             Return New EducationRecord()
