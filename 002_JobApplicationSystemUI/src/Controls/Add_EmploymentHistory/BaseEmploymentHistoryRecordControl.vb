@@ -599,11 +599,11 @@ Public Class BaseEmploymentHistoryRecordControl
             Dim haveReturnValue As Boolean = False
             
             ' In word-start mode a match at position 0 already qualifies. Otherwise the separators
-            ' and the prefix are joined into one regex, so regex characters in either of them act
-            ' as pattern syntax, not literal text.
+            ' and the escaped prefix are joined into one regex, so the separators act as pattern
+            ' syntax and the prefix is matched as literal text.
             If (BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And foundAt <> 0) Then
                
-                Dim pattern As Regex = New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                Dim pattern As Regex = New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 
                 If pattern.IsMatch(resultItem) Then
                     
@@ -612,8 +612,8 @@ Public Class BaseEmploymentHistoryRecordControl
                     
                 End If
                 
-                If resultItem(foundAt).ToString() <> " " Then
-                    Dim pattern1 As Regex = New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                If foundAt >= 0 AndAlso resultItem(foundAt).ToString() <> " " Then
+                    Dim pattern1 As Regex = New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     
                     If pattern1.IsMatch(resultItem) Then
                     
@@ -632,7 +632,7 @@ Public Class BaseEmploymentHistoryRecordControl
             If foundAt = 0 Or foundAtWordsStart Or BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
                
                 If BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                    Dim pattern As Regex = New Regex("\\S*" + prefixText, RegexOptions.IgnoreCase)
+                    Dim pattern As Regex = New Regex("\S*" + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     
                     If BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
                         If pattern.IsMatch(resultItem) Then
@@ -691,10 +691,12 @@ Public Class BaseEmploymentHistoryRecordControl
                 ElseIf BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                     Dim pattern As Regex = New Regex("\s", RegexOptions.IgnoreCase)
                     
-                    ' The end point moves to the first whitespace after the match start, or to the
+                    ' The end point moves to the first whitespace after the end of the match, or to the
                     ' end of the item. The text shown then ends on the matched word.
-                    If pattern.IsMatch(resultItem, foundAt + 1) Then
-                        foundAt = pattern.Match(resultItem, foundAt + 1).index
+                    Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(foundAt, 0), StringComparison.CurrentCultureIgnoreCase)
+                    If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), foundAt + 1) Else endOfMatch = foundAt + 1
+                    If pattern.IsMatch(resultItem, endOfMatch) Then
+                        foundAt = pattern.Match(resultItem, endOfMatch).index
                     Else
                         foundAt = resultItem.Length
                     End If
@@ -1095,7 +1097,7 @@ Public Class BaseEmploymentHistoryRecordControl
         End Function
         
         Public Overrides Function ModifyRedirectUrl(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean, ByVal includeSession As Boolean) As String
-            Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+            Return Me.EvaluateExpressions(url, arg, bEncrypt, includeSession)
         End Function
 
         Public Overrides Function EvaluateExpressions(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean) As String
@@ -1139,12 +1141,15 @@ Public Class BaseEmploymentHistoryRecordControl
         End Function
 
         ''' <summary>
-        ''' When DataSource is unset, a new empty record is returned, but it is not stored in
-        ''' DataSource.
+        ''' When DataSource and RecordUniqueId are unset, a new empty record is returned, but it is
+        ''' not stored in DataSource.
         ''' </summary>
         Public Overridable Function GetRecord() As EmploymentHistoryRecord
             If Not Me.DataSource Is Nothing Then
                 Return Me.DataSource
+            End If
+            If Not Me.RecordUniqueId Is Nothing AndAlso Me.RecordUniqueId.Trim <> "" Then
+                Return BaseEmploymentHistoryTable.GetRecord(Me.RecordUniqueId, True)
             End If
 
             Return New EmploymentHistoryRecord()
