@@ -596,7 +596,7 @@ Public Class BaseEmploymentHistoryRecordControl
             ' as a regular expression fragment placed in front of prefixText.
             If (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And indexOfPrefix <> 0) Then
                 
-                wordSearchExpr = New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                wordSearchExpr = New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 
                 If (wordSearchExpr.IsMatch(resultItem)) Then
                     indexOfPrefix = (wordSearchExpr.Match(resultItem)).Index
@@ -604,9 +604,9 @@ Public Class BaseEmploymentHistoryRecordControl
                 End If
                 
                 'when the search string is preceded by punctuation marks.
-                If (resultItem(indexOfPrefix).ToString <> " ") Then
+                If indexOfPrefix >= 0 AndAlso (resultItem(indexOfPrefix).ToString <> " ") Then
 
-                    wordSearchExpr = New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                    wordSearchExpr = New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     
                     If (wordSearchExpr.IsMatch(resultItem)) Then
                         indexOfPrefix = (wordSearchExpr.Match(resultItem)).Index
@@ -623,7 +623,7 @@ Public Class BaseEmploymentHistoryRecordControl
                     Dim wordBeginSearchExpr As Regex
                     Dim indexOfWordBeginning As Integer
                     
-                    wordBeginSearchExpr = New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+                    wordBeginSearchExpr = New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     
                     If (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso wordBeginSearchExpr.IsMatch(resultItem)) Then
                         
@@ -668,12 +668,14 @@ Public Class BaseEmploymentHistoryRecordControl
                     
                 ElseIf (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring")) Then
                   
-                    ' The end point moves to the first whitespace after the match start, or to the
+                    ' The end point moves to the first whitespace after the end of the match, or to the
                     ' end of the string. The text shown is at most columnLength characters ending
                     ' there.
                     Dim wordEndSearchExpr As Regex = New Regex("\s", RegexOptions.IgnoreCase)
-                    If (wordEndSearchExpr.IsMatch(resultItem, CInt(indexOfPrefix) + 1)) Then
-                        indexOfPrefix = wordEndSearchExpr.Match(resultItem, CInt(indexOfPrefix) + 1).Index
+                    Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(indexOfPrefix, 0), StringComparison.CurrentCultureIgnoreCase)
+                    If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), indexOfPrefix + 1) Else endOfMatch = indexOfPrefix + 1
+                    If (wordEndSearchExpr.IsMatch(resultItem, endOfMatch)) Then
+                        indexOfPrefix = wordEndSearchExpr.Match(resultItem, endOfMatch).Index
                     Else
                         indexOfPrefix = resultItem.Length
                     End If
@@ -1376,7 +1378,7 @@ Public Class BaseEmploymentHistoryRecordControl
         End Function
         
         Public Overrides Function ModifyRedirectUrl(url As String, ByVal arg As String, ByVal bEncrypt As Boolean, ByVal includeSession As Boolean) As String
-            Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+            Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
         End Function
         
         ''' <summary>
@@ -1426,8 +1428,8 @@ Public Class BaseEmploymentHistoryRecordControl
         End Function
         
         ''' <summary>
-        ''' Never returns Nothing. Without a DataSource it returns a new unsaved record that is not
-        ''' stored on the control.
+        ''' Never returns Nothing. Without a DataSource or a kept RecordUniqueId it returns a new
+        ''' unsaved record that is not stored on the control.
         ''' </summary>
         Public Overridable Function GetRecord() As EmploymentHistoryRecord
 
@@ -1435,6 +1437,9 @@ Public Class BaseEmploymentHistoryRecordControl
             
             If Not Me.DataSource Is Nothing Then 
                 Return Me.DataSource 
+            End If
+            If Not RecordUniqueId Is Nothing AndAlso (Not ( RecordUniqueId.Trim() = "" )) Then
+                Return EmploymentHistoryTable.GetRecord(Me.RecordUniqueId, True)
             End If
             
             Return New EmploymentHistoryRecord()
