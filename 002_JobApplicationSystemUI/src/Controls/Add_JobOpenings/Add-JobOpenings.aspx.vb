@@ -717,14 +717,14 @@ Private _PreviousUIData As New Hashtable
             Dim indexOfprefixText As Integer = resultItem.ToUpper(Threading.Thread.CurrentThread.CurrentCulture).IndexOf(prefixText.ToUpper(Threading.Thread.CurrentThread.CurrentCulture))
             ' it finds the match for words that start with prefixtext
             If BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And indexOfprefixText <> 0 Then
-                Dim expressionToMatchWholeWords As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & prefixText, Text.RegularExpressions.RegexOptions.IgnoreCase)
+                Dim expressionToMatchWholeWords As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If expressionToMatchWholeWords.IsMatch(resultItem) Then
                     indexOfprefixText = expressionToMatchWholeWords.Match(resultItem).Index
                     isMatchFound = True
                 End If
                 ' search string should not match white space
-                If resultItem(indexOfprefixText).ToString() <> " " Then
-                    expressionToMatchWholeWords = New System.Text.RegularExpressions.Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, Text.RegularExpressions.RegexOptions.IgnoreCase)
+                If indexOfprefixText >= 0 AndAlso resultItem(indexOfprefixText).ToString() <> " " Then
+                    expressionToMatchWholeWords = New System.Text.RegularExpressions.Regex("\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), Text.RegularExpressions.RegexOptions.IgnoreCase)
                     If expressionToMatchWholeWords.IsMatch(resultItem) Then
                         indexOfprefixText = expressionToMatchWholeWords.Match(resultItem).Index
                         isMatchFound = True
@@ -737,7 +737,7 @@ Private _PreviousUIData As New Hashtable
             If indexOfprefixText = 0 Or isMatchFound Or BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
                 ' suggestion should display the value which starts with prefixtext
                 If BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                    Dim expressionToMatchWholeWordsWithSearchString As New System.Text.RegularExpressions.Regex("\\S*" & prefixText, Text.RegularExpressions.RegexOptions.IgnoreCase)
+                    Dim expressionToMatchWholeWordsWithSearchString As New System.Text.RegularExpressions.Regex("\S*" & System.Text.RegularExpressions.Regex.Escape(prefixText), Text.RegularExpressions.RegexOptions.IgnoreCase)
                     ' match is found for the words which contains prefixtext
                     If BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
                         If expressionToMatchWholeWordsWithSearchString.IsMatch(resultItem) Then
@@ -781,13 +781,15 @@ Private _PreviousUIData As New Hashtable
 
                     ' suggestion should display the value which ends with prefixtext
                 ElseIf BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
-                    ' Extends the match index to the next whitespace after the match start, so the
+                    ' Extends the match index to the next whitespace at or after the match end, so the
                     ' suggestion ends at a word boundary. With "Senior Java Developer", prefix
                     ' "Java" at 7 and columnLength 30, the whitespace at 11 gives "Senior Java".
                     Dim expressionWhitespace As New System.Text.RegularExpressions.Regex("\s", Text.RegularExpressions.RegexOptions.IgnoreCase)
                     ' this search is used to get the index of whitespace after the search string index
-                    If expressionWhitespace.IsMatch(resultItem, indexOfprefixText + 1) Then
-                        indexOfprefixText = expressionWhitespace.Match(resultItem, indexOfprefixText + 1).Index
+                    Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(indexOfprefixText, 0), System.StringComparison.CurrentCultureIgnoreCase)
+                    If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), indexOfprefixText + 1) Else endOfMatch = indexOfprefixText + 1
+                    If expressionWhitespace.IsMatch(resultItem, endOfMatch) Then
+                        indexOfprefixText = expressionWhitespace.Match(resultItem, endOfMatch).Index
                     Else
                         indexOfprefixText = resultItem.Length
                     End If
@@ -1101,6 +1103,9 @@ Private _PreviousUIData As New Hashtable
         End Function
 
         Public Overrides Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, includeSession As Boolean) As String 
+              If Not includeSession Then
+                  Return Me.EvaluateExpressions(url, arg, bEncrypt, False)
+              End If
               Return Page.EvaluateExpressions(url, arg, bEncrypt, Me)
         End Function
 
@@ -1143,13 +1148,16 @@ Private _PreviousUIData As New Hashtable
       End Function
 
         ''' <summary>
-        ''' Never returns Nothing. Without a data source it hands back a new, unsaved record that is
-        ''' not stored in DataSource.
+        ''' Never returns Nothing. Without a data source or a kept RecordUniqueId it hands back a new,
+        ''' unsaved record that is not stored in DataSource.
         ''' </summary>
         Public Overridable Function GetRecord() As Business.JobOpeningsRecord
 
             If Me.DataSource IsNot Nothing Then
                Return Me.DataSource
+            End If
+            If Not RecordUniqueId Is Nothing AndAlso Not RecordUniqueId.Trim = "" Then
+               Return Business.JobOpeningsTable.GetRecord(RecordUniqueId, True)
             End If
 
             Return New Business.JobOpeningsRecord()
