@@ -115,9 +115,6 @@ Public Class BaseApplicationsTableControl
 
             ' Set the sort order variables.
             If InSession(Me, "Order_By") Then
-               ' Order_By is only written to session for a GeoOrderBy, so a plain column sort
-               ' falls back to the default here. On postback, LoadViewState then restores the sort
-               ' from ViewState.
                CurrentSortOrder = OrderBy.FromXmlString(GetFromSession(Me, "Order_By", Nothing))
             Else
                CurrentSortOrder = New OrderBy(True, False)
@@ -671,9 +668,9 @@ Public Class BaseApplicationsTableControl
 
             ' Create a regex for finding the word separator.
             If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And iIndex <> 0 Then
-                ' The separator text and prefixText are placed into the pattern unescaped, so any
-                ' regex characters in them act as pattern syntax.
-                Dim wordSepRegex As New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                ' The separator text is placed into the pattern unescaped, so any regex characters
+                ' in it act as pattern syntax.
+                Dim wordSepRegex As New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
 
                 ' Find the match near a word separator
                 If wordSepRegex.IsMatch(resultItem) Then
@@ -681,8 +678,8 @@ Public Class BaseApplicationsTableControl
                     bWordsStartingWith = True
                 End If
                 ' If there but no match at the word separator, find it elsewhere
-                If Not resultItem(iIndex).ToString() = " " Then
-                    Dim restOfWordsRegex As New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                If iIndex >= 0 AndAlso Not resultItem(iIndex).ToString() = " " Then
+                    Dim restOfWordsRegex As New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     If restOfWordsRegex.IsMatch(resultItem) Then
                         iIndex = restOfWordsRegex.Match(resultItem).Index
                         bWordsStartingWith = True
@@ -696,7 +693,7 @@ Public Class BaseApplicationsTableControl
                 ' generates first diaplay text
                 If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
                     ' If the match is found in an entire word, find the beginning of the word
-                    Dim wordSepRegex As New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+                    Dim wordSepRegex As New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
                         If wordSepRegex.IsMatch(resultItem) Then
                             iIndex = wordSepRegex.Match(resultItem).Index
@@ -733,13 +730,15 @@ Public Class BaseApplicationsTableControl
                     End If
 
                 ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
-                    ' The end is pushed to the first whitespace after the match start, or to the
+                    ' The end is pushed to the first whitespace after the end of the match, or to the
                     ' end of the text. Then at most columnLength characters before it are kept.
                     Dim wordSepRegex As New Regex("\s", RegexOptions.IgnoreCase)
                     ' If the match is found in an entire word, find the end of the word
                 
-                    If wordSepRegex.IsMatch(resultItem, iIndex + 1) Then
-                        iIndex = wordSepRegex.Match(resultItem, iIndex + 1).Index
+                    Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(iIndex, 0), StringComparison.CurrentCultureIgnoreCase)
+                    If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), iIndex + 1) Else endOfMatch = iIndex + 1
+                    If wordSepRegex.IsMatch(resultItem, endOfMatch) Then
+                        iIndex = wordSepRegex.Match(resultItem, endOfMatch).Index
                     Else
                         iIndex = resultItem.Length
                     End If
@@ -1620,9 +1619,7 @@ Public Class BaseApplicationsTableControl
           
             Me.SaveToSession(OrderSort1, OrderSort1.SelectedValue)
             
-            ' Only a GeoOrderBy sort is kept in session. Plain column sorts travel in ViewState.
-            If Not Me.CurrentSortOrder Is Nothing AndAlso TypeOf Me.CurrentSortOrder Is GeoOrderBy Then
-                ' GeoOrderBy is a searchable object which needs to be saved in Session.
+            If Not Me.CurrentSortOrder Is Nothing Then
                 Me.SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString())
             End If
         
