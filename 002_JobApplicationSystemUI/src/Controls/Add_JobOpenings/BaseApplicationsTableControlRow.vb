@@ -343,9 +343,7 @@ Public Class BaseApplicationsTableControlRow
             Else
                 selectedValue = PreviousUIData(Me.State.ID).ToString
             End If
-        End If
-
-        If Not Me.DataSource Is Nothing AndAlso Me.DataSource.StateSpecified Then
+        ElseIf Not Me.DataSource Is Nothing AndAlso Me.DataSource.StateSpecified Then
             selectedValue = Me.DataSource.State.ToString
         ElseIf Not Me.DataSource Is Nothing AndAlso Me.DataSource.IsCreated Then
             selectedValue = Nothing
@@ -1139,7 +1137,7 @@ Public Class BaseApplicationsTableControlRow
 
     Public Overrides Function ModifyRedirectUrl(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean, 
                                                  ByVal includeSession As Boolean) As String
-        Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+        Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
     End Function
 
     ''' <summary>
