@@ -462,13 +462,13 @@ End Sub
             ' follow a word separator. AutoTypeAheadWordSeparators is put straight into the regex,
             ' so it must be written as regex text.
             If (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring")) And Not Index = 0 Then
-              Dim searchString As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+              Dim searchString As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
               If searchString.IsMatch(resultItem) Then
                    Index = searchString.Match(resultItem).Index
                    matchFound = True
               End If
-              If (Not resultItem.Chars(Index).ToString = " ") Then 
-                 Dim searchString1 As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+              If Index >= 0 AndAlso (Not resultItem.Chars(Index).ToString = " ") Then 
+                 Dim searchString1 As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                  If searchString1.IsMatch(resultItem) Then
                      Index = searchString1.Match(resultItem).Index
                      matchFound = True
@@ -482,7 +482,7 @@ End Sub
            If Index = 0 Or matchFound Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then            
            
               If (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring"))
-                     Dim searchString As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\\S*" & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                     Dim searchString As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\S*" & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                      If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso searchString.IsMatch(resultItem) Then 
                         Index = searchString.Match(resultItem).Index
                         matchFound = True
@@ -520,13 +520,15 @@ End Sub
 	                 End If    
               ElseIf (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring"))
                       ' In "atendofmatchedstring" mode the window ends at the first whitespace
-                      ' after the match start, or at the end of the text. For example, with
+                      ' after the end of the match, or at the end of the text. For example, with
                       ' "Senior Data Analyst" and prefix "Data", Index 7 moves to the space at 11,
                       ' and the result is "Senior Data".
                       Dim searchString As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 		              
-		              If (searchString.IsMatch(resultItem, Index+1))
-		                   Index = searchString.Match(resultItem, Index+1).Index
+		              Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(Index, 0), System.StringComparison.CurrentCultureIgnoreCase)
+		              If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), Index + 1) Else endOfMatch = Index + 1
+		              If (searchString.IsMatch(resultItem, endOfMatch))
+		                   Index = searchString.Match(resultItem, endOfMatch).Index
 		              Else
 			               Index = resultItem.Length
 		              End If
@@ -1282,7 +1284,7 @@ End Sub
         End Function 'ModifyRedirectUrl
         
         Public Overrides Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, includeSession As Boolean) As String
-            Return Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+            Return Me.EvaluateExpressions(url, arg, bEncrypt, includeSession)
         End Function 'ModifyRedirectUrl
         
         Public Overrides Function EvaluateExpressions(url As String, arg As String, bEncrypt As Boolean) As String
@@ -1330,11 +1332,14 @@ End Sub
         End Function  'EvaluateExpressions
 
         ''' <summary>
-        ''' A blank record is returned instead of Nothing when no DataSource is set.
+        ''' A blank record is returned instead of Nothing when no DataSource or stored key is set.
         ''' </summary>
         Public Overridable Function GetRecord() As JobOpeningsRecord
             if Me.DataSource IsNot Nothing then
                    Return Me.DataSource
+            End If
+            If Me.RecordUniqueId IsNot Nothing AndAlso Me.RecordUniqueId.Trim() <> "" Then
+                   Return JobOpeningsTable.GetRecord(Me.RecordUniqueId, True)
             End If
             Return New JobOpeningsRecord()
         End Function
