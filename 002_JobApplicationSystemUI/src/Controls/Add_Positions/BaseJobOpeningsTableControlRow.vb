@@ -110,7 +110,9 @@ Public Class BaseJobOpeningsTableControlRow
 
       ' Get the field value from the mapped data member when necessary.
       '
-      If Me.DataSource IsNot Nothing AndAlso DirectCast(Me.DataSource, JobOpeningsRecord).DepartmentIDSpecified Then
+      If Me.PreviousUIData.ContainsKey(Me.DepartmentID.ID) Then
+        ' Keep the value from the previous request.
+      ElseIf Me.DataSource IsNot Nothing AndAlso DirectCast(Me.DataSource, JobOpeningsRecord).DepartmentIDSpecified Then
       	  selectedValue = DirectCast(Me.DataSource, JobOpeningsRecord).DepartmentID.ToString()
       Else
         If Me.DataSource IsNot Nothing AndAlso Me.DataSource.IsCreated Then
@@ -725,7 +727,7 @@ Public Class BaseJobOpeningsTableControlRow
     End Function
 
     Public Overrides Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, includeSession As Boolean) As String
-        Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+        Return Me.EvaluateExpressions(url, arg, bEncrypt, includeSession)
     End Function
 
     Public Overrides Function EvaluateExpressions(url As String, arg As String, bEncrypt As Boolean) As String
