@@ -433,16 +433,15 @@ Public Class BasePositionsRecordControl
             
             If (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And Not (foundIndex = 0)) Then
                 ' AutoTypeAheadWordSeparators is a regular expression fragment placed directly
-                ' before prefixText. Both are inserted into the pattern as they are, so any regex
-                ' syntax in either one takes effect.
-                wordSeparatorRegExp = New Regex(AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+                ' before prefixText. prefixText is escaped, so it is matched as literal text.
+                wordSeparatorRegExp = New Regex(AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If wordSeparatorRegExp.IsMatch(resultItem) Then
                    foundIndex = wordSeparatorRegExp.Match(resultItem).Index
                    foundAt = 1               
                 End If
                 'Do not display any word if the item found is part of a word.
-                If Not resultItem(foundIndex).ToString() = " " Then
-                   wordSeparatorRegExp = New Regex("\\S*" + AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+                If foundIndex >= 0 AndAlso Not resultItem(foundIndex).ToString() = " " Then
+                   wordSeparatorRegExp = New Regex("\S*" + AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                    If wordSeparatorRegExp.IsMatch(resultItem) Then
                        foundIndex = wordSeparatorRegExp.Match(resultItem).Index
                        foundAt = 1
@@ -462,7 +461,7 @@ Public Class BasePositionsRecordControl
                 'or from the end.
                         
                 If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                    Dim wordSeparatorRegExp1 As New Regex("\\S*" + prefixText, RegexOptions.IgnoreCase)
+                    Dim wordSeparatorRegExp1 As New Regex("\S*" + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
 
                     ' If found Index is not at the beginning of a word, then needs to display from beginning of matched word.
                     If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso wordSeparatorRegExp1.IsMatch(resultItem) Then
@@ -511,8 +510,10 @@ Public Class BasePositionsRecordControl
                     Dim wordSeparatorRegExp1 As New Regex("\s", RegexOptions.IgnoreCase)
 
                     ' If found Index is not at the beginning of a word, then needs to display from beginning of matched word.
-                    If wordSeparatorRegExp1.IsMatch(resultItem, foundIndex + 1) Then
-                        foundIndex = wordSeparatorRegExp1.Match(resultItem, foundIndex + 1).Index
+                    Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(foundIndex, 0), System.StringComparison.CurrentCultureIgnoreCase)
+                    If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), foundIndex + 1) Else endOfMatch = foundIndex + 1
+                    If wordSeparatorRegExp1.IsMatch(resultItem, endOfMatch) Then
+                        foundIndex = wordSeparatorRegExp1.Match(resultItem, endOfMatch).Index
                     Else
                         foundIndex = resultItem.Length
                     End If
@@ -827,6 +828,9 @@ Public Class BasePositionsRecordControl
         
         Public overloads Overrides Function ModifyRedirectUrl(url As String, arg As String, ByVal bEncrypt As Boolean, includeSession As Boolean) As String
         
+            If Not includeSession Then
+                Return EvaluateExpressions(url, arg, bEncrypt, False)
+            End If
             Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
         End Function
 
@@ -889,6 +893,9 @@ Public Class BasePositionsRecordControl
         
             If Not Me.DataSource Is Nothing Then
               Return Me.DataSource
+            End If
+            If RecordUniqueId IsNot Nothing AndAlso RecordUniqueId.Trim <> "" Then
+              Return BasePositionsTable.GetRecord(RecordUniqueId, True)
             End If
             
             ' Return an empty record, so binding can happen with empty fields.
