@@ -419,7 +419,7 @@ Public Class BasePositionsRecordControl
         ' Search for String after repective word separators
         If BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And foundItemPos <> 0 Then
             ' If the prefixText is not found at starting of some word then afterwards search for that word itself
-            Dim regexwordSep As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+            Dim regexwordSep As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 
             ' Set prefixTextFound to true when prefixText is found at starting of a word
             If regexwordSep.IsMatch(resultItem) Then
@@ -427,8 +427,8 @@ Public Class BasePositionsRecordControl
                 prefixTextFound = True
             End If
             ' Set prevCharIsSpace to true when the current word is preceded by a space, prevCharIsSpace logic is No longer used
-            If Not resultItem.Chars(foundItemPos).ToString = " " Then
-                Dim regexSP As New System.Text.RegularExpressions.Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+            If foundItemPos >= 0 AndAlso Not resultItem.Chars(foundItemPos).ToString = " " Then
+                Dim regexSP As New System.Text.RegularExpressions.Regex("\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If regexSP.IsMatch(resultItem) Then
                     foundItemPos = regexSP.Match(resultItem).Index
                     prefixTextFound = True
@@ -441,7 +441,7 @@ Public Class BasePositionsRecordControl
         If foundItemPos = 0 Or prefixTextFound Or BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
             ' based on the setting of searchText, find the appropritate String position
             If BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                Dim autoTypeAheadMatchSP As New System.Text.RegularExpressions.Regex("\\S*" & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                Dim autoTypeAheadMatchSP As New System.Text.RegularExpressions.Regex("\S*" & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
                     If autoTypeAheadMatchSP.IsMatch(resultItem) Then
                         foundItemPos = autoTypeAheadMatchSP.Match(resultItem).Index
@@ -483,12 +483,14 @@ Public Class BasePositionsRecordControl
                 End If
             ElseIf BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                 Dim wordEnd As New System.Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                ' The end of the display is moved to the first whitespace after the match start.
+                ' The end of the display is moved to the first whitespace after the end of the match.
                 ' For "Senior Java Developer" with a match at 7, the next space is at 11, so
                 ' "Senior Java" is shown when 11 is no more than columnLength. With no later
                 ' whitespace, the whole item is used.
-                If wordEnd.IsMatch(resultItem, foundItemPos + 1) Then
-                    foundItemPos = wordEnd.Match(resultItem, foundItemPos + 1).Index
+                Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(foundItemPos, 0), System.StringComparison.CurrentCultureIgnoreCase)
+                If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), foundItemPos + 1) Else endOfMatch = foundItemPos + 1
+                If wordEnd.IsMatch(resultItem, endOfMatch) Then
+                    foundItemPos = wordEnd.Match(resultItem, endOfMatch).Index
                 Else
                     foundItemPos = resultItem.Length
                 End If
@@ -833,7 +835,7 @@ Public Class BasePositionsRecordControl
         End Function
 
         Public Overrides Function ModifyRedirectUrl(url As String, arg As String, ByVal bEncrypt As Boolean, includeSession As Boolean) As String
-            Return Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+            Return EvaluateExpressions(url, arg, bEncrypt, includeSession)
         End Function
 
         Public Overrides Function EvaluateExpressions(url As String, arg As String, ByVal bEncrypt As Boolean) As String
@@ -872,12 +874,15 @@ Public Class BasePositionsRecordControl
        End Function
 
        ''' <summary>
-       ''' Callers always get a record: the bound one, or a new empty PositionsRecord when none is
-       ''' bound.
+       ''' Callers always get a record: the bound one, the one of a kept RecordUniqueId, or a new
+       ''' empty PositionsRecord when neither is there.
        ''' </summary>
        Public Overridable Function GetRecord() As PositionsRecord
             If Me.DataSource IsNot Nothing Then
                 Return Me.DataSource
+            End If
+            If Not Me.RecordUniqueId Is Nothing AndAlso Me.RecordUniqueId.Trim <> "" Then
+                Return BasePositionsTable.GetRecord(Me.RecordUniqueId, True)
             End If
             
                     
