@@ -217,6 +217,9 @@ Public Class BaseRoleRecordControl
 	''' </summary>
 	Public Overridable Sub SaveData()
         LoadData()
+        If Me.DataSource Is Nothing Then
+            Throw New Exception(Page.GetResourceValue("Err:RecDataSrcNotInitialized", "JobApplicationSystem"))
+        End If
         Me.Validate()
         GetUIData()
 
@@ -334,7 +337,7 @@ Public Class BaseRoleRecordControl
         If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And index <> 0 Then
 
             ' First word case: Search item start with prefix text.
-            Dim AutoTypeAheadRegex As New Regex(AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+            Dim AutoTypeAheadRegex As New Regex(AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
             If AutoTypeAheadRegex.IsMatch(resultItem) Then
                 index = AutoTypeAheadRegex.Match(resultItem).Index
                 regMatch = True
@@ -342,8 +345,8 @@ Public Class BaseRoleRecordControl
 
             ' Second word case: More than one word in search term.
             ' Search first word with prefix text.
-            If resultItem.Chars(index).ToString <> " " Then
-                Dim TwoWordAutoTypeAheadRegex As New Regex("\\S*" + AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+            If index >= 0 AndAlso resultItem.Chars(index).ToString <> " " Then
+                Dim TwoWordAutoTypeAheadRegex As New Regex("\S*" + AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If TwoWordAutoTypeAheadRegex.IsMatch(resultItem) Then
                     index = TwoWordAutoTypeAheadRegex.Match(resultItem).Index
                     regMatch = True
@@ -357,7 +360,7 @@ Public Class BaseRoleRecordControl
 
             If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
 
-                Dim anyWordOrValueRegex As New Regex("\\S*" + prefixText, RegexOptions.IgnoreCase)
+                Dim anyWordOrValueRegex As New Regex("\S*" + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso anyWordOrValueRegex.IsMatch(resultItem) Then
                     index = anyWordOrValueRegex.Match(resultItem).Index
                     regMatch = True
@@ -403,11 +406,13 @@ Public Class BaseRoleRecordControl
 
             ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
 
-                ' Move index to the first whitespace after the match start, or to the end of the
+                ' Move index to the first whitespace after the end of the match, or to the end of the
                 ' item. The snippet then ends on a word boundary.
                 Dim anyWhiteSpace As New Regex("\s", RegexOptions.IgnoreCase)
-                If anyWhiteSpace.IsMatch(resultItem, index + 1) Then
-                    index = anyWhiteSpace.Match(resultItem, index + 1).Index
+                Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(index, 0), StringComparison.CurrentCultureIgnoreCase)
+                If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), index + 1) Else endOfMatch = index + 1
+                If anyWhiteSpace.IsMatch(resultItem, endOfMatch) Then
+                    index = anyWhiteSpace.Match(resultItem, endOfMatch).Index
                 Else
                     index = resultItem.Length
                 End If
@@ -674,7 +679,7 @@ Public Class BaseRoleRecordControl
     End Function
     Public Overrides Function ModifyRedirectUrl(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean, ByVal includeSession As Boolean) As String
 
-        Return Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+        Return Me.EvaluateExpressions(url, arg, bEncrypt, includeSession)
     End Function
 
     ''' <summary>
@@ -712,11 +717,15 @@ Public Class BaseRoleRecordControl
     End Function
 
     ''' <summary>
-    ''' This never returns Nothing. It returns a blank record when no DataSource is set.
+    ''' With no DataSource set, it loads the record by RecordUniqueId when one is kept, and
+    ''' otherwise returns a blank record.
     ''' </summary>
     Public Overridable Function GetRecord() As RoleRecord
         If Me.DataSource IsNot Nothing Then
             Return Me.DataSource
+        End If
+        If Me.RecordUniqueId IsNot Nothing AndAlso Me.RecordUniqueId.Trim <> "" Then
+            Return BaseRoleTable.GetRecord(Me.RecordUniqueId, True)
         End If
         Return New RoleRecord()
     End Function
