@@ -158,6 +158,7 @@ Public Class BaseUserRoleTableControl
             Me.GetPageSize()
 
             ' Get the previous or next page index.
+            Dim wasDisplayLastPage As Boolean = Me.DisplayLastPage
             If (Me.DisplayLastPage) Then
                 Me.DisplayLastPage = False
 
@@ -220,7 +221,7 @@ Public Class BaseUserRoleTableControl
             ' When the requested page comes back empty, LoadData runs once more with
             ' DisplayLastPage set, so an index past the end moves to the last page that exists.
             If (Utils.DbUtils.GetCreatedRecords(DataSource).Length = 0) Then
-                If (Not Me.DisplayLastPage) Then
+                If (Not wasDisplayLastPage) Then
                     Me.DisplayLastPage = True
                     Me.LoadData()
                     Return
@@ -683,13 +684,13 @@ Public Class BaseUserRoleTableControl
         Dim result As Boolean = False
         'This IF condition based on the value of 'autoTypeAheadSearch' will allow the search to perform anywhere in the string or from the beginning of any word in the string
         If (BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And Not (index = 0)) Then
-            Dim wildCardPattern As New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+            Dim wildCardPattern As New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
             If wildCardPattern.IsMatch(resultItem) Then
                 index = wildCardPattern.Match(resultItem).Index
                 bmatchfound = True
             End If
-            If (resultItem(index).ToString <> " ") Then
-                Dim wordWildCardPattern As New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+            If index >= 0 AndAlso (resultItem(index).ToString <> " ") Then
+                Dim wordWildCardPattern As New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 ' If wordWildCardPattern matches on the resultItem the Index will be retrived.
                 If wordWildCardPattern.IsMatch(resultItem) Then
                     index = wordWildCardPattern.Match(resultItem).Index
@@ -701,7 +702,7 @@ Public Class BaseUserRoleTableControl
         ' mode.
         If (index = 0 Or bmatchfound = True Or BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring")) Then
             If (BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring")) Then
-                Dim firstWordWildCardPattern As New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+                Dim firstWordWildCardPattern As New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If (BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso firstWordWildCardPattern.IsMatch(resultItem)) Then
                     ' If wildcardpattern is matched perfectly - it will check for any spaces proceeding the prefixText
                     ' Proceeding spaces of the prefixText will be considered as part of search - incase of search having more than 
@@ -764,8 +765,10 @@ Public Class BaseUserRoleTableControl
                 '   if the condition is if it matches the blank space in the search value - wildCardPattern will return
                 '   true and the index where it matches within the resultitem will be obtained and this index value will
                 '   be assigned to the index
-                If wildCardPattern.IsMatch(resultItem, index + 1) Then
-                    index = wildCardPattern.Match(resultItem, index + 1).Index
+                Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(index, 0), StringComparison.CurrentCultureIgnoreCase)
+                If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), index + 1) Else endOfMatch = index + 1
+                If wildCardPattern.IsMatch(resultItem, endOfMatch) Then
+                    index = wildCardPattern.Match(resultItem, endOfMatch).Index
                 Else
                     index = resultItem.Length
                 End If
@@ -1086,8 +1089,7 @@ Public Class BaseUserRoleTableControl
         ' Save variables to Session
         Me.SaveToSession(Me.OrderSort1, Me.OrderSort1.SelectedValue)
 
-        ' Order_By is written to Session only when the current order is a GeoOrderBy.
-        If Not Me.CurrentSortOrder Is Nothing AndAlso TypeOf (Me.CurrentSortOrder) Is GeoOrderBy Then
+        If Not Me.CurrentSortOrder Is Nothing Then
             Me.SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString())
         End If
 
