@@ -109,10 +109,8 @@ Public Class BaseUserRoleTableControlRow
                 Else
                    value = Me.PreviousUIData(UserId0.ID).ToString()
                 End If
-            End If
-                    
             ' If the DataSource is not null, get the value of the UserId0 column
-            If DataSource IsNot Nothing AndAlso DataSource.UserId0Specified Then
+            ElseIf DataSource IsNot Nothing AndAlso DataSource.UserId0Specified Then
                 value = DataSource.UserId0.ToString()
             ElseIf (Me.DataSource IsNot Nothing) AndAlso (Me.DataSource.IsCreated = True) Then
                 ' A stored record with no user shows the placeholder. The column default applies
@@ -594,7 +592,10 @@ Public Class BaseUserRoleTableControlRow
             End Function
 
             Public Overrides Function ModifyRedirectUrl(url As String , arg As String, bEncrypt As Boolean, includeSession as Boolean) As String
-                Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+                If includeSession Then
+                    Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+                End If
+                Return Me.EvaluateExpressions(url, arg, bEncrypt, False)
             End Function  
 
             Public Overrides Function EvaluateExpressions(url As String, arg As String, bEncrypt As Boolean) As String
