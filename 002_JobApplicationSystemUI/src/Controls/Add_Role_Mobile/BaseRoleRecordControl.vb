@@ -269,6 +269,9 @@ Public Class BaseRoleRecordControl
         ' then applied to the current stored row, or to a new record, and not to the object from
         ' the previous request.
         LoadData()
+        If Me.DataSource Is Nothing Then
+            Throw New Exception(Page.GetResourceValue("Err:RecDataSrcNotInitialized", "JobApplicationSystem"))
+        End If
         Me.Validate()
         Me.GetUIData()
 
@@ -396,7 +399,7 @@ Public Class BaseRoleRecordControl
         If (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring")) And (indexMatchedString <> 0) Then 'founded string not begin with searched string
             ' The word separators are joined to the prefix as a regex pattern, so they must be
             ' valid regex syntax and cannot be plain literal text.
-            Dim TheMatch As Regex = New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+            Dim TheMatch As Regex = New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
     
             If TheMatch.IsMatch(resultItem) Then    'find 1. val
                 indexMatchedString = TheMatch.Match(resultItem).Index
@@ -404,8 +407,8 @@ Public Class BaseRoleRecordControl
             End If
                 
             
-            If (resultItem.Chars(indexMatchedString).ToString() <> " ") Then
-                Dim Match1 As Regex = New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+            If indexMatchedString >= 0 AndAlso (resultItem.Chars(indexMatchedString).ToString() <> " ") Then
+                Dim Match1 As Regex = New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                                                 ' \S*      any nonwhitespace character: [^ \f\n\r\t\v]
                                                 '\S        matches any non-whitespace character
                                                 ' [^ \f\n\r\t\v]
@@ -426,7 +429,7 @@ Public Class BaseRoleRecordControl
         ' Variable which denotes that we have find the matched string
         If (indexMatchedString = 0) Or wordStartsWithPrefix Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then 'searched text is the begin of the different words or anywhere in string
             If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then   'indicates, atbeginningofmatchedstring
-                Dim Beginning1 As Regex = New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase) 'if DisplayText set to atbeginningofmatchedstring, get 3. val
+                Dim Beginning1 As Regex = New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase) 'if DisplayText set to atbeginningofmatchedstring, get 3. val
     
                 If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then  'search is anywhere in string
                     If Beginning1.IsMatch(resultItem) Then
@@ -467,11 +470,13 @@ Public Class BaseRoleRecordControl
                 End If
             ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then ' indicates, atendofmatchedstring
                 Dim End1 As Regex = New Regex("\s", RegexOptions.IgnoreCase) 'white character
-                If End1.IsMatch(resultItem, indexMatchedString + 1) Then
-                    ' Extends the suggestion to the next whitespace after the match start, so the
+                Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(indexMatchedString, 0), StringComparison.CurrentCultureIgnoreCase)
+                If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), indexMatchedString + 1) Else endOfMatch = indexMatchedString + 1
+                If End1.IsMatch(resultItem, endOfMatch) Then
+                    ' Extends the suggestion to the next whitespace after the end of the match, so the
                     ' matched word is shown complete. Without any later whitespace, the suggestion
                     ' runs to the end of the item.
-                    indexMatchedString = End1.Match(resultItem, indexMatchedString + 1).Index 'last white character that byond the indexMatchedString
+                    indexMatchedString = End1.Match(resultItem, endOfMatch).Index 'last white character that byond the indexMatchedString
                 Else
                     indexMatchedString = resultItem.Length 'to return only prefixText
                 End If
@@ -798,7 +803,7 @@ Public Class BaseRoleRecordControl
     End Function 
 
     Public Overrides Overloads Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, includeSession As Boolean) As String
-        Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+        Return Me.EvaluateExpressions(url, arg, bEncrypt, includeSession)
     End Function 
 
     Public Overrides Function EvaluateExpressions(url As String, arg As String, bEncrypt As Boolean) As String
@@ -844,7 +849,11 @@ Public Class BaseRoleRecordControl
         If Me.DataSource IsNot Nothing Then
             Return Me.DataSource
         End If
-        ' Never returns Nothing. A blank record stands in when no data source is bound.
+        If Me.RecordUniqueId IsNot Nothing AndAlso Me.RecordUniqueId.Trim <> "" Then
+            Return BaseRoleTable.GetRecord(Me.RecordUniqueId, True)
+        End If
+        ' Never returns Nothing. A blank record stands in when no data source is bound and no
+        ' record key is stored.
         Return New RoleRecord()
         
     End Function
