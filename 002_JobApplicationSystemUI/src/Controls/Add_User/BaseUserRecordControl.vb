@@ -389,13 +389,13 @@ Public Class BaseUserRecordControl
             isAdded = False
 
             If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And Not (index = 0) Then
-                Dim separatorRegex As Regex = New Regex(AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+                Dim separatorRegex As Regex = New Regex(AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If separatorRegex.IsMatch(resultItem) Then
                     index = separatorRegex.Match(resultItem).Index
                     isFound = True
                 End If
-                If resultItem.Chars(index).ToString() <> " " Then
-                    Dim wordRegex As Regex = New Regex("\S*" + AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+                If index >= 0 AndAlso resultItem.Chars(index).ToString() <> " " Then
+                    Dim wordRegex As Regex = New Regex("\S*" + AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     If wordRegex.IsMatch(resultItem) Then
                         index = wordRegex.Match(resultItem).Index
                         isFound = True
@@ -405,7 +405,7 @@ Public Class BaseUserRecordControl
 
             If index = 0 Or isFound Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
                 If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                    Dim wordStartRegex As Regex = New Regex("\S*" + prefixText, RegexOptions.IgnoreCase)
+                    Dim wordStartRegex As Regex = New Regex("\S*" + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso wordStartRegex.IsMatch(resultItem) Then
                         index = wordStartRegex.Match(resultItem).Index
                         isFound = True
@@ -432,8 +432,10 @@ Public Class BaseUserRecordControl
                     End If
                 ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                     Dim whitespaceRegex As Regex = New Regex("\s", RegexOptions.IgnoreCase)
-                    If whitespaceRegex.IsMatch(resultItem, index + 1) Then
-                        index = whitespaceRegex.Match(resultItem, index + 1).Index
+                    Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(index, 0), StringComparison.CurrentCultureIgnoreCase)
+                    If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), index + 1) Else endOfMatch = index + 1
+                    If whitespaceRegex.IsMatch(resultItem, endOfMatch) Then
+                        index = whitespaceRegex.Match(resultItem, endOfMatch).Index
                     Else
                         index = resultItem.Length
                     End If
@@ -745,7 +747,7 @@ Public Class BaseUserRecordControl
 		End Function
 		
 		Public Overrides Overloads Function ModifyRedirectUrl(url As String, arg As String, ByVal bEncrypt As Boolean, includeSession As Boolean) As String
-			Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+			Return Me.EvaluateExpressions(url, arg, bEncrypt, includeSession)
 		End Function
 		
 		Public Overrides Overloads Function EvaluateExpressions(url As String, arg As String, ByVal bEncrypt As Boolean) As String
@@ -792,6 +794,9 @@ Public Class BaseUserRecordControl
         Public Overridable Function GetRecord() As UserRecord
             If (Not Me.DataSource Is Nothing) Then
                 Return Me.DataSource
+            End If
+            If Not Me.RecordUniqueId Is Nothing AndAlso Me.RecordUniqueId.Trim <> "" Then
+                Return UserTable.GetRecord(Me.RecordUniqueId, True)
             End If
             
             Return New UserRecord()
