@@ -743,16 +743,16 @@ Public Class BaseUserRoleTableControl
             If (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And startIndex <> 0) Then
 
                 'match start of word
-                Dim re As Regex = New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                Dim re As Regex = New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If (re.IsMatch(resultItem)) Then
 
                     startIndex = re.Match(resultItem).Index
                     wordStartsWithSearchStringPattern = True
                 End If
 
-                If resultItem.Chars(startIndex).ToString() <> " " Then
+                If startIndex >= 0 AndAlso resultItem.Chars(startIndex).ToString() <> " " Then
                     'keyword search
-                    Dim re2 As Regex = New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                    Dim re2 As Regex = New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     If (re2.IsMatch(resultItem)) Then
                         startIndex = re2.Match(resultItem).Index
                         wordStartsWithSearchStringPattern = True
@@ -767,7 +767,7 @@ Public Class BaseUserRoleTableControl
 
                 If (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") = True) Then
 
-                    Dim re As Regex = New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+                    Dim re As Regex = New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     If (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") = True AndAlso re.IsMatch(resultItem)) Then
                         startIndex = re.Match(resultItem).Index
                         wordStartsWithSearchStringPattern = True
@@ -801,10 +801,12 @@ Public Class BaseUserRoleTableControl
                     End If
                 ElseIf (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") = True) Then
                     Dim re As Regex = New Regex("\s", RegexOptions.IgnoreCase)
-                    ' The match is extended to the next whitespace after the match start, or to
+                    ' The match is extended to the next whitespace after the end of the match, or to
                     ' the end of the text if there is none.
-                    If (re.IsMatch(resultItem, startIndex + 1)) Then
-                        startIndex = re.Match(resultItem, startIndex + 1).Index
+                    Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(startIndex, 0), StringComparison.CurrentCultureIgnoreCase)
+                    If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), startIndex + 1) Else endOfMatch = startIndex + 1
+                    If (re.IsMatch(resultItem, endOfMatch)) Then
+                        startIndex = re.Match(resultItem, endOfMatch).Index
                     Else
                         startIndex = resultItem.Length
                     End If
@@ -1123,7 +1125,7 @@ Public Class BaseUserRoleTableControl
             Me.SaveToSession(Me.OrderSort1, Me.OrderSort1.SelectedValue)
 
             ' Save table control properties to the session.
-            If Me.CurrentSortOrder IsNot Nothing AndAlso TypeOf Me.CurrentSortOrder Is BaseClasses.Data.GeoOrderBy Then
+            If Me.CurrentSortOrder IsNot Nothing Then
                 Me.SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString())
             End If
             Me.SaveToSession(Me, "Page_Index", Me.PageIndex.ToString())
