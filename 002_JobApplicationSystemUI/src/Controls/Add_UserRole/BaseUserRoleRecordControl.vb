@@ -435,23 +435,23 @@ Namespace Controls.Add_UserRole
       Dim DisplayString As String = ""
       Dim wordStartsWithStringIsTrue As Boolean = False
       Dim addedResultToList As Boolean = False
-      ' prefixText and AutoTypeAheadWordSeparators are joined into regex patterns as given, so any
-      ' regex metacharacters in them act as pattern syntax.
+      ' AutoTypeAheadWordSeparators is joined into regex patterns as given, so it acts as pattern
+      ' syntax; prefixText is escaped and matched literally.
       If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And wordStartPosition <> 0 Then
 
         ' wordstartsWith search handles special characters differently. For example, "wordstartingWith search will return both " strawberry bavarian cream" and "Lagerstroemia" im both have cream 
         'and strawberry will be returned for prefixText "str" because search begin with the beginning of a word and we are considering word to be be delimited by space character.  The 
         'wordstartsWith search handles this specially and ignores special characters and returns all words starting with search string.
         'It does this by searching starting with the entire string, then then sub parts of the string starting with the (space + prefix text).
-        Dim substringsRegEx As Regex = New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+        Dim substringsRegEx As Regex = New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
         If (substringsRegEx.IsMatch(resultItem)) Then
           wordStartPosition = substringsRegEx.Match(resultItem).Index
           'wordstartswith flag is used to let the code know that special characters and space confuse this search. So, the normal test cannot be used to test and set the 
           ' last space after the first matching entity before the prefix text. To aid in that cause, this boolean is used.
           wordStartsWithStringIsTrue = True
         End If
-        If resultItem(wordStartPosition).ToString() <> " " Then
-          Dim substringsRegEx1 As Regex = New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+        If wordStartPosition >= 0 AndAlso resultItem(wordStartPosition).ToString() <> " " Then
+          Dim substringsRegEx1 As Regex = New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
           If (substringsRegEx1.IsMatch(resultItem)) Then
             wordStartPosition = substringsRegEx1.Match(resultItem).Index
             wordStartsWithStringIsTrue = True
@@ -468,7 +468,7 @@ Namespace Controls.Add_UserRole
           'DisplayString begins with matched text and ends with space str + columnLength - space
           'First handle special case of"wordstartswith" processing. In wordsstartswith search, special characters are ignored. So leading punctuations are ommitted.
           'When search begins with search characters and then space, for eaxample, " strawberry"
-          Dim substringsRegEx As Regex = New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+          Dim substringsRegEx As Regex = New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
           If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
             If (substringsRegEx.IsMatch(resultItem)) Then
               wordStartPosition = substringsRegEx.Match(resultItem).Index
@@ -506,10 +506,12 @@ Namespace Controls.Add_UserRole
           'End Of matched String or ending with DisplayString.
           'search for one space after the the first matching entity before the prefix text. xxxxxprefixText[space]xxxxxxx or to the end of string 
           Dim substringsRegEx As Regex = New Regex("\s", RegexOptions.IgnoreCase)
-          ' Move to the first whitespace after the match start, so the shown text ends with the
+          ' Move to the first whitespace after the end of the match, so the shown text ends with the
           ' matched word.
-          If (substringsRegEx.IsMatch(resultItem, wordStartPosition + 1)) Then
-            wordStartPosition = substringsRegEx.Match(resultItem, wordStartPosition + 1).Index
+          Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(wordStartPosition, 0), StringComparison.CurrentCultureIgnoreCase)
+          If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), wordStartPosition + 1) Else endOfMatch = wordStartPosition + 1
+          If (substringsRegEx.IsMatch(resultItem, endOfMatch)) Then
+            wordStartPosition = substringsRegEx.Match(resultItem, endOfMatch).Index
           Else
             wordStartPosition = resultItem.Length
           End If
@@ -795,6 +797,9 @@ Namespace Controls.Add_UserRole
     End Function
 
     Public Overrides Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, includeSession As Boolean) As String
+      If Not includeSession Then
+        Return Me.EvaluateExpressions(url, arg, bEncrypt, False)
+      End If
       Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
     End Function
 
@@ -834,10 +839,13 @@ Namespace Controls.Add_UserRole
 
     ' Get the currently loaded record.
     Public Overridable Function GetRecord() As Business.UserRoleRecord
-      ' A blank new record is returned when none is loaded, so callers never get Nothing from this
-      ' method.
+      ' A blank new record is returned when none is loaded or kept in RecordUniqueId, so callers
+      ' never get Nothing from this method.
       If Me.DataSource IsNot Nothing Then
         Return Me.DataSource
+      End If
+      If Not Me.RecordUniqueId Is Nothing AndAlso Me.RecordUniqueId.Trim <> "" Then
+        Return Business.BaseUserRoleTable.GetRecord(Me.RecordUniqueId, True)
       End If
 
       Return New Business.UserRoleRecord
