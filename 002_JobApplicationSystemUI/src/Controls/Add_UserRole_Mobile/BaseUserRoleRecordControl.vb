@@ -321,13 +321,13 @@ Public Class BaseUserRoleRecordControl
         isAdded = False
 
         If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And Not (index = 0) Then
-            Dim wordRegex As Regex = New Regex(AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+            Dim wordRegex As Regex = New Regex(AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
             If wordRegex.IsMatch(resultItem) Then
                 index = wordRegex.Match(resultItem).Index
                 isFound = True
             End If
-            If resultItem.Chars(index).ToString() <> " " Then
-                Dim wordSeparatorRegex As Regex = New Regex("\\S*" + AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+            If index >= 0 AndAlso resultItem.Chars(index).ToString() <> " " Then
+                Dim wordSeparatorRegex As Regex = New Regex("\S*" + AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If wordSeparatorRegex.IsMatch(resultItem) Then
                     index = wordSeparatorRegex.Match(resultItem).Index
                     isFound = True
@@ -340,7 +340,7 @@ Public Class BaseUserRoleRecordControl
         ' check further down.
         If index = 0 Or isFound Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
             If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                Dim beginRegex As Regex = New Regex("\\S*" + prefixText, RegexOptions.IgnoreCase)
+                Dim beginRegex As Regex = New Regex("\S*" + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso beginRegex.IsMatch(resultItem) Then
                     index = beginRegex.Match(resultItem).Index
                     isFound = True
@@ -373,10 +373,12 @@ Public Class BaseUserRoleRecordControl
                 End If
             ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                 Dim endRegex As Regex = New Regex("\s", RegexOptions.IgnoreCase)
-                ' Moves the index to the first whitespace after the match start, or to the item's
+                ' Moves the index to the first whitespace after the end of the match, or to the item's
                 ' end, so the shown text ends on a word boundary.
-                If endRegex.IsMatch(resultItem, index + 1) Then
-                    index = endRegex.Match(resultItem, index + 1).Index
+                Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(index, 0), StringComparison.CurrentCultureIgnoreCase)
+                If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), index + 1) Else endOfMatch = index + 1
+                If endRegex.IsMatch(resultItem, endOfMatch) Then
+                    index = endRegex.Match(resultItem, endOfMatch).Index
                 Else
                     index = resultItem.Length
                 End If
@@ -945,11 +947,15 @@ Public Class BaseUserRoleRecordControl
 	End Function
 
     ''' <summary>
-    ''' includeSession is not passed on, so this overload evaluates exactly like the three-argument
-    ''' one.
+    ''' When includeSession is True, this overload evaluates exactly like the three-argument one.
+    ''' Otherwise the control's own evaluation runs without session values.
     ''' </summary>
     Public Overloads Overrides Function ModifyRedirectUrl(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean, ByVal includeSession As Boolean) As String
-		Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+		If includeSession Then
+			Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+		Else
+			Return Me.EvaluateExpressions(url, arg, bEncrypt, False)
+		End If
 	End Function
 
     Public Overloads Overrides Function EvaluateExpressions(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean) As String
@@ -988,8 +994,8 @@ Public Class BaseUserRoleRecordControl
 	End Function
 	
     ''' <summary>
-    ''' The new record is not stored on the control, so each call without a DataSource returns a
-    ''' different instance.
+    ''' The new record is not stored on the control, so each call without a DataSource or a kept
+    ''' RecordUniqueId returns a different instance.
     ''' </summary>
     Public Overridable Function GetRecord() As JobApplicationSystem.Business.UserRoleRecord
         '
@@ -998,6 +1004,9 @@ Public Class BaseUserRoleRecordControl
         '
         If Not (Me.DataSource Is Nothing) Then
             Return Me.DataSource
+        End If
+        If Me.RecordUniqueId IsNot Nothing AndAlso Me.RecordUniqueId.Trim <> "" Then
+            Return BaseUserRoleTable.GetRecord(Me.RecordUniqueId, True)
         End If
         
         Return New JobApplicationSystem.Business.UserRoleRecord()
