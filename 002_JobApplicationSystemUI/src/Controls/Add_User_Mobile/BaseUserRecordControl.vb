@@ -428,15 +428,15 @@ Public Class BaseUserRecordControl
         isAdded = False
 
         If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And index <> 0 Then
-            ' AutoTypeAheadWordSeparators and prefixText are joined into the pattern unescaped.
-            ' Regex metacharacters in either of them act as pattern syntax.
-            Dim separatorRegex As Regex = New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+            ' AutoTypeAheadWordSeparators is joined into the pattern as pattern syntax; prefixText
+            ' is escaped and matched literally.
+            Dim separatorRegex As Regex = New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
             If separatorRegex.IsMatch(resultItem) Then
                 index = separatorRegex.Match(resultItem).Index
                 isFound = True
             End If
-            If resultItem.Chars(index).ToString() <> " " Then
-                Dim wordRegex As Regex = New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+            If index >= 0 AndAlso resultItem.Chars(index).ToString() <> " " Then
+                Dim wordRegex As Regex = New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If wordRegex.IsMatch(resultItem) Then
                     index = wordRegex.Match(resultItem).Index
                     isFound = True
@@ -448,7 +448,7 @@ Public Class BaseUserRecordControl
         ' or when searching anywhere in the string.
         If index = 0 Or isFound Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
             If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                Dim wordStartRegex As Regex = New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+                Dim wordStartRegex As Regex = New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso wordStartRegex.IsMatch(resultItem) Then
                     index = wordStartRegex.Match(resultItem).Index
                     isFound = True
@@ -483,12 +483,14 @@ Public Class BaseUserRecordControl
                     itemToAdd = StringUtils.GetSubstringWithWholeWords(resultItem, index - subStringBeginIndex, index - subStringBeginIndex + columnLength, StringUtils.Direction.both)
                 End If
             ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
-                ' The match is extended to the next whitespace after its start, or to the end of
+                ' The match is extended to the next whitespace after its end, or to the end of
                 ' the item. The snippet is the text before that point. When that is longer than
                 ' columnLength, the last columnLength characters are taken, working backward.
                 Dim whitespaceRegex As Regex = New Regex("\s", RegexOptions.IgnoreCase)
-                If whitespaceRegex.IsMatch(resultItem, index + 1) Then
-                    index = whitespaceRegex.Match(resultItem, index + 1).Index
+                Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(index, 0), StringComparison.CurrentCultureIgnoreCase)
+                If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), index + 1) Else endOfMatch = index + 1
+                If whitespaceRegex.IsMatch(resultItem, endOfMatch) Then
+                    index = whitespaceRegex.Match(resultItem, endOfMatch).Index
                 Else
                     index = resultItem.Length
                 End If
@@ -867,7 +869,7 @@ Public Class BaseUserRecordControl
 		Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
     End Function
     Public Overrides Function ModifyRedirectUrl(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean, ByVal includeSession As Boolean) As String      
-        Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+        Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
     End Function
 
     Public Overrides Function EvaluateExpressions(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean) As String
@@ -918,11 +920,14 @@ Public Class BaseUserRecordControl
     End Function
 
     ''' <summary>
-    ''' This never returns Nothing; a blank record stands in when there is no data source.
+    ''' This never returns Nothing; a blank record stands in when there is no data source and no kept RecordUniqueId.
     ''' </summary>
     Public Overridable Function GetRecord() As UserRecord
         If Me.DataSource IsNot Nothing Then
             Return Me.DataSource
+        End If
+        If Me.RecordUniqueId IsNot Nothing AndAlso Me.RecordUniqueId.Trim <> "" Then
+            Return BaseUserTable.GetRecord(Me.RecordUniqueId, True)
         End If
 
         Return New UserRecord()
