@@ -573,7 +573,7 @@ Public Class BaseSelectorTableControl
                     If Me.Search.Text.EndsWith("...") Then
                         Me.Search.Text = Me.Search.Text.Substring(0, Me.Search.Text.Length - 3)
                         Dim wordEnd As Integer = Me.Search.Text.Length - 1
-                        While Not Char.IsWhiteSpace(Me.Search.Text.Chars(wordEnd)) AndAlso wordEnd > 0
+                        While wordEnd > 0 AndAlso Not Char.IsWhiteSpace(Me.Search.Text.Chars(wordEnd))
                             wordEnd -= 1
                         End While
                         If wordEnd > 0 Then
@@ -641,14 +641,14 @@ Public Class BaseSelectorTableControl
                 If searchText.StartsWith("...") Then
                     searchTerm = searchText.Substring(3, searchText.Length - 3)
                 End If
-                If searchText.EndsWith("...") Then
-                    searchTerm = searchText.Substring(0, searchText.Length - 3)
-                    Dim wordEnd As Integer = searchText.Length - 1
-                    While Not Char.IsWhiteSpace(searchText.Chars(wordEnd)) AndAlso wordEnd > 0
+                If searchTerm.EndsWith("...") Then
+                    searchTerm = searchTerm.Substring(0, searchTerm.Length - 3)
+                    Dim wordEnd As Integer = searchTerm.Length - 1
+                    While wordEnd > 0 AndAlso Not Char.IsWhiteSpace(searchTerm.Chars(wordEnd))
                         wordEnd -= 1
                     End While
                     If wordEnd > 0 Then
-                        searchText = searchText.Substring(0, wordEnd)
+                        searchTerm = searchTerm.Substring(0, wordEnd)
                     End If
                 End If
                   
@@ -747,16 +747,16 @@ Public Class BaseSelectorTableControl
         If BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And (Not foundPrefixIndex = 0) Then
               
             ' Look for the prefix text in the resultItem IgnoreCase
-            r = New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+            r = New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                    
             If (r.IsMatch(resultItem)) Then
                 foundPrefixIndex = r.Match(resultItem).Index
                 foundWordWithSearchText = True
             End If
          
-            If (Not (resultItem.Chars(foundPrefixIndex)).ToString() = " ") Then
+            If foundPrefixIndex >= 0 AndAlso (Not (resultItem.Chars(foundPrefixIndex)).ToString() = " ") Then
                 ' Backup to the beginning of the word
-                r2 = New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                r2 = New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If (r2.IsMatch(resultItem)) Then
                     foundPrefixIndex = r2.Match(resultItem).Index
                     foundWordWithSearchText = True
@@ -768,7 +768,7 @@ Public Class BaseSelectorTableControl
         ' match in anywhereinstring mode.
         If (foundPrefixIndex = 0 Or foundWordWithSearchText Or BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring")) Then
             If BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                Dim backupBegin As Regex = New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+                Dim backupBegin As Regex = New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If (BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring")) AndAlso backupBegin.IsMatch(resultItem) Then
                     foundPrefixIndex = backupBegin.Match(resultItem).Index
                     foundWordWithSearchText = True
@@ -803,9 +803,11 @@ Public Class BaseSelectorTableControl
             ElseIf BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                 Dim r3 As Regex = New Regex("\s", RegexOptions.IgnoreCase)
                 ' In atendofmatchedstring mode the window ends at the first whitespace after the
-                ' match start, or at the end of the item.
-                If r3.IsMatch(resultItem, foundPrefixIndex + 1) Then
-                    foundPrefixIndex = r3.Match(resultItem, foundPrefixIndex + 1).Index
+                ' end of the match, or at the end of the item.
+                Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(foundPrefixIndex, 0), StringComparison.CurrentCultureIgnoreCase)
+                If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), foundPrefixIndex + 1) Else endOfMatch = foundPrefixIndex + 1
+                If r3.IsMatch(resultItem, endOfMatch) Then
+                    foundPrefixIndex = r3.Match(resultItem, endOfMatch).Index
                 Else
                     foundPrefixIndex = resultItem.Length
                 End If
