@@ -1019,16 +1019,16 @@ Public Overridable Sub SetWorkPhone()
             If ((StringUtils.InvariantLCase(autoTypeAheadSearch) = "wordsstartingwithsearchstring") And beginIndex <> 0) Then
                 ' AutoTypeAheadWordSeparators is placed into the pattern as a regular-expression
                 ' fragment, not as literal text.
-                Dim regEx1 As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                Dim regEx1 As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If (regEx1.IsMatch(resultItem)) Then
                     beginIndex = regEx1.Match(resultItem).Index
                     foundInWordsBeginnings = true
                 End If
-                If (resultItem.Chars(beginIndex).ToString() <> " ") Then
+                If beginIndex >= 0 AndAlso (resultItem.Chars(beginIndex).ToString() <> " ") Then
                     ' When the located character is not a space, the match is widened back over
                     ' the preceding non-space run. The snippet then starts at the beginning of
                     ' that token.
-                    Dim regEx As New System.Text.RegularExpressions.Regex("\S*" & AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                    Dim regEx As New System.Text.RegularExpressions.Regex("\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                     If (regEx.IsMatch(resultItem)) Then
                         beginIndex = regEx.Match(resultItem).Index
                         foundInWordsBeginnings = true
@@ -1043,7 +1043,7 @@ Public Overridable Sub SetWorkPhone()
                     ' In "anywhereinstring" mode this moves the start back to the first character
                     ' of the word containing the match. Example: "Senior Software Engineer" with
                     ' prefix "soft" starts at index 7.
-                    Dim regEx As New System.Text.RegularExpressions.Regex("\S*" & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                    Dim regEx As New System.Text.RegularExpressions.Regex("\S*" & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                     If StringUtils.InvariantLCase(autoTypeAheadSearch) = "anywhereinstring" AndAlso regEx.IsMatch(resultItem) Then
                         beginIndex = regEx.Match(resultItem).Index
                         foundInWordsBeginnings = true
@@ -1081,11 +1081,13 @@ Public Overridable Sub SetWorkPhone()
                     End If
                 ElseIf (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText) = "atendofmatchedstring" ) Then
                     Dim regEx As New System.Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                    ' The snippet ends at the first whitespace after the match start, or at the
+                    ' The snippet ends at the first whitespace after the end of the match, or at the
                     ' end of the string. Example: "Senior Software Engineer" with prefix "soft"
                     ' ends at index 15, giving "Senior Software" when columnLength is 15 or more.
-                    If regEx.IsMatch(resultItem, beginIndex + 1) Then
-                        beginIndex = regEx.Match(resultItem, beginIndex + 1).Index
+                    Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(beginIndex, 0), System.StringComparison.CurrentCultureIgnoreCase)
+                    If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), beginIndex + 1) Else endOfMatch = beginIndex + 1
+                    If regEx.IsMatch(resultItem, endOfMatch) Then
+                        beginIndex = regEx.Match(resultItem, endOfMatch).Index
                     Else
                         beginIndex = resultItem.Length
                     End If
@@ -1476,7 +1478,7 @@ Protected Overridable Sub ZIP_TextChanged (ByVal sender As Object, ByVal args As
 
     
     Public Overrides Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, includeSession as Boolean) As String
-        Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+        Return Me.EvaluateExpressions(url, arg, bEncrypt, includeSession)
     End Function
      
     Public Overrides Function EvaluateExpressions(url As String, arg As String, bEncrypt As Boolean) As String
