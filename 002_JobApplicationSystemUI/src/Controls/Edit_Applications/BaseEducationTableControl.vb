@@ -548,9 +548,9 @@ Public Class BaseEducationTableControl
 
             If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And startIndex <> 0 Then
 
-                ' The separators and prefixText are joined as regex pattern text, so together they
-                ' must form a valid pattern.
-                Dim wordMatchRegex As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators + prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                ' The separators are regex pattern text, so they must form a valid pattern.
+                ' prefixText is escaped and matched literally.
+                Dim wordMatchRegex As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators + System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 
                 If wordMatchRegex.IsMatch(resultItem) Then
 
@@ -560,9 +560,9 @@ Public Class BaseEducationTableControl
 
                 End If
 
-                If Not resultItem(startIndex).ToString() = " " Then
+                If startIndex >= 0 AndAlso Not resultItem(startIndex).ToString() = " " Then
 
-                    wordMatchRegex = New System.Text.RegularExpressions.Regex("\\S*" + AutoTypeAheadWordSeparators + prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                    wordMatchRegex = New System.Text.RegularExpressions.Regex("\S*" + AutoTypeAheadWordSeparators + System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 
                     If wordMatchRegex.IsMatch(resultItem) Then
 
@@ -581,7 +581,7 @@ Public Class BaseEducationTableControl
 
                 If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
 
-                    Dim AnywhereInStr As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\\S*" + prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                    Dim AnywhereInStr As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\S*" + System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 
                     If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso AnywhereInStr.IsMatch(resultItem) Then
 
@@ -623,11 +623,13 @@ Public Class BaseEducationTableControl
 
                     Dim AnywhereInstr As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 
-                    ' The end is moved to the first whitespace after the match start, or to the
+                    ' The end is moved to the first whitespace after the end of the match, or to the
                     ' end of the item if there is none. The text is then taken up to that point.
-                    If AnywhereInstr.IsMatch(resultItem, startIndex + 1) Then
+                    Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(startIndex, 0), System.StringComparison.CurrentCultureIgnoreCase)
+                    If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), startIndex + 1) Else endOfMatch = startIndex + 1
+                    If AnywhereInstr.IsMatch(resultItem, endOfMatch) Then
 
-                        startIndex = AnywhereInstr.Match(resultItem, startIndex + 1).Index
+                        startIndex = AnywhereInstr.Match(resultItem, endOfMatch).Index
 
                     Else
                         startIndex = resultItem.Length
@@ -968,7 +970,7 @@ Public Class BaseEducationTableControl
         Protected Overrides Sub SaveControlsToSession()
             MyBase.SaveControlsToSession()
             Me.SaveToSession(Me.OrderSort1, Me.OrderSort1.Selectedvalue)
-            If Not CurrentSortOrder Is Nothing AndAlso TypeOf CurrentSortOrder Is GeoOrderBy Then
+            If Not CurrentSortOrder Is Nothing Then
                 Me.SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString())
             End If
             Me.SaveToSession(Me, "Page_Index", Me.PageIndex.ToString())
