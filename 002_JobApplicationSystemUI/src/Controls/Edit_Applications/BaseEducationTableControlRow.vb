@@ -949,7 +949,7 @@ Public Class BaseEducationTableControlRow
     
     ' Base virtual function to be used as a base for the class override
      Public Overrides Function ModifyRedirectUrl( url As String , arg As String , bEncrypt As Boolean, includeSession as Boolean) As String
-        Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+        Return Me.EvaluateExpressions(url, arg, bEncrypt, includeSession)
     End Function
 
     ' Base virtual function to be used as a base for the class override
