@@ -889,7 +889,7 @@ Public Class  BaseEmploymentHistoryTableControlRow
         
 
         ''' <summary>
-        ''' Both overloads hand URL tokens to the page, with this row as the context.
+        ''' Both overloads expand URL tokens with this row as the context.
         ''' </summary>
         Public Overrides Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean) As String
             Return Page.EvaluateExpressions(url, arg, bEncrypt, Me)
@@ -897,7 +897,7 @@ Public Class  BaseEmploymentHistoryTableControlRow
         End Function
 		
 		Public Overrides Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, ByVal includeSession As Boolean) As String
-            Return Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+            Return Me.EvaluateExpressions(url, arg, bEncrypt, includeSession)
         End Function
 
         Public Overrides Function EvaluateExpressions(url As String, arg As String, bEncrypt As Boolean) As String
