@@ -1050,10 +1050,10 @@ Public Class BaseApplicationsRecordControl
         Dim indexMatched As Boolean = False
 
         ' This branch runs in words-starting mode when the prefix is not at position 0. It looks
-        ' for a word separator followed by the prefix. Both strings are used as regex pattern
-        ' text, so the separators must be a valid pattern fragment.
+        ' for a word separator followed by the prefix. The separators are used as regex pattern
+        ' text, so they must be a valid pattern fragment; the prefix is escaped.
         If (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring")) And matchIndex <> 0 Then
-            WordsStartingWithSearch = New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+            WordsStartingWithSearch = New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
             If WordsStartingWithSearch.IsMatch(resultItem) Then
                 matchIndex = WordsStartingWithSearch.Match(resultItem).Index
                 indexMatched = True
@@ -1061,8 +1061,8 @@ Public Class BaseApplicationsRecordControl
 	    ' If the character at the match is not a space, the search runs again. This time it allows
 	    ' non-space characters before the separator, so matchIndex moves back to the start of the
 	    ' word that holds the match.
-	    If (resultItem.Chars(matchIndex).ToString <> " ") Then
-	        FindSearchInPartOfString = New Regex("\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+	    If matchIndex >= 0 AndAlso (resultItem.Chars(matchIndex).ToString <> " ") Then
+	        FindSearchInPartOfString = New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
 	        If FindSearchInPartOfString.IsMatch(resultItem) Then
 	            matchIndex = FindSearchInPartOfString.Match(resultItem).Index
 		    indexMatched = True
@@ -1079,7 +1079,7 @@ Public Class BaseApplicationsRecordControl
 
                 Dim FindAnywhereInString As Regex
 
-                FindAnywhereInString = New Regex("\S*" & prefixText, RegexOptions.IgnoreCase)
+                FindAnywhereInString = New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
 
                     If FindAnywhereInString.IsMatch(resultItem) Then
@@ -1134,8 +1134,10 @@ Public Class BaseApplicationsRecordControl
                 ' In end mode, matchIndex moves to the first whitespace after the match, or to the
                 ' end of the string. The snippet then ends at that point and is at most
                 ' columnLength characters long.
-                If WordsEndingWithSearchRegex.IsMatch(resultItem, matchIndex + 1) Then
-                    matchIndex = WordsEndingWithSearchRegex.Match(resultItem, matchIndex + 1).Index
+                Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(matchIndex, 0), StringComparison.CurrentCultureIgnoreCase)
+                If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), matchIndex + 1) Else endOfMatch = matchIndex + 1
+                If WordsEndingWithSearchRegex.IsMatch(resultItem, endOfMatch) Then
+                    matchIndex = WordsEndingWithSearchRegex.Match(resultItem, endOfMatch).Index
                 Else
                     matchIndex = resultItem.Length
                 End If
@@ -1224,7 +1226,7 @@ Public Class BaseApplicationsRecordControl
     End Function
 
     Public Overrides Function ModifyRedirectUrl(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean, ByVal includeSession As Boolean) As String
-        Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+        Return Me.EvaluateExpressions(url, arg, bEncrypt, includeSession)
     End Function
 
     Public Overrides Function EvaluateExpressions(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean) As String
