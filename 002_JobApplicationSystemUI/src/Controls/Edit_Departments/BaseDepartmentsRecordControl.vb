@@ -564,15 +564,15 @@ Namespace Controls.Edit_Departments
 
       If (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring")) And startIndex <> 0 Then
         ' substring starts with match not at the beginning of the string.  Check for other words in which the substring starts with the prefixText
-        Dim testRegex As Regex = New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+        Dim testRegex As Regex = New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
         If testRegex.IsMatch(resultItem) Then
           ' This index points at the separator that precedes the prefix, not at the prefix itself.
           startIndex = testRegex.Match(resultItem).Index
           firstWordMatch = True
         End If
 
-        If resultItem(startIndex).ToString() <> " " Then
-          testRegex = New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+        If startIndex >= 0 AndAlso resultItem(startIndex).ToString() <> " " Then
+          testRegex = New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
 
           If testRegex.IsMatch(resultItem) Then
             startIndex = testRegex.Match(resultItem).Index
@@ -585,7 +585,7 @@ Namespace Controls.Edit_Departments
       If startIndex = 0 Or firstWordMatch Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
         If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
 
-          Dim rx As Regex = New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+          Dim rx As Regex = New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
           If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso rx.IsMatch(resultItem) Then
             startIndex = rx.Match(resultItem).Index
             firstWordMatch = True
@@ -625,10 +625,12 @@ Namespace Controls.Edit_Departments
 
         ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
           Dim rx As Regex = New Regex("\s", RegexOptions.IgnoreCase)
-          ' The end moves to the first whitespace after the match start, so the matched word is
+          ' The end moves to the first whitespace after the end of the match, so the matched word is
           ' shown whole. With no whitespace, the item's full length is used.
-          If rx.IsMatch(resultItem, startIndex + 1) Then
-            startIndex = rx.Match(resultItem, startIndex + 1).Index
+          Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(startIndex, 0), System.StringComparison.CurrentCultureIgnoreCase)
+          If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), startIndex + 1) Else endOfMatch = startIndex + 1
+          If rx.IsMatch(resultItem, endOfMatch) Then
+            startIndex = rx.Match(resultItem, endOfMatch).Index
           Else
             startIndex = resultItem.Length
           End If
@@ -844,6 +846,7 @@ Namespace Controls.Edit_Departments
     End Function  
     
     Overrides Public Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, includeSession As Boolean) As String
+      If Not includeSession Then Return Me.EvaluateExpressions(url, arg, bEncrypt, False)
       Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
     End Function  
 
