@@ -127,8 +127,6 @@ Public Class BasePositionsTableControl
                     End If
                 End If
               
-             ' A stored sort order exists only when SaveControlsToSession found a GeoOrderBy.
-             ' Otherwise a fresh default OrderBy is used.
              If Me.InSession(Me, "Order_By") Then
                Me.CurrentSortOrder = OrderBy.FromXmlString(GetFromSession(Me, "Order_By", Nothing))
              Else                 
@@ -794,9 +792,9 @@ Public Class BasePositionsTableControl
             ' JobPosition and ID0 together. GetValues is limited to one value, so each entry
             ' removes at most one matching record.
             Dim selectList() As String = JobOpeningsTable.GetValues(JobOpeningsTable.Instance.ID0Column, wc, CType(Nothing, BaseClasses.Data.OrderBy), 1)
-              d.AddElement(JobOpeningsTable.Instance.ID0Column.InternalName, selectList(0))
           
           If JobOpeningsTable.GetRecordCount(join1,wc) > 0 Then
+              d.AddElement(JobOpeningsTable.Instance.ID0Column.InternalName, selectList(0))
               JobOpeningsTable.DeleteRecord(d)
                    End If
              
@@ -810,16 +808,17 @@ Public Class BasePositionsTableControl
 
         Catch ex As Exception
           ' A failure stops the remaining entries, marks the page in error so PreRender does not
-          ' reload, and shows the message as an alert. It is not rethrown, so SaveButton1_Click
-          ' still goes on to commit.
+          ' reload, and shows the message as an alert. It is rethrown, so SaveButton1_Click
+          ' rolls back instead of committing.
           Me.Page.ErrorOnPage = True
           MiscUtils.RegisterJScriptAlert(Me, "BUTTON_CLICK_MESSAGE", ex.Message)
+          Throw
         End Try
 
         End If
         ' This is reached whenever the flag has any value, including "False". The flag is set back
-        ' to "False" and this department's pending entries are cleared even when the loop above
-        ' failed, so a failed save also drops the pending ticks for this department.
+        ' to "False" and this department's pending entries are cleared. A failure in the loop
+        ' above is rethrown, so a failed save keeps the pending ticks for this department.
         System.Web.HttpContext.Current.Session.Remove("SelectRow1DataChanged")
         System.Web.HttpContext.Current.Session.Add("SelectRow1DataChanged", "False")
         Me.DeleteValuesFromHiddenVariable()
@@ -901,7 +900,7 @@ Public Class BasePositionsTableControl
     If SearchText.Text.EndsWith("...") Then
       SearchText.Text = SearchText.Text.Substring(0, SearchText.Text.Length - 3)
       Dim iPos As Integer = SearchText.Text.Length - 1
-      While Not Char.IsWhiteSpace(SearchText.Text.Chars(iPos)) AndAlso iPos > 0
+      While iPos > 0 AndAlso Not Char.IsWhiteSpace(SearchText.Text.Chars(iPos))
         iPos = iPos - 1
       End While
       If iPos > 0 Then
@@ -996,14 +995,14 @@ Public Class BasePositionsTableControl
       If searchText.StartsWith("...") Then
         formattedSearchText = searchText.Substring(3, searchText.Length - 3)
       End If
-      If searchText.EndsWith("...") Then
-        formattedSearchText = searchText.Substring(0, searchText.Length - 3)
-        Dim iPos As Integer = searchText.Length - 1
-        While Not Char.IsWhiteSpace(searchText.Chars(iPos)) AndAlso iPos > 0
+      If formattedSearchText.EndsWith("...") Then
+        formattedSearchText = formattedSearchText.Substring(0, formattedSearchText.Length - 3)
+        Dim iPos As Integer = formattedSearchText.Length - 1
+        While iPos > 0 AndAlso Not Char.IsWhiteSpace(formattedSearchText.Chars(iPos))
           iPos = iPos - 1
         End While
         If iPos > 0 Then
-          searchText = searchText.Substring(0, iPos)
+          formattedSearchText = formattedSearchText.Substring(0, iPos)
         End If
       End If
       formattedSearchText = formattedSearchText.Trim()
@@ -1205,14 +1204,14 @@ Public Class BasePositionsTableControl
         ' prefix finds it. For example, prefix "nur" in "Head Nurse" matches at the space, and
         ' substringStart then points at that separator.
         If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And substringStart <> 0 Then
-          Dim regex As Regex = New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+          Dim regex As Regex = New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
           If regex.IsMatch(resultItem) Then
             substringStart = regex.Match(resultItem).Index
             foundItem = True
           End If
           ' Check to see if the previous char is a space which means that the word begins with the searchkey
-          If resultItem.Chars(substringStart).ToString() <> " " Then
-            Dim regex1 As Regex = New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+          If substringStart >= 0 AndAlso resultItem.Chars(substringStart).ToString() <> " " Then
+            Dim regex1 As Regex = New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
             If regex1.IsMatch(resultItem) Then
               substringStart = regex1.Match(resultItem).Index
               foundItem = True
@@ -1224,7 +1223,7 @@ Public Class BasePositionsTableControl
         If substringStart = 0 Or foundItem = True Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
           If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
             ' start the display from the start of what was matched
-            Dim regex As Regex = New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+            Dim regex As Regex = New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
             If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso regex.IsMatch(resultItem) Then
               substringStart = regex.Match(resultItem).Index
               foundItem = True
@@ -1263,9 +1262,11 @@ Public Class BasePositionsTableControl
           ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
             'For Each match, display the entire match up to columnLength characters.  If the match is longer than columnLength characters, display the last columnLength characters of the match.
             Dim regex As Regex = New Regex("\s", RegexOptions.IgnoreCase)
-            If regex.IsMatch(resultItem, substringStart + 1) Then
+            Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(substringStart, 0), StringComparison.CurrentCultureIgnoreCase)
+            If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), substringStart + 1) Else endOfMatch = substringStart + 1
+            If regex.IsMatch(resultItem, endOfMatch) Then
               'If the match contains more than one word, use the first word in the result list along with the text before it up to columnLength characters.  For example, "United States" returns "...United States" if the prefixText is "uni".
-              substringStart = regex.Match(resultItem, substringStart + 1).Index
+              substringStart = regex.Match(resultItem, endOfMatch).Index
             Else
               'If the match is one word, move substringStart to the end of the result item and display up to columnLength characters before it.  For example, "California" returns "Cali..." if the prefixText is "cali".
               substringStart = resultItem.Length
@@ -1713,9 +1714,7 @@ Public Class BasePositionsTableControl
         Me.SaveToSession(Me.ShowSelectedFilter, Me.ShowSelectedFilter.SelectedValue)
 
         ' Save table control properties to the session.
-        If Me.CurrentSortOrder IsNot Nothing AndAlso TypeOf Me.CurrentSortOrder Is GeoOrderBy Then
-          ' Only a GeoOrderBy is written to the session, so Control_Init restores no other sort
-          ' order.
+        If Me.CurrentSortOrder IsNot Nothing Then
           Me.SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString())
         End If
         Me.SaveToSession(Me, "Page_Index", Me.PageIndex.ToString())
