@@ -705,6 +705,9 @@ Public Class BasePositionsTableControlRow
     Public Overrides Function ModifyRedirectUrl(url As String, arg As String, _
             bEncrypt As Boolean, includeSession as Boolean) As String
 
+        If Not includeSession Then
+            Return EvaluateExpressions(url, arg, bEncrypt, False)
+        End If
         Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
 
     End Function
