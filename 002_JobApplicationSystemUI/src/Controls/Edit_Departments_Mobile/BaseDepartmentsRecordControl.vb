@@ -607,7 +607,7 @@ Public Class BaseDepartmentsRecordControl
 		
 			' Search for the occurence of prefix text after a word separator, for example if the Search String is "JOB" and
 			' the ResultItem is "BIG JOB PROPOSAL ON JOB ROAD" then first match of "JOB" should be at "JOB PROPOSAL" and then at "JOB ROAD"
-			Dim Reg1 As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+			Dim Reg1 As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 		
 			' Reg1 finds the first place where a word separator is followed by the prefix, so a
 			' match at the start of a later word wins over one inside a word.
@@ -616,9 +616,9 @@ Public Class BaseDepartmentsRecordControl
 				WordFound = True
 			End If
 
-			If Not resultItem.Chars(Search).ToString() = " " Then
+			If Search >= 0 AndAlso Not resultItem.Chars(Search).ToString() = " " Then
 
-				Dim Reg2 As New System.Text.RegularExpressions.Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+				Dim Reg2 As New System.Text.RegularExpressions.Regex("\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 				If Reg2.IsMatch(resultItem) Then
 					Search = Reg2.Match(resultItem).Index
 					WordFound = True
@@ -641,7 +641,7 @@ Public Class BaseDepartmentsRecordControl
 
 				Dim Reg2 As System.Text.RegularExpressions.Regex
 
-				Reg2 = New System.Text.RegularExpressions.Regex("\\S*" & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+				Reg2 = New System.Text.RegularExpressions.Regex("\S*" & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 
 				If BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals(BaseClasses.Utils.StringUtils.InvariantLCase("AnywhereInString")) = True Then
 					If Reg2.IsMatch(resultItem) Then
@@ -686,10 +686,12 @@ Public Class BaseDepartmentsRecordControl
 			ElseIf BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals(BaseClasses.Utils.StringUtils.InvariantLCase("AtEndOfMatchedString")) Then 					
 				Dim Reg1 As New System.Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 				
-				' This looks for the next whitespace after the match start, so the suggestion ends
+				' This looks for the next whitespace after the end of the match, so the suggestion ends
 				' at the end of the matched word. With none found, it ends at the end of the item.
-				If Reg1.IsMatch(resultItem, Search + 1) Then
-					Search = Reg1.Match(resultItem, Search + 1).Index
+				Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(Search, 0), System.StringComparison.CurrentCultureIgnoreCase)
+				If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), Search + 1) Else endOfMatch = Search + 1
+				If Reg1.IsMatch(resultItem, endOfMatch) Then
+					Search = Reg1.Match(resultItem, endOfMatch).Index
 				Else
 					Search = resultItem.Length
 				End If
@@ -1018,7 +1020,7 @@ Public Class BaseDepartmentsRecordControl
 	End Function
 
 	Public Overrides Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, includeSession As Boolean) As String
-		Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+		Return Me.EvaluateExpressions(url, arg, bEncrypt, includeSession)
 	End Function
 
     Public Overrides Function EvaluateExpressions(url As String, arg As String, bEncrypt As Boolean) As String
