@@ -792,7 +792,7 @@ Public Class BaseEducationRecordControl
                   And Not index = 0
 
                ' Create a pattern from the word separators followed by the search string
-               Dim regx As New Text.RegularExpressions.Regex(autoTypeAheadWordSeparators & prefixText, _
+               Dim regx As New Text.RegularExpressions.Regex(autoTypeAheadWordSeparators & Text.RegularExpressions.Regex.Escape(prefixText), _
                                   System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                If regx.IsMatch(resultitem) Then 'Match Found - reassign the index value to start of match
                   index = regx.Match(resultItem).Index
@@ -800,9 +800,9 @@ Public Class BaseEducationRecordControl
                End If
                ' If the character at the index is not a space, look for a match
                ' preceded by non-space characters
-               If resultItem.Chars(index).toString <> " " Then
-                  Dim regx1 As New Text.RegularExpressions.Regex("\\S*" & autoTypeAheadWordSeparators & _
-                                     prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+               If index >= 0 AndAlso resultItem.Chars(index).toString <> " " Then
+                  Dim regx1 As New Text.RegularExpressions.Regex("\S*" & autoTypeAheadWordSeparators & _
+                                     Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                   If regx1.IsMatch(resultItem) Then 'Match Found - reassign the index value to start of match
                      index = regx1.Match(resultItem).Index
                      matchFound = true
@@ -817,7 +817,7 @@ Public Class BaseEducationRecordControl
 
                If BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring")
                   ' Set Match for first non space char before matched foundindex
-                  Dim regx1 As New Text.RegularExpressions.Regex("\\S*" & prefixText, _
+                  Dim regx1 As New Text.RegularExpressions.Regex("\S*" & Text.RegularExpressions.Regex.Escape(prefixText), _
                                      System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                   If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") _
                      AndAlso regx1.IsMatch(resultItem) Then 'Match Found - reassign the index value to start of match
@@ -868,12 +868,14 @@ Public Class BaseEducationRecordControl
                      End If
                   End If
                ElseIf StringUtils.InvariantLCase(autoTypeAheadDisplayFoundText).Equals("atendofmatchedstring")
-                  ' Find the space at the end of a word starting with the first char after the index of the
+                  ' Find the space at the end of a word starting with the first char after the end of the
                   ' matched text, then cut the result so that it ends there
                   Dim regx2 As New Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                  If regx2.IsMatch(resultItem, index + 1) 'Match Found from the char after the index
+                  Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(index, 0), StringComparison.CurrentCultureIgnoreCase)
+                  If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), index + 1) Else endOfMatch = index + 1
+                  If regx2.IsMatch(resultItem, endOfMatch) 'Match Found from the end of the matched text
                       index = regx2.Match( _
-                               resultItem, index + 1).Index
+                               resultItem, endOfMatch).Index
                   Else  ' Assign length of string as index IF no further space found
                      index = resultItem.Length
                   End If
@@ -1318,7 +1320,7 @@ Public Class BaseEducationRecordControl
             Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
         End Function
         Public Overrides Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, includeSession As Boolean) As String
-            Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+            Return Me.EvaluateExpressions(url, arg, bEncrypt, includeSession)
         End Function
 
         
