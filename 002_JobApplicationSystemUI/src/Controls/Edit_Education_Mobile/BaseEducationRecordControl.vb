@@ -828,18 +828,18 @@ Public Class BaseEducationRecordControl
 
 		'modify itemPosition to show words that start with searchtext
 		If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And Not itemPosition = 0 Then
-			' The separator list and prefixText are put into the pattern as they stand, so any
-			' characters in them are read as regular-expression syntax. The match index becomes
+			' The separator list is put into the pattern as it stands and is read as
+			' regular-expression syntax; prefixText is escaped. The match index becomes
 			' the new itemPosition, and found lets the block below run even though the plain
 			' IndexOf match was not at position 0.
-			Dim reg As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+			Dim reg As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 			If reg.IsMatch(resultItem) Then
 				itemPosition = reg.Match(resultItem).Index
 				found = true
 			End If
 			
-			If Not resultItem.Chars(itemPosition).ToString = " " Then
-				Dim reg1 As New System.Text.RegularExpressions.Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+			If itemPosition >= 0 AndAlso Not resultItem.Chars(itemPosition).ToString = " " Then
+				Dim reg1 As New System.Text.RegularExpressions.Regex("\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 				If reg1.IsMatch(resultItem) Then
 					itemPosition = reg1.Match(resultItem).Index
 					found = true
@@ -852,7 +852,7 @@ Public Class BaseEducationRecordControl
 		' stays False and nothing is added to resultList.
 		If itemPosition = 0 Or found = true Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
 			If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-				Dim reg As New System.Text.RegularExpressions.Regex("\S*" & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+				Dim reg As New System.Text.RegularExpressions.Regex("\S*" & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 				' if it's a matching word beginning with the search string and matching string is present in the middle of the word entirely
 				If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
 					If reg.IsMatch(resultItem) Then
@@ -891,12 +891,14 @@ Public Class BaseEducationRecordControl
 					End If
 				End If
 			ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
-				' The cut point moves forward to the first whitespace after the start of the
+				' The cut point moves forward to the first whitespace after the end of the
 				' match, so the matched word is shown whole. If there is none, the cut point is
 				' the end of the text.
 				Dim reg As New System.Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-				If reg.IsMatch(resultItem, itemPosition + 1) Then
-					itemPosition = reg.Match(resultItem, itemPosition + 1).Index
+				Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(itemPosition, 0), System.StringComparison.CurrentCultureIgnoreCase)
+				If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), itemPosition + 1) Else endOfMatch = itemPosition + 1
+				If reg.IsMatch(resultItem, endOfMatch) Then
+					itemPosition = reg.Match(resultItem, endOfMatch).Index
 				Else
 					itemPosition = resultItem.Length
 				End If
@@ -1481,7 +1483,7 @@ Public Class BaseEducationRecordControl
 	End Function
 	
 	Public Overrides Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, includeSession As Boolean) As String
-		Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+		Return Me.EvaluateExpressions(url, arg, bEncrypt, includeSession)
 	End Function
 
 	''' <summary>
