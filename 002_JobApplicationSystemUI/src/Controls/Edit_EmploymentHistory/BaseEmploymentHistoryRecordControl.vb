@@ -591,16 +591,16 @@ Public Class BaseEmploymentHistoryRecordControl
 		isFound = False
 		isAdded = False
 
-		' AutoTypeAheadWordSeparators and prefixText are inserted into the pattern as they are, so
-		' both are read as regular-expression syntax.
+		' AutoTypeAheadWordSeparators is inserted into the pattern as it is, so it is read as
+		' regular-expression syntax; prefixText is matched literally.
 		If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And Not (index = 0) Then
-			Dim separatorRegex As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+			Dim separatorRegex As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 			If separatorRegex.IsMatch(resultItem) Then
 				index = separatorRegex.Match(resultItem).Index
 				isFound = True
 			End If
-			If resultItem.Chars(index).ToString() <> " " Then
-				Dim wordRegex As New System.Text.RegularExpressions.Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+			If index >= 0 AndAlso resultItem.Chars(index).ToString() <> " " Then
+				Dim wordRegex As New System.Text.RegularExpressions.Regex("\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 				If wordRegex.IsMatch(resultItem) Then
 					index = wordRegex.Match(resultItem).Index
 					isFound = True
@@ -611,7 +611,7 @@ Public Class BaseEmploymentHistoryRecordControl
 		' In "anywhereinstring" mode the item is considered whatever index holds.
 		If index = 0 Or isFound Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
 			If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-				Dim beginRegex As New System.Text.RegularExpressions.Regex("\\S*" & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+				Dim beginRegex As New System.Text.RegularExpressions.Regex("\S*" & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 				If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso beginRegex.IsMatch(resultItem) Then
 					index = beginRegex.Match(resultItem).Index
 					isFound = True
@@ -643,8 +643,10 @@ Public Class BaseEmploymentHistoryRecordControl
 				Dim spaceRegex As New System.Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 				' The cut point moves to the first whitespace after the match, or to the end of
 				' the string. The text shown then ends there.
-				If spaceRegex.IsMatch(resultItem, index + 1) Then
-					index = spaceRegex.Match(resultItem, index + 1).Index
+				Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(index, 0), StringComparison.CurrentCultureIgnoreCase)
+				If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), index + 1) Else endOfMatch = index + 1
+				If spaceRegex.IsMatch(resultItem, endOfMatch) Then
+					index = spaceRegex.Match(resultItem, endOfMatch).Index
 				Else
 					index = resultItem.Length
 				End If
@@ -963,12 +965,12 @@ Public Class BaseEmploymentHistoryRecordControl
 
 	Public Overrides Function ModifyRedirectUrl(ByVal url As String, ByVal arg As String, ByVal bEncrypt as Boolean) As String
 		 
-		' The includeSession argument is not passed on; both overloads evaluate the same way.
+		' This overload has no includeSession argument; the four-argument overload passes it on.
 		Return Page.EvaluateExpressions(url, arg, bEncrypt, Me)
 	End Function
 	
 	Public Overrides Function ModifyRedirectUrl(ByVal url As String, ByVal arg As String, ByVal bEncrypt as Boolean, ByVal includeSession as Boolean) As String
-		Return Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+		Return Me.EvaluateExpressions(url, arg, bEncrypt, includeSession)
     End Function
 
      Public Overrides Function EvaluateExpressions( ByVal url As String,  ByVal arg As String,  ByVal bEncrypt As Boolean ) As String
