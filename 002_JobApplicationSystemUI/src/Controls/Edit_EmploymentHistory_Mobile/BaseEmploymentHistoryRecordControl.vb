@@ -373,15 +373,15 @@ Public Class BaseEmploymentHistoryRecordControl
 
         ' Look for the search text at the beginning of a word
         If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And Not (index = 0) Then
-            Dim regex1 As Regex = New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+            Dim regex1 As Regex = New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
             If regex1.IsMatch(resultItem) Then
                 index = regex1.Match(resultItem).Index
                 isFound = True
             End If
             ' If the separator match does not begin on a space, the start moves back over the
             ' preceding non-space run, so the index lands on the first character of that word.
-            If resultItem(index).ToString() <> " " Then
-                Dim regex2 As Regex = New Regex("\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+            If index >= 0 AndAlso resultItem(index).ToString() <> " " Then
+                Dim regex2 As Regex = New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If regex2.IsMatch(resultItem) Then
                     index = regex2.Match(resultItem).Index
                     isFound = True
@@ -394,7 +394,7 @@ Public Class BaseEmploymentHistoryRecordControl
         If index = 0 Or isFound Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
             If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
                 ' Show the item from the beginning of the matched word
-                Dim regex3 As Regex = New Regex("\S*" & prefixText, RegexOptions.IgnoreCase)
+                Dim regex3 As Regex = New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso regex3.IsMatch(resultItem) Then
                     index = regex3.Match(resultItem).Index
                     isFound = True
@@ -428,10 +428,12 @@ Public Class BaseEmploymentHistoryRecordControl
             ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                 ' Show the item up to the end of the matched word
                 Dim regex4 As Regex = New Regex("\s", RegexOptions.IgnoreCase)
-                ' The index moves to the first whitespace after the match start, or to the end of
+                ' The index moves to the first whitespace after the end of the match, or to the end of
                 ' the item. The display then ends with the matched word.
-                If regex4.IsMatch(resultItem, index + 1) Then
-                    index = regex4.Match(resultItem, index + 1).Index
+                Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(index, 0), StringComparison.CurrentCultureIgnoreCase)
+                If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), index + 1) Else endOfMatch = index + 1
+                If regex4.IsMatch(resultItem, endOfMatch) Then
+                    index = regex4.Match(resultItem, endOfMatch).Index
                 Else
                     index = resultItem.Length
                 End If
@@ -981,7 +983,7 @@ Public Class BaseEmploymentHistoryRecordControl
     End Function
     
     Public Overrides Function ModifyRedirectUrl(url As String, arg As String, ByVal bEncrypt As Boolean, includeSession As Boolean) As String
-        Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+        Return Me.EvaluateExpressions(url, arg, bEncrypt, includeSession)
     End Function
 
     Public Overrides Function EvaluateExpressions(url As String, arg As String, bEncrypt as Boolean) As String
