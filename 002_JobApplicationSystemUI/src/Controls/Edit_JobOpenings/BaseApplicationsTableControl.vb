@@ -603,14 +603,14 @@ Public Class BaseApplicationsTableControl
             'The substring index should be at the beginning of string, beginning of a word or clicking any where should return result based on  Auto Search Type 
             If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And substringIndex <> 0 Then
                 'Search with in the characters "space", "-", "," 
-                Dim wordRegex As New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                Dim wordRegex As New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If wordRegex.IsMatch(resultItem) Then
                     substringIndex = wordRegex.Match(resultItem).Index
                     matchFoundFirstWord = True
                 End If
-                If Not resultItem.Chars(substringIndex).ToString = " " Then
+                If substringIndex >= 0 AndAlso Not resultItem.Chars(substringIndex).ToString = " " Then
                     'Search if the prefix is joined with string just like in French. (eg: l'animateur)
-                    Dim regexSpace As New Regex("" & "\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                    Dim regexSpace As New Regex("" & "\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     If regexSpace.IsMatch(resultItem) Then
                         substringIndex = regexSpace.Match(resultItem).Index
                         matchFoundFirstWord = True
@@ -624,7 +624,7 @@ Public Class BaseApplicationsTableControl
             
                 If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
                     ' Return a substring beginning with the first complete word that contains the prefix text.
-                    Dim regexPattern As New Regex("" & "\\S*" & prefixText, RegexOptions.IgnoreCase)
+                    Dim regexPattern As New Regex("" & "\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso regexPattern.IsMatch(resultItem) Then
                         substringIndex = regexPattern.Match(resultItem).Index
                         matchFoundFirstWord = True
@@ -664,11 +664,13 @@ Public Class BaseApplicationsTableControl
                 ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                     ' Return a substring ending with the complete word that contains the prefix text.                
                     Dim regex3 As New Regex("\s", RegexOptions.IgnoreCase)
-                    ' The end is moved to the first whitespace after the match start, so the word
+                    ' The end is moved to the first whitespace after the end of the match, so the word
                     ' holding the match ends the text. With no whitespace it is the end of the
                     ' string.
-                    If regex3.IsMatch(resultItem, substringIndex + 1) Then
-                        substringIndex = regex3.Match(resultItem, substringIndex + 1).Index
+                    Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(substringIndex, 0), StringComparison.CurrentCultureIgnoreCase)
+                    If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), substringIndex + 1) Else endOfMatch = substringIndex + 1
+                    If regex3.IsMatch(resultItem, endOfMatch) Then
+                        substringIndex = regex3.Match(resultItem, endOfMatch).Index
                     Else
                         substringIndex = resultItem.Length
                     End If
@@ -1024,8 +1026,7 @@ Public Class BaseApplicationsTableControl
 
      
         ''' <summary>
-        ''' Only a GeoOrderBy sort order is written here. Other sort orders reach later requests
-        ''' through view state.
+        ''' Writes the sort order with the other state that Control_Init restores.
         ''' </summary>
         Protected Overrides  Sub SaveControlsToSession()
             MyBase.SaveControlsToSession()
@@ -1036,7 +1037,7 @@ Public Class BaseApplicationsTableControl
           
             Me.SaveToSession(Me.OrderSort1, Me.OrderSort1.SelectedValue)
               
-            If Me.CurrentSortOrder IsNot Nothing AndAlso TypeOf Me.CurrentSortOrder Is GeoOrderBy Then
+            If Me.CurrentSortOrder IsNot Nothing Then
                 Me.SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString())
             End If
                     
