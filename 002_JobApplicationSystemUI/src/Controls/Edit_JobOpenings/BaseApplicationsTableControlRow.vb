@@ -372,12 +372,10 @@ Public Class BaseApplicationsTableControlRow
                     Else
                         selectedValue = PreviousUIData(Me.State.ID).ToString()
                     End If
-                End If
-
-                ' The record decides the selection. A stored State wins. A saved record with no
-                ' State selects nothing, so the please-select item stays shown. An unsaved record,
-                ' or no record at all, gets the column default.
-                If Not Me.DataSource Is Nothing AndAlso Me.DataSource.StateSpecified Then
+                ' Without a value kept from the previous request, the record decides the selection. A stored
+                ' State wins. A saved record with no State selects nothing, so the please-select item stays
+                ' shown. An unsaved record, or no record at all, gets the column default.
+                ElseIf Not Me.DataSource Is Nothing AndAlso Me.DataSource.StateSpecified Then
                     selectedValue = Me.DataSource.State.ToString()
                 ElseIf Not Me.DataSource Is Nothing AndAlso Me.DataSource.IsCreated Then
                     selectedValue = Nothing
@@ -1398,7 +1396,7 @@ Public Class BaseApplicationsTableControlRow
         End Function
 
         Public Overrides Function ModifyRedirectUrl(url As String, arg As String, ByVal bEncrypt As Boolean, ByVal includeSession As Boolean) As String
-            Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+            Return Me.EvaluateExpressions(url, arg, bEncrypt, includeSession)
         End Function
         
         Public Overrides Function EvaluateExpressions(url As String, arg As String, ByVal bEncrypt As Boolean) As String
