@@ -755,13 +755,13 @@ Public Class BaseJobOpeningsRecordControl
         ' In words-starting mode, a match that is not at position 0 is searched for again as a
         ' separator followed by the prefix, so only word starts count.
         If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And indexOfMatchedString <> 0 Then
-            Dim separators As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & prefixText, Text.RegularExpressions.RegexOptions.IgnoreCase)
+            Dim separators As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), Text.RegularExpressions.RegexOptions.IgnoreCase)
             If separators.IsMatch(resultItem) Then
                 indexOfMatchedString = separators.Match(resultItem).Index
                 isSearched = True
             End If
-            If resultItem(indexOfMatchedString).ToString <> " " Then
-                Dim separators2 As New System.Text.RegularExpressions.Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, Text.RegularExpressions.RegexOptions.IgnoreCase)
+            If indexOfMatchedString >= 0 AndAlso resultItem(indexOfMatchedString).ToString <> " " Then
+                Dim separators2 As New System.Text.RegularExpressions.Regex("\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), Text.RegularExpressions.RegexOptions.IgnoreCase)
                 
                 If separators2.IsMatch(resultItem) Then
                     indexOfMatchedString = separators2.Match(resultItem).Index
@@ -775,7 +775,7 @@ Public Class BaseJobOpeningsRecordControl
         ' anywhere-in-string matching is on. Otherwise nothing is added and the result is False.
         If indexOfMatchedString = 0 Or isSearched Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
             If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                Dim separators3 As New System.Text.RegularExpressions.Regex("\\S*" & prefixText, Text.RegularExpressions.RegexOptions.IgnoreCase)
+                Dim separators3 As New System.Text.RegularExpressions.Regex("\S*" & System.Text.RegularExpressions.Regex.Escape(prefixText), Text.RegularExpressions.RegexOptions.IgnoreCase)
                 
                 If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
                     If separators3.IsMatch(resultItem) Then
@@ -818,10 +818,12 @@ Public Class BaseJobOpeningsRecordControl
             ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                 Dim separators4 As New System.Text.RegularExpressions.Regex("\s", Text.RegularExpressions.RegexOptions.IgnoreCase)
                 
-                ' The display ends at the first whitespace after the match start, or at the end of
+                ' The display ends at the first whitespace after the end of the match, or at the end of
                 ' the item. It is trimmed back to columnLength characters from there.
-                If separators4.IsMatch(resultItem, indexOfMatchedString + 1) Then
-                    indexOfMatchedString = separators4.Match(resultItem, indexOfMatchedString + 1).Index
+                Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(indexOfMatchedString, 0), StringComparison.CurrentCultureIgnoreCase)
+                If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), indexOfMatchedString + 1) Else endOfMatch = indexOfMatchedString + 1
+                If separators4.IsMatch(resultItem, endOfMatch) Then
+                    indexOfMatchedString = separators4.Match(resultItem, endOfMatch).Index
                 Else
                     indexOfMatchedString = resultItem.Length
                 End If
@@ -1194,7 +1196,7 @@ Public Class BaseJobOpeningsRecordControl
     ''' <returns>string</returns>
     ''' <remarks></remarks>
     Public Overrides Function ModifyRedirectUrl (url As String, arg As String, bEncrypt As Boolean, includeSession As Boolean) As String
-        Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+        Return Me.EvaluateExpressions(url, arg, bEncrypt, includeSession)
     End Function
     
     ''' <summary>
