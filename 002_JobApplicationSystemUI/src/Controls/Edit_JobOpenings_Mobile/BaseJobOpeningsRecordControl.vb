@@ -565,14 +565,14 @@ Public Class BaseJobOpeningsRecordControl
 
         ' Extract search results of the required size.
         If (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And startOfPrefixText <> 0) Then
-            regex = New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+            regex = New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
             If regex.IsMatch(resultItem) Then
                 startOfPrefixText = regex.Match(resultItem).Index
                 foundMatchedString = True
             End If
             
-            If resultItem(startOfPrefixText).ToString <> " " Then
-                regex = New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+            If startOfPrefixText >= 0 AndAlso resultItem(startOfPrefixText).ToString <> " " Then
+                regex = New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If regex.IsMatch(resultItem) Then
                     startOfPrefixText = regex.Match(resultItem).Index
                     foundMatchedString = True
@@ -585,7 +585,7 @@ Public Class BaseJobOpeningsRecordControl
         ' nothing.
         If startOfPrefixText = 0 Or foundMatchedString Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
             If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                regex = New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+                regex = New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso regex.IsMatch(resultItem) Then
                     startOfPrefixText = regex.Match(resultItem).Index
                     foundMatchedString = True
@@ -620,11 +620,13 @@ Public Class BaseJobOpeningsRecordControl
                 End If
             ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                 ' In "atendofmatchedstring" mode the cut point moves to the first whitespace after
-                ' the match start, or to the end of the item. The shown text is then the
+                ' the end of the match, or to the end of the item. The shown text is then the
                 ' columnLength characters that end there.
                 regex = New Regex("\s", RegexOptions.IgnoreCase)
-                If regex.IsMatch(resultItem, startOfPrefixText + 1) Then
-                    startOfPrefixText = regex.Match(resultItem, startOfPrefixText + 1).Index
+                Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(startOfPrefixText, 0), System.StringComparison.CurrentCultureIgnoreCase)
+                If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), startOfPrefixText + 1) Else endOfMatch = startOfPrefixText + 1
+                If regex.IsMatch(resultItem, endOfMatch) Then
+                    startOfPrefixText = regex.Match(resultItem, endOfMatch).Index
                 Else
                     startOfPrefixText = resultItem.Length
                 End If
@@ -1452,6 +1454,7 @@ Public Class BaseJobOpeningsRecordControl
     End Function
     
     Public Overrides Function ModifyRedirectUrl(url As String,ByVal arg As String, ByVal bEncrypt As Boolean, includeSession As Boolean) As String
+        If Not includeSession Then Return Me.EvaluateExpressions(url, arg, bEncrypt, False)
         Return Page.EvaluateExpressions(url, arg, bEncrypt, Me)
     End Function
     
