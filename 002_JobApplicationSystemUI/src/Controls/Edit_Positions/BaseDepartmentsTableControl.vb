@@ -658,8 +658,8 @@ End Function
                             ' Only the first matching link ID is fetched and added to the delete
                             ' key, so each pending remove entry names one link row.
                             Dim JobOpeningsTable__deleteRecordId As String() = JobOpeningsTable.GetValues(JobOpeningsTable.Instance.ID0Column, JobOpeningsTable__deleteWc, Nothing, 1)
-                            deleteKey.AddElement(JobOpeningsTable.Instance.ID0Column.InternalName,  JobOpeningsTable__deleteRecordId(0))
-                            If JobOpeningsTable.GetRecordCount(JobOpeningsTable__deleteFilter , JobOpeningsTable__deleteWc) > 0
+                            If JobOpeningsTable.GetRecordCount(JobOpeningsTable__deleteFilter , JobOpeningsTable__deleteWc) > 0 AndAlso JobOpeningsTable__deleteRecordId.Length > 0
+                                deleteKey.AddElement(JobOpeningsTable.Instance.ID0Column.InternalName,  JobOpeningsTable__deleteRecordId(0))
                                 JobOpeningsTable.DeleteRecord(deleteKey)
                             End If
                         End If
@@ -673,11 +673,12 @@ End Function
     
                 ' Report the error message to the end user
                 BaseClasses.Utils.MiscUtils.RegisterJScriptAlert(Me, "BUTTON_CLICK_MESSAGE", ex.Message)
+                Throw
             Finally
             End Try
             End If
             ' These lines sit after the Try block. The flag is reset and this position's pending
-            ' entries are cleared even when the link stage threw.
+            ' entries are cleared only when the link stage did not throw.
             HttpContext.Current.Session.Remove("SelectRow1DataChanged")
             HttpContext.Current.Session.Add("SelectRow1DataChanged", "False")
             DeleteValuesFromHiddenVariable()
@@ -795,7 +796,7 @@ End If
             If Me.SearchText.Text.EndsWith("...") Then
               Me.SearchText.Text = Me.SearchText.Text.Substring(0,Me.SearchText.Text.Length-3)
               Dim strLen as integer = Me.SearchText.Text.Length-1
-              While Not Char.IsWhiteSpace(Me.SearchText.Text(strLen)) AndAlso (strLen > 0)
+              While (strLen > 0) AndAlso Not Char.IsWhiteSpace(Me.SearchText.Text(strLen))
                 strLen= strLen-1
               End While
               If strLen > 0 Then
@@ -874,14 +875,14 @@ End If
 		If searchText.StartsWith("...") Then
           allSearchText = searchText.Substring(3,searchText.Length-3)
 		End If
-        If searchText.EndsWith("...") Then
-          allSearchText = searchText.Substring(0,searchText.Length-3)
-          Dim strLen as integer = searchText.Length-1
-          While Not Char.IsWhiteSpace(searchText(strLen)) AndAlso (strLen > 0)
+        If allSearchText.EndsWith("...") Then
+          allSearchText = allSearchText.Substring(0,allSearchText.Length-3)
+          Dim strLen as integer = allSearchText.Length-1
+          While (strLen > 0) AndAlso Not Char.IsWhiteSpace(allSearchText(strLen))
             strLen= strLen-1
           End While
           If strLen > 0 Then
-            searchText = searchText.Substring(0,strLen)
+            allSearchText = allSearchText.Substring(0,strLen)
           End If
         End If
 		' Trimming after the ellipsis handling means "  sal " searches for "sal". Text that trims
@@ -1007,13 +1008,13 @@ End If
         ' follows a separator. If neither pattern matches and the match is not at index 0, the
         ' item gives no suggestion.
         If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And Not (startIndex = 0) Then
-            Dim regex As New System.Text.RegularExpressions.Regex((AutoTypeAheadWordSeparators & prefixText), System.text.RegularExpressions.RegexOptions.IgnoreCase)
+            Dim regex As New System.Text.RegularExpressions.Regex((AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText)), System.text.RegularExpressions.RegexOptions.IgnoreCase)
             If regex.IsMatch(resultItem) Then
                 startIndex = regex.Match(resultItem).Index
                 nextCharIsStartOfWord = True
             End If
-            If Not resultItem(startIndex).ToString() = " " Then
-                Dim revRegex As New System.Text.RegularExpressions.Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+            If startIndex >= 0 AndAlso Not resultItem(startIndex).ToString() = " " Then
+                Dim revRegex As New System.Text.RegularExpressions.Regex("\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If revRegex.IsMatch(resultItem) Then
                     startIndex = revRegex.Match(resultItem).Index
                     nextCharIsStartOfWord = True
@@ -1022,7 +1023,7 @@ End If
         End If
         If startIndex = 0 Or nextCharIsStartOfWord Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
             If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring")
-                Dim beginningMatchRegex As New System.Text.RegularExpressions.Regex("\\S*" & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                Dim beginningMatchRegex As New System.Text.RegularExpressions.Regex("\S*" & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso beginningMatchRegex.IsMatch(resultItem) Then
                     startIndex = beginningMatchRegex.Match(resultItem).Index
                     nextCharIsStartOfWord = True
@@ -1054,8 +1055,10 @@ End If
                 End If
             ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring")
                 Dim endMatchRegex As New System.Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                If endMatchRegex.IsMatch(resultItem, startIndex + 1)
-                    startIndex = endMatchRegex.Match(resultItem, startIndex + 1).Index
+                Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(startIndex, 0), System.StringComparison.CurrentCultureIgnoreCase)
+                If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), startIndex + 1) Else endOfMatch = startIndex + 1
+                If endMatchRegex.IsMatch(resultItem, endOfMatch)
+                    startIndex = endMatchRegex.Match(resultItem, endOfMatch).Index
                 Else
                     startIndex = resultItem.Length
                 End If
@@ -2314,7 +2317,7 @@ End If
 
         ' Save table control properties to the session.
   
-        If Not Me.CurrentSortOrder Is Nothing AndAlso TypeOf(Me.CurrentSortOrder) IS GeoOrderBy
+        If Not Me.CurrentSortOrder Is Nothing
           Me.SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString())
         End If
         
