@@ -179,7 +179,7 @@ Public Class BasePositionsRecordControl
     End Function
 
     Public Overrides Function ModifyRedirectUrl(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean, ByVal includeSession As Boolean) As String
-        Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+        Return Me.EvaluateExpressions(url, arg, bEncrypt, includeSession)
     End Function
     
     Public Overrides Function EvaluateExpressions(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean) As String
@@ -688,16 +688,16 @@ Public Class BasePositionsRecordControl
         Dim foundIndex As Integer = resultItem.ToUpper(System.Threading.Thread.CurrentThread.CurrentCulture).IndexOf(prefixText.ToUpper(System.Threading.Thread.CurrentThread.CurrentCulture))
         'begin item found logic
         If (BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And Not foundIndex = 0) Then
-            ' The separators and prefixText are joined into regex pattern text, so any regex
-            ' metacharacters in either are read as pattern syntax. A match moves foundIndex to
+            ' The separators and the escaped prefixText are joined into regex pattern text, so
+            ' only the separators are read as pattern syntax. A match moves foundIndex to
             ' where the separator begins.
-            Dim re As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+            Dim re As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
             If (re.IsMatch(resultItem)) Then
                 foundIndex = re.Match(resultItem).Index
                 doDeepPeek = True
             End If
-            If (resultItem(foundIndex) <> " ") Then
-                Dim re1 As New System.Text.RegularExpressions.Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+            If foundIndex >= 0 AndAlso (resultItem(foundIndex) <> " ") Then
+                Dim re1 As New System.Text.RegularExpressions.Regex("\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If (re1.IsMatch(resultItem)) Then
                     foundIndex = re1.Match(resultItem).Index
                     doDeepPeek = True
@@ -709,7 +709,7 @@ Public Class BasePositionsRecordControl
         'began new item formating
         If ((foundIndex = 0) Or doDeepPeek Or BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring")) Then
             If (BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring")) Then
-                Dim re1 As New System.Text.RegularExpressions.Regex("\\S*" & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                Dim re1 As New System.Text.RegularExpressions.Regex("\S*" & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If (BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso re1.IsMatch(resultItem)) Then
                     foundIndex = re1.Match(resultItem).Index
                     doDeepPeek = True
@@ -744,10 +744,12 @@ Public Class BasePositionsRecordControl
                 End If
             ElseIf (BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring")) Then
                 Dim re1 As New System.Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                ' foundIndex moves to the first whitespace after the match start, or to the end of
+                ' foundIndex moves to the first whitespace after the end of the match, or to the end of
                 ' the string. The item then ends at the end of the matched word.
-                If (re1.IsMatch(resultItem, foundIndex + 1)) Then
-                    foundIndex = re1.Match(resultItem, foundIndex + 1).Index
+                Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(foundIndex, 0), StringComparison.CurrentCultureIgnoreCase)
+                If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), foundIndex + 1) Else endOfMatch = foundIndex + 1
+                If (re1.IsMatch(resultItem, endOfMatch)) Then
+                    foundIndex = re1.Match(resultItem, endOfMatch).Index
                 Else
                     foundIndex = resultItem.Length
                 End If
