@@ -537,13 +537,13 @@ Namespace Controls.Edit_Positions_Mobile
             Dim suggestionFound As Boolean = False
             ' The following code searches for the closest word beginning when we search anywhere in the column value
             If Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And searchTextLoc <> 0 Then
-                Dim regmatch As New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                Dim regmatch As New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If (regmatch.IsMatch(resultItem)) Then
                     searchTextLoc = regmatch.Match(resultItem).Index
                     matchAtFirstWord = True
                 End If
-                If resultItem(searchTextLoc).ToString() <> " " Then ' In The above If condition we might go to the space before a word, so moving next to space is a word begging.
-                    Dim regmatch1 As New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                If searchTextLoc >= 0 AndAlso resultItem(searchTextLoc).ToString() <> " " Then ' In The above If condition we might go to the space before a word, so moving next to space is a word begging.
+                    Dim regmatch1 As New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     If (regmatch1.IsMatch(resultItem)) Then
                         searchTextLoc = regmatch1.Match(resultItem).Index
                         matchAtFirstWord = True
@@ -555,7 +555,7 @@ Namespace Controls.Edit_Positions_Mobile
             ' or any match in "anywhereinstring" mode.
             If searchTextLoc = 0 Or matchAtFirstWord Or Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
                 If Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                    Dim regmatch As New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+                    Dim regmatch As New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     If Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso (regmatch.IsMatch(resultItem)) Then
                         searchTextLoc = regmatch.Match(resultItem).Index
                         matchAtFirstWord = True
@@ -592,11 +592,13 @@ Namespace Controls.Edit_Positions_Mobile
                     End If
                 ElseIf Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                     Dim regWhiteSpace As Regex = New Regex("\s", RegexOptions.IgnoreCase)
-                    ' The search for whitespace starts one past the match start. The end point
-                    ' becomes the first whitespace after that, or the end of the value if there is
+                    ' The search for whitespace starts at the end of the match. The end point
+                    ' becomes the first whitespace from there, or the end of the value if there is
                     ' none.
-                    If regWhiteSpace.IsMatch(resultItem, searchTextLoc + 1) Then
-                        searchTextLoc = regWhiteSpace.Match(resultItem, searchTextLoc + 1).Index
+                    Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(searchTextLoc, 0), StringComparison.CurrentCultureIgnoreCase)
+                    If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), searchTextLoc + 1) Else endOfMatch = searchTextLoc + 1
+                    If regWhiteSpace.IsMatch(resultItem, endOfMatch) Then
+                        searchTextLoc = regWhiteSpace.Match(resultItem, endOfMatch).Index
                     Else
                         searchTextLoc = resultItem.Length
                     End If
@@ -923,7 +925,7 @@ Namespace Controls.Edit_Positions_Mobile
 
 
         Public Overrides Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, includeSession As Boolean) As String
-            Return Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+            Return Me.EvaluateExpressions(url, arg, bEncrypt, includeSession)
         End Function
 
         Public Overrides Function EvaluateExpressions(url As String, arg As String, bEncrypt As Boolean) As String
