@@ -309,15 +309,15 @@ Public Class BaseRoleRecordControl
             Dim isAdded As Boolean = False
 
             If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And Not (index = 0) Then
-                ' The separators and the search text are joined into a regex pattern unescaped, so
-                ' regex characters in either are read as pattern syntax.
-                Dim separatorRegex As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators + prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                ' The separators are read as regex pattern syntax. The search text is escaped and
+                ' matched literally.
+                Dim separatorRegex As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators + System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If separatorRegex.IsMatch(resultItem) Then
                     index = separatorRegex.Match(resultItem).Index
                     isFound = True
                 End If
-                If resultItem(index).ToString() <> " " Then
-                    Dim wordStartRegex As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\\S*" + AutoTypeAheadWordSeparators + prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                If index >= 0 AndAlso resultItem(index).ToString() <> " " Then
+                    Dim wordStartRegex As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\S*" + AutoTypeAheadWordSeparators + System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                     If wordStartRegex.IsMatch(resultItem) Then
                         index = wordStartRegex.Match(resultItem).Index
                         isFound = True
@@ -329,7 +329,7 @@ Public Class BaseRoleRecordControl
             ' search mode is anywhere-in-string.
             If index = 0 Or isFound Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
                 If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                    Dim beginRegex As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\\S*" + prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                    Dim beginRegex As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\S*" + System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                     If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso beginRegex.IsMatch(resultItem) Then
                         index = beginRegex.Match(resultItem).Index
                         isFound = True
@@ -361,11 +361,13 @@ Public Class BaseRoleRecordControl
                         itemToAdd = StringUtils.GetSubstringWithWholeWords(resultItem, index - subStringBeginIndex, index - subStringBeginIndex + columnLength, StringUtils.Direction.both)
                     End If
                 ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
-                    ' The shown text ends at the first whitespace after the match start, or at the
+                    ' The shown text ends at the first whitespace after the end of the match, or at the
                     ' end of the item. At most columnLength characters ending there are kept.
                     Dim whiteSpaceRegex As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                    If whiteSpaceRegex.IsMatch(resultItem, index + 1) Then
-                        index = whiteSpaceRegex.Match(resultItem, index + 1).Index
+                    Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(index, 0), StringComparison.CurrentCultureIgnoreCase)
+                    If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), index + 1) Else endOfMatch = index + 1
+                    If whiteSpaceRegex.IsMatch(resultItem, endOfMatch) Then
+                        index = whiteSpaceRegex.Match(resultItem, endOfMatch).Index
                     Else
                         index = resultItem.Length
                     End If
@@ -603,7 +605,7 @@ Public Class BaseRoleRecordControl
       Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
   End Function
   Public Overrides Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, ByVal includeSession As Boolean) As String
-      Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+      Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
   End Function
 
   ' This EvaluateExpressions is for compatibility. 
