@@ -580,14 +580,14 @@ Public Class BaseUserRoleTableControl
             ' In word-start mode a match that is not at position 0 is searched for again right
             ' after a word separator, so only matches that begin a word count.
             If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And index <> 0 Then
-                Dim wordsRegex As Regex = New Regex((AutoTypeAheadWordSeparators & prefixText), RegexOptions.IgnoreCase)
+                Dim wordsRegex As Regex = New Regex((AutoTypeAheadWordSeparators & Regex.Escape(prefixText)), RegexOptions.IgnoreCase)
                 If wordsRegex.IsMatch(resultItem) Then
                     index = wordsRegex.Match(resultItem).Index
                     newStringFound = True
                 End If
 
-                If Not resultItem.Chars(index).ToString() = " " Then
-                    Dim regexFirstWord As Regex = New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                If index >= 0 AndAlso Not resultItem.Chars(index).ToString() = " " Then
+                    Dim regexFirstWord As Regex = New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     If regexFirstWord.IsMatch(resultItem) Then
                         index = regexFirstWord.Match(resultItem).Index
                         newStringFound = True
@@ -600,7 +600,7 @@ Public Class BaseUserRoleTableControl
             If index = 0 Or newStringFound Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
                 'If the Text should be displayed from the beginning of matched string exrtract a string from matched string which is of length columnLength
                 If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                    Dim beginRegex As Regex = New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+                    Dim beginRegex As Regex = New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso beginRegex.IsMatch(resultItem) Then
                         index = beginRegex.Match(resultItem).Index
                         newStringFound = True
@@ -641,10 +641,12 @@ Public Class BaseUserRoleTableControl
                     'If the Text should be displayed at the end of matched string exrtract a string from matched string which is of length columnLength
 
                     Dim spaceRegex As Regex = New Regex("\s", RegexOptions.IgnoreCase)
-                    ' The window ends at the first whitespace after the match start, or at the
+                    ' The window ends at the first whitespace after the end of the match, or at the
                     ' item end, and covers at most columnLength characters before that point.
-                    If spaceRegex.IsMatch(resultItem, index + 1) Then
-                        index = spaceRegex.Match(resultItem, index + 1).Index
+                    Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(index, 0), System.StringComparison.CurrentCultureIgnoreCase)
+                    If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), index + 1) Else endOfMatch = index + 1
+                    If spaceRegex.IsMatch(resultItem, endOfMatch) Then
+                        index = spaceRegex.Match(resultItem, endOfMatch).Index
                     Else
                         index = resultItem.Length
                     End If
@@ -970,7 +972,7 @@ Public Class BaseUserRoleTableControl
             ' Save filter controls to values to session.
             Me.SaveToSession(Me.OrderSort1, Me.OrderSort1.SelectedValue)
 
-            If Not Me.CurrentSortOrder Is Nothing AndAlso TypeOf(Me.CurrentSortOrder) Is BaseClasses.Data.GeoOrderBy Then
+            If Not Me.CurrentSortOrder Is Nothing Then
                 Me.SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString())
             End If
             Me.SaveToSession(Me, "Page_Index", Me.PageIndex.ToString())
