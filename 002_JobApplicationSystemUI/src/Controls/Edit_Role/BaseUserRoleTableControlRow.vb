@@ -119,10 +119,12 @@ Public Class BaseUserRoleTableControlRow
 
     ' Set the value of QuickSelector UserId0
     Dim defaultValue As String
-    ' Where the default comes from, in order: the record's own UserId0 if it is set. For an
-    ' existing record without a value, nothing, so the column default never overrides stored data.
-    ' Only an uncreated record gets the table column's default.
-    If Not Me.DataSource Is Nothing AndAlso Me.DataSource.UserId0Specified Then
+    ' Where the default comes from, in order: the value kept from the previous request, then the
+    ' record's own UserId0 if it is set. For an existing record without a value, nothing, so the
+    ' column default never overrides stored data. Only an uncreated record gets the table column's default.
+    If PreviousUIData.ContainsKey(Me.UserId0.ID) Then
+      defaultValue = CType(previousUIValue, String)
+    ElseIf Not Me.DataSource Is Nothing AndAlso Me.DataSource.UserId0Specified Then
       defaultValue = Me.DataSource.UserId0.ToString()
     ElseIf Not Me.DataSource Is Nothing AndAlso Me.DataSource.IsCreated Then
       defaultValue = Nothing
@@ -689,7 +691,7 @@ Public Class BaseUserRoleTableControlRow
     End Function
 
     Public Overrides Overloads Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, includeSession as Boolean) As String
-            Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+            Return EvaluateExpressions(url, arg, bEncrypt, includeSession)
     End Function
 
     Public Overrides Overloads Function EvaluateExpressions(url As String, arg as String, bEncrypt As Boolean) As String
