@@ -369,15 +369,15 @@ Namespace Controls.Edit_Role_Mobile
 			' search for just search String
 			If InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And searchFound <> 0 Then
 				Dim regex As System.Text.RegularExpressions.Regex
-            	regex = New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators &  prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+            	regex = New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators &  System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
             	
             	If ( regex.IsMatch(resultItem) ) Then
 					searchFound = regex.Match(resultItem).Index
 					FoundAtWordBegin = True
             	End If
-            	If resultItem.Chars(CInt(searchFound)).ToString <> " " Then
+            	If searchFound >= 0 AndAlso resultItem.Chars(CInt(searchFound)).ToString <> " " Then
                 	'If first match of the search string is not at the begining of the word then check for word begining that contains the searchString
-                	Dim wholeWordSeparated As New System.Text.RegularExpressions.Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                	Dim wholeWordSeparated As New System.Text.RegularExpressions.Regex("\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 	If ( wholeWordSeparated.IsMatch(resultItem) ) Then
                     	searchFound = wholeWordSeparated.Match(resultItem).Index
                     	FoundAtWordBegin = True
@@ -389,7 +389,7 @@ Namespace Controls.Edit_Role_Mobile
                 If InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
                     Dim regex As System.Text.RegularExpressions.Regex
                     ' Display string from first match of the search string to the end of the length defined for display.
-                    regex = New System.Text.RegularExpressions.Regex("\\S*" &  prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                    regex = New System.Text.RegularExpressions.Regex("\S*" &  System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                     If InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso regex.IsMatch(resultItem) Then
 						searchFound = regex.Match(resultItem).Index
 						FoundAtWordBegin = True
@@ -428,11 +428,13 @@ Namespace Controls.Edit_Role_Mobile
                 ElseIf InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                     ' Displayable string would end just after the search string ends.
                     Dim regex As System.Text.RegularExpressions.Regex
-                    ' The search for the next whitespace starts one character past the match
-                    ' start. When none is found, the display runs to the end of the text.
+                    ' The search for the next whitespace starts at the end of the
+                    ' match. When none is found, the display runs to the end of the text.
                     regex = New System.Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                    If regex.IsMatch(resultItem, searchFound + 1) Then
-                        searchFound = regex.Match(resultItem, searchFound + 1).Index
+                    Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(searchFound, 0), System.StringComparison.CurrentCultureIgnoreCase)
+                    If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), searchFound + 1) Else endOfMatch = searchFound + 1
+                    If regex.IsMatch(resultItem, endOfMatch) Then
+                        searchFound = regex.Match(resultItem, endOfMatch).Index
                     Else
                         searchFound = resultItem.Length
                     End If
@@ -756,7 +758,7 @@ Namespace Controls.Edit_Role_Mobile
 	End Function
 	
 	Public Overrides Overloads Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, includeSession As Boolean) As String
-		Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+		Return Me.EvaluateExpressions(url, arg, bEncrypt, includeSession)
 	End Function
 	
 	Public Overrides Overloads Function EvaluateExpressions(url As String, arg As String, bEncrypt As Boolean) As String
