@@ -470,7 +470,7 @@ Public Class BaseUserRecordControl
         ' The text found could also be in the middle of some word as Excellence could be found by searching on "cell". 
         ' If this is not the expectation and the
         ' criteria is to find the prefixText as a new word, check if the string contains a blank before the found string.
-        Dim patternNotBeginningOfString As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+        Dim patternNotBeginningOfString As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
         
         If patternNotBeginningOfString.IsMatch(resultItem) Then
           matchedIndex = patternNotBeginningOfString.Match(resultItem).Index
@@ -480,8 +480,8 @@ Public Class BaseUserRecordControl
                     
         ' This condition prevents a match if we are looping to add next words and the next word does not match with 
         ' the prefix and if the prefix is found somewhere in the string. 
-        If resultItem(matchedIndex).ToString() <> " " Then
-          Dim patternEndsWithSeparator As New System.Text.RegularExpressions.Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+        If matchedIndex >= 0 AndAlso resultItem(matchedIndex).ToString() <> " " Then
+          Dim patternEndsWithSeparator As New System.Text.RegularExpressions.Regex("\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
           If patternEndsWithSeparator.IsMatch(resultItem) Then
             matchedIndex = patternEndsWithSeparator.Match(resultItem).Index
             ' is this a match or a mismatch
@@ -494,7 +494,7 @@ Public Class BaseUserRecordControl
         If BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
           ' Check if the string contains a blank before the found string. If true, 
           ' we have assumed that we have to go to the begining of the word
-          Dim patternStartsWithWord As New System.Text.RegularExpressions.Regex("\\S*" & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+          Dim patternStartsWithWord As New System.Text.RegularExpressions.Regex("\S*" & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                         
           If BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso patternStartsWithWord.IsMatch(resultItem) Then
             matchedIndex = patternStartsWithWord.Match(resultItem).Index
@@ -545,8 +545,10 @@ Public Class BaseUserRecordControl
           ' Get the substring from the beginning of the string till a point which happens to be the end of the 
           ' first word that includes the matched index. If the length after the found substring is less than the
           ' column length, no more processing is required.
-          If patternEndsWithWord.IsMatch(resultItem, matchedIndex + 1) Then
-            matchedIndex = patternEndsWithWord.Match(resultItem, matchedIndex + 1).Index
+          Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(matchedIndex, 0), System.StringComparison.CurrentCultureIgnoreCase)
+          If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), matchedIndex + 1) Else endOfMatch = matchedIndex + 1
+          If patternEndsWithWord.IsMatch(resultItem, endOfMatch) Then
+            matchedIndex = patternEndsWithWord.Match(resultItem, endOfMatch).Index
           Else
             matchedIndex = resultItem.Length
           End If
@@ -893,7 +895,7 @@ Public Class BaseUserRecordControl
     End Function
     
     Public Overrides Function ModifyRedirectUrl(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean, ByVal includeSession As Boolean) As String
-      Return Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+      Return Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
     End Function
      
     Public Overrides Function EvaluateExpressions(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean) As String 
