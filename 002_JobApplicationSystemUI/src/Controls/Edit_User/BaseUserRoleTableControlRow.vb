@@ -89,7 +89,7 @@ Public Class BaseUserRoleTableControlRow
         End Sub
 
         ''' <summary>
-        ''' The stored RoleID takes precedence. A saved record without a RoleID shows nothing
+        ''' An earlier UI value takes precedence, then the stored RoleID. A saved record without a RoleID shows nothing
         ''' selected, and a new record gets the column's default value.
         ''' </summary>
         Public Overridable Sub SetRoleID()
@@ -101,9 +101,7 @@ Public Class BaseUserRoleTableControlRow
                 Else
                     selectedValue = Me.PreviousUIData(Me.RoleID.ID).ToString()
                 End If
-            End If
-
-            If Not Me.DataSource Is Nothing AndAlso Me.DataSource.RoleIDSpecified Then
+            ElseIf Not Me.DataSource Is Nothing AndAlso Me.DataSource.RoleIDSpecified Then
                 selectedValue = Me.DataSource.RoleID.ToString()
             ElseIf Not Me.DataSource Is Nothing AndAlso Me.DataSource.IsCreated Then
                 selectedValue = Nothing
@@ -575,7 +573,7 @@ Public Class BaseUserRoleTableControlRow
         End Function
 
         Public Overrides Function ModifyRedirectUrl(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean, ByVal includeSession As Boolean) As String
-            Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+            Return Me.EvaluateExpressions(url, arg, bEncrypt, includeSession)
         End Function
 
         ''' <summary>
