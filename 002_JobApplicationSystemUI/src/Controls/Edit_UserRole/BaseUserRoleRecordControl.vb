@@ -166,7 +166,7 @@ Public class BaseUserRoleRecordControl
     End Function
     
     Public Overrides Function ModifyRedirectUrl(url As String, arg As String, ByVal bEncrypt As Boolean, includeSession As Boolean) As String
-        Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+        Return EvaluateExpressions(url, arg, bEncrypt, includeSession)
     End Function
     
     Public Overrides Function EvaluateExpressions(url As String, arg As String, ByVal bEncrypt As Boolean) As String
@@ -812,13 +812,13 @@ Public class BaseUserRoleRecordControl
 	    addedToList = False
 		   
 		If Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And index <> 0 Then
-		    Dim regexObj As Regex = New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+		    Dim regexObj As Regex = New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
             If regexObj.IsMatch(ResultItem) Then
                 index = regexObj.Match(ResultItem).Index
                 bFound = True
             End If
-		    If Not ResultItem.Chars(index).ToString() = " " Then
-                Dim regObj1 As Regex = New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+		    If index >= 0 AndAlso Not ResultItem.Chars(index).ToString() = " " Then
+                Dim regObj1 As Regex = New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If regObj1.IsMatch(ResultItem) Then
                    index = regObj1.Match(ResultItem).Index
                    bFound = True
@@ -830,7 +830,7 @@ Public class BaseUserRoleRecordControl
 		' or the mode allows matches anywhere. Otherwise nothing is added and False is returned.
 		If index = 0 Or bFound Or Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
 		    If Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-			   Dim anywhereRegex As Regex = New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+			   Dim anywhereRegex As Regex = New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
 			   If Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso anywhereRegex.IsMatch(ResultItem) Then
 					  index = anywhereRegex.Match(ResultItem).Index
 					  bFound = True
@@ -865,10 +865,12 @@ Public class BaseUserRoleRecordControl
             End If
 		    ElseIf Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
 					    Dim validChars As Regex = New Regex("\s", RegexOptions.IgnoreCase) 
-			            ' The window is cut at the first whitespace after the match start. If none
+			            ' The window is cut at the first whitespace after the end of the match. If none
 			            ' follows, it runs to the end of the item.
-			            If validChars.IsMatch(ResultItem, index + 1) Then
-							 index = validChars.Match(ResultItem, index + 1).Index
+			            Dim endOfMatch As Integer = ResultItem.IndexOf(prefixText, Math.Max(index, 0), StringComparison.CurrentCultureIgnoreCase)
+			            If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), index + 1) Else endOfMatch = index + 1
+			            If validChars.IsMatch(ResultItem, endOfMatch) Then
+							 index = validChars.Match(ResultItem, endOfMatch).Index
 						Else
 						    index =  resultitem.Length
 			            End If
