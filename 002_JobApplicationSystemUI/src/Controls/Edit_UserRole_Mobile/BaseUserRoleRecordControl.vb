@@ -459,10 +459,10 @@ Public Class BaseUserRoleRecordControl
             Dim foundWordsStartWith As Boolean = False
             Dim foundMatch As Boolean = False
 
-            ' AutoTypeAheadWordSeparators and prefixText go into the pattern as written, so both
-            ' are read as regular expression syntax.
+            ' AutoTypeAheadWordSeparators goes into the pattern as written and is read as regular
+            ' expression syntax; prefixText is matched as literal text.
             If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And Not indexOfSubString = 0 Then
-                Dim rx As RegularExpressions.Regex = New RegularExpressions.Regex(AutoTypeAheadWordSeparators + prefixText, RegularExpressions.RegexOptions.IgnoreCase)
+                Dim rx As RegularExpressions.Regex = New RegularExpressions.Regex(AutoTypeAheadWordSeparators + RegularExpressions.Regex.Escape(prefixText), RegularExpressions.RegexOptions.IgnoreCase)
 
                 If rx.IsMatch(resultItem) Then
                     indexOfSubString = rx.Match(resultItem).Index
@@ -470,8 +470,8 @@ Public Class BaseUserRoleRecordControl
                 End If
 
                 ' Here we are checking if prefixText is matched with the first few characters in the resultItem excluding the word separators (otherwise the search for prefixText beginning with one word separator will fail)
-                If resultItem.Chars(indexOfSubString).ToString() <> " " Then
-                    Dim rx2 As RegularExpressions.Regex = New RegularExpressions.Regex("\\S*" + AutoTypeAheadWordSeparators + prefixText, RegularExpressions.RegexOptions.IgnoreCase)
+                If indexOfSubString >= 0 AndAlso resultItem.Chars(indexOfSubString).ToString() <> " " Then
+                    Dim rx2 As RegularExpressions.Regex = New RegularExpressions.Regex("\S*" + AutoTypeAheadWordSeparators + RegularExpressions.Regex.Escape(prefixText), RegularExpressions.RegexOptions.IgnoreCase)
 
                     If rx2.IsMatch(resultItem) Then
                         indexOfSubString = rx2.Match(resultItem).Index
@@ -484,7 +484,7 @@ Public Class BaseUserRoleRecordControl
             ' or the anywhere mode.
             If indexOfSubString = 0 Or foundWordsStartWith Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
                 If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                    Dim rx1 As RegularExpressions.Regex = New RegularExpressions.Regex("\\S*" + prefixText, RegularExpressions.RegexOptions.IgnoreCase)
+                    Dim rx1 As RegularExpressions.Regex = New RegularExpressions.Regex("\S*" + RegularExpressions.Regex.Escape(prefixText), RegularExpressions.RegexOptions.IgnoreCase)
 
                     If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
                         If rx1.IsMatch(resultItem) Then
@@ -536,10 +536,12 @@ Public Class BaseUserRoleRecordControl
                 ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                     Dim rx1 As RegularExpressions.Regex = New RegularExpressions.Regex("\s", RegularExpressions.RegexOptions.IgnoreCase)
 
-                    ' The snippet ends at the first whitespace after the match start, or at the
+                    ' The snippet ends at the first whitespace after the end of the match, or at the
                     ' end of the string.
-                    If rx1.IsMatch(resultItem, indexOfSubString + 1) Then
-                        indexOfSubString = rx1.Match(resultItem, indexOfSubString + 1).Index
+                    Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(indexOfSubString, 0), StringComparison.CurrentCultureIgnoreCase)
+                    If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), indexOfSubString + 1) Else endOfMatch = indexOfSubString + 1
+                    If rx1.IsMatch(resultItem, endOfMatch) Then
+                        indexOfSubString = rx1.Match(resultItem, endOfMatch).Index
                     Else
                         indexOfSubString = resultItem.Length
                     End If
@@ -1360,7 +1362,7 @@ Public Class BaseUserRoleRecordControl
         End Function
 
         Public Overrides Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, includeSession As Boolean) As String
-            Return [Page].EvaluateExpressions(url, arg, bEncrypt, Me)
+            Return [Page].EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
         End Function
             
         Public Overrides Function EvaluateExpressions(url As String, arg As String, bEncrypt As Boolean) As String
