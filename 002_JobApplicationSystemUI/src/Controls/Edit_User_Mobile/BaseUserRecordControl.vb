@@ -501,13 +501,13 @@ Public class BaseUserRecordControl
             If ([StringUtils].InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring")) And (found <> 0) Then
                 ' AutoTypeAheadWordSeparators is put straight into the pattern, so it must be
                 ' valid regex text, such as a character class.
-                Dim re As New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                Dim re As New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If re.IsMatch(resultItem) Then
                     found = re.Match(resultItem).Index
                     isRegex = True
                 End If
-                If resultItem(found).ToString <> " " Then
-                    re = New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                If found >= 0 AndAlso resultItem(found).ToString <> " " Then
+                    re = New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     If re.IsMatch(resultItem) Then
                         found = re.Match(resultItem).Index
                         isRegex = True
@@ -521,7 +521,7 @@ Public class BaseUserRecordControl
 
                 If [StringUtils].InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
                     Dim reBegin As Regex
-                    reBegin = New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+                    reBegin = New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     If [StringUtils].InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso reBegin.IsMatch(resultItem) Then
                         found = reBegin.Match(resultItem).Index
                         isRegex = True
@@ -563,8 +563,10 @@ Public class BaseUserRecordControl
                     ' The window ends at the first whitespace after the match, which completes the
                     ' matched word. For "Senior Java Developer" with prefix "Ja", found = 7 and
                     ' the next space is at 11. With columnLength 20 the result is "Senior Java".
-                    If reEnd.IsMatch(resultItem, found + 1) Then
-                        found = reEnd.Match(resultItem, found + 1).Index
+                    Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(found, 0), System.StringComparison.CurrentCultureIgnoreCase)
+                    If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), found + 1) Else endOfMatch = found + 1
+                    If reEnd.IsMatch(resultItem, endOfMatch) Then
+                        found = reEnd.Match(resultItem, endOfMatch).Index
                     Else
                         found = resultItem.Length
                     End If
@@ -996,7 +998,7 @@ Public class BaseUserRecordControl
         End Function
 
         Public Overrides Function ModifyRedirectUrl(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean, ByVal includeSession As Boolean) As String
-            Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+            Return Me.EvaluateExpressions(url, arg, bEncrypt, includeSession)
         End Function
 
         Public Overrides Function EvaluateExpressions(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean) As String
