@@ -736,7 +736,7 @@ End If
                       
                             Me.Search.Text = Me.Search.Text.Substring(0, Me.Search.Text.Length - 3)
                             Dim lastSpace As Integer = Me.Search.Text.Length - 1
-                            While Not Char.IsWhiteSpace(Me.Search.Text.Chars(lastSpace)) AndAlso lastSpace > 0
+                            While lastSpace > 0 AndAlso Not Char.IsWhiteSpace(Me.Search.Text.Chars(lastSpace))
                                 lastSpace -= 1
                             End While
                             If lastSpace > 0 Then
@@ -816,17 +816,17 @@ End If
                 formSearchText = searchText.Substring(3, searchText.Length - 3)
             End If
             
-            If searchText.EndsWith("...") Then
-                formSearchText = searchText.Substring(0, searchText.Length - 3)
+            If formSearchText.EndsWith("...") Then
+                formSearchText = formSearchText.Substring(0, formSearchText.Length - 3)
              
-                Dim lastSpace As Integer = searchText.Length - 1
+                Dim lastSpace As Integer = formSearchText.Length - 1
                 
-                While Not Char.IsWhiteSpace(searchText.Chars(lastSpace)) AndAlso lastSpace > 0
+                While lastSpace > 0 AndAlso Not Char.IsWhiteSpace(formSearchText.Chars(lastSpace))
                     lastSpace -= 1
                 End While
               
                 If (lastSpace > 0) Then
-                    searchText = searchText.Substring(0, lastSpace)
+                    formSearchText = formSearchText.Substring(0, lastSpace)
                 End If
                 
             End If
@@ -943,16 +943,16 @@ End If
         ' prefix.
         If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And Not matchIndex = 0 Then
 
-            Dim objRegex As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+            Dim objRegex As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 
             If objRegex.IsMatch(resultItem) Then
                 matchIndex = objRegex.Match(resultItem).Index
                 wordsSearch = True
             End If
 
-            If resultItem.Chars(matchIndex).ToString() <> " " Then
+            If matchIndex >= 0 AndAlso resultItem.Chars(matchIndex).ToString() <> " " Then
                 
-                 Dim objRegex1 As New System.Text.RegularExpressions.Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                 Dim objRegex1 As New System.Text.RegularExpressions.Regex("\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 
             If objRegex1.IsMatch(resultItem) Then
                 matchIndex = objRegex1.Match(resultItem).Index
@@ -972,7 +972,7 @@ End If
         If matchIndex = 0 Or wordsSearch = True Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
             If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
                 
-                Dim objRegex As New System.Text.RegularExpressions.Regex("\\S*" & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                Dim objRegex As New System.Text.RegularExpressions.Regex("\S*" & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
                     
                     
@@ -1019,11 +1019,13 @@ End If
                     suggestion = StringUtils.GetSubstringWithWholeWords(resultItem, matchIndex - beforeAfterCharCount, matchIndex - beforeAfterCharCount + columnLength, StringUtils.Direction.Both)
                 End If
             ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
-                ' End mode moves matchIndex to the first whitespace after the match start, or to
+                ' End mode moves matchIndex to the first whitespace after the end of the match, or to
                 ' the end of the item. Up to columnLength characters ending there are shown.
                 Dim objRegex As New System.Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                If objRegex.IsMatch(resultItem, matchIndex + 1) Then
-                    matchIndex = objRegex.Match(resultItem, matchIndex + 1).Index
+                Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(matchIndex, 0), StringComparison.CurrentCultureIgnoreCase)
+                If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), matchIndex + 1) Else endOfMatch = matchIndex + 1
+                If objRegex.IsMatch(resultItem, endOfMatch) Then
+                    matchIndex = objRegex.Match(resultItem, endOfMatch).Index
                 Else
                     matchIndex = resultItem.Length
                 End If
