@@ -915,7 +915,7 @@ Public Class BaseApplicationsTableControl
                         ' spaceIndex ends at 0 and the text is kept whole, so "Smith..." becomes
                         ' "Smith".
                         Dim spaceIndex As Integer = SearchText.Text.Length - 1
-                        Do While (Not Char.IsWhiteSpace(SearchText.Text.Chars(spaceIndex))) AndAlso (spaceIndex > 0)
+                        Do While (spaceIndex > 0) AndAlso (Not Char.IsWhiteSpace(SearchText.Text.Chars(spaceIndex)))
                             spaceIndex = spaceIndex - 1
                         Loop
                         If spaceIndex > 0 Then
@@ -1021,15 +1021,15 @@ Public Class BaseApplicationsTableControl
                     selectedValue_SearchText = searchText.Substring(3, searchText.Length - 3)
                 End If
                 
-                If searchText.EndsWith("...") Then
-                    selectedValue_SearchText = searchText.Substring(0, searchText.Length - 3)
-                    Dim spaceIndex As Integer = searchText.Length - 1
-                    Do While (Not Char.IsWhiteSpace(searchText.Chars(spaceIndex))) AndAlso (spaceIndex > 0)
+                If selectedValue_SearchText.EndsWith("...") Then
+                    selectedValue_SearchText = selectedValue_SearchText.Substring(0, selectedValue_SearchText.Length - 3)
+                    Dim spaceIndex As Integer = selectedValue_SearchText.Length - 1
+                    Do While (spaceIndex > 0) AndAlso (Not Char.IsWhiteSpace(selectedValue_SearchText.Chars(spaceIndex)))
                         spaceIndex = spaceIndex - 1
                     Loop
                     
                     If spaceIndex > 0 Then
-                        searchText = searchText.Substring(0, spaceIndex)
+                        selectedValue_SearchText = selectedValue_SearchText.Substring(0, spaceIndex)
                     End If
                 End If
                 
@@ -1080,6 +1080,15 @@ Public Class BaseApplicationsTableControl
             Dim resultList As New ArrayList()
             Dim wc As WhereClause
             Dim join As CompoundFilter = CreateCompoundJoinFilter()
+            
+            ' The session-driven where clause below can compare department names even when the
+            ' selector itself has no selection, so the same two joins are added for that case.
+            Dim appRelativeVirtualPath As String = CType(System.Web.HttpContext.Current.Session("AppRelativeVirtualPath"), String)
+            Dim selectedValue_NameFilter As String = CType(System.Web.HttpContext.Current.Session(System.Web.HttpContext.Current.Session.SessionID & appRelativeVirtualPath & "NameFilter_Ajax"), String)
+            If MiscUtils.IsValueSelected(selectedValue_NameFilter) AndAlso Not MiscUtils.IsValueSelected(Me.NameFilter) Then
+                join.AddJoin(ApplicationsTable.JobOpeningID, Nothing, BaseJobOpeningsTable.ID0, Nothing)
+                join.AddJoin(BaseJobOpeningsTable.DepartmentID, Nothing, BaseDepartmentsTable.ID0, Nothing)
+            End If
               
             ' A count of 0 from the caller means 10.
             If count = 0 Then count = 10
@@ -1163,15 +1172,15 @@ Public Class BaseApplicationsTableControl
                 
                 ' The match includes the separator, so prefixIndex ends up on the separator
                 ' character just before the word.
-                Dim ex As Regex = New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                Dim ex As Regex = New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If ex.IsMatch(resultItem) Then
                     prefixIndex = ex.Match(resultItem).Index
                     regexFound = True
                 End If
                 
-                If resultItem.Chars(prefixIndex).ToString <> " " Then
+                If prefixIndex >= 0 AndAlso resultItem.Chars(prefixIndex).ToString <> " " Then
                     
-                    Dim ex1 As Regex = New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                    Dim ex1 As Regex = New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     If ex1.IsMatch(resultItem) Then
                         prefixIndex = ex1.Match(resultItem).Index
                         regexFound = True
@@ -1193,7 +1202,7 @@ Public Class BaseApplicationsTableControl
                 ' ~~~~~~~~~~~~~~~~~~~ Display Found text at beginning of the matched string ~~~~~~~~~~~~~~~~~~~
                 If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
             
-                    Dim exp As New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+                    Dim exp As New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso exp.IsMatch(resultItem) Then
                         prefixIndex = exp.Match(resultItem).Index
                         regexFound = True
@@ -1239,8 +1248,10 @@ Public Class BaseApplicationsTableControl
                     ' In this mode the text is shown up to the first whitespace after the match,
                     ' or to the end of the string if there is none.
                     Dim exp As Regex = New Regex("\s", RegexOptions.IgnoreCase)
-                    If exp.IsMatch(resultItem, prefixIndex + 1) Then
-                        prefixIndex = exp.Match(resultItem, prefixIndex + 1).Index
+                    Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(prefixIndex, 0), StringComparison.CurrentCultureIgnoreCase)
+                    If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), prefixIndex + 1) Else endOfMatch = prefixIndex + 1
+                    If exp.IsMatch(resultItem, endOfMatch) Then
+                        prefixIndex = exp.Match(resultItem, endOfMatch).Index
                     Else
                         prefixIndex = resultItem.Length
                     End If
@@ -1932,8 +1943,7 @@ Public Class BaseApplicationsTableControl
                 
         
             ' Save table control properties to the session.
-            If Not CurrentSortOrder Is Nothing AndAlso TypeOf (Me.CurrentSortOrder) Is BaseClasses.Data.GeoOrderBy Then
-                ' Order_By is written to session here only when the sort order is a GeoOrderBy.
+            If Not CurrentSortOrder Is Nothing Then
                 Me.SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString())
             End If
             
