@@ -313,10 +313,10 @@ End Sub
             Else
                 displayValue = Me.DataSource.JobOpeningID.ToString()
             End If
-            Me.JobOpeningID.Text = displayValue
+            Me.JobOpeningID.Text = HttpUtility.HtmlEncode(displayValue)
 			' The tooltip strips "<wbr/>" markers that may be in the display text. Unlike the
 			' other fields, this text is not replaced with &nbsp; when empty.
-			Me.JobOpeningID.ToolTip = "Go to " & Me.JobOpeningID.Text.Replace("<wbr/>", "")
+			Me.JobOpeningID.ToolTip = "Go to " & displayValue.Replace("<wbr/>", "")
         Else
                 
             ' Since the database value is null, set UI control value to the default value 
@@ -1155,7 +1155,7 @@ Me.DataSource.Save()
     End Function
 
     Public Overrides Function ModifyRedirectUrl(url As String, ByVal arg As String, ByVal bEncrypt As Boolean, ByVal includeSession as Boolean) As String
-        Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+        Return Me.EvaluateExpressions(url, arg, bEncrypt, includeSession)
     End Function
 
     Public Overrides Function EvaluateExpressions(url As String, ByVal arg As String, ByVal bEncrypt As Boolean) As String
