@@ -537,7 +537,7 @@ Public Class BaseEmploymentHistoryTableControl
         If BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And Not (prefixMatchIndex = 0) Then
             ' AutoTypeAheadWordSeparators is put straight into the regex pattern, so it has to be
             ' a pattern fragment, such as a character class.
-            reBegin = New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+            reBegin = New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
 
         If reBegin.IsMatch(resultItem) Then
             prefixMatchIndex = reBegin.Match(resultItem).Index
@@ -546,8 +546,8 @@ Public Class BaseEmploymentHistoryTableControl
             ' In case there are multiple separators before
         ' the word, check if the characters before the match
         ' is set to one of the separators.
-        If Not resultItem(prefixMatchIndex).ToString() = " " Then
-            reEnd = New System.Text.RegularExpressions.Regex("\\S*" + AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+        If prefixMatchIndex >= 0 AndAlso Not resultItem(prefixMatchIndex).ToString() = " " Then
+            reEnd = New System.Text.RegularExpressions.Regex("\S*" + AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
             If reEnd.IsMatch(resultItem) Then
                 prefixMatchIndex = reEnd.Match(resultItem).Index
                 bShortText = True
@@ -559,7 +559,7 @@ Public Class BaseEmploymentHistoryTableControl
         ' mode allows a match anywhere.
         If prefixMatchIndex = 0 Or bShortText Or BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
             If BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                Dim reFind As New System.Text.RegularExpressions.Regex("\\S*" + prefixText, RegexOptions.IgnoreCase)
+                Dim reFind As New System.Text.RegularExpressions.Regex("\S*" + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") = True Then
                     If reFind.IsMatch(resultItem) Then
                         prefixMatchIndex = reFind.Match(resultItem).Index
@@ -614,8 +614,10 @@ Public Class BaseEmploymentHistoryTableControl
                 ' Example: "Senior Software Engineer" with prefix "Soft" at 7 ends at 15, giving
                 ' "Senior Software" when columnLength is at least 15.
                 Dim re As New System.Text.RegularExpressions.Regex("\s", RegexOptions.IgnoreCase)
-                If re.IsMatch(resultItem, prefixMatchIndex + 1) Then
-                    prefixMatchIndex = re.Match(resultItem, prefixMatchIndex + 1).Index
+                Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(prefixMatchIndex, 0), StringComparison.CurrentCultureIgnoreCase)
+                If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), prefixMatchIndex + 1) Else endOfMatch = prefixMatchIndex + 1
+                If re.IsMatch(resultItem, endOfMatch) Then
+                    prefixMatchIndex = re.Match(resultItem, endOfMatch).Index
                 Else
                     prefixMatchIndex = resultItem.Length
                 End If
