@@ -144,12 +144,12 @@ Public Class BaseEmploymentHistoryTableControlRow
         End Function
 
         ''' <summary>
-        ''' includeSession is not passed on, so this overload gives the same result as the
-        ''' three-argument one.
+        ''' includeSession is passed on, so session values are left out of the URL when it is
+        ''' False.
         ''' </summary>
         Public Overrides Overloads Function ModifyRedirectUrl(url As String, arg As String, ByVal bEncrypt As Boolean, ByVal includeSession As Boolean) As String
             
-                    Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+                    Return Me.EvaluateExpressions(url, arg, bEncrypt, includeSession)
           
         End Function
 
