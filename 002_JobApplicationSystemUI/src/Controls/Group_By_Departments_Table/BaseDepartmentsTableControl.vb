@@ -650,7 +650,7 @@ Namespace Controls.Group_By_Departments_Table
 
                         Me.SearchText.Text = Me.SearchText.Text.Substring(0, (Me.SearchText.Text.Length - 3))
                         lastSpace = (Me.SearchText.Text.Length - 1)
-                        Do While Not (Char.IsWhiteSpace(Me.SearchText.Text.Chars(lastSpace))) AndAlso (lastSpace > 0)
+                        Do While (lastSpace > 0) AndAlso Not (Char.IsWhiteSpace(Me.SearchText.Text.Chars(lastSpace)))
                             lastSpace = (lastSpace - 1)
                         Loop
                         If (lastSpace > 0) Then
@@ -717,16 +717,16 @@ Namespace Controls.Group_By_Departments_Table
                 If (searchTextValue.StartsWith("...")) Then
                     uiSearchText = searchTextValue.Substring(3, (searchTextValue.Length - 3))
                 End If
-                If (searchTextValue.EndsWith("...")) Then
+                If (uiSearchText.EndsWith("...")) Then
                     Dim lastSpace As Integer
 
-                    uiSearchText = searchTextValue.Substring(0, (searchTextValue.Length - 3))
-                    lastSpace = (searchTextValue.Length - 1)
-                    Do While Not (Char.IsWhiteSpace(searchTextValue.Chars(lastSpace))) AndAlso (lastSpace > 0)
+                    uiSearchText = uiSearchText.Substring(0, (uiSearchText.Length - 3))
+                    lastSpace = (uiSearchText.Length - 1)
+                    Do While (lastSpace > 0) AndAlso Not (Char.IsWhiteSpace(uiSearchText.Chars(lastSpace)))
                         lastSpace = (lastSpace - 1)
                     Loop
                     If (lastSpace > 0) Then
-                        searchTextValue = searchTextValue.Substring(0, lastSpace)
+                        uiSearchText = uiSearchText.Substring(0, lastSpace)
                     End If
                 End If
 
@@ -859,7 +859,7 @@ Namespace Controls.Group_By_Departments_Table
             Dim hasValueAdded As Boolean = False
             ' To check whether the current item starts with a WORD that begins with our searchString
             If (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And posStart <> 0) Then
-                Dim wordRegex As Regex = New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                Dim wordRegex As Regex = New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 ' If it does start with a WORD which begins with the searchString
                 If (wordRegex.IsMatch(resultItem)) Then
                     ' Get the position of that WORD which begins with our searchString
@@ -867,8 +867,8 @@ Namespace Controls.Group_By_Departments_Table
                     hasWordMatch = True
                 End If
                 ' IF the inital match is the first word of the sentence then dont display the word separator
-                If (Not (resultItem.Chars(posStart).ToString() = " ")) Then
-                    wordRegex = New Regex("\\" + "S*" + AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                If (posStart >= 0 AndAlso Not (resultItem.Chars(posStart).ToString() = " ")) Then
+                    wordRegex = New Regex("\S*" + AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     If (wordRegex.IsMatch(resultItem)) Then
                         ' Get the position of that WORD which begins with our searchString
                         posStart = (wordRegex.Match(resultItem)).Index
@@ -881,7 +881,7 @@ Namespace Controls.Group_By_Departments_Table
             If posStart = 0 Or hasWordMatch Or (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring")) Then
                 'find all the items that start with the prefixText
                 If (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring")) Then
-                    Dim wordRegex As Regex = New Regex("\\" + "S*" + prefixText, RegexOptions.IgnoreCase)
+                    Dim wordRegex As Regex = New Regex("\S*" + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     If (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring")) AndAlso (wordRegex.IsMatch(resultItem)) Then
                         ' Get the position of that WORD which begins with our searchString
                         posStart = (wordRegex.Match(resultItem)).Index
@@ -917,8 +917,10 @@ Namespace Controls.Group_By_Departments_Table
                     Dim match2 As Match
                     ' The snippet ends at the first whitespace after the match, or at the end of
                     ' the item, and shows up to columnLength characters before that point.
-                    If (r.IsMatch(resultItem, (posStart + 1))) Then
-                        match2 = r.Match(resultItem, (posStart + 1))
+                    Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(posStart, 0), StringComparison.CurrentCultureIgnoreCase)
+                    If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), posStart + 1) Else endOfMatch = posStart + 1
+                    If (r.IsMatch(resultItem, endOfMatch)) Then
+                        match2 = r.Match(resultItem, endOfMatch)
                         posStart = match2.Index
                     Else
                         posStart = resultItem.Length
@@ -1322,9 +1324,7 @@ Namespace Controls.Group_By_Departments_Table
 
             Me.SaveToSession(Me.SearchText, Me.SearchText.Text)
 
-            ' The sort order is written to session only when it is a GeoOrderBy; any other order
-            ' is kept in view state only.
-            If Not Me.CurrentSortOrder Is Nothing AndAlso TypeOf Me.CurrentSortOrder Is GeoOrderBy Then
+            If Not Me.CurrentSortOrder Is Nothing Then
                 Me.SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString())
             End If
             Me.SaveToSession(Me, "Page_Index", Me.PageIndex.ToString())
