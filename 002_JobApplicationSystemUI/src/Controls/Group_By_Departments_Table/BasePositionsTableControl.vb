@@ -737,8 +737,8 @@ Namespace Controls.Group_By_Departments_Table
                   ' Fetches the ID of one matching job opening. The delete key combines
                   ' DepartmentID, JobPosition and that ID.
                   id = JobOpeningsTable.GetValues(JobOpeningsTable.Instance.ID0Column, wc, Nothing, 1)
-                  pk.AddElement(JobOpeningsTable.Instance.ID0Column.InternalName, id(0))
                   If JobOpeningsTable.GetRecordCount(cf, wc) > 0 Then
+                    pk.AddElement(JobOpeningsTable.Instance.ID0Column.InternalName, id(0))
                     JobOpeningsTable.DeleteRecord(pk)
                   End If
                 End If
@@ -746,17 +746,18 @@ Namespace Controls.Group_By_Departments_Table
             End If
 
           Catch ex As Exception
-            ' Errors are reported to the user and not rethrown, so the caller goes on to its
-            ' commit.
+            ' Errors are reported to the user and then rethrown, so the caller rolls back instead
+            ' of committing.
             Page.ErrorOnPage = True
 
             ' Report the error message to the end user
             MiscUtils.RegisterJScriptAlert(Me, "BUTTON_CLICK_MESSAGE", ex.Message)
+            Throw
           Finally
           End Try
         End If
-        ' Whenever the flag is present, it is reset to "False" and this department's hidden
-        ' entries are cleared, even if the flag was not "True".
+        ' Whenever the flag is present and no write above failed, it is reset to "False" and this
+        ' department's hidden entries are cleared, even if the flag was not "True".
         System.Web.HttpContext.Current.Session.Remove("SelectRow1DataChanged")
         System.Web.HttpContext.Current.Session.Add("SelectRow1DataChanged", "False")
         DeleteValuesFromHiddenVariable()
@@ -848,7 +849,7 @@ Namespace Controls.Group_By_Departments_Table
           If Me.SearchText1.Text.EndsWith("...") Then
             Me.SearchText1.Text = Me.SearchText1.Text.Substring(0, Me.SearchText1.Text.Length - 3)
             Dim iLoc As Int32 = Me.SearchText1.Text.Length - 1
-            While Not Char.IsWhiteSpace(Me.SearchText1.Text.Chars(iLoc)) AndAlso iLoc > 0
+            While iLoc > 0 AndAlso Not Char.IsWhiteSpace(Me.SearchText1.Text.Chars(iLoc))
               iLoc -= 1
             End While
             If iLoc > 0 Then
@@ -958,14 +959,14 @@ Namespace Controls.Group_By_Departments_Table
           originalSearchTextCleaned = searchText.Substring(3, searchText.Length - 3)
         End If
 
-        If searchText.EndsWith("...") Then
-          originalSearchTextCleaned = searchText.Substring(0, searchText.Length - 3)
-          Dim iLoc As Int32 = searchText.Length - 1
-          While Not Char.IsWhiteSpace(searchText.Chars(iLoc)) AndAlso iLoc > 0
+        If originalSearchTextCleaned.EndsWith("...") Then
+          originalSearchTextCleaned = originalSearchTextCleaned.Substring(0, originalSearchTextCleaned.Length - 3)
+          Dim iLoc As Int32 = originalSearchTextCleaned.Length - 1
+          While iLoc > 0 AndAlso Not Char.IsWhiteSpace(originalSearchTextCleaned.Chars(iLoc))
             iLoc -= 1
           End While
           If iLoc > 0 Then
-            searchText = searchText.Substring(0, iLoc)
+            originalSearchTextCleaned = originalSearchTextCleaned.Substring(0, iLoc)
           End If
         End If
         originalSearchTextCleaned = originalSearchTextCleaned.Trim()
@@ -1169,14 +1170,14 @@ Namespace Controls.Group_By_Departments_Table
 
         ' In word-start mode, a match inside a word is replaced by one that follows a separator,
         ' and Index then points at the separator.
-        Dim regexWordBegin As Regex = New Regex(AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+        Dim regexWordBegin As Regex = New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
         If regexWordBegin.IsMatch(resultItem) Then
           Index = regexWordBegin.Match(resultItem).Index
           matchStartedInteriorWord = True
         End If
 
-        If Not resultItem.Chars(Index).ToString() = " " Then
-          Dim regex As Regex = New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+        If Index >= 0 AndAlso Not resultItem.Chars(Index).ToString() = " " Then
+          Dim regex As Regex = New Regex("\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
           If regex.IsMatch(resultItem) Then
             Index = regex.Match(resultItem).Index
             matchStartedInteriorWord = True
@@ -1190,7 +1191,7 @@ Namespace Controls.Group_By_Departments_Table
         ' Start-of-match mode shows text from the match onward. The text is kept whole when it
         ' fits within columnLength and is otherwise cut at whole words on the right.
         If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-          Dim regexWordBegin As Regex = New Regex("\\S*" & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+          Dim regexWordBegin As Regex = New Regex("\S*" & Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
           If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") = True Then
             If regexWordBegin.IsMatch(resultItem) Then
               Index = regexWordBegin.Match(resultItem).Index
@@ -1235,10 +1236,12 @@ Namespace Controls.Group_By_Departments_Table
           ' which has a length specified by columnLength and ends at the
           ' end of the first word which includes suggestionText.
           Dim regex As Regex = New Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-          ' The window ends at the first whitespace after the match start, or at the end of the
+          ' The window ends at the first whitespace after the matched text, or at the end of the
           ' item.
-          If regex.IsMatch(resultItem, Index + 1) Then
-            Index = regex.Match(resultItem, Index + 1).Index
+          Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(Index, 0), System.StringComparison.CurrentCultureIgnoreCase)
+          If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), Index + 1) Else endOfMatch = Index + 1
+          If regex.IsMatch(resultItem, endOfMatch) Then
+            Index = regex.Match(resultItem, endOfMatch).Index
           Else
             Index = resultItem.Length
           End If
@@ -1714,8 +1717,7 @@ Namespace Controls.Group_By_Departments_Table
 
       Me.SaveToSession(Me.ShowSelectedFilter, Me.ShowSelectedFilter.SelectedValue)
 
-      ' Only a GeoOrderBy sort is stored in session here. Other sorts are carried by view state.
-      If (Not Me.CurrentSortOrder Is Nothing) AndAlso (TypeOf Me.CurrentSortOrder Is GeoOrderBy) Then
+      If (Not Me.CurrentSortOrder Is Nothing) Then
         Me.SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString())
       End If
       Me.SaveToSession(Me, "Page_Index", Me.PageIndex.ToString())
@@ -2023,7 +2025,7 @@ Namespace Controls.Group_By_Departments_Table
 
       Dim OnClick As String = ""
 
-      OnClick &= "initializePopupPage2(document.getElementById('" & CType(MiscUtils.FindControlRecursively(Me, "PositionsTableControl_PostbackTracker"), System.Web.UI.Control).ClientID & "'), '" & url & "', true, event);"
+      OnClick &= "initializePopupPage2(document.getElementById('" & CType(MiscUtils.FindControlRecursively(Me, "PositionsTableControl_PostbackTracker"), System.Web.UI.Control).ClientID & "'), '" & HttpUtility.JavaScriptStringEncode(url) & "', true, event);"
       ' Opens the same popup as the client-side handler set up by SetNewButton1.
       ScriptManager.RegisterStartupScript(Me, Me.GetType(), "NewButton1_Click", OnClick, True)
 
