@@ -1097,7 +1097,7 @@ Public Class BaseApplicationsTableControlRow
 	End Function
 		
 	Public Overrides Function ModifyRedirectUrl(url As String, arg As String, ByVal bEncrypt As Boolean, ByVal includeSession As Boolean) As String
-		Return Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+		Return Me.EvaluateExpressions(url, arg, bEncrypt, includeSession)
 	End Function
 		
 	''' <summary>
