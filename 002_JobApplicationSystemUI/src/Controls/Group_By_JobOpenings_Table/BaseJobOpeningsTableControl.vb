@@ -248,8 +248,6 @@ Public Class BaseJobOpeningsTableControl
         End If
 
 
-        ' Session holds Order_By only for a geographic sort (see SaveControlsToSession). A plain
-        ' sort is restored from ViewState in LoadViewState, which runs after this on postback.
         If Me.InSession(Me, "Order_By") Then
             Me.CurrentSortOrder = OrderBy.FromXmlString(CStr(Me.GetFromSession(Me, "Order_By", Nothing)))
         Else
@@ -937,7 +935,7 @@ Public Class BaseJobOpeningsTableControl
                         Me.SearchText.Text = Me.SearchText.Text.Substring(0, Me.SearchText.Text.Length - 3)
                         Dim spaceIndex As Integer = Me.SearchText.Text.Length - 1
 
-                        While Not Char.IsWhiteSpace(Me.SearchText.Text.Chars(spaceIndex)) AndAlso spaceIndex > 0
+                        While spaceIndex > 0 AndAlso Not Char.IsWhiteSpace(Me.SearchText.Text.Chars(spaceIndex))
                             spaceIndex = spaceIndex - 1
                         End While
 
@@ -1048,14 +1046,14 @@ Public Class BaseJobOpeningsTableControl
             If searchText.StartsWith("...") Then
                 searchTextText = searchText.Substring(3, searchText.Length - 3)
             End If
-            If searchText.EndsWith("...") Then
-                searchTextText = searchText.Substring(0, searchText.Length - 3)
-                Dim spaceIndex As Integer = searchText.Length - 1
-                While Not Char.IsWhiteSpace(searchText.Chars(spaceIndex)) AndAlso spaceIndex > 0 
+            If searchTextText.EndsWith("...") Then
+                searchTextText = searchTextText.Substring(0, searchTextText.Length - 3)
+                Dim spaceIndex As Integer = searchTextText.Length - 1
+                While spaceIndex > 0 AndAlso Not Char.IsWhiteSpace(searchTextText.Chars(spaceIndex))
                     spaceIndex = spaceIndex - 1
                 End While
                 If spaceIndex > 0 Then
-                    searchText = searchText.Substring(0, spaceIndex)
+                    searchTextText = searchTextText.Substring(0, spaceIndex)
                 End If
             End If
             
@@ -1230,12 +1228,11 @@ Public Class BaseJobOpeningsTableControl
             ' When the match is not at position 0, word-start mode looks for a separator followed
             ' by the prefix. With "[^a-zA-Z0-9]" and "dev", "Senior Developer" matches " Dev" at
             ' 6, and startPosition then points at the separator, not the word. prefixText is
-            ' inserted into the pattern unescaped, so any regex metacharacters typed by the user
-            ' act as pattern syntax.
+            ' escaped before it is inserted into the pattern, so it is matched as literal text.
             If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And startPosition <> 0 Then
                 
                 ' Regular expression to find words starting with the prefix text.
-                Dim regEx As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                Dim regEx As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                                 
                 If  regEx.IsMatch(resultItem) Then
                     startPosition = regEx.Match(resultItem).Index
@@ -1244,8 +1241,8 @@ Public Class BaseJobOpeningsTableControl
 
                 
                 ' If the first occurrence of prefixText is within a word, find the next word starting with prefixText
-                If Not resultItem(startPosition).ToString() = " " Then
-                    Dim regEx2 As New System.Text.RegularExpressions.Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                If startPosition >= 0 AndAlso Not resultItem(startPosition).ToString() = " " Then
+                    Dim regEx2 As New System.Text.RegularExpressions.Regex("\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                                         
                     If  regEx2.IsMatch(resultItem) Then
                         startPosition = regEx2.Match(resultItem).Index
@@ -1265,7 +1262,7 @@ Public Class BaseJobOpeningsTableControl
                     ' Display at beginning of matched string: we find a complete word if the prefix text does not occur at the beginning.
                     ' Previous word is searched in the forward expression. 
                     
-                    Dim regEx As New System.Text.RegularExpressions.Regex("\\S*" & prefixText , System.Text.RegularExpressions.RegexOptions.IgnoreCase)                  
+                    Dim regEx As New System.Text.RegularExpressions.Regex("\S*" & System.Text.RegularExpressions.Regex.Escape(prefixText) , System.Text.RegularExpressions.RegexOptions.IgnoreCase)                  
                     If  StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso regEx.IsMatch(resultItem) Then
                         startPosition = regEx.Match(resultItem).Index
                         foundWordsStartingWithPrefixText = True
@@ -1329,8 +1326,10 @@ Public Class BaseJobOpeningsTableControl
                             ' after the match, or to the end of the item. Text longer than the
                             ' column length is taken backward from that point.
                             Dim regEx As New System.Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                            If regEx.IsMatch(resultItem,startPosition+1) Then 
-                                startPosition = regEx.Match(resultItem, startPosition + 1).Index
+                            Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(startPosition, 0), StringComparison.CurrentCultureIgnoreCase)
+                            If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), startPosition + 1) Else endOfMatch = startPosition + 1
+                            If regEx.IsMatch(resultItem,endOfMatch) Then 
+                                startPosition = regEx.Match(resultItem, endOfMatch).Index
                             Else
                                 startPosition = resultItem.Length
                             End if         
@@ -2715,7 +2714,7 @@ Public Class BaseJobOpeningsTableControl
             redirectUrl &= "&RedirectStyle=" & Page.Encrypt("Popup", True) & "&Target=" & Page.Encrypt(MiscUtils.FindControlRecursively(Me, "JobOpeningsTableControl_PostbackTracker").ClientID, True)
 
             Dim jsString As String = ""
-            jsString = "initializePopupPage2(document.getElementById('" + MiscUtils.FindControlRecursively(Me, "JobOpeningsTableControl_PostbackTracker").ClientID + "'), '" & redirectUrl & "', true, event);"
+            jsString = "initializePopupPage2(document.getElementById('" + MiscUtils.FindControlRecursively(Me, "JobOpeningsTableControl_PostbackTracker").ClientID + "'), '" & System.Web.HttpUtility.JavaScriptStringEncode(redirectUrl) & "', true, event);"
             ScriptManager.RegisterStartupScript(Me, Me.GetType(), "NewButton_Click", jsString, True)
         End If
 
@@ -3182,8 +3181,7 @@ Public Class BaseJobOpeningsTableControl
         Me.SaveToSession(Me.OpenDateToFilter, Me.OpenDateToFilter.Text)
         Me.SaveToSession(Me.SearchText, Me.SearchText.Text)
         
-        If Not Me.CurrentSortOrder Is Nothing AndAlso TypeOf Me.CurrentSortOrder Is GeoOrderBy Then
-            ' Only a geographic sort goes to session. Other sorts travel in ViewState.
+        If Not Me.CurrentSortOrder Is Nothing Then
             Me.SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString())
         End If
         Me.SaveToSession(Me, "Page_Index", Me.PageIndex.ToString())
