@@ -138,9 +138,9 @@ Namespace Controls.Group_By_JobOpenings_Table
         End If
         ' Text comes from the display-as lookup when one is configured. Otherwise it is the raw
         ' foreign key value. A Nothing lookup result falls back to the formatted key.
-        Me.DepartmentID.Text = displayFieldText
+        Me.DepartmentID.Text = System.Web.HttpUtility.HtmlEncode(displayFieldText)
         ' <wbr/> line-break hints are stripped because the tooltip is plain text.
-        Me.DepartmentID.ToolTip = "Go to " + Me.DepartmentID.Text.Replace("<wbr/>", "")
+        Me.DepartmentID.ToolTip = "Go to " + displayFieldText.Replace("<wbr/>", "")
       
       Else
         ' With no value set, the column's formatted default value is shown.
@@ -245,9 +245,9 @@ Namespace Controls.Group_By_JobOpenings_Table
           ' if there is no applicable display as FK for a non-null FK, display the FK directly
           displayFieldText = Me.DataSource.JobPosition.ToString()
         End If
-        Me.JobPosition.Text = displayFieldText
+        Me.JobPosition.Text = System.Web.HttpUtility.HtmlEncode(displayFieldText)
         ' <wbr/> line-break hints are stripped because the tooltip is plain text.
-        Me.JobPosition.ToolTip = "Go to " + Me.JobPosition.Text.Replace("<wbr/>", "")
+        Me.JobPosition.ToolTip = "Go to " + displayFieldText.Replace("<wbr/>", "")
       
       Else
         Me.JobPosition.Text = JobOpeningsTable.JobPosition.Format(JobOpeningsTable.JobPosition.DefaultValue)
@@ -1053,7 +1053,7 @@ Namespace Controls.Group_By_JobOpenings_Table
     End Function
 
     Public Overrides Overloads Function ModifyRedirectUrl(ByVal url As String, ByVal arg As String, ByVal bEncrypt as Boolean, ByVal includeSession As Boolean) As String
-      Return Me.Page.EvaluateExpressions(url, arg,bEncrypt, Me)
+      Return Me.EvaluateExpressions(url, arg, bEncrypt, includeSession)
     End Function
 
     Public Overrides Overloads Function EvaluateExpressions(ByVal url As String, ByVal arg As String,ByVal bEncrypt as Boolean) As String
