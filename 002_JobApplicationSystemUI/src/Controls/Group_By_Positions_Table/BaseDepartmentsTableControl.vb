@@ -131,8 +131,6 @@ Public Class BaseDepartmentsTableControl
         End If  
       
         If (Me.InSession(Me, "Order_By")) Then
-          ' SaveControlsToSession writes Order_By only for a GeoOrderBy, so this branch normally
-          ' falls through to the default order.
           Me.CurrentSortOrder = BaseClasses.Data.OrderBy.FromXmlString(Me.GetFromSession(Me,"Order_By", Nothing))
         Else  
           Me.CurrentSortOrder = New BaseClasses.Data.OrderBy(true, false)
@@ -731,8 +729,8 @@ End Function
         Dim SelectRowValueDataChanged As String
         SelectRowValueDataChanged = CType(HttpContext.Current.Session("SelectRow1DataChanged"), String)
       ' Pending changes are applied only when the session flag reads "True". Whenever the flag is
-      ' present at all, it is set back to "False" and this position's pending items are cleared
-      ' afterwards, so a later save does not apply the same changes again.
+      ' present at all and no write fails, it is set back to "False" and this position's pending
+      ' items are cleared afterwards, so a later save does not apply the same changes again.
       If Not String.IsNullOrEmpty(SelectRowValueDataChanged) Then
             If SelectRowValueDataChanged.Equals("True") Then
               Dim positionId As String = ""
@@ -785,7 +783,9 @@ End Function
                       ' GetValues is limited to one value, so the key names only the first
                       ' matching opening. Each save removes one record per position and department
                       ' pair.
-                      pkList.AddElement(JobApplicationSystem.Business.JobOpeningsTable.ID0.InternalName, ids(0))
+                      If ids.Length > 0 Then
+                        pkList.AddElement(JobApplicationSystem.Business.JobOpeningsTable.ID0.InternalName, ids(0))
+                      End If
                       Dim _count As Integer = JobApplicationSystem.Business.JobOpeningsTable.GetRecordCount(findFilterJoin, findWhere)
                       'Remove the records in the database
                       If _count > 0 Then
@@ -795,10 +795,11 @@ End Function
                   Next
                 End If
               Catch ex As Exception
-                ' The error is reported and not rethrown. The row loop below still runs, and
-                ' SaveButton_Click goes on to its commit.
+                ' The error is reported and rethrown, so SaveButton_Click rolls back instead of
+                ' committing.
                 Page.ErrorOnPage = True
                 Utils.MiscUtils.RegisterJScriptAlert(Me, "BUTTON_CLICK_MESSAGE", ex.Message)
+                Throw
               Finally
               
               End Try
@@ -928,7 +929,7 @@ End Function
               If Me.SearchText1.Text.EndsWith("...") Then
                 Me.SearchText1.Text = Me.SearchText1.Text.Substring(0, Me.SearchText1.Text.Length - 3)
                 Dim cursor As Integer = Me.SearchText1.Text.Length - 1
-                While Not Char.IsWhiteSpace(Me.SearchText1.Text.Chars(cursor)) AndAlso cursor > 0
+                While cursor > 0 AndAlso Not Char.IsWhiteSpace(Me.SearchText1.Text.Chars(cursor))
                   cursor = cursor - 1
                 End While
                 If cursor > 0 Then
@@ -1012,14 +1013,14 @@ End Function
             If searchText.StartsWith("...") Then
               searchTextValue = searchText.Substring(3, searchText.Length - 3)
             End If
-            If searchText.EndsWith("...") Then
-              searchTextValue = searchText.Substring(0, searchText.Length - 3)
-                Dim cursor As Integer = searchText.Length - 1
-                While Not Char.IsWhiteSpace(searchText.Chars(cursor)) AndAlso cursor > 0
+            If searchTextValue.EndsWith("...") Then
+              searchTextValue = searchTextValue.Substring(0, searchTextValue.Length - 3)
+                Dim cursor As Integer = searchTextValue.Length - 1
+                While cursor > 0 AndAlso Not Char.IsWhiteSpace(searchTextValue.Chars(cursor))
                   cursor = cursor - 1
                 End While
                 If cursor > 0 Then
-                  searchText = searchText.Substring(0, cursor)
+                  searchTextValue = searchTextValue.Substring(0, cursor)
                 End If
             End If
             searchTextValue = searchTextValue.Trim()
@@ -1167,13 +1168,13 @@ End Function
       ' For word-start matching away from the start, BoundaryIndex moves to where the separator
       ' pattern plus the text first matches.
       If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And BoundaryIndex<> 0 Then
-        wordseparatorsregex = New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase) 
+        wordseparatorsregex = New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase) 
         If wordseparatorsregex.IsMatch(resultItem) Then
              BoundaryIndex = wordseparatorsregex.Match(resultItem).Index
             FoundMatch = True
         End If
-        If resultItem.Chars(BoundaryIndex).ToString <> " " Then
-             Dim wordregex As Regex = New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase) 
+        If BoundaryIndex >= 0 AndAlso resultItem.Chars(BoundaryIndex).ToString <> " " Then
+             Dim wordregex As Regex = New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase) 
             If wordregex.IsMatch(resultItem) Then
             BoundaryIndex = wordregex.Match(resultItem).Index
         FoundMatch = True
@@ -1186,7 +1187,7 @@ End Function
       If BoundaryIndex = 0 Or FoundMatch Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
         If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
           ' Try to return the whole word if the match does not start at the begining 
-          Dim wordregex As Regex = New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase) 
+          Dim wordregex As Regex = New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase) 
           if StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
               If wordregex.IsMatch(resultItem) Then
             BoundaryIndex = wordregex.Match(resultItem).Index
@@ -1227,10 +1228,12 @@ End Function
           ' Try to return the whole word if the match does not start at the begining 
           ' This is overridden if the next option is set.
           Dim nextspaceregex As Regex = New Regex("\s", RegexOptions.IgnoreCase) 
-          ' The snippet ends at the first whitespace after the match start, or at the end of the
+          ' The snippet ends at the first whitespace after the matched text, or at the end of the
           ' item.
-          If nextspaceregex.IsMatch(resultItem, BoundaryIndex + 1) Then
-            BoundaryIndex = nextspaceregex.Match(resultItem, BoundaryIndex + 1).Index
+          Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(BoundaryIndex, 0), System.StringComparison.CurrentCultureIgnoreCase)
+          If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), BoundaryIndex + 1) Else endOfMatch = BoundaryIndex + 1
+          If nextspaceregex.IsMatch(resultItem, endOfMatch) Then
+            BoundaryIndex = nextspaceregex.Match(resultItem, endOfMatch).Index
           Else
             BoundaryIndex = resultItem.Length
           End If
@@ -1676,8 +1679,7 @@ End Function
         Me.SaveToSession(Me.NameFilter, newVal)
         Me.SaveToSession(Me.SearchText1, Me.SearchText1.Text)
         Me.SaveToSession(Me.ShowSelectedFilter, Me.ShowSelectedFilter.SelectedValue)
-        ' Only a GeoOrderBy is kept in session. Other sort orders travel through view state.
-        If Not Me.CurrentSortOrder Is Nothing AndAlso TypeOf Me.CurrentSortOrder Is BaseClasses.Data.GeoOrderBy Then
+        If Not Me.CurrentSortOrder Is Nothing Then
           Me.SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString())
         End If
         
