@@ -900,7 +900,7 @@ Public Class BasePositionsTableControl
                         ' Remove the last three dots and trailing text that were added in the search text
                         SearchText.Text = SearchText.Text.Substring(0, SearchText.Text.Length - 3)
                         Dim tmpInt As Int32 = SearchText.Text.Length - 1
-                        Do While Not Char.IsWhiteSpace(SearchText.Text.Chars(tmpInt)) AndAlso tmpInt > 0
+                        Do While tmpInt > 0 AndAlso Not Char.IsWhiteSpace(SearchText.Text.Chars(tmpInt))
                             tmpInt = tmpInt - 1
                         Loop
                         
@@ -996,16 +996,16 @@ Public Class BasePositionsTableControl
                 likeSearchText = searchText.Substring(3, searchText.Length - 3)
             End If
 
-            If searchText.EndsWith("...") Then
+            If likeSearchText.EndsWith("...") Then
                 ' Remove the last three dots and trailing text that were added in the search text
-                likeSearchText = searchText.Substring(0, searchText.Length - 3)
-                Dim tmpInt As Int32 = searchText.Length - 1
-                Do While Not Char.IsWhiteSpace(searchText.Chars(tmpInt)) AndAlso tmpInt > 0
+                likeSearchText = likeSearchText.Substring(0, likeSearchText.Length - 3)
+                Dim tmpInt As Int32 = likeSearchText.Length - 1
+                Do While tmpInt > 0 AndAlso Not Char.IsWhiteSpace(likeSearchText.Chars(tmpInt))
                     tmpInt = tmpInt - 1
                 Loop
                 
                 If tmpInt > 0 Then
-                    searchText = searchText.Substring(0, tmpInt)
+                    likeSearchText = likeSearchText.Substring(0, tmpInt)
                 End If
             End If
             ' Trim trailing space
@@ -1163,13 +1163,13 @@ Public Class BasePositionsTableControl
         ' separator. For example, prefix "dev" in "Senior-Developer" is found by "[^a-zA-Z0-9]dev"
         ' at "-Dev", index 6.
         If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And Not (indexToDisplay = 0) Then
-            Dim regExp As Regex = new Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+            Dim regExp As Regex = new Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
             If regExp.IsMatch(resultItem) Then
                 indexToDisplay = regExp.Match(resultItem).Index
                 wordStartsWithSearchStrings = True
             End If
-            If Not resultItem.Chars(indexToDisplay).ToString = " " Then
-                Dim regularExpression As Regex = new Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+            If indexToDisplay >= 0 AndAlso Not resultItem.Chars(indexToDisplay).ToString = " " Then
+                Dim regularExpression As Regex = new Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 if regularExpression.IsMatch(resultItem)
                     indexToDisplay = regularExpression.Match(resultItem).Index
                     wordStartsWithSearchStrings = True
@@ -1183,7 +1183,7 @@ Public Class BasePositionsTableControl
         If indexToDisplay = 0 Or wordStartsWithSearchStrings Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
             
             If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                Dim regularExpression As Regex = new Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+                Dim regularExpression As Regex = new Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso _
                     regularExpression.IsMatch(resultItem) Then
                     indexToDisplay = regularExpression.Match(resultItem).Index
@@ -1229,11 +1229,13 @@ Public Class BasePositionsTableControl
                 End If
     
             Elseif StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
-                ' The window is extended to the next whitespace after the match start, or to the
+                ' The window is extended to the next whitespace after the matched text, or to the
                 ' end of the item if there is none.
                 Dim regularExpression As Regex = new Regex("\s", RegexOptions.IgnoreCase)
-                If regularExpression.IsMatch(resultItem, indexToDisplay + 1) Then 
-                    indexToDisplay = regularExpression.Match(resultItem, indexToDisplay + 1).Index
+                Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(indexToDisplay, 0), StringComparison.CurrentCultureIgnoreCase)
+                If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), indexToDisplay + 1) Else endOfMatch = indexToDisplay + 1
+                If regularExpression.IsMatch(resultItem, endOfMatch) Then 
+                    indexToDisplay = regularExpression.Match(resultItem, endOfMatch).Index
                 Else
                     indexToDisplay = resultItem.Length
                 End If
@@ -1707,7 +1709,7 @@ Public Class BasePositionsTableControl
         Me.SaveToSession(Me.TitleFilter, TitleFilterSelectedValueString)
                   
         'save table state information to session.
-        If CurrentSortOrder IsNot Nothing AndAlso TypeOf CurrentSortOrder Is GeoOrderBy Then
+        If CurrentSortOrder IsNot Nothing Then
             Me.SaveToSession(Me, "Order_By", CurrentSortOrder.ToXmlString())
         End If
         
