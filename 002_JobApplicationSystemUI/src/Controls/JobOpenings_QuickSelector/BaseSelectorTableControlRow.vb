@@ -433,7 +433,7 @@ Public Class BaseSelectorTableControlRow
   End Function
 
   Public Overrides Overloads Function ModifyRedirectUrl(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean, ByVal includeSession As Boolean) As String
-    Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+    Return Me.EvaluateExpressions(url, arg, bEncrypt, includeSession)
   End Function
 
   Public Overrides Overloads Function EvaluateExpressions(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean) As String
