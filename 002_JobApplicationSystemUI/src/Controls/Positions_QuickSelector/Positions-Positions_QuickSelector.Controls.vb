@@ -636,7 +636,7 @@ Public Class BaseSelectorTableControl
                     Me.Search.Text = Me.Search.Text.Substring(0, Me.Search.Text.Length - 3)
                     ' Strip the last word too, as it is likely a partial word.
                     Dim endindex As Integer = Me.Search.Text.Length - 1
-                    While Not Char.IsWhiteSpace(Me.Search.Text(endindex)) AndAlso endindex > 0
+                    While endindex > 0 AndAlso Not Char.IsWhiteSpace(Me.Search.Text(endindex))
                         endindex -= 1
                     End While
                     If endindex > 0 Then
@@ -695,15 +695,15 @@ Public Class BaseSelectorTableControl
             If searchText.StartsWith("...") Then
                 formatedSearchText = searchText.Substring(3, searchText.Length - 3)
             End If
-            If searchText.EndsWith("...") Then
-                formatedSearchText = searchText.Substring(0, searchText.Length - 3)
+            If formatedSearchText.EndsWith("...") Then
+                formatedSearchText = formatedSearchText.Substring(0, formatedSearchText.Length - 3)
                 ' Strip the last word too, as it is likely a partial word.
-                Dim endindex As Integer = searchText.Length - 1
-                While Not Char.IsWhiteSpace(searchText(endindex)) AndAlso endindex > 0
+                Dim endindex As Integer = formatedSearchText.Length - 1
+                While endindex > 0 AndAlso Not Char.IsWhiteSpace(formatedSearchText(endindex))
                     endindex -= 1
                 End While
                 If endindex > 0 Then
-                    searchText = searchText.Substring(0, endindex)
+                    formatedSearchText = formatedSearchText.Substring(0, endindex)
                 End If
             End If
             formatedSearchText = formatedSearchText.Trim()
@@ -787,13 +787,13 @@ Public Class BaseSelectorTableControl
 
         ' Find the word that begins with the prefix text.
         If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And Not index = 0 Then
-            Dim regex1 As Regex = New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+            Dim regex1 As Regex = New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
             If regex1.IsMatch(resultItem) Then
                 index = regex1.Match(resultItem).Index
                 isFound = True
             End If
-            If resultItem(index).ToString() <> " " Then
-                Dim regex2 As Regex = New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+            If index >= 0 AndAlso resultItem(index).ToString() <> " " Then
+                Dim regex2 As Regex = New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If regex2.IsMatch(resultItem) Then
                     index = regex2.Match(resultItem).Index
                     isFound = True
@@ -805,7 +805,7 @@ Public Class BaseSelectorTableControl
         ' allow a suggestion. Any other case returns False.
         If index = 0 Or isFound Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
             If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                Dim wordStartRegex As Regex = New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+                Dim wordStartRegex As Regex = New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso wordStartRegex.IsMatch(resultItem) Then
                     index = wordStartRegex.Match(resultItem).Index
                     isFound = True
@@ -838,11 +838,13 @@ Public Class BaseSelectorTableControl
                     itemToAdd = StringUtils.GetSubstringWithWholeWords(resultItem, index - subStringBeginIndex, index - subStringBeginIndex + columnLength, StringUtils.Direction.both)
                 End If
             ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
-                ' The window ends at the first whitespace after the match start, or at the end of
+                ' The window ends at the first whitespace after the matched text, or at the end of
                 ' the item, and shows up to columnLength characters before that point.
                 Dim wordEndRegex As Regex = New Regex("\s", RegexOptions.IgnoreCase)
-                If wordEndRegex.IsMatch(resultItem, index + 1) Then
-                    index = wordEndRegex.Match(resultItem, index + 1).Index
+                Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(index, 0), StringComparison.CurrentCultureIgnoreCase)
+                If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), index + 1) Else endOfMatch = index + 1
+                If wordEndRegex.IsMatch(resultItem, endOfMatch) Then
+                    index = wordEndRegex.Match(resultItem, endOfMatch).Index
                 Else
                     index = resultItem.Length
                 End If
