@@ -825,7 +825,7 @@ Public Overridable Overloads Function EvaluateFormula(ByVal formula As String _
             
                 ' This regex returns the first in-word match. eg: "app" in "still apples" will match for apples.
                 Dim regexInWordSoFar As System.Text.RegularExpressions.Regex = _
-                            New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & prefixText, _
+                            New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), _
                             System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 ' If the regex matches, then check if the match is at beginning of word. Discard any other match.
                 If regexInWordSoFar.IsMatch(resultItem) Then
@@ -837,9 +837,9 @@ Public Overridable Overloads Function EvaluateFormula(ByVal formula As String _
                     inWordFound = True
                 End If
                 
-                If resultItem.Chars(foundTextLoc).ToString <> " " Then
+                If foundTextLoc >= 0 AndAlso resultItem.Chars(foundTextLoc).ToString <> " " Then
                     Dim regexInWordCompleteText As System.Text.RegularExpressions.Regex = _
-                                New System.Text.RegularExpressions.Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, _
+                                New System.Text.RegularExpressions.Regex("\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), _
                                 System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                     If regexInWordCompleteText.IsMatch(resultItem) Then
                         foundTextLoc = regexInWordCompleteText.Match(resultItem).Index
@@ -852,7 +852,7 @@ Public Overridable Overloads Function EvaluateFormula(ByVal formula As String _
             If foundTextLoc = 0 Or inWordFound = True Or BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
                 If BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
                     Dim regexWordBeginningText As System.Text.RegularExpressions.Regex = _
-                                    New System.Text.RegularExpressions.Regex("\\S*" & prefixText, _
+                                    New System.Text.RegularExpressions.Regex("\S*" & System.Text.RegularExpressions.Regex.Escape(prefixText), _
                                     System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                     If BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso regexWordBeginningText.IsMatch(resultItem) Then
                         foundTextLoc = regexWordBeginningText.Match(resultItem).Index
@@ -909,13 +909,15 @@ Public Overridable Overloads Function EvaluateFormula(ByVal formula As String _
                     End If
                 Else If BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                     ' In this mode the suggestion ends at the end of the matched word. The next
-                    ' whitespace after foundTextLoc + 1 marks that end, and the string end is used
+                    ' whitespace after the matched text marks that end, and the string end is used
                     ' when there is none.
                     Dim regexWordEndText As System.Text.RegularExpressions.Regex = _
                                     New System.Text.RegularExpressions.Regex("\s", _
                                     System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                    If regexWordEndText.IsMatch(resultItem, foundTextLoc + 1) Then
-                        foundTextLoc = regexWordEndText.Match(resultItem, foundTextLoc + 1).Index
+                    Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(foundTextLoc, 0), System.StringComparison.CurrentCultureIgnoreCase)
+                    If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), foundTextLoc + 1) Else endOfMatch = foundTextLoc + 1
+                    If regexWordEndText.IsMatch(resultItem, endOfMatch) Then
+                        foundTextLoc = regexWordEndText.Match(resultItem, endOfMatch).Index
                     Else
                         foundTextLoc = resultItem.Length
                     End If
@@ -1393,7 +1395,7 @@ Public Overridable Overloads Function EvaluateFormula(ByVal formula As String _
         End Function
         
         Public Overrides Overloads Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, includeSession As Boolean) As String
-            Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+            Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
         End Function
         
         Public Overrides Overloads Function EvaluateExpressions(url As String, arg As String, ByVal bEncrypt As Boolean) As String
