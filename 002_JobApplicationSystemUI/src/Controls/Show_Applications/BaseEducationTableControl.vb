@@ -629,14 +629,14 @@ Public Class BaseEducationTableControl
         ' Matching at position 0 needs no word search. Otherwise the separator pattern followed by
         ' the prefix locates a word that starts with it.
         If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And foundIndex <> 0 Then
-            Dim searchResult As Regex = New Regex(AutoTypeAheadWordSeparators & prefixText, RegularExpressions.RegexOptions.IgnoreCase)
+            Dim searchResult As Regex = New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegularExpressions.RegexOptions.IgnoreCase)
             If searchResult.IsMatch((resultItem)) Then
                 foundIndex = searchResult.Match(resultItem).Index
                 foundPrefix = True
             End If
 
-            If Not (resultItem.Chars(foundIndex).ToString = " ") Then
-                Dim searchResult1 As Regex = New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegularExpressions.RegexOptions.IgnoreCase)
+            If foundIndex >= 0 AndAlso Not (resultItem.Chars(foundIndex).ToString = " ") Then
+                Dim searchResult1 As Regex = New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegularExpressions.RegexOptions.IgnoreCase)
                 If searchResult1.IsMatch((resultItem)) Then
                     foundIndex = searchResult1.Match(resultItem).Index
                     foundPrefix = True
@@ -648,7 +648,7 @@ Public Class BaseEducationTableControl
         ' is allowed.
         If foundIndex = 0 Or foundPrefix Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
             If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                Dim searchResult As Regex = New Regex("\\S*" & prefixText, RegularExpressions.RegexOptions.IgnoreCase)
+                Dim searchResult As Regex = New Regex("\S*" & Regex.Escape(prefixText), RegularExpressions.RegexOptions.IgnoreCase)
                 If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso searchResult.IsMatch((resultItem)) Then
                     foundIndex = searchResult.Match(resultItem).Index
                     foundPrefix = True
@@ -679,10 +679,12 @@ Public Class BaseEducationTableControl
                 End If
             ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                 Dim searchResult As Regex = New Regex("\s", RegularExpressions.RegexOptions.IgnoreCase)
-                ' Extends the snippet to the first whitespace after the match start, or to the end
+                ' Extends the snippet to the first whitespace after the matched text, or to the end
                 ' of the item.
-                If searchResult.IsMatch((resultItem), foundIndex + 1) Then
-                    foundIndex = searchResult.Match((resultItem), foundIndex + 1).Index
+                Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(foundIndex, 0), StringComparison.CurrentCultureIgnoreCase)
+                If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), foundIndex + 1) Else endOfMatch = foundIndex + 1
+                If searchResult.IsMatch((resultItem), endOfMatch) Then
+                    foundIndex = searchResult.Match((resultItem), endOfMatch).Index
                 Else
                     foundIndex = resultItem.Length
                 End If
@@ -893,8 +895,7 @@ Public Class BaseEducationTableControl
         ' Save filter controls to values to session.
   
         Me.SaveToSession(Me.OrderSort1, Me.OrderSort1.SelectedValue)
-        ' Only a GeoOrderBy sort is written to session. Other sorts travel in view state.
-        If Not Me.CurrentSortOrder Is Nothing AndAlso TypeOf Me.CurrentSortOrder Is GeoOrderBy Then
+        If Not Me.CurrentSortOrder Is Nothing Then
             Me.SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString())
         End If
         Me.SaveToSession(Me, "Page_Index", Me.PageIndex.ToString())
@@ -1319,7 +1320,7 @@ Public Class BaseEducationTableControl
         qs &= "&RedirectStyle=" & Page.Encrypt("Popup", True) & "&Target=" & Page.Encrypt(MiscUtils.FindControlRecursively(Me, "EducationTableControl_PostbackTracker").ClientID, True)
         Dim script As String = ""
 
-        script = "initializePopupPage2(document.getElementById('" & MiscUtils.FindControlRecursively(Me, "EducationTableControl_PostbackTracker").ClientID & "'), '" & qs & "', true, event);"
+        script = "initializePopupPage2(document.getElementById('" & MiscUtils.FindControlRecursively(Me, "EducationTableControl_PostbackTracker").ClientID & "'), '" & HttpUtility.JavaScriptStringEncode(qs) & "', true, event);"
     
         ' Registered as a startup script so the popup opens once the postback response reaches the
         ' browser.
