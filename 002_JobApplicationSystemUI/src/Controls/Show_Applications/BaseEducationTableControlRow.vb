@@ -843,15 +843,16 @@ Public Class BaseEducationTableControlRow
 
     
     ''' <summary>
-    ''' Both ModifyRedirectUrl overloads hand the URL to the page's EvaluateExpressions, with this
-    ''' row as the context that supplies the record.
+    ''' The three-argument ModifyRedirectUrl hands the URL to the page's EvaluateExpressions, with
+    ''' this row as the context that supplies the record. The overload with includeSession expands
+    ''' the URL through this row's own EvaluateExpressions, passing the flag on.
     ''' </summary>
     Public Overrides Function ModifyRedirectUrl(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean) As String
       Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
     End Function
 
     Public Overrides Function ModifyRedirectUrl(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean, ByVal includeSession As Boolean) As String
-      Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+      Return Me.EvaluateExpressions(url, arg, bEncrypt, includeSession)
     End Function
 
     Public Overrides Function EvaluateExpressions(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean) As String
