@@ -98,7 +98,7 @@ Namespace Controls.Show_Applications_Gallery
 
             End If
             If Me.DataSource.GetID Is Nothing Then
-                Me.IsNewRecord = False
+                Me.IsNewRecord = True
             End If
 
             Dim isFirstLoad As Boolean = False
@@ -472,7 +472,7 @@ Namespace Controls.Show_Applications_Gallery
         Public Overrides Function ModifyRedirectUrl(ByVal url As String, ByVal arg As String, _
             ByVal bEncrypt As Boolean, ByVal includeSession As Boolean) As String
             ' Replace the PK with the info from this record
-            Return Page.EvaluateExpressions(url, arg, bEncrypt, CType(Me, Control))
+            Return EvaluateExpressions(url, arg, bEncrypt, includeSession)
         End Function
 
 
