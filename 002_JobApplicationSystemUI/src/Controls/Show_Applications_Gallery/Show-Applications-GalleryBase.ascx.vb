@@ -336,13 +336,12 @@ Public Class BaseApplicationsTableControl
 
         rowRpt = DirectCast(BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "ApplicationsTableControlRepeater"), System.Web.UI.WebControls.Repeater)
         If (rowRpt Is Nothing) Then Return
-        ' The outer repeater is bound only when PageIndex is 0, with 101 placeholder items
-        ' (indexes 0 to 100). Each page's grid is then rendered inside the item at PageIndex, so
-        ' rowRpt.Items(PageIndex) must already exist from that first bind. Only PageIndex values 0
-        ' to 100 have an item.
-        If (Me.PageIndex = 0) Then
+        ' The outer repeater is bound when PageIndex is 0, with 101 placeholder items (indexes 0
+        ' to 100), and again with items up to PageIndex for a page past its last item. Each page's
+        ' grid is then rendered inside the item at PageIndex.
+        If (Me.PageIndex = 0 OrElse Me.PageIndex >= rowRpt.Items.Count) Then
             Dim rowCounter As New System.Collections.Generic.List(Of Object)
-            For i As Integer = Me.PageIndex To 100
+            For i As Integer = 0 To Math.Max(100, Me.PageIndex)
                 rowCounter.Add(New Object)
             Next
             rowRpt.DataSource = rowCounter
@@ -677,7 +676,7 @@ Public Class BaseApplicationsTableControl
                 If Me.SearchText.Text.EndsWith("...") Then
                     Me.SearchText.Text = Me.SearchText.Text.Substring(0, Me.SearchText.Text.Length - 3)
                     Dim i As Integer = Me.SearchText.Text.Length - 1
-                    Do While Not Char.IsWhiteSpace(Me.SearchText.Text.Chars(i)) AndAlso i > 0
+                    Do While i > 0 AndAlso Not Char.IsWhiteSpace(Me.SearchText.Text.Chars(i))
                         i -= 1
                     Loop
                     If i > 0 Then Me.SearchText.Text = Me.SearchText.Text.Substring(0, i)
@@ -752,14 +751,14 @@ Public Class BaseApplicationsTableControl
             If searchText.StartsWith("...") Then
                 searchTextValue = searchText.Substring(3, searchText.Length - 3)
             End If
-            If (searchText.EndsWith("...")) Then
-                searchTextValue = searchText.Substring(0, searchText.Length - 3)
+            If (searchTextValue.EndsWith("...")) Then
+                searchTextValue = searchTextValue.Substring(0, searchTextValue.Length - 3)
 
-                Dim i As Integer = searchText.Length - 1
-                Do While Not Char.IsWhiteSpace(searchText.Chars(i)) AndAlso i > 0
+                Dim i As Integer = searchTextValue.Length - 1
+                Do While i > 0 AndAlso Not Char.IsWhiteSpace(searchTextValue.Chars(i))
                     i -= 1
                 Loop
-                If i > 0 Then searchText = searchText.Substring(0, i)
+                If i > 0 Then searchTextValue = searchTextValue.Substring(0, i)
             End If
             searchTextValue = searchTextValue.Trim
             If BaseClasses.Utils.MiscUtils.IsValueSelected(searchTextValue) Then
@@ -888,15 +887,15 @@ Public Class BaseApplicationsTableControl
         ' indexOfPrefix is moved to that match. prefixText becomes part of a regular expression
         ' here.
         If (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And indexOfPrefix <> 0) Then
-            Dim match As Text.RegularExpressions.Regex = new Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators + prefixText, Text.RegularExpressions.RegexOptions.IgnoreCase)
+            Dim match As Text.RegularExpressions.Regex = new Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators + Text.RegularExpressions.Regex.Escape(prefixText), Text.RegularExpressions.RegexOptions.IgnoreCase)
 
             if (match.IsMatch(resultItem)) then
                         indexOfPrefix = match.Match(resultItem).Index
                         matchFound = True
                         
             End If
-            If resultItem.Chars(indexOfPrefix).ToString() <> " " Then
-                Dim whitespace As Text.RegularExpressions.Regex = new Text.RegularExpressions.Regex("\\S*" + AutoTypeAheadWordSeparators + prefixText, Text.RegularExpressions.RegexOptions.IgnoreCase)
+            If indexOfPrefix >= 0 AndAlso resultItem.Chars(indexOfPrefix).ToString() <> " " Then
+                Dim whitespace As Text.RegularExpressions.Regex = new Text.RegularExpressions.Regex("\S*" + AutoTypeAheadWordSeparators + Text.RegularExpressions.Regex.Escape(prefixText), Text.RegularExpressions.RegexOptions.IgnoreCase)
 
                 if (whitespace.IsMatch(resultItem)) then
                         indexOfPrefix = whitespace.Match(resultItem).Index
@@ -911,7 +910,7 @@ Public Class BaseApplicationsTableControl
         ' the mode is "anywhereinstring". Otherwise nothing is added.
         If (indexOfPrefix = 0 Or matchFound Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring")) Then
             If (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring")) Then 
-                Dim match As Text.RegularExpressions.Regex = new Text.RegularExpressions.Regex("\\S*" +prefixText , Text.RegularExpressions.RegexOptions.IgnoreCase)
+                Dim match As Text.RegularExpressions.Regex = new Text.RegularExpressions.Regex("\S*" +Text.RegularExpressions.Regex.Escape(prefixText) , Text.RegularExpressions.RegexOptions.IgnoreCase)
 
                 if (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso match.IsMatch(resultItem)) then
                         indexOfPrefix = match.Match(resultItem).Index
@@ -963,11 +962,13 @@ Public Class BaseApplicationsTableControl
 
                     If (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring")) Then
                         Dim match As Text.RegularExpressions.Regex = new Text.RegularExpressions.Regex("\s", Text.RegularExpressions.RegexOptions.IgnoreCase)
-                        ' The end point moves to the first whitespace after the match start, which
+                        ' The end point moves to the first whitespace after the matched text, which
                         ' is the end of the matched word, or to the end of the text. The window
                         ' then ends there.
-                        if (match.IsMatch(resultItem, indexOfPrefix+1)) then
-                            indexOfPrefix = match.Match(resultItem, indexOfPrefix+1).Index
+                        Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(indexOfPrefix, 0), StringComparison.CurrentCultureIgnoreCase)
+                        If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), indexOfPrefix + 1) Else endOfMatch = indexOfPrefix + 1
+                        if (match.IsMatch(resultItem, endOfMatch)) then
+                            indexOfPrefix = match.Match(resultItem, endOfMatch).Index
                         
                         Else
                             indexOfPrefix = resultItem.Length
@@ -1406,9 +1407,7 @@ Public Class BaseApplicationsTableControl
         Me.SaveToSession(Me.LastNameFilter, fltVals)
 
         Me.SaveToSession(Me.SearchText, Me.SearchText.Text)
-        ' Sort order goes to session only when it is a GeoOrderBy. Other sort orders survive
-        ' postbacks through view state.
-        If Me.CurrentSortOrder IsNot Nothing AndAlso TypeOf Me.CurrentSortOrder Is BaseClasses.Data.GeoOrderBy Then
+        If Me.CurrentSortOrder IsNot Nothing Then
             Me.SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString())
         End If
 
