@@ -1097,7 +1097,7 @@ AddHandler EditButton.Click, AddressOf EditButton_Click
   End Function
     
   Public Overrides Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, includeSession As Boolean) As String
-    Return Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+    Return Me.EvaluateExpressions(url, arg, bEncrypt, includeSession)
   End Function
   
 ''' <summary>
@@ -1348,21 +1348,21 @@ Public Overrides Function EvaluateExpressions(url As String, arg As String, bEnc
 		Dim addedToList As Boolean = False
     
 		' In "wordsstartingwithsearchstring" mode, a match that is not at position 0 must follow a
-		' word separator. The separators and prefixText are joined into regular-expression pattern
-		' text, so any metacharacters in them are interpreted rather than matched literally.
+		' word separator. The separators are joined in as regular-expression pattern text, and
+		' prefixText is escaped, so its metacharacters are matched literally.
 		If ((StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") = True) And (foundAt <> 0)) Then
 			' Check if string starts with match, if not check if the first word starts with the match.
 
 			' Try the match with the word separators before the prefix text
-			Dim search1 As Regex = New Regex((AutoTypeAheadWordSeparators & prefixText), RegexOptions.IgnoreCase)
+			Dim search1 As Regex = New Regex((AutoTypeAheadWordSeparators & Regex.Escape(prefixText)), RegexOptions.IgnoreCase)
 			If search1.IsMatch(resultItem) Then
 				foundAt = search1.Match(resultItem).Index
 				wasFound = True
 			End If
 
-			If Not resultItem.Chars(foundAt).ToString().Equals(" ") Then
+			If foundAt >= 0 AndAlso Not resultItem.Chars(foundAt).ToString().Equals(" ") Then
 				' ok the match didn't start at the beginning and also didn't start at the beginning of a word
-				Dim search2 As Regex = New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+				Dim search2 As Regex = New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
 				If search2.IsMatch(resultItem) Then
 					' we found a whole word which starts with the match
 					foundAt = search2.Match(resultItem).Index
@@ -1377,7 +1377,7 @@ Public Overrides Function EvaluateExpressions(url As String, arg As String, bEnc
 		If (foundAt = 0 Or wasFound Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring")) Then
     	
 			If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-				Dim search As Regex = New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+				Dim search As Regex = New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
 
 				If (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso search.IsMatch(resultItem)) Then
 					foundAt = search.Match(resultItem).Index
@@ -1416,12 +1416,14 @@ Public Overrides Function EvaluateExpressions(url As String, arg As String, bEnc
 				End If
 			ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
 				' For "atendofmatchedstring", foundAt moves to the first whitespace after the
-				' match start, or to the end of the item. The shown text then ends with the word
+				' matched text, or to the end of the item. The shown text then ends with the word
 				' that holds the match.
 				Dim search As Regex = New Regex("\s", RegexOptions.IgnoreCase)
 
-				If (search.IsMatch(resultItem, foundAt+1)) Then
-					foundAt = search.Match(resultItem, foundAt+1).Index
+				Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(foundAt, 0), StringComparison.CurrentCultureIgnoreCase)
+				If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), foundAt + 1) Else endOfMatch = foundAt + 1
+				If (search.IsMatch(resultItem, endOfMatch)) Then
+					foundAt = search.Match(resultItem, endOfMatch).Index
 				Else
 					foundAt = resultItem.Length
 				End If
