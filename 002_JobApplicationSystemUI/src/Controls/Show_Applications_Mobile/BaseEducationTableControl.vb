@@ -511,13 +511,13 @@ Namespace Controls.Show_Applications_Mobile
 
             If ((Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring")) And (nIndexOf <> 0)) Then
                 ' Let's use regex to figure out the first word which starts with our search string.
-                Dim rx As New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                Dim rx As New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If rx.IsMatch(resultItem) Then
                     nIndexOf = rx.Match(resultItem).Index
                     bIsWordStart = True
                 End If
-                If resultItem(nIndexOf).ToString() <> " " Then
-                    Dim rx1 As New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                If nIndexOf >= 0 AndAlso resultItem(nIndexOf).ToString() <> " " Then
+                    Dim rx1 As New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     If rx1.IsMatch(resultItem) Then
                         nIndexOf = rx1.Match(resultItem).Index
                         bIsWordStart = True
@@ -527,7 +527,7 @@ Namespace Controls.Show_Applications_Mobile
             ' Accepted when the prefix starts the item, starts a word, or may appear anywhere.
             If ((nIndexOf = 0) Or (bIsWordStart) Or (Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring"))) Then
                 If (Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring")) Then
-                    Dim rx As New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+                    Dim rx As New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
 
                     If (((Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring")))) Then
                         If rx.IsMatch(resultItem) Then
@@ -569,10 +569,12 @@ Namespace Controls.Show_Applications_Mobile
                     End If
                 ElseIf (Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring")) Then
                     Dim sp As New Regex("\s", RegexOptions.IgnoreCase)
-                    ' Extends the end to the first whitespace after the match start, or to the
+                    ' Extends the end to the first whitespace after the matched text, or to the
                     ' string end. Then up to columnLength characters ending there are kept.
-                    If sp.IsMatch(resultItem, nIndexOf + 1) Then
-                        nIndexOf = sp.Match(resultItem, nIndexOf + 1).Index
+                    Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(nIndexOf, 0), System.StringComparison.CurrentCultureIgnoreCase)
+                    If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), nIndexOf + 1) Else endOfMatch = nIndexOf + 1
+                    If sp.IsMatch(resultItem, endOfMatch) Then
+                        nIndexOf = sp.Match(resultItem, endOfMatch).Index
                     Else
                         nIndexOf = resultItem.Length
                     End If
