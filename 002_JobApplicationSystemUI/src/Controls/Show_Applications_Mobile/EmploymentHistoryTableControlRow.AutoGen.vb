@@ -661,6 +661,9 @@ Public Class BaseEmploymentHistoryTableControlRow
         End Function
         
         Public Overrides Function ModifyRedirectUrl(url As String, arg As String, ByVal bEncrypt As Boolean, includeSession As Boolean) As String
+            If Not includeSession Then
+                Return EvaluateExpressions(url, arg, bEncrypt, False)
+            End If
             Return Page.EvaluateExpressions(url, arg, bEncrypt, Me)
         End Function
         
