@@ -307,13 +307,14 @@ Public Class BaseApplicationsTableControl
   
             ' This code add one dummy row at the start of the page so that we can render the
             ' header rows to databind the table column headers.
-            If (Me.PageIndex = 0) Then
-                ' On the first page the outer repeater gets 101 placeholder objects (0 to 100
-                ' inclusive). They exist only so that its items, and the header rows inside them,
-                ' can be bound against.
+            If (Me.PageIndex = 0 OrElse Me.PageIndex >= rep1.Items.Count) Then
+                ' On the first page, or for a page past the last item, the outer repeater gets
+                ' placeholder objects from 0 to PageIndex, at least 101 (0 to 100 inclusive). They
+                ' exist only so that its items, and the header rows inside them, can be bound
+                ' against.
                 Dim l1 As New List(Of Object)()
                 Dim i As Integer
-                For i = 0 To 100
+                For i = 0 To Math.Max(100, Me.PageIndex)
                     l1.Add(New Object())
                 Next
 
@@ -323,9 +324,8 @@ Public Class BaseApplicationsTableControl
             End If
             
             ' Each page's records are bound into the inner repeater of the outer item at
-            ' PageIndex. PageIndex must therefore name one of the 101 placeholder items created
-            ' when page 0 is bound. Later pages reuse the outer items already there instead of
-            ' rebinding them.
+            ' PageIndex. Later pages reuse the outer items already there instead of rebinding
+            ' them.
             Dim rep2 As WebControls.Repeater = DirectCast(MiscUtils.FindControlRecursively(rep1.Items(Me.PageIndex), "ApplicationsTableControlRepeater1"), WebControls.Repeater)
             ' set the DataSource to the array of records for the current page
             rep2.DataSource = Me.DataSource
@@ -650,7 +650,7 @@ Public Class BaseApplicationsTableControl
                         ' back to the last whitespace to give "Smith", dropping the partial word.
                         ' When no whitespace follows the first character, the text is kept as it
                         ' is.
-                        While (Not Char.IsWhiteSpace(Me.SearchText.Text.Chars(iter)) AndAlso iter > 0)
+                        While (iter > 0 AndAlso Not Char.IsWhiteSpace(Me.SearchText.Text.Chars(iter)))
                             iter = iter - 1
                         End While
                         If iter > 0 Then
@@ -706,14 +706,14 @@ Public Class BaseApplicationsTableControl
                 If (searchText.StartsWith("...")) Then
                     trimmedSearch = searchText.Substring(3, searchText.Length - 3)
                 End If
-                If (searchText.EndsWith("...")) Then
-                    trimmedSearch = searchText.Substring(0, searchText.Length - 3)
-                    iter = searchText.Length - 1
-                    While (Not Char.IsWhiteSpace(searchText.Chars(iter)) AndAlso iter > 0)
+                If (trimmedSearch.EndsWith("...")) Then
+                    trimmedSearch = trimmedSearch.Substring(0, trimmedSearch.Length - 3)
+                    iter = trimmedSearch.Length - 1
+                    While (iter > 0 AndAlso Not Char.IsWhiteSpace(trimmedSearch.Chars(iter)))
                         iter = iter - 1
                     End While
                     If iter > 0 Then
-                        searchText = searchText.Substring(0, iter)
+                        trimmedSearch = trimmedSearch.Substring(0, iter)
                     End If
                 End If
                 trimmedSearch = trimmedSearch.Trim()
@@ -836,13 +836,13 @@ Public Class BaseApplicationsTableControl
 
         ' Cover Case if prefetch is off or if search is "WordsStartingWithSearchString" format suggestion accordingly.
             If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And nIndex <> 0 Then
-                Dim trimPrefix As Regex = New Regex(AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                Dim trimPrefix As Regex = New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If trimPrefix.IsMatch(resultItem) Then
                     nIndex = trimPrefix.Match(resultItem).Index
                     matchFound = True
                 End If
-            If (resultItem.Chars(nIndex).ToString() <> " ") Then
-                Dim regExPattern As Regex = New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+            If (nIndex >= 0 AndAlso resultItem.Chars(nIndex).ToString() <> " ") Then
+                Dim regExPattern As Regex = New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If regExPattern.IsMatch(resultItem) Then
                     nIndex = regExPattern.Match(resultItem).Index
                     matchFound = True
@@ -854,7 +854,7 @@ Public Class BaseApplicationsTableControl
             If nIndex = 0 Or matchFound Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
                 If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
                     
-                    Dim regExStartString As Regex = New Regex("\\S*" & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                    Dim regExStartString As Regex = New Regex("\S*" & Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                     If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso regExStartString.IsMatch(resultItem) Then
                         nIndex = regExStartString.Match(resultItem).Index
                         matchFound = True
@@ -887,8 +887,10 @@ Public Class BaseApplicationsTableControl
                     Dim endOfMatchedString As Regex = New Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                     ' The shown text ends at the first whitespace after the match, or at the end
                     ' of the item.
-                    If endOfMatchedString.IsMatch(resultItem, nIndex + 1) Then
-                        nIndex = endOfMatchedString.Match(resultItem, nIndex + 1).Index
+                    Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(nIndex, 0), StringComparison.CurrentCultureIgnoreCase)
+                    If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), nIndex + 1) Else endOfMatch = nIndex + 1
+                    If endOfMatchedString.IsMatch(resultItem, endOfMatch) Then
+                        nIndex = endOfMatchedString.Match(resultItem, endOfMatch).Index
                     Else
                         nIndex = resultItem.Length
                     End If
@@ -1298,10 +1300,7 @@ Public Class BaseApplicationsTableControl
         
         Me.SaveToSession(Me.SearchText, Me.SearchText.Text)
         
-        ' Order_By reaches the session only for a GeoOrderBy; an ordinary sort order travels in
-        ' ViewState instead. The session reads in Control_Init and ResetControl therefore find a
-        ' value only after a geo sort.
-        If Me.CurrentSortOrder IsNot Nothing AndAlso TypeOf (Me.CurrentSortOrder) Is BaseClasses.Data.GeoOrderBy Then
+        If Me.CurrentSortOrder IsNot Nothing Then
             Me.SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString())
         End If
         Me.SaveToSession(Me, "Page_Index", Me.PageIndex.ToString())
