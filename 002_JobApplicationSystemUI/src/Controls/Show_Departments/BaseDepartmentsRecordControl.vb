@@ -526,9 +526,9 @@ Public Class BaseDepartmentsRecordControl
             Dim doesContainMatch As Boolean = False
             If (BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") _
                             And strPos <> 0) Then
-                ' The separators and the prefix are concatenated as regex pattern text. Characters
-                ' with regex meaning in either one act as pattern syntax, not literal text.
-                reg = New System.Text.RegularExpressions.Regex((AutoTypeAheadWordSeparators + prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                ' The separators are concatenated as regex pattern text. The prefix is escaped, so
+                ' characters with regex meaning in it are matched as literal text.
+                reg = New System.Text.RegularExpressions.Regex((AutoTypeAheadWordSeparators + System.Text.RegularExpressions.Regex.Escape(prefixText)), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 
                 If (reg.IsMatch(resultItem)) Then
                     strPos = reg.Match(resultItem).Index
@@ -536,9 +536,9 @@ Public Class BaseDepartmentsRecordControl
                 End If
 
                 ' Special case where search term is at the beginning of the string
-                If (resultItem.Chars(strPos).ToString <> " ") Then
+                If (strPos >= 0 AndAlso resultItem.Chars(strPos).ToString <> " ") Then
   
-                    regTwo = New System.Text.RegularExpressions.Regex(("\\S*" + (AutoTypeAheadWordSeparators + prefixText)), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                    regTwo = New System.Text.RegularExpressions.Regex(("\S*" + (AutoTypeAheadWordSeparators + System.Text.RegularExpressions.Regex.Escape(prefixText))), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 
                     If (regTwo.IsMatch(resultItem)) Then
                         strPos = regTwo.Match(resultItem).Index
@@ -554,7 +554,7 @@ Public Class BaseDepartmentsRecordControl
                 If (BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring")) Then
                     ' The string to be displayed will be found at the beginning of the string
                     ' Find the end of the sentence beginning with the ISD string
-                                    Dim regThree As New System.Text.RegularExpressions.Regex("\\S*" + prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                                    Dim regThree As New System.Text.RegularExpressions.Regex("\S*" + System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                     If (BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring")) Then
                         ' Special case anywhereinstring -
                                                 ' The found string might not be at the beginning of a word
@@ -624,10 +624,12 @@ Public Class BaseDepartmentsRecordControl
                             ' Find the first space after the string index
                             regSpace = New System.Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                                     
-                            ' strPos moves to the first whitespace after the match start, or to
+                            ' strPos moves to the first whitespace after the matched text, or to
                             ' the string end. The display then ends on a word boundary.
-                            If (regSpace.IsMatch(resultItem, (strPos + 1))) Then
-                                strPos = regSpace.Match(resultItem, (strPos + 1)).Index
+                            Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(strPos, 0), StringComparison.CurrentCultureIgnoreCase)
+                            If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), strPos + 1) Else endOfMatch = strPos + 1
+                            If (regSpace.IsMatch(resultItem, endOfMatch)) Then
+                                strPos = regSpace.Match(resultItem, endOfMatch).Index
                             Else
                                 strPos = resultItem.Length
                             End If
@@ -825,7 +827,7 @@ Public Class BaseDepartmentsRecordControl
         End Function
 
         Public Overrides Overloads Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, includeSession As Boolean) As String
-            Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+            Return Me.EvaluateExpressions(url, arg, bEncrypt, includeSession)
         End Function
 
         Public Overrides Overloads Function EvaluateExpressions(url As String, arg As String, ByVal bEncrypt As Boolean) As String
