@@ -873,24 +873,25 @@ Public Class BasePositionsTableControl
                                     ' the position and the ID0 of the first matching opening. Only
                                     ' one opening per pair is removed per save.
                                     Dim existsInDatabaseArray() As String = BaseJobOpeningsTable.GetValues(JobOpeningsTable.Instance.ID0Column, whereExistsInDatabase, Nothing, 1)
-                                    theRecordId.AddElement(JobOpeningsTable.Instance.ID0Column.InternalName, existsInDatabaseArray(0))
                                     If (BaseJobOpeningsTable.GetRecordCount(existsInDatabaseJoinFilter, whereExistsInDatabase) > 0) Then
+                                        theRecordId.AddElement(JobOpeningsTable.Instance.ID0Column.InternalName, existsInDatabaseArray(0))
                                         BaseJobOpeningsTable.DeleteRecord(theRecordId)
                                     End If
                                 End If
                             Next
                         End If
                     Catch ex As Exception
-                        ' Failures are shown as an alert and are not rethrown. A caller that
-                        ' commits afterwards, such as SaveButton_Click, still commits whatever was
-                        ' written before the failure.
+                        ' Failures are shown as an alert and rethrown, so a caller such as
+                        ' SaveButton_Click rolls back instead of committing what was written
+                        ' before the failure.
                         Page.ErrorOnPage = True
                         Utils.MiscUtils.RegisterJScriptAlert(Me, "BUTTON_CLICK_MESSAGE", ex.Message)
+                        Throw
                     Finally
                     End Try
                 End If
                 ' The flag is reset, and this department's pending entries are cleared, whenever
-                ' the flag was present, whether or not the writes succeeded.
+                ' the flag was present and no write failed.
                 HttpContext.Current.Session.Remove("SelectRow1DataChanged")
                 HttpContext.Current.Session.Add("SelectRow1DataChanged", "False")
                 Me.DeleteValuesFromHiddenVariable()
@@ -998,7 +999,7 @@ Public Class BasePositionsTableControl
                         If Me.SearchText.Text.EndsWith("...") Then
                             Me.SearchText.Text = Me.SearchText.Text.Substring(0, Me.SearchText.Text.Length - 3)
                             Dim truncPos As Integer = Me.SearchText.Text.Length - 1
-                            Do While Not (Char.IsWhiteSpace(Me.SearchText.Text.Chars(truncPos))) AndAlso truncPos > 0
+                            Do While truncPos > 0 AndAlso Not (Char.IsWhiteSpace(Me.SearchText.Text.Chars(truncPos)))
                                 truncPos = truncPos - 1
                             Loop
                             If truncPos > 0 Then
@@ -1089,14 +1090,14 @@ Public Class BasePositionsTableControl
                 If searchText.StartsWith("...") Then
                     search = searchText.Substring(3, searchText.Length - 3)
                 End If
-                If searchText.EndsWith("...") Then
-                    search = searchText.Substring(0, searchText.Length - 3)
-                    Dim truncPos As Integer = searchText.Length - 1
-                    Do While Not (Char.IsWhiteSpace(searchText.Chars(truncPos))) AndAlso truncPos > 0
+                If search.EndsWith("...") Then
+                    search = search.Substring(0, search.Length - 3)
+                    Dim truncPos As Integer = search.Length - 1
+                    Do While truncPos > 0 AndAlso Not (Char.IsWhiteSpace(search.Chars(truncPos)))
                         truncPos = truncPos - 1
                     Loop
                     If truncPos > 0 Then
-                        searchText = searchText.Substring(0, truncPos)
+                        search = search.Substring(0, truncPos)
                     End If
                 End If
                 search = search.Trim()
@@ -1251,13 +1252,13 @@ Public Class BasePositionsTableControl
             Dim matched As Boolean = False
             Dim found As Boolean = False
             If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And searchBegin <> 0 Then
-                Dim regExList As New Regex(AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+                Dim regExList As New Regex(AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If (regExList.IsMatch(resultItem)) Then
                     searchBegin = regExList.Match(resultItem).Index
                     matched = True
                 End If
-                If resultItem(searchBegin).ToString() <> " " Then
-                    Dim regEx As New Regex("\\S*" + AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+                If searchBegin >= 0 AndAlso resultItem(searchBegin).ToString() <> " " Then
+                    Dim regEx As New Regex("\S*" + AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     If regEx.IsMatch(resultItem) Then
                         searchBegin = regEx.Match(resultItem).Index
                         matched = True
@@ -1268,7 +1269,7 @@ Public Class BasePositionsTableControl
             Dim endOfTempResultItem As Integer
             If searchBegin = 0 Or matched Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
                 If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                    Dim regExList As New Regex("\\S*" + prefixText, RegexOptions.IgnoreCase)
+                    Dim regExList As New Regex("\S*" + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
                         If regExList.IsMatch(resultItem) Then
                             searchBegin = regExList.Match(resultItem).Index
@@ -1309,8 +1310,10 @@ Public Class BasePositionsTableControl
                     End If
                 ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                     Dim regEx As New Regex("\s", RegexOptions.IgnoreCase)
-                    If (regEx.IsMatch(resultItem, searchBegin + 1)) Then
-                        searchBegin = regEx.Match(resultItem, searchBegin + 1).Index
+                    Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(searchBegin, 0), StringComparison.CurrentCultureIgnoreCase)
+                    If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), searchBegin + 1) Else endOfMatch = searchBegin + 1
+                    If (regEx.IsMatch(resultItem, endOfMatch)) Then
+                        searchBegin = regEx.Match(resultItem, endOfMatch).Index
                     Else
                         searchBegin = resultItem.Length
                     End If
@@ -1792,9 +1795,7 @@ Public Class BasePositionsTableControl
             Me.SaveToSession(Me.TitleFilter, selectOneValue)
             Me.SaveToSession(Me.ShowSelectedFilter, Me.ShowSelectedFilter.SelectedValue)
       
-            ' Order_By is written to the session only for a GeoOrderBy. An ordinary sort is
-            ' carried through ViewState instead.
-            If Not Me.CurrentSortOrder Is Nothing AndAlso TypeOf Me.CurrentSortOrder Is BaseClasses.Data.GeoOrderBy Then
+            If Not Me.CurrentSortOrder Is Nothing Then
                 Me.SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString())
             End If
       
@@ -2077,7 +2078,7 @@ Public Class BasePositionsTableControl
                 ' Should redirect page to popuppage or to some other page
                 Page.ShouldSaveControlsToSession = True
                 redirUrl += "&RedirectStyle=" & Page.Encrypt("Popup", True) & "&Target=" & Page.Encrypt(MiscUtils.FindControlRecursively(Me, "PositionsTableControl_PostbackTracker").ClientID, True)
-                targetWindow = "initializePopupPage2(document.getElementById('" & MiscUtils.FindControlRecursively(Me, "PositionsTableControl_PostbackTracker").ClientID & "'), '" & redirUrl & "', true, event);"
+                targetWindow = "initializePopupPage2(document.getElementById('" & MiscUtils.FindControlRecursively(Me, "PositionsTableControl_PostbackTracker").ClientID & "'), '" & HttpUtility.JavaScriptStringEncode(redirUrl) & "', true, event);"
                 System.Web.UI.ScriptManager.RegisterStartupScript(Me, Me.GetType(), "NewButton_Click", targetWindow, True)
             End If
         End Sub
