@@ -624,15 +624,15 @@ Public class BaseDepartmentsRecordControl
 
 
     If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And foundIndex <> 0 Then
-      Dim pattern As Regex = New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+      Dim pattern As Regex = New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
       If pattern.IsMatch(resultItem) Then
         foundIndex = pattern.Match(resultItem).Index
         wordsStartingWithSearchString = True
       End If
       ' Check to see if the word prefix is using "" then find if any of the words are starting with prefixText using some wild char.
 
-      If Not resultItem(foundIndex).ToString() = " " Then
-        Dim leadingWildCharPattern As Regex = New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+      If foundIndex >= 0 AndAlso Not resultItem(foundIndex).ToString() = " " Then
+        Dim leadingWildCharPattern As Regex = New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
         If leadingWildCharPattern.IsMatch(resultItem) Then
           foundIndex = leadingWildCharPattern.Match(resultItem).Index
           wordsStartingWithSearchString = True
@@ -644,7 +644,7 @@ Public class BaseDepartmentsRecordControl
     If foundIndex = 0 Or wordsStartingWithSearchString Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
       If (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring")) Then
 
-        Dim newFoundIndexPattern As Regex = New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+        Dim newFoundIndexPattern As Regex = New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
         If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso newFoundIndexPattern.IsMatch(resultItem) Then
           foundIndex = newFoundIndexPattern.Match(resultItem).Index
           wordsStartingWithSearchString = True
@@ -685,8 +685,10 @@ Public class BaseDepartmentsRecordControl
         Dim whiteSpacePattern As Regex = New Regex("\s", RegexOptions.IgnoreCase)
         ' Extends the match to the next whitespace after it, or to the end of the text if there is
         ' none. Up to columnLength characters ending at that point are then kept.
-        If whiteSpacePattern.IsMatch(resultItem, foundIndex + 1) Then
-          foundIndex = whiteSpacePattern.Match(resultItem, foundIndex + 1).Index
+        Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(foundIndex, 0), StringComparison.CurrentCultureIgnoreCase)
+        If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), foundIndex + 1) Else endOfMatch = foundIndex + 1
+        If whiteSpacePattern.IsMatch(resultItem, endOfMatch) Then
+          foundIndex = whiteSpacePattern.Match(resultItem, endOfMatch).Index
         Else
           foundIndex = resultItem.Length
         End If
@@ -1036,7 +1038,7 @@ Public class BaseDepartmentsRecordControl
     ByVal bEncrypt As Boolean, _
     ByVal includeSession As Boolean) As String
 
-        Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+        Return Me.EvaluateExpressions(url, arg, bEncrypt, includeSession)
     End Function
 
     Public Overrides Overloads Function EvaluateExpressions(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean) As String
