@@ -330,13 +330,11 @@ Public Class BaseEducationRecordControl
         
         ' This modifies the redirect URL to preserve system parameters
         Public Overrides Function ModifyRedirectUrl(ByVal url As String, ByVal arg As String, ByVal bEncrypt as Boolean) As String
-            ' Both overloads return the same result; includeSession does not reach
-            ' EvaluateExpressions.
             Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
         End Function
         
         Public Overloads Overrides Function ModifyRedirectUrl(ByVal url As String, ByVal arg As String, ByVal bEncrypt as Boolean, ByVal includeSession as Boolean) As String
-            return  Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+            return  Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
         End Function
                 
         ' This function is used to evaluate expressions like [Field Name] in the URL
@@ -545,6 +543,7 @@ Public Class BaseEducationRecordControl
                 End If
                 
             
+                formattedValue = HttpUtility.HtmlEncode(formattedValue)
                 If Not IsNothing(formattedValue) Then
                     If (formattedValue.IndexOf("<") < 0) OrElse (formattedValue.IndexOf(">") < 0) Then
                         ' Every run of 11 characters that are not space, "&", "<" or ">" gets a
@@ -559,7 +558,7 @@ Public Class BaseEducationRecordControl
                 
                 Me.ApplicationID.Text = formattedValue
                 ' The tooltip shows the text without the inserted <wbr/> break hints.
-                Me.ApplicationID.ToolTip = "Go to " + Me.ApplicationID.Text.Replace("<wbr/>", "")
+                Me.ApplicationID.ToolTip = "Go to " + HttpUtility.HtmlDecode(Me.ApplicationID.Text.Replace("<wbr/>", ""))
                 
             Else
                 
@@ -1080,19 +1079,18 @@ Public Class BaseEducationRecordControl
             Dim StartWithWordSeparatorFound As Boolean = False
             Dim suggestionAdded As Boolean = False
             
-            ' AutoTypeAheadWordSeparators and prefixText are joined into the pattern without
-            ' escaping. Regex metacharacters in either of them act as pattern syntax, not as
-            ' literal text.
+            ' AutoTypeAheadWordSeparators is joined into the pattern as regex text. prefixText is
+            ' escaped, so regex metacharacters in it are matched as literal text.
             If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And offset <> 0 Then
                 ' This section will find substrings that start in the middle of the string
-                Dim pattern As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                Dim pattern As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If pattern.IsMatch(resultItem) Then
                     offset = pattern.Match(resultItem).Index
                     StartWithWordSeparatorFound = True
                 End If
                 
-                If resultItem.Chars(offset).ToString() <> " " Then ' still could be starting in the middle of a word.
-                    Dim pattern2 As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                If offset >= 0 AndAlso resultItem.Chars(offset).ToString() <> " " Then ' still could be starting in the middle of a word.
+                    Dim pattern2 As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                     If pattern2.IsMatch(resultItem) Then
                         offset = pattern2.Match(resultItem).Index
                         StartWithWordSeparatorFound = True
@@ -1108,7 +1106,7 @@ Public Class BaseEducationRecordControl
                 ' This is only called for substrings that start with the prefix text
                 
                 If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                    Dim tempPattern As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\\S*" & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                    Dim tempPattern As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\S*" & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                     If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso tempPattern.IsMatch(resultItem) Then
                         offset = tempPattern.Match(resultItem).Index
                         StartWithWordSeparatorFound = True
@@ -1154,8 +1152,10 @@ Public Class BaseEducationRecordControl
                         ' kept.
                         If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then  'At the end of Matched String (from the end of the word)
                             Dim patternSL As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                            If patternSL.IsMatch(resultItem, offset + 1) Then
-                                offset = patternSL.Match(resultItem, offset + 1).Index
+                            Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(offset, 0), System.StringComparison.CurrentCultureIgnoreCase)
+                            If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), offset + 1) Else endOfMatch = offset + 1
+                            If patternSL.IsMatch(resultItem, endOfMatch) Then
+                                offset = patternSL.Match(resultItem, endOfMatch).Index
                             Else
                                 offset = resultItem.Length
                             End If
