@@ -386,13 +386,14 @@ Public Class BaseEducationTableControl
             Return
           End If
 
-          ' The outer repeater is bound only on the first page. x runs from 0 through 100, so 101
+          ' The outer repeater is bound only on the first page, or for a page past its last item.
+          ' x runs from 0 through 100, or through PageIndex when that is higher, so at least 101
           ' empty placeholder items are added, one slot per page index. Binding it again on a
           ' later page would recreate the items and replace the slots that hold earlier pages.
-          If (Me.PageIndex = 0) Then
+          If (Me.PageIndex = 0 OrElse Me.PageIndex >= mainRepeater.Items.Count) Then
                Dim records as System.Collections.Generic.List(Of Object) = New System.Collections.Generic.List(Of Object)()
                Dim x As Integer = 0
-               While x <= 100
+               While x <= Math.Max(100, Me.PageIndex)
                     records.Add(New Object())
                     x = x + 1
                End While
@@ -401,8 +402,7 @@ Public Class BaseEducationTableControl
           End If
 
           ' Each page index owns one item of the outer repeater, and this page's records are bound
-          ' into the inner repeater inside that item. Items(PageIndex) therefore needs PageIndex
-          ' from 0 to 100, the range of placeholder items created when the first page was bound.
+          ' into the inner repeater inside that item.
           Dim infiRepeater As System.Web.UI.WebControls.Repeater = DirectCast(BaseClasses.Utils.MiscUtils.FindControlRecursively(mainRepeater.Items(Me.PageIndex), "EducationTableControlRepeater1"), System.Web.UI.WebControls.Repeater)
           infiRepeater.DataSource = Me.DataSource
           infiRepeater.DataBind()
@@ -759,7 +759,7 @@ Public Class BaseEducationTableControl
                       ' Example: "State Univ..." becomes "State Univ". The scan stops at the space
                       ' at index 5 and the text becomes "State", dropping the word that may have
                       ' been cut. Text with no whitespace after index 0 is kept whole.
-                      While Not Char.IsWhiteSpace(Me.SearchText.Text(index)) AndAlso index > 0
+                      While index > 0 AndAlso Not Char.IsWhiteSpace(Me.SearchText.Text(index))
                           index -= 1
                       End While
                       If index > 0 Then
@@ -842,14 +842,14 @@ Public Class BaseEducationTableControl
               If searchText.StartsWith("...") Then
                   formatedSearchText = searchText.Substring(3, searchText.Length - 3)
               End If
-              If searchText.EndsWith("...") Then
-                  formatedSearchText = searchText.Substring(0, searchText.Length - 3)
-                  Dim index As Integer = searchText.Length - 1
-                  While Not Char.IsWhiteSpace(searchText(index)) AndAlso index > 0
+              If formatedSearchText.EndsWith("...") Then
+                  formatedSearchText = formatedSearchText.Substring(0, formatedSearchText.Length - 3)
+                  Dim index As Integer = formatedSearchText.Length - 1
+                  While index > 0 AndAlso Not Char.IsWhiteSpace(formatedSearchText(index))
                       index -= 1
                   End While
                   If index > 0 Then
-                      searchText = searchText.Substring(0, index)
+                      formatedSearchText = formatedSearchText.Substring(0, index)
                   End If
               End If
               formatedSearchText = formatedSearchText.Trim()
@@ -949,14 +949,14 @@ Public Class BaseEducationTableControl
 
           ' Find the beginning of the word that starts with the search text.
           If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And Not (index = 0) Then
-              Dim separatorRegex As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+              Dim separatorRegex As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
               If separatorRegex.IsMatch(resultItem) Then
                   index = separatorRegex.Match(resultItem).Index
                   isFound = True
               End If
               ' If the search text follows a blank, the word begins here already.
-              If resultItem(index).ToString() <> " " Then
-                  Dim wordRegex As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+              If index >= 0 AndAlso resultItem(index).ToString() <> " " Then
+                  Dim wordRegex As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                   If wordRegex.IsMatch(resultItem) Then
                       index = wordRegex.Match(resultItem).Index
                       isFound = True
@@ -968,7 +968,7 @@ Public Class BaseEducationTableControl
           ' mode lets the item through. Any other match adds nothing.
           If index = 0 Or isFound Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
               If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                  Dim beginRegex As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\\S*" & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                  Dim beginRegex As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\S*" & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                   If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso beginRegex.IsMatch(resultItem) Then
                       index = beginRegex.Match(resultItem).Index
                       isFound = True
@@ -1004,8 +1004,10 @@ Public Class BaseEducationTableControl
                   ' AtEndOfMatchedString ends the text at the first whitespace after the match, or
                   ' at the end of the name. It keeps up to about columnLength characters before
                   ' that point.
-                  If blankRegex.IsMatch(resultItem, index + 1) Then
-                      index = blankRegex.Match(resultItem, index + 1).Index
+                  Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(index, 0), StringComparison.CurrentCultureIgnoreCase)
+                  If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), index + 1) Else endOfMatch = index + 1
+                  If blankRegex.IsMatch(resultItem, endOfMatch) Then
+                      index = blankRegex.Match(resultItem, endOfMatch).Index
                   Else
                       index = resultItem.Length
                   End If
@@ -1562,7 +1564,7 @@ Public Class BaseEducationTableControl
           Me.SaveToSession(Me.SearchText, Me.SearchText.Text)
           
           ' Save table control properties to the session.
-          If Not Me.CurrentSortOrder Is Nothing AndAlso TypeOf(Me.CurrentSortOrder) Is GeoOrderBy Then  
+          If Not Me.CurrentSortOrder Is Nothing Then  
               Me.SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString())
           End If
               
