@@ -188,10 +188,10 @@ Public Overrides Sub DataBind()
                 ' Get the original value of the foreign key
                 fkValue = Me.DataSource.ApplicationID.ToString
             End If
-            Me.ApplicationID.Text = fkValue
+            Me.ApplicationID.Text = HttpUtility.HtmlEncode(fkValue)
             ' The tooltip removes "<wbr/>" so it shows plain text even when the link text contains
             ' word-break tags.
-            Me.ApplicationID.ToolTip = "Go to " + Me.ApplicationID.Text.Replace("<wbr/>", "")
+            Me.ApplicationID.ToolTip = "Go to " + fkValue.Replace("<wbr/>", "")
 
 
         Else
@@ -780,6 +780,9 @@ Public Overridable Function EvaluateFormula(ByVal formula As String, ByVal dataS
     End Function
 
     Public Overrides Function ModifyRedirectUrl (url As String, arg As String, bEncrypt as Boolean, includeSession As Boolean) As String
+        If Not includeSession Then
+            Return Me.EvaluateExpressions(url, arg, bEncrypt, False)
+        End If
         Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
     End Function
 
