@@ -296,14 +296,15 @@ Public Class BaseEducationTableControl
             Return
         End If
 
-           ' Page 0 builds the outer repeater with 101 empty placeholders (rowIndex runs 0 to 100
-           ' inclusive), one slot for each page that endless scrolling can load. Later pages reuse
-           ' these slots and leave earlier pages bound.
-           If (Me.PageIndex = 0) Then
+           ' Page 0, or a page past the last slot, builds the outer repeater with empty
+           ' placeholders (rowIndex runs 0 to 100 inclusive, or to PageIndex when higher), one slot
+           ' for each page that endless scrolling can load. Later pages reuse these slots and leave
+           ' earlier pages bound.
+           If (Me.PageIndex = 0 OrElse Me.PageIndex >= tableRepeater.Items.Count) Then
             ' Bind the repeater with the list of records to expand the UI.
             Dim rowList As List(Of Object) = new List(Of Object)
             Dim rowIndex As Integer = 0
-            While (rowIndex <= 100)
+            While (rowIndex <= Math.Max(100, Me.PageIndex))
                 rowList.Add(New Object())
                 rowIndex += 1
             End While
@@ -556,7 +557,7 @@ Public Class BaseEducationTableControl
                 If Me.SearchText.Text.EndsWith("...") Then
                     Me.SearchText.Text = Me.SearchText.Text.Substring(0, Me.SearchText.Text.Length - 3)
                     Dim i As Integer = Me.SearchText.Text.Length - 1
-                    While Not Char.IsWhiteSpace(Me.SearchText.Text.Chars(i)) AndAlso (i > 0)
+                    While (i > 0) AndAlso Not Char.IsWhiteSpace(Me.SearchText.Text.Chars(i))
                         i = i - 1
                     End While
                     If i > 0 Then
@@ -600,22 +601,22 @@ Public Class BaseEducationTableControl
         End If
 
         If (MiscUtils.IsValueSelected(searchText) And fromSearchControl = "SearchText" ) Then
-              ' Only a leading or trailing "..." is removed from the value that is searched for,
-              ' and it is then trimmed.
+              ' A leading "..." is removed from the value that is searched for, a trailing "..." with
+              ' the partial word before it, and the value is then trimmed.
               Dim searchString As String = searchText
 
             If searchText.StartsWith("...") Then
                     searchString = searchText.Substring(3, searchText.Length - 3)
                 End If
 
-            If searchText.EndsWith("...") Then
-                     searchString = searchText.Substring(0, searchText.Length - 3)
-                        Dim i As Integer = searchText.Length - 1
-                        While Not Char.IsWhiteSpace(searchText.Chars(i)) AndAlso (i > 0)
+            If searchString.EndsWith("...") Then
+                     searchString = searchString.Substring(0, searchString.Length - 3)
+                        Dim i As Integer = searchString.Length - 1
+                        While (i > 0) AndAlso Not Char.IsWhiteSpace(searchString.Chars(i))
                             i = i - 1
                         End While
                         If i > 0 Then
-                          searchText = searchText.Substring(0, i)
+                          searchString = searchString.Substring(0, i)
                         End If
             End If
                     searchString = searchString.Trim
@@ -722,13 +723,13 @@ Public Class BaseEducationTableControl
       Dim addedToList As Boolean = False
       If (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And Not offset = 0) Then
         ' Search for a word in result item starting with prefix text
-        Dim regexExpression As Text.RegularExpressions.Regex = New Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & prefixText, Text.RegularExpressions.RegexOptions.IgnoreCase)
+        Dim regexExpression As Text.RegularExpressions.Regex = New Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & Text.RegularExpressions.Regex.Escape(prefixText), Text.RegularExpressions.RegexOptions.IgnoreCase)
         If (regexExpression.IsMatch(resultItem)) Then
           offset = regexExpression.Match(resultItem).Index
           regexMatch = True
         End If
-        If Not resultItem.Chars(offset).ToString() = " " Then
-          Dim regexExpression2 As Text.RegularExpressions.Regex = New Text.RegularExpressions.Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, Text.RegularExpressions.RegexOptions.IgnoreCase)
+        If offset >= 0 AndAlso Not resultItem.Chars(offset).ToString() = " " Then
+          Dim regexExpression2 As Text.RegularExpressions.Regex = New Text.RegularExpressions.Regex("\S*" & AutoTypeAheadWordSeparators & Text.RegularExpressions.Regex.Escape(prefixText), Text.RegularExpressions.RegexOptions.IgnoreCase)
           If (regexExpression2.IsMatch(resultItem)) Then
             offset = regexExpression2.Match(resultItem).Index
             regexMatch = True
@@ -740,7 +741,7 @@ Public Class BaseEducationTableControl
       If (offset = 0 Or regexMatch Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring")) Then
         ' Determine AutoTypeAheadDisplayFoundText, if the text is at beginning of the search item, extract starting from there
         If (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring")) Then
-          Dim regexExpression As Text.RegularExpressions.Regex = New Text.RegularExpressions.Regex("\\S*" & prefixText, Text.RegularExpressions.RegexOptions.IgnoreCase)
+          Dim regexExpression As Text.RegularExpressions.Regex = New Text.RegularExpressions.Regex("\S*" & Text.RegularExpressions.Regex.Escape(prefixText), Text.RegularExpressions.RegexOptions.IgnoreCase)
           If (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso regexExpression.IsMatch(resultItem)) Then
             offset = regexExpression.Match(resultItem).Index
             regexMatch = True
@@ -774,8 +775,10 @@ Public Class BaseEducationTableControl
           redex = New Text.RegularExpressions.Regex("\s", Text.RegularExpressions.RegexOptions.IgnoreCase)
           ' The window ends at the first whitespace after the match, or at the end of the item,
           ' and reaches back up to columnLength characters.
-          If (redex.IsMatch(resultItem, offset + 1)) Then
-            offset = redex.Match(resultItem, offset + 1).Index
+          Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(offset, 0), StringComparison.CurrentCultureIgnoreCase)
+          If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), offset + 1) Else endOfMatch = offset + 1
+          If (redex.IsMatch(resultItem, endOfMatch)) Then
+            offset = redex.Match(resultItem, endOfMatch).Index
           Else
             offset = resultItem.Length
           End If
@@ -1157,7 +1160,7 @@ Public Class BaseEducationTableControl
         SaveToSession(Me.SearchText, Me.SearchText.Text)
 
         ' Save table control properties to the session.
-        If(Not Me.CurrentSortOrder is Nothing AndAlso TypeOf Me.CurrentSortOrder is GeoOrderBy) Then
+        If(Not Me.CurrentSortOrder is Nothing) Then
             SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString())
         End If
         SaveToSession(Me, "Page_Index", Me.PageIndex.ToString())
