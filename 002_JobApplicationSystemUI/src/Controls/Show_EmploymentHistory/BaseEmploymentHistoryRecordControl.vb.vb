@@ -196,10 +196,10 @@ End Sub
 
                 End If 
 
-                ApplicantID.Text = formattedValue 
+                ApplicantID.Text = System.Web.HttpUtility.HtmlEncode(formattedValue) 
 
                 ' "<wbr/>" is stripped so the tooltip shows plain text.
-                ApplicantID.ToolTip = "Go to " & ApplicantID.Text.Replace("<wbr/>", "")
+                ApplicantID.ToolTip = "Go to " & formattedValue.Replace("<wbr/>", "")
 
             Else
 
@@ -576,15 +576,15 @@ Public Overridable Function EvaluateFormula(ByVal formula As String) As String
         'then look for each word in resultitem to check if it starts with the prefix text
         If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And (targetPosition <> 0) Then
             'The regex expression below looks for each word in resulItem to check if it starts with prefix Text
-            Dim pattern As Regex = New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+            Dim pattern As Regex = New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
 
             If pattern.IsMatch(resultItem) Then
                 targetPosition = pattern.Match(resultItem).Index
                 patternFound = True
             End If
 
-            If resultItem(targetPosition).ToString <> " " Then
-                Dim pattern1 As Regex = New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+            If targetPosition >= 0 AndAlso resultItem(targetPosition).ToString <> " " Then
+                Dim pattern1 As Regex = New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
 
                 If pattern1.IsMatch(resultItem) Then
                     targetPosition = pattern1.Match(resultItem).Index
@@ -599,7 +599,7 @@ Public Overridable Function EvaluateFormula(ByVal formula As String) As String
             ' if the AutoTypeAheadDisplayFoundText is set to atbeginningofmatchedstring then get column length number of chars
             ' from matched resultitem string irrespective of where the searched string occurs
             If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                Dim pattern As Regex = New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+                Dim pattern As Regex = New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
 
                 If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
                     If pattern.IsMatch(resultItem) Then
@@ -640,11 +640,13 @@ Public Overridable Function EvaluateFormula(ByVal formula As String) As String
             ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                 Dim pattern As Regex = New Regex("\s", RegexOptions.IgnoreCase)
 
-                ' The end is moved to the first whitespace after the match start, so the result
+                ' The end is moved to the first whitespace after the matched text, so the result
                 ' ends on a whole word. With no later whitespace, it runs to the end of the
                 ' string.
-                If pattern.IsMatch(resultItem, targetPosition + 1) Then
-                    targetPosition = pattern.Match(resultItem, targetPosition + 1).Index
+                Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(targetPosition, 0), StringComparison.CurrentCultureIgnoreCase)
+                If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), targetPosition + 1) Else endOfMatch = targetPosition + 1
+                If pattern.IsMatch(resultItem, endOfMatch) Then
+                    targetPosition = pattern.Match(resultItem, endOfMatch).Index
                 Else
                     targetPosition = resultItem.Length
                 End If
@@ -1062,11 +1064,8 @@ Public Overridable Function EvaluateFormula(ByVal formula As String) As String
         Return Page.EvaluateExpressions(url, arg, bEncrypt, Me)
     End Function
 
-    ''' <summary>
-    ''' Evaluates exactly as the three-argument overload; includeSession is not passed on.
-    ''' </summary>
     Public Overrides Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, includeSession As Boolean) As String
-        Return Page.EvaluateExpressions(url, arg, bEncrypt, Me) 
+        Return Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession) 
     End Function
 
     Public Overrides Function EvaluateExpressions(url As String, arg As String, bEncrypt As Boolean) As String
