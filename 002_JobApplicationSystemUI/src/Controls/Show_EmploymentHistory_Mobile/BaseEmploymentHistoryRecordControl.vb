@@ -727,10 +727,13 @@ Public class BaseEmploymentHistoryRecordControl
             Else
                 formattedValue = Me.DataSource.ApplicantID.ToString()
             End If
+            ' As with the other fields, the value is encoded before break hints are added. Any
+            ' markup inside the data is shown as text.
+            formattedValue = HttpUtility.HtmlEncode(formattedValue)
 
             If Not IsNothing(formattedValue) Then
-                ' Unlike the other fields, this value is not HTML-encoded first. So a display
-                ' value with both angle brackets keeps its markup and gets no break hints.
+                ' Because of the HtmlEncode above, "<" and ">" never remain, so this step
+                ' always runs here.
                 If formattedValue.IndexOf("<") < 0 OrElse formattedValue.IndexOf(">") < 0 Then
                     ' After each run of comments, tags or entities, and after every 11 characters
                     ' that are not markup or space, this inserts a <wbr/> break hint. For example,
@@ -742,7 +745,7 @@ Public class BaseEmploymentHistoryRecordControl
 
             Me.ApplicantID.Text = formattedValue
             ' The break hints are removed so the tooltip text reads as plain words.
-            Me.ApplicantID.ToolTip = "Go to " & Me.ApplicantID.Text.Replace("<wbr/>", "")
+            Me.ApplicantID.ToolTip = "Go to " & HttpUtility.HtmlDecode(Me.ApplicantID.Text.Replace("<wbr/>", ""))
         Else
             ' ApplicantID is NULL in the database, so use the Default Value.
             Me.ApplicantID.Text = EmploymentHistoryTable.ApplicantID.Format(EmploymentHistoryTable.ApplicantID.DefaultValue)
@@ -1179,19 +1182,19 @@ Public class BaseEmploymentHistoryRecordControl
 
         ' Make sure that the index is the first character of a word
         If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And Not index = 0 Then
-            ' AutoTypeAheadWordSeparators and prefixText are joined into the pattern as they are,
-            ' so both are read as regular-expression syntax. Either one can change what matches.
-            Dim regex1 As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators + prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+            ' AutoTypeAheadWordSeparators is joined into the pattern as regular-expression
+            ' syntax. prefixText is escaped, so it is matched as literal text.
+            Dim regex1 As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators + System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
             If regex1.IsMatch(resultItem) Then
                 index = regex1.Match(resultItem).Index
                 isFound = True
             End If
             ' If the character at index is a word separator, move one position past it
-            If resultItem(index).ToString() <> " " Then
+            If index >= 0 AndAlso resultItem(index).ToString() <> " " Then
                 ' The run of this branch depends on the character at index not being a single
                 ' space. A match found by the separator pattern above can move index onto that
                 ' separator.
-                Dim regex As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\\S*" + AutoTypeAheadWordSeparators + prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                Dim regex As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\S*" + AutoTypeAheadWordSeparators + System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If regex.IsMatch(resultItem) Then
                     index = regex.Match(resultItem).Index
                     isFound = True
@@ -1207,7 +1210,7 @@ Public class BaseEmploymentHistoryRecordControl
             ' below.
             If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
                 ' Expression to find the beginning of the word that holds the match
-                Dim regex1 As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\\S*" + prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                Dim regex1 As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\S*" + System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 ' In anywhere mode, index moves back to the start of the word that holds the
                 ' match.
                 If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso regex1.IsMatch(resultItem) Then
@@ -1247,10 +1250,12 @@ Public class BaseEmploymentHistoryRecordControl
             ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                 ' Expression to find the end of the word that holds the match
                 Dim regex1 As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                ' The search starts after the match's first character to find the whitespace that
-                ' ends the matched word. Without one, the item is taken to its end.
-                If regex1.IsMatch(resultItem, index + 1) Then
-                    index = regex1.Match(resultItem, index + 1).Index
+                ' The search starts after the matched text to find the whitespace that ends the
+                ' matched word. Without one, the item is taken to its end.
+                Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(index, 0), StringComparison.CurrentCultureIgnoreCase)
+                If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), index + 1) Else endOfMatch = index + 1
+                If regex1.IsMatch(resultItem, endOfMatch) Then
+                    index = regex1.Match(resultItem, endOfMatch).Index
                 Else
                     index = resultItem.Length
                 End If
@@ -1408,7 +1413,7 @@ Public class BaseEmploymentHistoryRecordControl
     ''' expressions.
     ''' </remarks>
     Public Overrides Function ModifyRedirectUrl(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean, ByVal includeSession As Boolean) As String
-        Return Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+        Return Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
     End Function
 
 
