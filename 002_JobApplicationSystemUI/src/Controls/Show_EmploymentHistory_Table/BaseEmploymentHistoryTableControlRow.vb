@@ -160,10 +160,10 @@ Public EvaluateFormulaDelegate As New DataSource.EvaluateFormulaDelegate(Address
                 txt = Me.DataSource.ApplicantID.ToString()
             End If
             
-            Me.ApplicantID.Text = txt
+            Me.ApplicantID.Text = HttpUtility.HtmlEncode(txt)
             ' Word-break hints are removed from the tooltip. For example, "ABC<wbr/>123" gives "Go
             ' to ABC123".
-            Me.ApplicantID.ToolTip = "Go to " + Me.ApplicantID.Text.Replace("<wbr/>","")
+            Me.ApplicantID.ToolTip = "Go to " + txt.Replace("<wbr/>","")
         Else
             ' When the field is not specified, the column default is shown, formatted the same
             ' way.
@@ -677,7 +677,7 @@ Public Overridable Sub SetEditRowButton()
             url = url & "&RedirectStyle=" + Page.Encrypt("Popup",True) + "&Target=" + Page.Encrypt(FindControlRecursively(GetParentTableControl(),"EmploymentHistoryTableControl_PostbackTracker").ClientID, True)
 
            dim js as String
-            js = "initializePopupPage2(document.getElementById('" + FindControlRecursively(GetParentTableControl(),"EmploymentHistoryTableControl_PostbackTracker").ClientID + "'), '" +url + "', true, event);" 
+            js = "initializePopupPage2(document.getElementById('" + FindControlRecursively(GetParentTableControl(),"EmploymentHistoryTableControl_PostbackTracker").ClientID + "'), '" + HttpUtility.JavaScriptStringEncode(url) + "', true, event);" 
             ' Scripts registered under the same type and key are added only once per request.
             ScriptManager.RegisterStartupScript(Me, Me.GetType(), "EditRowButton_Click", js, true)
         End If
@@ -901,7 +901,7 @@ End Property
     End Function
     
     Public Overrides Function ModifyRedirectUrl(url As String, arg As String, ByVal bEncrypt As Boolean, includeSession As Boolean) As String
-        Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+        Return Me.EvaluateExpressions(url, arg, bEncrypt, includeSession)
     End Function
     
     ''' <summary>
