@@ -328,13 +328,12 @@ Public Class BaseEmploymentHistoryTableControl
                 Return
             End If
             
-            ' The outer repeater is bound to 101 placeholder items (0 To 100 inclusive), and only
-            ' on the first page. Each outer item hosts one page's inner repeater, so continuous
-            ' paging keeps earlier pages on screen. PageIndex must stay within 0 to 100, or
-            ' repeater.Items(Me.PageIndex) below throws ArgumentOutOfRangeException.
-            If Me.PageIndex = 0 Then
+            ' The outer repeater is bound to placeholder items, at least 101 (0 To 100 inclusive),
+            ' on the first page and for a page past its last item. Each outer item hosts one
+            ' page's inner repeater, so continuous paging keeps earlier pages on screen.
+            If Me.PageIndex = 0 OrElse Me.PageIndex >= repeater.Items.Count Then
                 Dim dummyList As New List(Of Object)()
-                For i As Integer = 0 To 100
+                For i As Integer = 0 To Math.Max(100, Me.PageIndex)
                     dummyList.Add(New Object())
                 Next
                 repeater.DataSource = dummyList
@@ -609,7 +608,7 @@ Public Class BaseEmploymentHistoryTableControl
                         ' backing up to the last whitespace. Example: "Acme Industr..." becomes
                         ' "Acme Industr", whose last space is at index 4, giving "Acme". Text with
                         ' no whitespace is kept whole.
-                        While Not Char.IsWhiteSpace(Me.SearchText.Text.Chars(searchLastIndex)) AndAlso searchLastIndex > 0
+                        While searchLastIndex > 0 AndAlso Not Char.IsWhiteSpace(Me.SearchText.Text.Chars(searchLastIndex))
                             searchLastIndex -= 1
                         End While
 
@@ -669,16 +668,16 @@ Public Class BaseEmploymentHistoryTableControl
               If searchText.StartsWith("...") Then
                   searchStr = searchText.Substring(3, searchText.Length - 3)
               End If
-              If searchText.EndsWith("...") Then
-                  searchStr = searchText.Substring(0, searchText.Length - 3)
+              If searchStr.EndsWith("...") Then
+                  searchStr = searchStr.Substring(0, searchStr.Length - 3)
 
-                  Dim searchLastIndex As Integer = searchText.Length - 1
-                  While Not Char.IsWhiteSpace(searchText.Chars(searchLastIndex)) AndAlso searchLastIndex > 0
+                  Dim searchLastIndex As Integer = searchStr.Length - 1
+                  While searchLastIndex > 0 AndAlso Not Char.IsWhiteSpace(searchStr.Chars(searchLastIndex))
                       searchLastIndex -= 1
                   End While
 
                   If searchLastIndex > 0 Then
-                      searchText = searchText.Substring(0, searchLastIndex)
+                      searchStr = searchStr.Substring(0, searchLastIndex)
                   End If
               End If
 
@@ -786,13 +785,13 @@ Public Class BaseEmploymentHistoryTableControl
         ' In word-start mode a match that is not at index 0 is searched again so that it starts at
         ' a word boundary. The separator class and prefix form the pattern.
         If  StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And Not index = 0 Then
-            Dim re As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+            Dim re As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
             If (re.IsMatch(resultItem)) Then
                 index = re.Match(resultItem).Index
                 initialMatch = True
             End If
-            If Not resultItem(index).ToString() = " " Then
-                Dim re1 As New System.Text.RegularExpressions.Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+            If index >= 0 AndAlso Not resultItem(index).ToString() = " " Then
+                Dim re1 As New System.Text.RegularExpressions.Regex("\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If (re1.IsMatch(resultItem)) Then
                     index = re1.Match(resultItem).Index
                     initialMatch = True
@@ -803,7 +802,7 @@ Public Class BaseEmploymentHistoryTableControl
         ' anywhere-in-string mode. Otherwise nothing is added and False is returned.
         If index = 0 Or initialMatch Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
             If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                Dim re1 As New System.Text.RegularExpressions.Regex("\\S*" & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                Dim re1 As New System.Text.RegularExpressions.Regex("\S*" & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
                     If (re1.IsMatch(resultItem)) Then
                         index = re1.Match(resultItem).Index
@@ -844,11 +843,13 @@ Public Class BaseEmploymentHistoryTableControl
                 Else
                     If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                         ' At-end display runs from the start of the text to the first whitespace
-                        ' after the match start, or to the end of the text. It keeps at most the
+                        ' after the matched text, or to the end of the text. It keeps at most the
                         ' last columnLength characters before that point.
                         Dim re1 As New System.Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                        If re1.IsMatch(resultItem, index + 1) Then
-                            index = re1.Match(resultItem, index + 1).Index
+                        Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(index, 0), StringComparison.CurrentCultureIgnoreCase)
+                        If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), index + 1) Else endOfMatch = index + 1
+                        If re1.IsMatch(resultItem, endOfMatch) Then
+                            index = re1.Match(resultItem, endOfMatch).Index
                         Else
                             index = resultItem.Length
                         End If
@@ -1284,9 +1285,7 @@ Public Class BaseEmploymentHistoryTableControl
       MyBase.SaveToSession(Me.SearchText, Me.SearchText.Text)
           
 
-      ' Order_By is written to session only for a GeoOrderBy; other sort orders are carried in
-      ' view state.
-      If Me.CurrentSortOrder IsNot Nothing AndAlso TypeOf Me.CurrentSortOrder Is BaseClasses.Data.GeoOrderBy Then
+      If Me.CurrentSortOrder IsNot Nothing Then
         Me.SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString())
       End If
           
