@@ -642,16 +642,16 @@ Public Class BaseApplicationsTableControl
 
 
         If BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And charLocation <> 0 Then
-            ' AutoTypeAheadWordSeparators and prefixText are joined into a regular expression as
-            ' given, so both are read as pattern syntax.
-            Dim REstartingWithSearchText As Regex = New Regex(AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+            ' AutoTypeAheadWordSeparators is joined into a regular expression as given and read
+            ' as pattern syntax. prefixText is escaped, so it is matched as literal text.
+            Dim REstartingWithSearchText As Regex = New Regex(AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
             If REstartingWithSearchText.IsMatch(resultItem) Then
                 charLocation = REstartingWithSearchText.Match(resultItem).Index
                 isStartingWithMatch = True
             End If
 
-            If resultItem.Chars(charLocation).ToString() <> " " Then
-                REstartingWithSearchText = New Regex("\\S*" + AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+            If charLocation >= 0 AndAlso resultItem.Chars(charLocation).ToString() <> " " Then
+                REstartingWithSearchText = New Regex("\S*" + AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If REstartingWithSearchText.IsMatch(resultItem) Then
                     charLocation = REstartingWithSearchText.Match(resultItem).Index
                     isStartingWithMatch = True
@@ -667,7 +667,7 @@ Public Class BaseApplicationsTableControl
 
             If BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
 
-                Dim REcharsBeforeMatch As Regex = New Regex("\\S*" + prefixText, RegexOptions.IgnoreCase)
+                Dim REcharsBeforeMatch As Regex = New Regex("\S*" + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso REcharsBeforeMatch.IsMatch(resultItem) Then
                     charLocation = REcharsBeforeMatch.Match(resultItem).Index
                     isStartingWithMatch = True
@@ -697,11 +697,13 @@ Public Class BaseApplicationsTableControl
                     resultString = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, charLocation - halfColumn, charLocation - halfColumn + columnLength, BaseClasses.Utils.StringUtils.Direction.Both)
                 End If
             ElseIf BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
-                ' Moves the cut point to the first whitespace after the match start, or to the end
+                ' Moves the cut point to the first whitespace after the matched text, or to the end
                 ' of the item, and shows up to columnLength characters ending there.
                 Dim REendOfMatch As Regex = New Regex("\s", RegexOptions.IgnoreCase)
-                If (REendOfMatch.IsMatch(resultItem, charLocation + 1)) Then
-                    charLocation = REendOfMatch.Match(resultItem, charLocation + 1).Index
+                Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(charLocation, 0), System.StringComparison.CurrentCultureIgnoreCase)
+                If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), charLocation + 1) Else endOfMatch = charLocation + 1
+                If (REendOfMatch.IsMatch(resultItem, endOfMatch)) Then
+                    charLocation = REendOfMatch.Match(resultItem, endOfMatch).Index
                 Else
                     charLocation = resultItem.Length
                 End If
@@ -1011,9 +1013,7 @@ Public Class BaseApplicationsTableControl
 
         Me.SaveToSession(Me.OrderSort1, Me.OrderSort1.SelectedValue)
 
-        ' Only a GeoOrderBy is written to session. Any other sort is kept through view state on
-        ' postback and returns to the default order on a fresh load.
-        If CurrentSortOrder IsNot Nothing AndAlso TypeOf (CurrentSortOrder) Is BaseClasses.Data.GeoOrderBy Then
+        If CurrentSortOrder IsNot Nothing Then
             Me.SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString())
         End If
         Me.SaveToSession(Me, "Page_Index", Me.PageIndex.ToString())
