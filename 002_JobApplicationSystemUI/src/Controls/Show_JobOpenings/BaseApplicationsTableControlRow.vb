@@ -917,7 +917,7 @@ Namespace Controls.Show_JobOpenings
         End Function 
 
         Public Overrides Overloads Function ModifyRedirectUrl(url As String, arg as String, bEncrypt As Boolean, includeSession as Boolean) As String
-            Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+            Return EvaluateExpressions(url, arg, bEncrypt, includeSession)
         End Function 
 
         Public Overrides Overloads Function EvaluateExpressions(url As String, arg As String, bEncrypt As Boolean) As String
