@@ -614,13 +614,13 @@ Public Class BaseApplicationsTableControl
             ' WordsStartingWithSearchString property is true. If so deal accordingly. 
 
             If BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And prefixLoc <> 0 Then
-                Dim wordMatched1 As Regex = New Regex(AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+                Dim wordMatched1 As Regex = New Regex(AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If wordMatched1.IsMatch(resultItem) Then
                     prefixLoc = wordMatched1.Match(resultItem).Index
                     isWordToDisplayDifferent = True
                 End If
-                If resultItem.Chars(prefixLoc).ToString() <> " " Then
-                    Dim wordMatched2 As Regex = New Regex("\\S*" + AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+                If prefixLoc >= 0 AndAlso resultItem.Chars(prefixLoc).ToString() <> " " Then
+                    Dim wordMatched2 As Regex = New Regex("\S*" + AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     If wordMatched2.IsMatch(resultItem) Then
                         prefixLoc = wordMatched2.Match(resultItem).Index
                         isWordToDisplayDifferent = True
@@ -633,7 +633,7 @@ Public Class BaseApplicationsTableControl
             ' and False is returned.
             If prefixLoc = 0 Or isWordToDisplayDifferent = True Or BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
                 If BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                    Dim wordMatched1 As Regex = New Regex("\\S*" + prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                    Dim wordMatched1 As Regex = New Regex("\S*" + Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                     If BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso wordMatched1.IsMatch(resultItem) Then
                         prefixLoc = wordMatched1.Match(resultItem).Index
                         isWordToDisplayDifferent = True
@@ -672,10 +672,12 @@ Public Class BaseApplicationsTableControl
                     End If
                 ElseIf BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                     Dim wordMatched1 As Regex = New Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                    ' The displayed text ends at the first whitespace after the match start, or at
+                    ' The displayed text ends at the first whitespace after the matched text, or at
                     ' the end of the item, and extends back at most columnLength characters.
-                    If wordMatched1.IsMatch(resultItem, prefixLoc + 1) Then
-                        prefixLoc = wordMatched1.Match(resultItem, prefixLoc + 1).Index
+                    Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(prefixLoc, 0), System.StringComparison.CurrentCultureIgnoreCase)
+                    If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), prefixLoc + 1) Else endOfMatch = prefixLoc + 1
+                    If wordMatched1.IsMatch(resultItem, endOfMatch) Then
+                        prefixLoc = wordMatched1.Match(resultItem, endOfMatch).Index
                     Else
                         prefixLoc = resultItem.Length
                     End If
