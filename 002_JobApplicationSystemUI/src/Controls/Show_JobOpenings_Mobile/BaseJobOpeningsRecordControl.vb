@@ -168,13 +168,14 @@ Public Class BaseJobOpeningsRecordControl
                     formattedValue = Me.DataSource.DepartmentID.ToString()
                 End If
 
+                formattedValue = HttpUtility.HtmlEncode(formattedValue)
                 If Not IsNothing(formattedValue) Then
                     If formattedValue.IndexOf("<") < 0 OrElse formattedValue.IndexOf(">") < 0 Then
                         formattedValue = Regex.Replace(formattedValue, "(<!--(.|\s)*?-->)+|(<[^>]*>)+|(&[^;&<>]*;)+|[^&<>\s]{11}", "$&<wbr/>")
                     End If
                 End If
                 Me.DepartmentID.Text = formattedValue
-                Me.DepartmentID.ToolTip = "Go to " & Me.DepartmentID.Text.Replace("<wbr/>", "")
+                Me.DepartmentID.ToolTip = "Go to " & HttpUtility.HtmlDecode(Me.DepartmentID.Text.Replace("<wbr/>", ""))
             Else
                 Me.DepartmentID.Text = JobOpeningsTable.DepartmentID.Format(JobOpeningsTable.DepartmentID.DefaultValue)
             End If
@@ -538,15 +539,15 @@ ByVal resultList As ArrayList, ByVal stripHTML As Boolean) As Boolean
             Dim sqlResultsFound As Boolean = False
 
             If (BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And index <> 0) Then
-                Dim regex1 As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                Dim regex1 As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 
                 If regex1.IsMatch(resultItem) Then
                     index = regex1.Match(resultItem).Index
                     regularExpressionFound = True
                 End If
 
-                If resultItem.Chars(index).ToString <> " " Then
-                    Dim regex2 As New System.Text.RegularExpressions.Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                If index >= 0 AndAlso resultItem.Chars(index).ToString <> " " Then
+                    Dim regex2 As New System.Text.RegularExpressions.Regex("\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 
                     If regex2.IsMatch(resultItem) Then
                         index = regex2.Match(resultItem).Index
@@ -559,7 +560,7 @@ ByVal resultList As ArrayList, ByVal stripHTML As Boolean) As Boolean
 
                 If (BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring")) Then
 
-                    Dim regex1 As New System.Text.RegularExpressions.Regex("\\S*" & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                    Dim regex1 As New System.Text.RegularExpressions.Regex("\S*" & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 
                     If BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso regex1.IsMatch(resultItem) Then
                         index = regex1.Match(resultItem).Index
@@ -592,8 +593,10 @@ ByVal resultList As ArrayList, ByVal stripHTML As Boolean) As Boolean
                 ElseIf BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                     Dim regex1 As New System.Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 
-                    If regex1.IsMatch(resultItem, index + 1) Then
-                        index = regex1.Match(resultItem, index + 1).Index
+                    Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(index, 0), StringComparison.CurrentCultureIgnoreCase)
+                    If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), index + 1) Else endOfMatch = index + 1
+                    If regex1.IsMatch(resultItem, endOfMatch) Then
+                        index = regex1.Match(resultItem, endOfMatch).Index
                     Else
                         index = resultItem.Length
                     End If
@@ -1176,7 +1179,7 @@ ByVal resultList As ArrayList, ByVal stripHTML As Boolean) As Boolean
         End Function
         Public Overrides Overloads Function ModifyRedirectUrl(url as String, arg as String, bEncrypt as Boolean, includeSession As Boolean) As String
 
-            Return Page.EvaluateExpressions(url, arg, bEncrypt, CType(Me, Control))
+            Return Page.EvaluateExpressions(url, arg, bEncrypt, CType(Me, Control), includeSession)
 
         End Function
 
