@@ -299,14 +299,14 @@ Public Class BaseJobOpeningsTableControl
                     Return
                 End If
 
-                ' The outer repeater is rebuilt only when the first page is shown. Later pages
-                ' bind into the items created at that point.
-                If Me.PageIndex = 0 Then
+                ' The outer repeater is rebuilt only when the first page, or a page past its last
+                ' item, is shown. Later pages bind into the items created at that point.
+                If Me.PageIndex = 0 OrElse Me.PageIndex >= repeaterOuter.Items.Count Then
                     Dim rows As New List(Of Object)
-                    ' Binds 101 placeholder items, since 0 To 100 is inclusive: one per page of
-                    ' the infinite list. Each item hosts its own inner repeater, so PageIndex must
-                    ' stay between 0 and 100 for Items(PageIndex) below to exist.
-                    For count = 0 To 100
+                    ' Binds at least 101 placeholder items, since 0 To 100 is inclusive: one per
+                    ' page of the infinite list, up to PageIndex. Each item hosts its own inner
+                    ' repeater.
+                    For count = 0 To Math.Max(100, Me.PageIndex)
                         rows.Add(New Object)
                     Next
                     repeaterOuter.DataSource = rows
@@ -596,8 +596,8 @@ Public Class BaseJobOpeningsTableControl
                     If (Me.SearchText.Text.EndsWith("...")) Then
                         Me.SearchText.Text = Me.SearchText.Text.Substring(0, (Me.SearchText.Text.Length - 3))
                         Dim lastSpaceIndex As Integer = (Me.SearchText.Text.Length - 1)
-                        Do While ((Not Char.IsWhiteSpace(Me.SearchText.Text.Chars(lastSpaceIndex)) _
-                                    AndAlso (lastSpaceIndex > 0)))
+                        Do While ((lastSpaceIndex > 0) _
+                                    AndAlso (Not Char.IsWhiteSpace(Me.SearchText.Text.Chars(lastSpaceIndex))))
                             lastSpaceIndex -= 1
 
                         Loop
@@ -680,15 +680,15 @@ Public Class BaseJobOpeningsTableControl
                 If searchText.StartsWith("...") Then
                     tempSearchText = searchText.Substring(3, (searchText.Length - 3))
                 End If
-                If searchText.EndsWith("...") Then
-                    tempSearchText = searchText.Substring(0, (searchText.Length - 3))
-                    Dim lastSpaceIndex As Integer = (searchText.Length - 1)
-                    Do While ((Not Char.IsWhiteSpace(searchText.Chars(lastSpaceIndex)) _
-                                AndAlso (lastSpaceIndex > 0)))
+                If tempSearchText.EndsWith("...") Then
+                    tempSearchText = tempSearchText.Substring(0, (tempSearchText.Length - 3))
+                    Dim lastSpaceIndex As Integer = (tempSearchText.Length - 1)
+                    Do While ((lastSpaceIndex > 0) _
+                                AndAlso (Not Char.IsWhiteSpace(tempSearchText.Chars(lastSpaceIndex))))
                         lastSpaceIndex -= 1
                     Loop
                     If (lastSpaceIndex > 0) Then
-                        searchText = searchText.Substring(0, lastSpaceIndex)
+                        tempSearchText = tempSearchText.Substring(0, lastSpaceIndex)
                     End If
                 End If
 
@@ -846,15 +846,15 @@ Public Class BaseJobOpeningsTableControl
             'startsWithString: If Search term equals any word in the suggestion display suggestion else do not
             If (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And position <> 0) Then
 
-                Dim testReg As System.Text.RegularExpressions.Regex = New Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators + prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                Dim testReg As System.Text.RegularExpressions.Regex = New Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators + System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 
                 If testReg.IsMatch(resultItem) Then
                     position = testReg.Match(resultItem).Index
                     displaySuggestion = True
                 End If
 
-                If resultItem.Chars(position).ToString <> " " Then
-                    Dim tempReg As System.Text.RegularExpressions.Regex = New Text.RegularExpressions.Regex("\\S*" + AutoTypeAheadWordSeparators + prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                If position >= 0 AndAlso resultItem.Chars(position).ToString <> " " Then
+                    Dim tempReg As System.Text.RegularExpressions.Regex = New Text.RegularExpressions.Regex("\S*" + AutoTypeAheadWordSeparators + System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 
                     If tempReg.IsMatch(resultItem) Then
                         position = tempReg.Match(resultItem).Index
@@ -876,7 +876,7 @@ Public Class BaseJobOpeningsTableControl
                 ' Starts at the match and runs at most columnLength characters to the right, cut
                 ' on whole words.
                 If (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring")) Then
-                    Dim testReg As System.Text.RegularExpressions.Regex = New Text.RegularExpressions.Regex("\\S*" + prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                    Dim testReg As System.Text.RegularExpressions.Regex = New Text.RegularExpressions.Regex("\S*" + Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 
                     If (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso testReg.IsMatch(resultItem)) Then
                         position = testReg.Match(resultItem).Index
@@ -910,8 +910,10 @@ Public Class BaseJobOpeningsTableControl
                     ' Extends the match to the end of its word, meaning the next whitespace or the
                     ' end of the item. Shows up to columnLength characters ending there.
                     Dim tempReg As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                    If tempReg.IsMatch(resultItem, position + 1) Then
-                        position = tempReg.Match(resultItem, position + 1).Index
+                    Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(position, 0), StringComparison.CurrentCultureIgnoreCase)
+                    If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), position + 1) Else endOfMatch = position + 1
+                    If tempReg.IsMatch(resultItem, endOfMatch) Then
+                        position = tempReg.Match(resultItem, endOfMatch).Index
                     Else
                         position = resultItem.Length
                     End If
@@ -1398,8 +1400,7 @@ Public Class BaseJobOpeningsTableControl
 #Region "State Management"
 
         ''' <summary>
-        ''' Writes the state that Control_Init restores. Order_By is written only for a GeoOrderBy,
-        ''' so a plain column sort is not restored from session.
+        ''' Writes the state that Control_Init restores, the sort order (Order_By) with it.
         ''' </summary>
         Protected Overrides Sub SaveControlsToSession()
             MyBase.SaveControlsToSession()
@@ -1416,9 +1417,7 @@ Public Class BaseJobOpeningsTableControl
 
             ' Save table control properties to the session.
             If Not Me.CurrentSortOrder Is Nothing Then
-                If TypeOf Me.CurrentSortOrder Is BaseClasses.Data.GeoOrderBy Then
-                    MyBase.SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString)
-                End If
+                MyBase.SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString)
             End If
 
             MyBase.SaveToSession(Me, "Page_Index", Me.PageIndex.ToString())
