@@ -627,7 +627,7 @@ Public Class BaseJobOpeningsTableControlRow
   End Function
 
   Public Overrides Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, includeSession As Boolean) As String
-    Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+    Return Me.EvaluateExpressions(url, arg, bEncrypt, includeSession)
   End Function
 
 
