@@ -792,9 +792,9 @@ Public Class BaseDepartmentsTableControl
 									' the JobOpenings ID read for the same pair. Only the first
 									' matching ID is fetched.
 									Dim pkValue() As String = JobApplicationSystem.Business.JobOpeningsTable.GetValues(JobApplicationSystem.Business.JobOpeningsTable.Instance.ID0Column, wc, Nothing, 1)
-									key.AddElement(JobApplicationSystem.Business.JobOpeningsTable.Instance.ID0Column.InternalName, pkValue(0))
 
-									If JobApplicationSystem.Business.JobOpeningsTable.GetRecordCount(join, wc) > 0 Then
+									If pkValue.Length > 0 AndAlso JobApplicationSystem.Business.JobOpeningsTable.GetRecordCount(join, wc) > 0 Then
+										key.AddElement(JobApplicationSystem.Business.JobOpeningsTable.Instance.ID0Column.InternalName, pkValue(0))
 										JobApplicationSystem.Business.JobOpeningsTable.DeleteRecord(key)
 									End If
 								End If
@@ -802,18 +802,19 @@ Public Class BaseDepartmentsTableControl
 						End If
 						
 					Catch ex As Exception
-						' Errors in applying the ticks are shown in an alert and are not rethrown.
+						' Errors in applying the ticks are shown in an alert and rethrown, so the save is rolled back.
 						' ErrorOnPage then stops PreRender from reloading, so the posted state
 						' stays on screen.
 						Page.ErrorOnPage = True
 
 						' Report the error message to the end user
 						BaseClasses.Utils.MiscUtils.RegisterJScriptAlert(Me, "BUTTON_CLICK_MESSAGE", ex.Message)
+						Throw
 					Finally
 					End Try
 				End If
 				' The flag is reset to "False" and this position's pending items are dropped
-				' whether or not an error occurred above.
+				' once the ticks above have been applied.
 				HttpContext.Current.Session.Remove("SelectRow1DataChanged")
 				HttpContext.Current.Session.Add("SelectRow1DataChanged", "False")
 				DeleteValuesFromHiddenVariable()
@@ -945,7 +946,7 @@ Public Class BaseDepartmentsTableControl
 					If Me.SearchText.Text.EndsWith("...") Then
 						Me.SearchText.Text = Me.SearchText.Text.Substring(0, Me.SearchText.Text.Length - 3)
 						Dim indexOfLastSpace As Integer = Me.SearchText.Text.Length - 1
-						Do Until Char.IsWhiteSpace(Me.SearchText.Text.Chars(indexOfLastSpace)) OrElse indexOfLastSpace <= 0
+						Do Until indexOfLastSpace <= 0 OrElse Char.IsWhiteSpace(Me.SearchText.Text.Chars(indexOfLastSpace))
 							indexOfLastSpace -= 1
 						Loop
 						If indexOfLastSpace > 0 Then
@@ -1036,14 +1037,14 @@ Public Class BaseDepartmentsTableControl
 				If searchText.StartsWith("...") Then
 					searchTextValue	= searchText.Substring(3, searchText.Length - 3)	
 				End If	
-				If searchText.EndsWith("...") Then
-					searchTextValue	= searchText.Substring(0, searchText.Length - 3)
-					Dim indexOfLastSpace As Integer = searchText.Length - 1
-					Do Until Char.IsWhiteSpace(searchText.Chars(indexOfLastSpace)) OrElse indexOfLastSpace <= 0
+				If searchTextValue.EndsWith("...") Then
+					searchTextValue	= searchTextValue.Substring(0, searchTextValue.Length - 3)
+					Dim indexOfLastSpace As Integer = searchTextValue.Length - 1
+					Do Until indexOfLastSpace <= 0 OrElse Char.IsWhiteSpace(searchTextValue.Chars(indexOfLastSpace))
 						indexOfLastSpace -= 1
 					Loop
 					If indexOfLastSpace > 0 Then
-						searchText = searchText.Substring(0, indexOfLastSpace)
+						searchTextValue = searchTextValue.Substring(0, indexOfLastSpace)
 					End If
 				End If
 				searchTextValue = searchTextValue.Trim()
@@ -1162,15 +1163,15 @@ Public Class BaseDepartmentsTableControl
 			Dim isMatchForWordsAfterSpace as Boolean = False
 			Dim itemAdded As Boolean = False
 			' In word-start mode, a match that is not at index 0 is searched again as separator
-			' plus prefix. prefixText goes into the regex pattern as it stands.
+			' plus prefix. prefixText is escaped before it goes into the regex pattern.
 			If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And Not wordMatchIndex = 0 Then
-				Dim regexWordsSearch As New Regex(AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+				Dim regexWordsSearch As New Regex(AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
 				If regexWordsSearch.IsMatch(resultItem) Then
 					wordMatchIndex = regexWordsSearch.Match(resultItem).Index
 					isMatchForWordsAfterSpace = True
 				End If
-				If Not resultItem(wordMatchIndex).ToString() = " " Then
-					Dim regexWordsSearchNextToFirst As New Regex("\\S*" + AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+				If wordMatchIndex >= 0 AndAlso Not resultItem(wordMatchIndex).ToString() = " " Then
+					Dim regexWordsSearchNextToFirst As New Regex("\S*" + AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
 					If regexWordsSearchNextToFirst.IsMatch(resultItem) Then
 						wordMatchIndex = regexWordsSearchNextToFirst.Match(resultItem).Index
 						isMatchForWordsAfterSpace = True
@@ -1182,7 +1183,7 @@ Public Class BaseDepartmentsTableControl
 			If wordMatchIndex = 0 Or isMatchForWordsAfterSpace Or (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring")) Then
 				If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
 					' Search for just after the space
-					Dim regexWordsSearch As New Regex("\\S*" + prefixText, RegexOptions.IgnoreCase)
+					Dim regexWordsSearch As New Regex("\S*" + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
 					If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso regexWordsSearch.IsMatch(resultItem) Then
 						wordMatchIndex = regexWordsSearch.Match(resultItem).Index
 						isMatchForWordsAfterSpace = True
@@ -1222,10 +1223,12 @@ Public Class BaseDepartmentsTableControl
 					End If
 				ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
 					Dim regexWordsSearch As New Regex("\s", RegexOptions.IgnoreCase)
-					' In end mode the snippet runs up to the first whitespace after the match
-					' start, or to the end of the item.
-					If regexWordsSearch.IsMatch(resultItem, wordMatchIndex + 1) Then ' Search for space after the first word.
-						wordMatchIndex = regexWordsSearch.Match(resultItem, wordMatchIndex + 1).Index
+					' In end mode the snippet runs up to the first whitespace after the matched
+					' text, or to the end of the item.
+					Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(wordMatchIndex, 0), StringComparison.CurrentCultureIgnoreCase)
+					If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), wordMatchIndex + 1) Else endOfMatch = wordMatchIndex + 1
+					If regexWordsSearch.IsMatch(resultItem, endOfMatch) Then ' Search for space after the first word.
+						wordMatchIndex = regexWordsSearch.Match(resultItem, endOfMatch).Index
 					Else
 						wordMatchIndex = resultItem.Length
 					End If
@@ -1675,7 +1678,7 @@ Public Class BaseDepartmentsTableControl
 			Me.SaveToSession(ShowSelectedFilter, ShowSelectedFilter.SelectedValue)
 			
 			' Save table control properties to the session.
-			If not Me.CurrentSortOrder Is Nothing AndAlso TypeOf Me.CurrentSortOrder is BaseClasses.Data.GeoOrderBy Then
+			If not Me.CurrentSortOrder Is Nothing Then
 				Me.SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString())
 			End If
 			Me.SaveToSession(Me, "Page_Index", Me.PageIndex.ToString())
@@ -2005,7 +2008,7 @@ Public Class BaseDepartmentsTableControl
 				Me.Page.ShouldSaveControlsToSession = True
 				targ = targ + "&RedirectStyle=" & Page.Encrypt("Popup", True) & "&Target=" & Page.Encrypt(MiscUtils.FindControlRecursively(Me, "DepartmentsTableControl_PostbackTracker").ClientID, True)
 				Dim clickJS As String = ""
-				clickJS = "initializePopupPage2(document.getElementById('" & MiscUtils.FindControlRecursively(Me, "DepartmentsTableControl_PostbackTracker").ClientID & "'), '" & targ & "', true, event);"
+				clickJS = "initializePopupPage2(document.getElementById('" & MiscUtils.FindControlRecursively(Me, "DepartmentsTableControl_PostbackTracker").ClientID & "'), '" & HttpUtility.JavaScriptStringEncode(targ) & "', true, event);"
 				ScriptManager.RegisterStartupScript(Me, Me.GetType(), "NewButton_Click", clickJS, True)
 			End If
 		End Sub
