@@ -470,15 +470,15 @@ Public Class BasePositionsRecordControl
             Dim wordStartsWithSearchStringFound As Boolean = False
             
                If (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And Not indexOfPrefixText = 0) Then
-                 Dim regex As New Regex(AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+                 Dim regex As New Regex(AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                  If regex.IsMatch(resultItem) Then
                     indexOfPrefixText = regex.Match(resultItem).Index
                     wordStartsWithSearchStringFound = True
                  End If                  
                  
 
-                 If resultItem(indexOfPrefixText).ToString <> " " Then
-                   Dim regEx2 As New Regex("\\S*" + AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+                 If indexOfPrefixText >= 0 AndAlso resultItem(indexOfPrefixText).ToString <> " " Then
+                   Dim regEx2 As New Regex("\S*" + AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                    If regEx2.IsMatch(resultItem) Then
                       indexOfPrefixText = regEx2.Match(resultItem).Index
                       wordStartsWithSearchStringFound = True
@@ -492,7 +492,7 @@ Public Class BasePositionsRecordControl
               If (indexOfPrefixText = 0 Or wordStartsWithSearchStringFound Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring")) Then
                   'regular search
                   If (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring")) Then
-                     Dim myRegex2 As New Regex("\\S*" + prefixText, RegexOptions.IgnoreCase)
+                     Dim myRegex2 As New Regex("\S*" + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
 
                      If (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring")) Then
                         If myRegex2.IsMatch(resultItem) Then
@@ -538,8 +538,10 @@ Public Class BasePositionsRecordControl
 
                      ' Extend to the end of the word holding the match: the next whitespace after
                      ' it, or the end of the item when there is none.
-                     If myRegex5.IsMatch(resultItem, indexOfPrefixText + 1) Then
-                        indexOfPrefixText = myRegex5.Match(resultItem, indexOfPrefixText + 1).Index
+                     Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(indexOfPrefixText, 0), StringComparison.CurrentCultureIgnoreCase)
+                     If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), indexOfPrefixText + 1) Else endOfMatch = indexOfPrefixText + 1
+                     If myRegex5.IsMatch(resultItem, endOfMatch) Then
+                        indexOfPrefixText = myRegex5.Match(resultItem, endOfMatch).Index
                      Else
                         indexOfPrefixText = resultItem.Length
                      End If
@@ -904,15 +906,12 @@ Public Class BasePositionsRecordControl
     End Property
 
 
-  ''' <summary>
-  ''' includeSession is not passed on, so both overloads behave the same.
-  ''' </summary>
   Public Overrides Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean) As String    
     Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
   End Function
   
   Public Overrides Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, includeSession As Boolean) As String
-    Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+    Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
   End Function
   
   ''' <summary>
