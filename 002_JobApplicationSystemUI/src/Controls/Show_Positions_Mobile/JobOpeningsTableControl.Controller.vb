@@ -507,14 +507,14 @@ Public Class BaseJobOpeningsTableControl
     ' Else Call getSubstringWithWholeWords method.
 
     If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And searchTextLoc <> 0 Then
-      ' The separators string and prefixText are both used as regular-expression pattern text.
-      Dim autoTypeAheadWordSeparatorsExp As New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+      ' The separators string is used as regular-expression pattern text; prefixText is escaped.
+      Dim autoTypeAheadWordSeparatorsExp As New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
       If autoTypeAheadWordSeparatorsExp.IsMatch(resultItem) Then
         searchTextLoc = CInt(autoTypeAheadWordSeparatorsExp.Match(resultItem).Index)
         isFirstWordFound = True
       End If
-      If Not resultItem.Chars(searchTextLoc).ToString().Equals(" ") Then
-        Dim typeAheadWordStartsWith As New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+      If searchTextLoc >= 0 AndAlso Not resultItem.Chars(searchTextLoc).ToString().Equals(" ") Then
+        Dim typeAheadWordStartsWith As New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
         If typeAheadWordStartsWith.IsMatch(resultItem) Then
           searchTextLoc = CInt(typeAheadWordStartsWith.Match(resultItem).Index)
           isFirstWordFound = True
@@ -526,7 +526,7 @@ Public Class BaseJobOpeningsTableControl
     If searchTextLoc = 0 Or isFirstWordFound Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
       If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
         ' Display from first word which starts with search string to end.
-        Dim typeAheadWordStartsWith As New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+        Dim typeAheadWordStartsWith As New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
         If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso typeAheadWordStartsWith.IsMatch(resultItem) Then
           searchTextLoc = CInt(typeAheadWordStartsWith.Match(resultItem).Index)
           isFirstWordFound = True
@@ -560,11 +560,13 @@ Public Class BaseJobOpeningsTableControl
         ' Get the resultItemLocation but Dont subtract the needed chars from searchTextLoc here.  
 
         Dim autoTypeAheadWordSeparatorsExp As New Regex("\s", RegexOptions.IgnoreCase)
-        ' The snippet ends at the first whitespace after the match start, or at the end of the
+        ' The snippet ends at the first whitespace after the matched text, or at the end of the
         ' item. Example: "Senior Java Developer" with prefix "Ja" at 7 ends at 11, giving "Senior
         ' Java".
-        If autoTypeAheadWordSeparatorsExp.IsMatch(resultItem, searchTextLoc + 1) Then
-          searchTextLoc = autoTypeAheadWordSeparatorsExp.Match(resultItem, searchTextLoc + 1).Index
+        Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(searchTextLoc, 0), StringComparison.CurrentCultureIgnoreCase)
+        If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), searchTextLoc + 1) Else endOfMatch = searchTextLoc + 1
+        If autoTypeAheadWordSeparatorsExp.IsMatch(resultItem, endOfMatch) Then
+          searchTextLoc = autoTypeAheadWordSeparatorsExp.Match(resultItem, endOfMatch).Index
         Else
           searchTextLoc = resultItem.Length
         End If
@@ -772,7 +774,7 @@ Public Class BaseJobOpeningsTableControl
     ' Save filter controls to values to session.
 
     
-    If Me.CurrentSortOrder IsNot Nothing AndAlso TypeOf Me.CurrentSortOrder Is GeoOrderBy Then
+    If Me.CurrentSortOrder IsNot Nothing Then
       Me.SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString())
     End If
     Me.SaveToSession(Me, "Page_Index", Me.PageIndex.ToString())
