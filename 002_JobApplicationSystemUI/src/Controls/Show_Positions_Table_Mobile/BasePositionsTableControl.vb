@@ -338,15 +338,15 @@ Public Class BasePositionsTableControl
       If _Repeater Is Nothing Then
         Return
       End If
-      If (Me.PageIndex = 0) Then
+      If (Me.PageIndex = 0 OrElse Me.PageIndex >= _Repeater.Items.Count) Then
   
         ' Create a list with one placeholder item for each page of the infinite pagination.
         Dim datasourcelist As New List(Of Object)
         Dim index As Integer = 0
 
-        ' This creates 101 placeholder items, indexes 0 through 100, one per page of endless
-        ' scrolling. Pages beyond index 100 have no slot to bind into.
-        While (index <= 100)
+        ' This creates placeholder items from index 0 through 100, or through PageIndex when that
+        ' is higher, one per page of endless scrolling.
+        While (index <= Math.Max(100, Me.PageIndex))
           datasourcelist.Add(New Object)
           index = (index + 1)
         End While
@@ -356,9 +356,8 @@ Public Class BasePositionsTableControl
       End If
 
       ' Each page of records binds into the child repeater inside the outer item at PageIndex. The
-      ' outer repeater is rebound only on page 0, so rows already shown for earlier pages stay in
-      ' place as the list grows. PageIndex must therefore stay at 100 or below, because only items
-      ' 0 to 100 exist.
+      ' outer repeater is rebound only on page 0 or past its last item, so rows already shown for
+      ' earlier pages stay in place as the list grows.
       _RepeaterParent = CType(MiscUtils.FindControlRecursively(_Repeater.Items(Me.PageIndex), "PositionsTableControlRepeater1"), System.Web.UI.WebControls.Repeater)
   
       _RepeaterParent.DataSource = Me.DataSource
@@ -643,7 +642,7 @@ Public Class BasePositionsTableControl
             If SearchText.Text.EndsWith("...") Then
                 SearchText.Text = SearchText.Text.Substring(0, SearchText.Text.Length - 3)
                 Dim n As Integer = SearchText.Text.Length - 1
-                While Not Char.IsWhiteSpace(SearchText.Text.Chars(n)) AndAlso n > 0
+                While n > 0 AndAlso Not Char.IsWhiteSpace(SearchText.Text.Chars(n))
                     n -= 1
                 End While
                 ' n stops at 0 when no whitespace is found, so a text with no space keeps its
@@ -704,14 +703,14 @@ Public Class BasePositionsTableControl
       If searchText.StartsWith("...")
         newSearchText = searchText.Substring(3,searchText.Length-3)
       End If
-      If searchText.EndsWith("...")
-        newSearchText = searchText.Substring(0, searchText.Length-3)
-        Dim n As Integer = searchText.Length - 1
-        While Not Char.IsWhiteSpace(searchText.Chars(n)) AndAlso n > 0
+      If newSearchText.EndsWith("...")
+        newSearchText = newSearchText.Substring(0, newSearchText.Length-3)
+        Dim n As Integer = newSearchText.Length - 1
+        While n > 0 AndAlso Not Char.IsWhiteSpace(newSearchText.Chars(n))
           n -= 1
         End While
         If n > 0
-          searchText = searchText.Substring(0, n)
+          newSearchText = newSearchText.Substring(0, n)
         End If
       End If
       newSearchText=newSearchText.Trim()
@@ -844,15 +843,15 @@ Public Class BasePositionsTableControl
     If (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And Not(matchBeg = 0)) Then
   	
       ' The word separators are used as a regex prefix, so the match lands at the start of a word.
-      Dim patternStringP As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+      Dim patternStringP As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
       If (patternStringP.IsMatch(resultItem)) Then
         matchBeg = patternStringP.Match(resultItem).Index
         matchWordsStartingWith = True
       End If
 		  
       'ensure that found text is beginning of word not some other pattern that matches i.e., delimiters, like '.' between a number in middle of a word
-      If (Not resultItem.Chars(matchBeg).ToString.Equals(" ")) Then
-        Dim patternStringF As New System.Text.RegularExpressions.Regex("\\" & "S*" & AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+      If (matchBeg >= 0 AndAlso Not resultItem.Chars(matchBeg).ToString.Equals(" ")) Then
+        Dim patternStringF As New System.Text.RegularExpressions.Regex("\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
         
         If (patternStringF.IsMatch(resultItem)) Then
           matchBeg = patternStringF.Match(resultItem).Index
@@ -872,7 +871,7 @@ Public Class BasePositionsTableControl
                    
       If (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring")) Then
 	 
-        Dim patternStringA As New System.Text.RegularExpressions.Regex("\\" & "S*" & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+        Dim patternStringA As New System.Text.RegularExpressions.Regex("\S*" & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
         
         If (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso (patternStringA.IsMatch(resultItem))) Then 'This search is slow and uses the resultItem prefixed with nonwhitespace 
           matchBeg = patternStringA.Match(resultItem).Index
@@ -921,8 +920,10 @@ Public Class BasePositionsTableControl
         'For example, white space might occur before text to bold and the white space could match a character in the whitespace in the HTML bold tags <b>
         
         Dim patternTmp As New System.Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase) 'find a whitespace character followed by one or more characters
-        If (patternTmp.IsMatch(resultItem, matchBeg+1)) Then 'found character other the matched prefixText
-          matchBeg = patternTmp.Match(resultItem, matchBeg+1).Index
+        Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(matchBeg, 0), System.StringComparison.CurrentCultureIgnoreCase)
+        If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), matchBeg + 1) Else endOfMatch = matchBeg + 1
+        If (patternTmp.IsMatch(resultItem, endOfMatch)) Then 'found character other the matched prefixText
+          matchBeg = patternTmp.Match(resultItem, endOfMatch).Index
         Else 'no character other the matched prefixText 
           matchBeg = resultItem.Length 'column length
         End If
@@ -1291,7 +1292,7 @@ Public Class BasePositionsTableControl
   
       
       ' Save table control properties to the session.
-      if(Not Me.CurrentSortOrder is Nothing AndAlso TypeOf Me.CurrentSortOrder Is BaseClasses.Data.GeoOrderBy) Then
+      if(Not Me.CurrentSortOrder is Nothing) Then
         SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString())        
       End If
       
