@@ -450,14 +450,14 @@ Public Class BaseRoleRecordControl
         If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And iIndex <> 0 Then
             ' Deal with WordsStartingWithSearchString according to the word separators and get iIndex to the place 
             ' where the search string is
-            Dim r1 As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+            Dim r1 As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
             If r1.IsMatch(resultItem) Then
                 iIndex = r1.Match(resultItem).Index
                 bWordBoundary = True
             End If
             ' If the first letter of the match isn't blank, the first word of a match isn't being found. This is a special regular expression to cover this.
-            If resultItem(iIndex).ToString <> " " Then
-                Dim r2 As New System.Text.RegularExpressions.Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+            If iIndex >= 0 AndAlso resultItem(iIndex).ToString <> " " Then
+                Dim r2 As New System.Text.RegularExpressions.Regex("\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If r2.IsMatch(resultItem) Then
                     iIndex = r2.Match(resultItem).Index
                     bWordBoundary = True
@@ -471,7 +471,7 @@ Public Class BaseRoleRecordControl
             ' Return the appropriate string if found
             If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
                 ' Create regular expression to find the beginning of the first matched word
-                Dim r3 As New System.Text.RegularExpressions.Regex("\\S*" & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase) 'beginning of first match's word
+                Dim r3 As New System.Text.RegularExpressions.Regex("\S*" & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase) 'beginning of first match's word
                 If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso r3.IsMatch(resultItem) Then
                     iIndex = r3.Match(resultItem).Index
                     bWordBoundary = True
@@ -508,8 +508,10 @@ Public Class BaseRoleRecordControl
                 Dim r1 As New System.Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 
                 ' Get the end of the word of the found string
-                If r1.IsMatch(resultItem, iIndex + 1) Then
-                    iIndex = r1.Match(resultItem, iIndex + 1).Index
+                Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(iIndex, 0), StringComparison.CurrentCultureIgnoreCase)
+                If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), iIndex + 1) Else endOfMatch = iIndex + 1
+                If r1.IsMatch(resultItem, endOfMatch) Then
+                    iIndex = r1.Match(resultItem, endOfMatch).Index
                 Else
                     iIndex = resultItem.Length
                 End If
@@ -831,7 +833,7 @@ Public Class BaseRoleRecordControl
     End Function
 
     Public Overrides Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, includeSession As Boolean) As String
-       Return Page.EvaluateExpressions(url, arg,bEncrypt, Me)
+       Return Page.EvaluateExpressions(url, arg,bEncrypt, Me, includeSession)
     End Function
     Public Overrides Function EvaluateExpressions(url As String, arg As String, bEncrypt As Boolean) As String
        Dim rec As RoleRecord = Nothing
