@@ -731,9 +731,9 @@ Public Class BaseUserRoleTableControl
             Dim wordsstartwithsearchstringFound As Boolean = false
             Dim anywhereinstringFound As Boolean = false
             If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And searchIndex <> 0 Then
-                ' Both AutoTypeAheadWordSeparators and prefixText are read here as regex syntax,
-                ' not as literal text.
-                Dim regWordsStartingWithPrefix As Regex = New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                ' AutoTypeAheadWordSeparators is read here as regex syntax, while prefixText is
+                ' matched as literal text.
+                Dim regWordsStartingWithPrefix As Regex = New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
 
                 If (regWordsStartingWithPrefix.IsMatch(resultItem)) Then
                     searchIndex = regWordsStartingWithPrefix.Match(resultItem).Index
@@ -741,8 +741,8 @@ Public Class BaseUserRoleTableControl
                 End If
 
                 ' To handle the " #GE#12" case, if index is pointing to an empty space then search for "#GE#"
-                If (resultItem(searchIndex).ToString() <> " ") Then
-                    Dim regWordsStartingWithPrefixAfterHash As Regex = New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                If (searchIndex >= 0 AndAlso resultItem(searchIndex).ToString() <> " ") Then
+                    Dim regWordsStartingWithPrefixAfterHash As Regex = New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     If (regWordsStartingWithPrefixAfterHash.IsMatch(resultItem)) Then
                         searchIndex = regWordsStartingWithPrefixAfterHash.Match(resultItem).Index
                         wordsstartwithsearchstringFound = True
@@ -760,7 +760,7 @@ Public Class BaseUserRoleTableControl
                 If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
                     ' Handle the scenario where the search string is not at the beginning of a word.
 
-                    Dim regprefixatwordstart As Regex = New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+                    Dim regprefixatwordstart As Regex = New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     If (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso regprefixatwordstart.IsMatch(resultItem)) Then
                         searchIndex = regprefixatwordstart.Match(resultItem).Index
                         wordsstartwithsearchstringFound = True
@@ -795,8 +795,10 @@ Public Class BaseUserRoleTableControl
                     Dim regwhitespace As Regex = New Regex("\s", RegexOptions.IgnoreCase)
                     ' searchIndex moves to the first whitespace after the matched word, or to the
                     ' end of the text, so the shown window ends on that word.
-                    If (regwhitespace.IsMatch(resultItem, searchIndex + 1)) Then
-                        searchIndex = regwhitespace.Match(resultItem, searchIndex + 1).Index
+                    Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(searchIndex, 0), System.StringComparison.CurrentCultureIgnoreCase)
+                    If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), searchIndex + 1) Else endOfMatch = searchIndex + 1
+                    If (regwhitespace.IsMatch(resultItem, endOfMatch)) Then
+                        searchIndex = regwhitespace.Match(resultItem, endOfMatch).Index
                     Else
                         searchIndex = resultItem.Length
                     End If
