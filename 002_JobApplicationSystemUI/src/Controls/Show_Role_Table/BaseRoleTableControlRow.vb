@@ -532,7 +532,7 @@ Public Class BaseRoleTableControlRow
             Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
         End Function
         Public Overrides Function ModifyRedirectUrl(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean, ByVal includeSession as Boolean) As String
-            Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+            Return Me.EvaluateExpressions(url, arg, bEncrypt, includeSession)
         End Function
         Public Overrides Function EvaluateExpressions(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean) As String
             Dim rec As RoleRecord = Nothing
