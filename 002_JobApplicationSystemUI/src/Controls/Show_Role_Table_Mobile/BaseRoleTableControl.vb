@@ -479,15 +479,15 @@ Public Class BaseRoleTableControl
           If RoleTableControlRepeater Is Nothing Then
             Return
           End If
-          ' The outer repeater is only rebuilt on the first page. Later pages bind into the item
-          ' already created for their index.
-          If Me.PageIndex = 0 Then
+          ' The outer repeater is only rebuilt on the first page, or for a page past its last
+          ' item. Later pages bind into the item already created for their index.
+          If Me.PageIndex = 0 OrElse Me.PageIndex >= RoleTableControlRepeater.Items.Count Then
             Dim itemList As List(Of Object) = New List(Of Object)()
             Dim count As Integer
             count = 0
-            ' This creates 101 placeholder items, indexes 0 to 100. Each placeholder hosts one
-            ' page, and Items(PageIndex) below requires PageIndex to stay within that range.
-            While count <= 100
+            ' This creates placeholder items from index 0 to 100, or to PageIndex when that is
+            ' higher. Each placeholder hosts one page.
+            While count <= Math.Max(100, Me.PageIndex)
               itemList.Add(New Object())
               count = count + 1
             End While
@@ -769,7 +769,7 @@ Public Class BaseRoleTableControl
               If Me.SearchText.Text.EndsWith("...") Then
                   Me.SearchText.Text = Me.SearchText.Text.Substring(0, Me.SearchText.Text.Length - 3)
                   Dim index As Integer = Me.SearchText.Text.Length - 1
-                  While Not Char.IsWhiteSpace(Me.SearchText.Text.Chars(index)) AndAlso index > 0
+                  While index > 0 AndAlso Not Char.IsWhiteSpace(Me.SearchText.Text.Chars(index))
                       index = index - 1
                   End While
                   If index > 0 Then
@@ -834,14 +834,14 @@ Public Class BaseRoleTableControl
                 SearchTextCriteria = searchText.Substring(3, searchText.Length - 3)
             End If
 
-            If searchText.EndsWith("...") Then
-                SearchTextCriteria = searchText.Substring(0, searchText.Length - 3)
-                  Dim index As Integer = searchText.Length - 1
-                  While Not Char.IsWhiteSpace(searchText.Chars(index)) AndAlso index > 0
+            If SearchTextCriteria.EndsWith("...") Then
+                SearchTextCriteria = SearchTextCriteria.Substring(0, SearchTextCriteria.Length - 3)
+                  Dim index As Integer = SearchTextCriteria.Length - 1
+                  While index > 0 AndAlso Not Char.IsWhiteSpace(SearchTextCriteria.Chars(index))
                       index = index - 1
                   End While
                   If index > 0 Then
-                  searchText = searchText.Substring(0, index)
+                  SearchTextCriteria = SearchTextCriteria.Substring(0, index)
                     End If
             End If
 
@@ -959,14 +959,14 @@ Public Class BaseRoleTableControl
         ' In word-start mode, a match that is not at position 0 is moved to the first occurrence
         ' of separator plus prefix, and it is then treated as the start of a word.
         If (Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring")) And (index <> 0) Then
-            Dim regexBeginningOfWord As Regex = New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+            Dim regexBeginningOfWord As Regex = New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
             
             If( regexBeginningOfWord.IsMatch(resultItem) ) Then
                 index = regexBeginningOfWord.Match(resultItem).Index
                 startAtBeginningofWord = True 
             End If  
-        If (resultItem.Chars(index).ToString() <> " ")
-        Dim regexBeginningOfWord1 As Regex = New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+        If (index >= 0 AndAlso resultItem.Chars(index).ToString() <> " ")
+        Dim regexBeginningOfWord1 As Regex = New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     
          If(regexBeginningOfWord1.IsMatch(resultItem))
            index = regexBeginningOfWord1.Match(resultItem).Index()
@@ -985,7 +985,7 @@ Public Class BaseRoleTableControl
         ' anywhere-in-string mode is used. Otherwise the method returns False.
         If (index = 0) Or (startAtBeginningofWord = True) Or (Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring")) Then 
         If (Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring")) Then
-            Dim regexStartAtBeginningOfWord As Regex = New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+            Dim regexStartAtBeginningOfWord As Regex = New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
             
             If (Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso regexStartAtBeginningOfWord.IsMatch(resultItem)) Then
                 index = regexStartAtBeginningOfWord.Match(resultItem).Index
@@ -1030,10 +1030,12 @@ Public Class BaseRoleTableControl
            
             Dim regexBeginningOfWord As Regex = New Regex("\s", RegexOptions.IgnoreCase)
             
-            ' The window ends at the first whitespace after the match start, or at the end of the
+            ' The window ends at the first whitespace after the matched text, or at the end of the
             ' text.
-            If( regexBeginningOfWord.IsMatch(resultItem , index + 1) ) Then
-                index = regexBeginningOfWord.Match(resultItem, index + 1).Index
+            Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(index, 0), System.StringComparison.CurrentCultureIgnoreCase)
+            If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), index + 1) Else endOfMatch = index + 1
+            If( regexBeginningOfWord.IsMatch(resultItem , endOfMatch) ) Then
+                index = regexBeginningOfWord.Match(resultItem, endOfMatch).Index
             Else
                 index = resultItem.Length
             End If
@@ -1380,8 +1382,7 @@ Public Class BaseRoleTableControl
     Me.SaveToSession(Me.RoleNameFilter, Me.RoleNameFilter.SelectedValue)
     Me.SaveToSession(Me.SearchText, Me.SearchText.Text)
 		
-    ' The sort order is only written to session when it is a GeoOrderBy.
-    If Not Me.CurrentSortOrder Is Nothing AndAlso TypeOf Me.CurrentSortOrder Is GeoOrderBy Then 
+    If Not Me.CurrentSortOrder Is Nothing Then 
       Me.SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString())
     End If
     
