@@ -495,6 +495,9 @@ Public class BaseRoleTableControlRow
         End Function
 
         Public Overrides Overloads Function ModifyRedirectUrl(url As String, arg As String, ByVal bEncrypt As Boolean, ByVal includeSession as Boolean) As String
+            If Not includeSession Then
+                Return Me.EvaluateExpressions(url, arg, bEncrypt, includeSession)
+            End If
             Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
         End Function
 
