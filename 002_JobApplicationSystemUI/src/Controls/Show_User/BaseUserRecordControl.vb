@@ -622,14 +622,14 @@ Public Class BaseUserRecordControl
         If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And Not (itemStartPosition = 0) Then
             ' AutoTypeAheadWordSeparators is joined into the pattern as regex text, so it must be
             ' a valid regex fragment.
-            Dim regex As Regex = New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+            Dim regex As Regex = New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
             If regex.IsMatch(resultItem) Then
                 itemStartPosition = regex.Match(resultItem).Index
                 multiWordMatch = True
             End If
             'If the last item was a word separator (other than a space) then we want to find the prefix but we want to show whole words until we reach the prefix.
-            If Not resultItem(itemStartPosition).ToString = " " Then
-                Dim nonSpaceRegex As Regex = New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+            If itemStartPosition >= 0 AndAlso Not resultItem(itemStartPosition).ToString = " " Then
+                Dim nonSpaceRegex As Regex = New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If nonSpaceRegex.IsMatch(resultItem) Then
                     itemStartPosition = nonSpaceRegex.Match(resultItem).Index
                     multiWordMatch = True
@@ -644,7 +644,7 @@ Public Class BaseUserRecordControl
             ' If (autoTypeAheadDisplayFoundText = atBeginningOfMatchedString) then we should show the prefixText at the beginning of each value and move backwords 
             ' until we reach the first value with a white space showing chars from (columnLength) number of characters 
             If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                Dim sRegex As Regex = New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+                Dim sRegex As Regex = New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso sRegex.IsMatch(resultItem) Then
                     itemStartPosition = sRegex.Match(resultItem).Index
                     multiWordMatch = True
@@ -681,12 +681,14 @@ Public Class BaseUserRecordControl
             ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then      
                 'Move forward from the itemStartPosition adding characters to the derived result until we hit the columnLength 
                 Dim whiteSpaceRegex As Regex = New Regex("\s", RegexOptions.IgnoreCase)
-                ' The display ends at the first whitespace after the match start, or at the end of
+                ' The display ends at the first whitespace after the matched text, or at the end of
                 ' the item. For example, "senior software engineer" with prefix "soft" ends at 15,
                 ' giving "senior software" when columnLength is at least 15.
-                If whiteSpaceRegex.IsMatch(resultItem, itemStartPosition + 1) Then
+                Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(itemStartPosition, 0), StringComparison.CurrentCultureIgnoreCase)
+                If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), itemStartPosition + 1) Else endOfMatch = itemStartPosition + 1
+                If whiteSpaceRegex.IsMatch(resultItem, endOfMatch) Then
                     'Show fully the end character at the itemStartPosition, and reset itemStartPosition to the nex start of a none whitespace
-                    itemStartPosition = whiteSpaceRegex.Match(resultItem, itemStartPosition + 1).Index
+                    itemStartPosition = whiteSpaceRegex.Match(resultItem, endOfMatch).Index
                 Else
                     'There is no more white space so we are at the end of the input value and want to display the prefix as the end characters of this value.
                     itemStartPosition = resultItem.Length
@@ -1145,7 +1147,7 @@ Public Class BaseUserRecordControl
     End Function
     
     Public Overrides Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, includeSession As Boolean) As String
-      Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+      Return Me.EvaluateExpressions(url, arg, bEncrypt, includeSession)
     End Function
     
     Public Overrides Function EvaluateExpressions(url As String, arg As String, bEncrypt As Boolean) As String
