@@ -127,9 +127,9 @@ Public Class BaseUserRoleTableControlRow
                 Else
                     dfkaRoleID = Me.DataSource.RoleID.ToString()
                 End If
-                Me.RoleID.Text = dfkaRoleID
+                Me.RoleID.Text = HttpUtility.HtmlEncode(dfkaRoleID)
                 ' Any "<wbr/>" markers are removed so the tooltip shows plain text.
-                Me.RoleID.ToolTip = "Go to " & RoleID.Text.Replace("<wbr/>", "")
+                Me.RoleID.ToolTip = "Go to " & dfkaRoleID.Replace("<wbr/>", "")
 
             Else
 
@@ -595,7 +595,7 @@ End Sub
         Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
     End Function
     Public Overrides Overloads Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, includeSession As Boolean) As String
-        Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+        Return Me.EvaluateExpressions(url, arg, bEncrypt, includeSession)
     End Function
     
     Public Overrides Overloads Function EvaluateExpressions(url As String, arg As String, bEncrypt As Boolean) As String
