@@ -210,9 +210,9 @@ Public Class BaseUserRoleRecordControl
 			End If
 			
 			
-            Me.RoleID.Text = tempStr
+            Me.RoleID.Text = HttpUtility.HtmlEncode(tempStr)
             ' Word-break tags are stripped so the tooltip shows plain text.
-            Me.RoleID.ToolTip = "Go to " & Me.RoleID.Text.Replace("<wbr/>", "")
+            Me.RoleID.ToolTip = "Go to " & tempStr.Replace("<wbr/>", "")
         Else
             ' A record without this field still shows the column's formatted default, not a blank
             ' link.
@@ -238,8 +238,8 @@ Public Class BaseUserRoleRecordControl
 			End If
 			
 			
-            Me.UserId0.Text = tempStr
-            Me.UserId0.ToolTip = "Go to " & Me.UserId0.Text.Replace("<wbr/>", "")
+            Me.UserId0.Text = HttpUtility.HtmlEncode(tempStr)
+            Me.UserId0.ToolTip = "Go to " & tempStr.Replace("<wbr/>", "")
         Else
             Me.UserId0.Text = Business.UserRoleTable.UserId0.Format(Business.UserRoleTable.UserId0.DefaultValue)
         End If
@@ -435,8 +435,7 @@ Public Class BaseUserRoleRecordControl
         If KeyValue.IsXmlKey(_UserRole) Then
 			Dim pkValue As KeyValue = KeyValue.XmlToKey(_UserRole)
 			
-			' The filter is on UserId0 only, even when the parameter is a full key, so every role
-			' row of that user matches. LoadData keeps only the first match.
+			' UserId0 is the table's whole key (one role a user), so the filter on it matches one row.
 			wc.iAND(UserRoleTable.UserId0, BaseFilter.ComparisonOperator.EqualsTo, pkValue.GetColumnValueString(UserRoleTable.UserId0))
 				
 		Else
@@ -483,18 +482,18 @@ Public Class BaseUserRoleRecordControl
         Dim matched As Boolean = False
         'If "Words Starting with search string" selected and matching prefix text is not in start then find a word with starting prefix string match. 
         If (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And indexOfPrefix <> 0) Then
-            ' AutoTypeAheadWordSeparators and prefixText are joined into the pattern unescaped, so
-            ' both are read as regex syntax, not literal text.
-            Dim whiteSpacedTermMatch As New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+            ' AutoTypeAheadWordSeparators is read as regex syntax. prefixText is escaped, so it
+            ' is read as literal text.
+            Dim whiteSpacedTermMatch As New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
 
             If whiteSpacedTermMatch.IsMatch(resultItem) Then
 
                 indexOfPrefix = whiteSpacedTermMatch.Match(resultItem).Index
                 anyWordMatched = True
             End If
-            If resultItem(indexOfPrefix).ToString() <> " " Then
+            If indexOfPrefix >= 0 AndAlso resultItem(indexOfPrefix).ToString() <> " " Then
 
-                Dim termMatch As New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                Dim termMatch As New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
 
                 If termMatch.IsMatch(resultItem) Then
                     indexOfPrefix = termMatch.Match(resultItem).Index
@@ -510,7 +509,7 @@ Public Class BaseUserRoleRecordControl
         ' "anywhereinstring" mode. Otherwise nothing is added and False is returned.
         If (indexOfPrefix = 0 Or anyWordMatched Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring")) Then
             If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                Dim termMatch As New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+                Dim termMatch As New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring")) Then
                     If (termMatch.IsMatch(resultItem)) Then
                         indexOfPrefix = termMatch.Match(resultItem).Index
@@ -549,11 +548,13 @@ Public Class BaseUserRoleRecordControl
                 End If
             ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                 Dim spaceMatch As New Regex("\s", RegexOptions.IgnoreCase)
-                ' The search starts one past the match start, so the cut falls at the first
-                ' whitespace after the matched word's first letter. Example: "Senior Java
+                ' The search starts after the matched text, so the cut falls at the first
+                ' whitespace after the match. Example: "Senior Java
                 ' Developer" at index 7 ends at 11, giving "Senior Java".
-                If spaceMatch.IsMatch(resultItem, indexOfPrefix + 1) Then
-                    indexOfPrefix = spaceMatch.Match(resultItem, indexOfPrefix + 1).Index
+                Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(indexOfPrefix, 0), StringComparison.CurrentCultureIgnoreCase)
+                If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), indexOfPrefix + 1) Else endOfMatch = indexOfPrefix + 1
+                If spaceMatch.IsMatch(resultItem, endOfMatch) Then
+                    indexOfPrefix = spaceMatch.Match(resultItem, endOfMatch).Index
                 Else
                     indexOfPrefix = resultItem.Length
                 End If
@@ -852,7 +853,7 @@ Public Class BaseUserRoleRecordControl
     End Function
 			
     Public Overrides Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, includeSession As Boolean) As String
-       Return Me.Page.EvaluateExpressions(url,arg,bEncrypt, Me)
+       Return Me.Page.EvaluateExpressions(url,arg,bEncrypt, Me, includeSession)
     End Function
           
     ''' <summary>
