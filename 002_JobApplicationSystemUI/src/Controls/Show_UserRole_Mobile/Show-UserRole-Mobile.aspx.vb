@@ -136,6 +136,7 @@ Public Class BaseUserRoleRecordControl
                 formattedValue = Me.DataSource.RoleID.ToString()
             End If
 
+            formattedValue = HttpUtility.HtmlEncode(formattedValue)
             If Not IsNothing(formattedValue) Then
                 ' Breaks are added only when the text lacks "<" or lacks ">"; text holding both is
                 ' left as it is.
@@ -151,7 +152,7 @@ Public Class BaseUserRoleRecordControl
 
             Me.RoleID.Text = formattedValue
             ' The tooltip drops the <wbr/> markers so it shows the plain value.
-            Me.RoleID.ToolTip = "Go to " & Me.RoleID.Text.Replace("<wbr/>", "")
+            Me.RoleID.ToolTip = "Go to " & HttpUtility.HtmlDecode(Me.RoleID.Text.Replace("<wbr/>", ""))
         Else
             Me.RoleID.Text = UserRoleTable.RoleID.Format(UserRoleTable.RoleID.DefaultValue)
         End If
@@ -171,6 +172,7 @@ Public Class BaseUserRoleRecordControl
                 formattedValue = Me.DataSource.UserId0.ToString()
             End If
 
+            formattedValue = HttpUtility.HtmlEncode(formattedValue)
             If Not IsNothing(formattedValue) Then
                 If formattedValue.IndexOf("<") < 0 OrElse formattedValue.IndexOf(">") < 0 Then
                     formattedValue = Regex.Replace(formattedValue, "(<!--(.|\s)*?-->)+|(<[^>]*>)+|(&[^;&<>]*;)+|[^&<>\s]{11}", "$&<wbr/>")
@@ -178,7 +180,7 @@ Public Class BaseUserRoleRecordControl
             End If
 
             Me.UserId0.Text = formattedValue
-            Me.UserId0.ToolTip = "Go to " & Me.UserId0.Text.Replace("<wbr/>", "")
+            Me.UserId0.ToolTip = "Go to " & HttpUtility.HtmlDecode(Me.UserId0.Text.Replace("<wbr/>", ""))
         Else
             Me.UserId0.Text = UserRoleTable.UserId0.Format(UserRoleTable.UserId0.DefaultValue)
         End If
@@ -370,15 +372,15 @@ Public Class BaseUserRoleRecordControl
         ' Runs only in "words starting with" mode when the match is not at position 0. It looks
         ' for the prefix right after a word separator.
         If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And Not (index = 0) Then
-            ' The separators and the prefix are joined as a regex pattern exactly as given, so
-            ' both are read as regex syntax, not as literal text.
-            Dim separatorRegex As New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+            ' The separators are read as regex syntax; the prefix is escaped so it matches as
+            ' literal text.
+            Dim separatorRegex As New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
             If separatorRegex.IsMatch(resultItem) Then
                 index = separatorRegex.Match(resultItem).Index
                 isFound = True
             End If
-            If resultItem(index).ToString() <> " " Then
-                Dim wordRegex As New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+            If index >= 0 AndAlso resultItem(index).ToString() <> " " Then
+                Dim wordRegex As New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If wordRegex.IsMatch(resultItem) Then
                     index = wordRegex.Match(resultItem).Index
                     isFound = True
@@ -390,7 +392,7 @@ Public Class BaseUserRoleRecordControl
         ' mode allows a match anywhere.
         If index = 0 Or isFound Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
             If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                Dim beginRegex As New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+                Dim beginRegex As New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso beginRegex.IsMatch(resultItem) Then
                     index = beginRegex.Match(resultItem).Index
                     isFound = True
@@ -424,11 +426,13 @@ Public Class BaseUserRoleRecordControl
                 End If
             ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                 Dim spaceRegex As New Regex("\s", RegexOptions.IgnoreCase)
-                ' Moves the index from the match start to the next whitespace, or to the end of
+                ' Moves the index to the next whitespace after the matched text, or to the end of
                 ' the item. Up to columnLength characters ending there are shown. For example,
                 ' with width 10 and the next space at 25, the window runs from 15 to 25.
-                If spaceRegex.IsMatch(resultItem, index + 1) Then
-                    index = spaceRegex.Match(resultItem, index + 1).Index
+                Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(index, 0), StringComparison.CurrentCultureIgnoreCase)
+                If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), index + 1) Else endOfMatch = index + 1
+                If spaceRegex.IsMatch(resultItem, endOfMatch) Then
+                    index = spaceRegex.Match(resultItem, endOfMatch).Index
                 Else
                     index = resultItem.Length
                 End If
@@ -914,6 +918,9 @@ Public Class BaseUserRoleRecordControl
   Public Overrides Function ModifyRedirectUrl(url As String, arg As String, _
     bEncrypt As Boolean, includeSession As Boolean) As String
     
+            If Not includeSession Then
+                Return Me.EvaluateExpressions(url, arg, bEncrypt, False)
+            End If
             Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
     End Function
 
