@@ -161,8 +161,6 @@ Namespace Controls.Show_UserRole_Table
     
         End If
 
-    ' Session holds Order_By only for a GeoOrderBy (see SaveControlsToSession); otherwise the
-    ' default order is used until ViewState is loaded.
     If Me.InSession(Me, "Order_By") Then
       Me.CurrentSortOrder = OrderBy.FromXmlString(Me.GetFromSession(Me, "Order_By", Nothing))
     Else
@@ -908,18 +906,18 @@ Public Overridable Sub LoadData()
       ' In words-starting mode a match inside a word does not count, so the regex looks for
       ' prefixText after one of the separators.
       If (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And j<>0) Then
-        Dim thisRegex As New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+        Dim thisRegex As New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
         If (thisRegex.IsMatch(resultItem)) Then
           j = thisRegex.Match(resultItem).Index
           matched = True
         End If
-        If (resultItem(j).ToString <> " ") Then
+        If (j >= 0 AndAlso resultItem(j).ToString <> " ") Then
           ' Check again so that a match within the first word is found as well; otherwise
           ' the first instance of a match would not be found.
           ' Index starts at 0 in the string for matched.Index
           ' 
           ' Change this Regex for all applications (This Regex works for emails.)
-          Dim thisRegexFirstChar As New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+          Dim thisRegexFirstChar As New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
           If (thisRegexFirstChar.IsMatch(resultItem)) Then
             j = thisRegexFirstChar.Match(resultItem).Index
             matched = True
@@ -936,7 +934,7 @@ Public Overridable Sub LoadData()
         ' If usetypeahead dropdown is Begins With and Display Found Text is "At beginning of matched string" then
         ' match from start of matched string with PrefixText to end of string.
         ' All searches start from the beginning of the matched string
-       Dim thisRegex As New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+       Dim thisRegex As New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
       
        If (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso thisRegex.IsMatch(resultItem)) Then
               j = thisRegex.Match(resultItem).Index
@@ -972,10 +970,12 @@ Public Overridable Sub LoadData()
                 "atendofmatchedstring")) Then
         'matching is done from beginning of resultItem
         Dim thisOtherRegex As New Regex("\s", RegexOptions.IgnoreCase)
-        ' The window ends at the first whitespace after the match start, or at the end of the
+        ' The window ends at the first whitespace after the matched text, or at the end of the
         ' text, and reaches back at most columnLength characters.
-        If (thisOtherRegex.IsMatch(resultItem, j + 1)) Then
-          j = thisOtherRegex.Match(resultItem, (j + 1)).Index
+        Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(j, 0), StringComparison.CurrentCultureIgnoreCase)
+        If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), j + 1) Else endOfMatch = j + 1
+        If (thisOtherRegex.IsMatch(resultItem, endOfMatch)) Then
+          j = thisOtherRegex.Match(resultItem, endOfMatch).Index
         Else
           j = resultItem.Length
         End If
@@ -1665,9 +1665,7 @@ Public Overridable Sub LoadData()
     Me.SaveToSession(Me.UserIDFilter, userIDFilterSelectedValue)
 
     
-    ' Order_By goes to session only for a GeoOrderBy. Other sort orders carry across postbacks
-    ' through ViewState.
-    If Not CurrentSortOrder Is Nothing AndAlso TypeOf CurrentSortOrder Is GeoOrderBy Then
+    If Not CurrentSortOrder Is Nothing Then
       Me.SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString())
     End If
     Me.SaveToSession(Me, "Page_Index", Me.PageIndex.ToString())
@@ -2198,7 +2196,7 @@ Public Overridable Sub LoadData()
     
     redirectUrl  &= "&RedirectStyle=" + Page.Encrypt("Popup",true) + "&Target=" + Page.Encrypt(CType(Utils.MiscUtils.FindControlRecursively(Me, "UserRoleTableControl_PostbackTracker"), HiddenField).ClientID,true)
     Dim javaScript As String = ""
-    javaScript &= "initializePopupPage2(document.getElementById('" & CType(Utils.MiscUtils.FindControlRecursively(Me, "UserRoleTableControl_PostbackTracker"),HiddenField).ClientID & "'), '" & redirectUrl & "', true, event);"
+    javaScript &= "initializePopupPage2(document.getElementById('" & CType(Utils.MiscUtils.FindControlRecursively(Me, "UserRoleTableControl_PostbackTracker"),HiddenField).ClientID & "'), '" & HttpUtility.JavaScriptStringEncode(redirectUrl) & "', true, event);"
     ' Registering through ScriptManager makes the popup script run after both full and partial
     ' postbacks.
     System.Web.UI.ScriptManager.RegisterStartupScript(Me, Me.GetType(), "NewButton_Click", javaScript, true)
