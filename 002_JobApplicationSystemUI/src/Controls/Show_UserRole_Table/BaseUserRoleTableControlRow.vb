@@ -118,9 +118,9 @@ Public Class BaseUserRoleTableControlRow
                 
             End If
             
-            Me.RoleID.Text = formattedValue
+            Me.RoleID.Text = HttpUtility.HtmlEncode(formattedValue)
             ' <wbr/> tags in the displayed text are stripped so the tooltip shows plain text.
-            Me.RoleID.ToolTip = "Go to " + RoleID.Text.Replace("<wbr/>", "")
+            Me.RoleID.ToolTip = "Go to " + formattedValue.Replace("<wbr/>", "")
 
         Else
             ' When no record or no RoleID value is present, the column's default value is shown.
@@ -150,8 +150,8 @@ Public Class BaseUserRoleTableControlRow
                 
             End If
             
-            Me.UserId0.Text = formattedValue
-            Me.UserId0.ToolTip = "Go to " + UserId0.Text.Replace("<wbr/>", "")
+            Me.UserId0.Text = HttpUtility.HtmlEncode(formattedValue)
+            Me.UserId0.ToolTip = "Go to " + formattedValue.Replace("<wbr/>", "")
 
         Else
             ' When no record or no UserId0 value is present, the column's default value is shown.
@@ -456,7 +456,7 @@ Public Overridable Sub RegisterPostback()
             
             url &= "&RedirectStyle=" & Me.Page.Encrypt("Popup", True) & "&Target=" & Me.Page.Encrypt(MiscUtils.FindControlRecursively(GetParentTableControl(), ("UserRoleTableControl_PostbackTracker")).ClientID, True)
             Dim popupScript As String = ""
-            popupScript = "initializePopupPage2(document.getElementById('" & MiscUtils.FindControlRecursively(GetParentTableControl(), ("UserRoleTableControl_PostbackTracker")).ClientID & "'), '" & url & "', true, event);"
+            popupScript = "initializePopupPage2(document.getElementById('" & MiscUtils.FindControlRecursively(GetParentTableControl(), ("UserRoleTableControl_PostbackTracker")).ClientID & "'), '" & HttpUtility.JavaScriptStringEncode(url) & "', true, event);"
             ' With the same type and key, the popup script is registered at most once per
             ' response.
             ScriptManager.RegisterStartupScript(Me, Me.GetType(), "EditRowButton_Click", popupScript, True)
@@ -657,7 +657,7 @@ Public Overridable Sub RegisterPostback()
     End Function
 
     Public Overrides Function ModifyRedirectUrl(url AS String, arg AS String, ByVal bEncrypt AS Boolean, ByVal includeSession AS Boolean) As String
-        Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+        Return Me.EvaluateExpressions(url, arg, bEncrypt, includeSession)
     End Function
     
     Public Overrides Function EvaluateExpressions(url As String, arg As String, ByVal bEncrypt AS Boolean) As String
