@@ -569,13 +569,13 @@ Public Class BaseUserRecordControl
         needleValuePos = resultItem.ToUpper(System.Threading.Thread.CurrentThread.CurrentCulture).IndexOf(prefixText.ToUpper(System.Threading.Thread.CurrentThread.CurrentCulture))
 
         If BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And needleValuePos <> 0 Then
-            regex = New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+            regex = New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
             If regex.IsMatch(resultItem) Then
                 needleValuePos = regex.Match(resultItem).Index
                 beginningWordsearch = True
             End If
-            If resultItem(needleValuePos).ToString <> " " Then
-                regex1 = New System.Text.RegularExpressions.Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+            If needleValuePos >= 0 AndAlso resultItem(needleValuePos).ToString <> " " Then
+                regex1 = New System.Text.RegularExpressions.Regex("\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If regex1.IsMatch(resultItem) Then
                     needleValuePos = regex1.Match(resultItem).Index
                     beginningWordsearch = True
@@ -594,7 +594,7 @@ Public Class BaseUserRecordControl
             ' before the beginning of the string or after the end of it
             If BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
                 Dim regex2 As System.Text.RegularExpressions.Regex
-                regex2 = New System.Text.RegularExpressions.Regex("\\S*" & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                regex2 = New System.Text.RegularExpressions.Regex("\S*" & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso regex2.IsMatch(resultItem) Then
                     needleValuePos = regex2.Match(resultItem).Index
                     beginningWordsearch = True
@@ -637,10 +637,12 @@ Public Class BaseUserRecordControl
             ElseIf BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                 Dim regex2 As System.Text.RegularExpressions.Regex
                 regex2 = New System.Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                ' The end point moves to the first whitespace after the match start, or to the end
+                ' The end point moves to the first whitespace after the matched text, or to the end
                 ' of the text if there is none, so the shown text ends on a whole word.
-                If regex2.IsMatch(resultItem, needleValuePos + 1) Then
-                    needleValuePos = regex2.Match(resultItem, needleValuePos + 1).Index
+                Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(needleValuePos, 0), StringComparison.CurrentCultureIgnoreCase)
+                If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), needleValuePos + 1) Else endOfMatch = needleValuePos + 1
+                If regex2.IsMatch(resultItem, endOfMatch) Then
+                    needleValuePos = regex2.Match(resultItem, endOfMatch).Index
                 Else
                     needleValuePos = resultItem.Length()
                 End If
@@ -1196,7 +1198,7 @@ Public Class BaseUserRecordControl
   End Function
 
   Public Overrides Function ModifyRedirectUrl(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean, ByVal includeSession as Boolean) As String
-    Return Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+    Return Me.EvaluateExpressions(url, arg, bEncrypt, includeSession)
   End Function
 
   Public Overrides Function EvaluateExpressions(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean) As String
