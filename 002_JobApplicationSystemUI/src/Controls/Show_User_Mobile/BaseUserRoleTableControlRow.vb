@@ -490,7 +490,7 @@ Public Class BaseUserRoleTableControlRow
         End Function
 
         Public Overrides Function ModifyRedirectURL(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean, ByVal includeSession as Boolean) As String
-            ModifyRedirectURL = Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+            ModifyRedirectURL = EvaluateExpressions(url, arg, bEncrypt, includeSession)
         End Function
 
         Public Overrides Function EvaluateExpressions(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean) As String
