@@ -660,7 +660,7 @@ End Sub
             If SearchText.Text.EndsWith("...") Then
                 SearchText.Text = SearchText.Text.Substring(0, SearchText.Text.Length - 3)
                 Dim intBlank As Integer = SearchText.Text.Length - 1
-                Do While Not (Char.IsWhiteSpace(SearchText.Text(intBlank))) AndAlso (intBlank > 0)
+                Do While (intBlank > 0) AndAlso Not (Char.IsWhiteSpace(SearchText.Text(intBlank)))
                     intBlank -= 1
                 Loop
                 If intBlank > 0 Then
@@ -739,14 +739,14 @@ End Sub
         If searchText.StartsWith("...") Then
             searchTextStripped = searchText.Substring(3, searchText.Length - 3)
         End If
-        If searchText.EndsWith("...") Then
-            searchTextStripped = searchText.Substring(0, searchText.Length - 3)
-            Dim intBlank As Integer = searchText.Length - 1
-            Do While Not (Char.IsWhiteSpace(searchText(intBlank))) AndAlso (intBlank > 0)
+        If searchTextStripped.EndsWith("...") Then
+            searchTextStripped = searchTextStripped.Substring(0, searchTextStripped.Length - 3)
+            Dim intBlank As Integer = searchTextStripped.Length - 1
+            Do While (intBlank > 0) AndAlso Not (Char.IsWhiteSpace(searchTextStripped(intBlank)))
                 intBlank -= 1
             Loop
             If intBlank > 0 Then
-                searchText = searchText.Substring(0, intBlank)
+                searchTextStripped = searchTextStripped.Substring(0, intBlank)
             End If
         End If
         
@@ -860,13 +860,13 @@ End Function
         ' the prefix, when one exists.
         If (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") _
                And Not (firstMatchLocation = 0)) Then
-            rgEx = New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+            rgEx = New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
             If rgEx.IsMatch(resultItem) Then
                 firstMatchLocation = rgEx.Match(resultItem).Index
                 matchFound = True
             End If
-            If (resultItem(firstMatchLocation).ToString() <> " ") Then
-                rgEx = New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+            If (firstMatchLocation >= 0 AndAlso resultItem(firstMatchLocation).ToString() <> " ") Then
+                rgEx = New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If rgEx.IsMatch(resultItem) Then
                     firstMatchLocation = rgEx.Match(resultItem).Index
                     matchFound = True
@@ -876,7 +876,7 @@ End Function
 
         If ((firstMatchLocation = 0) Or matchFound Or (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring"))) Then 
             If (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring")) Then
-                Dim rgEx2 As New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+                Dim rgEx2 As New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") _
                    AndAlso rgEx2.IsMatch(resultItem) Then
                     firstMatchLocation = rgEx2.Match(resultItem).Index
@@ -921,8 +921,10 @@ End Function
                 Else
                     If (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring")) Then
                         Dim rgEx2 As New Regex("\s", RegexOptions.IgnoreCase)
-                        If (rgEx2.IsMatch(resultItem, firstMatchLocation + 1)) Then
-                            firstMatchLocation = rgEx2.Match(resultItem, firstMatchLocation + 1).Index
+                        Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(firstMatchLocation, 0), StringComparison.CurrentCultureIgnoreCase)
+                        If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), firstMatchLocation + 1) Else endOfMatch = firstMatchLocation + 1
+                        If (rgEx2.IsMatch(resultItem, endOfMatch)) Then
+                            firstMatchLocation = rgEx2.Match(resultItem, endOfMatch).Index
                         Else
                             firstMatchLocation = resultItem.Length
                         End If
@@ -1319,7 +1321,7 @@ End Function
             Try 
                 DbUtils.StartTransaction
                 RegisterPostback()
-                If Not Me.Page.ErrorOnPage AndAlso (Me.Page.IsPageRefresh OrElse Me.DataChanged OrElse Not Me.ResetData) Then
+                If Not Me.Page.ErrorOnPage AndAlso (Me.Page.IsPageRefresh OrElse Me.DataChanged OrElse Me.ResetData) Then
                     ' Re-load the data and bind the controls
                     LoadData()
                     DataBind()
@@ -1363,7 +1365,7 @@ End Function
     
     
             ' Save table control properties to the session.
-            If Not Me.CurrentSortOrder Is Nothing AndAlso TypeOf Me.CurrentSortOrder Is GeoOrderBy
+            If Not Me.CurrentSortOrder Is Nothing
                 SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString())
             End If
             SaveToSession(Me, "Page_Index", Me.PageIndex.ToString())
