@@ -244,7 +244,7 @@ Partial Public Class Edit_EmploymentHistory_Mobile
     Dim content As String
     Dim values As Object()
 
-    content = "<IMG alt =""" & title & """ src =""../Shared/ExportFieldValue.aspx?Table=" & tableName & "&Field=" & columnName & "&Record=" & recordID & """/>"
+    content = "<IMG alt =""" & System.Web.HttpUtility.HtmlAttributeEncode(title) & """ src =""../Shared/ExportFieldValue.aspx?Table=" & System.Web.HttpUtility.HtmlAttributeEncode(tableName) & "&amp;Field=" & System.Web.HttpUtility.HtmlAttributeEncode(columnName) & "&amp;Record=" & System.Web.HttpUtility.HtmlAttributeEncode(recordID) & """/>"
 
     values = New Object(7) {}
     values(0) = title
