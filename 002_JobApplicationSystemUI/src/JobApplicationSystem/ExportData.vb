@@ -268,9 +268,9 @@ Public Class ExportDataToCSV
             s = rec.Format(col)
         Else
             Select Case col.ColumnType
-                ' Boolean and Binary columns are always exported as an empty string. Every other
+                ' Binary columns are always exported as an empty string. Every other
                 ' type goes through rec.Format.
-                Case BaseColumn.ColumnTypes.Boolean, BaseColumn.ColumnTypes.Binary
+                Case BaseColumn.ColumnTypes.Binary
                 Case BaseColumn.ColumnTypes.Currency, BaseColumn.ColumnTypes.AutoIncrement, BaseColumn.ColumnTypes.Integer
                     s = rec.Format(col)
                 Case Else
