@@ -161,7 +161,7 @@ Public Class Menu2
     End Function
 
     Public Overloads Shared Function GetImage_Base(tableName As String, recordID As String, columnName As String, title As String, closeBtnText As String, persist As Boolean, popupWindowHeight As Integer, popupWindowWidth As Integer, popupWindowScrollBar As Boolean) As Object()
-        Dim imageUrl As String = "<IMG alt =""" + title + """ src =""../Shared/ExportFieldValue.aspx?Table=" + tableName + "&Field=" + columnName + "&Record=" + recordID + """/>"
+        Dim imageUrl As String = "<IMG alt =""" + HttpUtility.HtmlAttributeEncode(title) + """ src =""../Shared/ExportFieldValue.aspx?Table=" + HttpUtility.HtmlAttributeEncode(tableName) + "&Field=" + HttpUtility.HtmlAttributeEncode(columnName) + "&Record=" + HttpUtility.HtmlAttributeEncode(recordID) + """/>"
         Dim returnData(7) As Object
         returnData(0) = title
         returnData(1) = closeBtnText
@@ -222,8 +222,8 @@ Public Class Menu2
             Dim leftBraceMatch As Match = leftBraceRegex.Match(value)
             Dim posLeftBrace As Integer = leftBraceMatch.Index + leftBraceMatch.Length
 
-            If Regex.IsMatch(value, "}") Then
-                Dim posRightBrace As Integer = Regex.Match(value, "}").Index
+            If value.IndexOf("}"c, posLeftBrace) >= 0 Then
+                Dim posRightBrace As Integer = value.IndexOf("}"c, posLeftBrace)
 
                 Dim key As [String] = value.Substring(posLeftBrace, posRightBrace - posLeftBrace)
                 value = value.Replace(value.Substring(posLeftBrace - 1, posRightBrace - posLeftBrace + 2), GetResourceValue(key, "JobApplicationSystem"))
