@@ -952,7 +952,7 @@ Imports BaseClasses.Data
                    End If
                Next
            
-               Return EvaluateFormula(fmtString, rec, Nothing, tableCodeName)
+               Return EvaluateFormula(fmtString, rec, formatPattern, tableCodeName)
            End If
 
    	    Return Nothing

@@ -1238,7 +1238,7 @@ Public Class BaseEducationTable
             Next
             ' The record is bound under the table code name held in formula, matching the prefix
             ' stripped above.
-            Return EvaluateFormula(pattern, aRecord, Nothing, formula)
+            Return EvaluateFormula(pattern, aRecord, formatPattern, formula)
         Else
             Return Nothing
         End If

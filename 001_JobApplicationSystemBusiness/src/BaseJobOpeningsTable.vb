@@ -853,7 +853,7 @@ Public Class BaseJobOpeningsTable
                 End If
             Next
             Dim formulaName = fk.PrimaryKeyTableDefinition.TableCodeName
-            Return EvaluateFormula(displayFormula, record, Nothing, formulaName)
+            Return EvaluateFormula(displayFormula, record, formatPattern, formulaName)
         End If
 
         Return Nothing

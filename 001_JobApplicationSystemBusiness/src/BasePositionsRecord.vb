@@ -112,21 +112,21 @@ Public Class BasePositionsRecord
     End Sub
 	
     ''' <summary>
-    ''' A new evaluator is created for each call. With no data source passed, it gets Nothing as its
-    ''' record.
+    ''' A new evaluator is created for each call. With no data source passed, it gets this record
+    ''' as its record.
     ''' </summary>
     Public Overridable Overloads Function EvaluateFormula(ByVal formula As String, _
                                                           Optional ByVal dataSourceForEvaluate As BaseRecord = Nothing, _
                                                           Optional ByVal format As String = Nothing) As String
         Dim evaluator As New BaseFormulaEvaluator(Nothing)
-        evaluator.DataSource = dataSourceForEvaluate
+        evaluator.DataSource = If(dataSourceForEvaluate, Me)
         Dim result As Object = evaluator.Evaluate(formula)
         ' A formula that yields Nothing returns an empty string, so callers always receive a
         ' string.
         If result Is Nothing Then
             Return ""
         Else
-            Return result.ToString()
+            Return BaseFormulaUtilsGEN.Format(result, format)
         End If
     End Function
 

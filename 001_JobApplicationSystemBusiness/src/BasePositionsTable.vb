@@ -906,7 +906,7 @@ Public Class BasePositionsTable
 			Next
                 
  
-			Return EvaluateFormula(dispFormat, rec, Nothing, expandFK.PrimaryKeyTableDefinition.TableCodeName)
+			Return EvaluateFormula(dispFormat, rec, formatPattern, expandFK.PrimaryKeyTableDefinition.TableCodeName)
 		End If
 		
 		Return Nothing      

@@ -101,13 +101,13 @@ Public Class BaseRoleRecord
         ' A new evaluator is built on each call, so no data source carries over between
         ' evaluations.
         Dim evaluator As JobApplicationSystem.Data.BaseFormulaEvaluator = New JobApplicationSystem.Data.BaseFormulaEvaluator(Nothing)
-        evaluator.DataSource = dataSourceForEvaluate
+        evaluator.DataSource = If(dataSourceForEvaluate, Me)
         Dim resultObj As Object = evaluator.Evaluate(formula)
         ' A null result becomes an empty string, so callers always get a non-null String.
         If resultObj Is Nothing Then
             Return ""
         End If
-        Return resultObj.ToString()
+        Return JobApplicationSystem.Data.BaseFormulaUtilsGEN.Format(resultObj, format)
     End Function
 
 #End Region

@@ -807,7 +807,7 @@ Public Class BaseRoleTable
             Next
 
             ' Otherwise defer to the other method to do the evaluation.
-			Return EvaluateFormula(dfkaString, rec, Nothing, tableName)
+			Return EvaluateFormula(dfkaString, rec, formatPattern, tableName)
 	    Else
 	        Return Nothing
         End If        

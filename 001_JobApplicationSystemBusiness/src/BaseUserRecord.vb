@@ -131,16 +131,16 @@ Public Class BaseUserRecord
 
 	''' <summary>
 	''' Returns "" instead of Nothing when the formula yields no value. The evaluator is created
-	''' with Nothing and gets only the optional record as its data source.
+	''' with Nothing and gets the optional record, or else this record, as its data source.
 	''' </summary>
 	Public Overridable Function EvaluateFormula (  formula As String, Optional ByVal dataSourceForEvaluate As BaseRecord = Nothing, Optional ByVal format As String = Nothing) As String
 		
 		Dim formulaEvaluator As New JobApplicationSystem.Data.BaseFormulaEvaluator(Nothing)
-		formulaEvaluator.DataSource = dataSourceForEvaluate
+		formulaEvaluator.DataSource = If(dataSourceForEvaluate, Me)
 		Dim result As Object = formulaEvaluator.Evaluate(formula)
 		
 		If Not result Is Nothing Then
-			Return result.ToString () 
+			Return JobApplicationSystem.Data.BaseFormulaUtilsGEN.Format(result, format) 
 		Else 
 			Return "" 
 		End If

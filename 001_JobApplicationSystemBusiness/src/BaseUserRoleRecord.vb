@@ -115,17 +115,17 @@ Public Class BaseUserRoleRecord
 	End Sub
 
 	''' <summary>
-	''' Returns "" instead of Nothing when the formula yields no value. The optional record is the
-	''' only data source.
+	''' Returns "" instead of Nothing when the formula yields no value. The optional record, or else
+	''' this record, is the data source.
 	''' </summary>
 	Public Overridable Function EvaluateFormula (  formula As String, Optional ByVal dataSourceForEvaluate As BaseRecord = Nothing, Optional ByVal format As String = Nothing) As String
 		
 		Dim formulaEvaluator As New JobApplicationSystem.Data.BaseFormulaEvaluator(Nothing)
-		formulaEvaluator.DataSource = dataSourceForEvaluate
+		formulaEvaluator.DataSource = If(dataSourceForEvaluate, Me)
 		Dim result As Object = formulaEvaluator.Evaluate(formula)
 		
 		If Not result Is Nothing Then
-			Return result.ToString () 
+			Return JobApplicationSystem.Data.BaseFormulaUtilsGEN.Format(result, format) 
 		Else 
 			Return "" 
 		End If

@@ -1319,7 +1319,7 @@ Inherits PrimaryKeyTable
 
 
       ' The referenced record, not a record of this table, is the data source for the formula.
-      Return EvaluateFormula(displayCols, record, Nothing, dfkaTableCodeName)
+      Return EvaluateFormula(displayCols, record, formatPattern, dfkaTableCodeName)
     End If
 
     Return Nothing

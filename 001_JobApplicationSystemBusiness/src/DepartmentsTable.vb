@@ -738,7 +738,7 @@ Public Class BaseDepartmentsTable
                Next
                ' The full formula is evaluated against the loaded parent record, bound under the
                ' parent table's code name.
-               Return EvaluateFormula(formula, pkRec, Nothing, tableName)
+               Return EvaluateFormula(formula, pkRec, formatPattern, tableName)
            End If
            Return Nothing
        End Function

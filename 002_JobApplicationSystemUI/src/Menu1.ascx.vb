@@ -179,8 +179,8 @@ Implements IMenu1
             Do While regexp.IsMatch(value)
                 Dim loc As Integer = regexp.Match(value).Index + regexp.Match(value).Length
 
-                If System.Text.RegularExpressions.Regex.IsMatch(value, "}") Then
-                    Dim endLoc As Integer = System.Text.RegularExpressions.Regex.Match(value, "}").Index
+                If value.IndexOf("}"c, loc) >= 0 Then
+                    Dim endLoc As Integer = value.IndexOf("}"c, loc)
                     Dim key As String = value.Substring(loc, endLoc - loc)
 
                     value = value.Replace(value.Substring(loc - 1, (endLoc - loc) + 2), GetResourceValue(key, "JobApplicationSystem"))

@@ -222,8 +222,8 @@ Public Class Menu3
             Dim leftBraceMatch As Match = leftBraceRegex.Match(value)
             Dim posLeftBrace As Integer = leftBraceMatch.Index + leftBraceMatch.Length
 
-            If Regex.IsMatch(value, "}") Then
-                Dim posRightBrace As Integer = Regex.Match(value, "}").Index
+            If value.IndexOf("}"c, posLeftBrace) >= 0 Then
+                Dim posRightBrace As Integer = value.IndexOf("}"c, posLeftBrace)
 
                 Dim key As [String] = value.Substring(posLeftBrace, posRightBrace - posLeftBrace)
                 value = value.Replace(value.Substring(posLeftBrace - 1, posRightBrace - posLeftBrace + 2), GetResourceValue(key, "JobApplicationSystem"))

@@ -170,8 +170,8 @@ Public Class MenuMobile
 		Dim openReg As New Regex("{")
 		While openReg.IsMatch(value)
 			Dim startIndex As Integer = (openReg.Match(value).Index + openReg.Match(value).Length)
-			If (Regex.IsMatch(value, "}")) Then
-				Dim closeIndex As Integer = Regex.Match(value, "}").Index
+			If (value.IndexOf("}"c, startIndex) >= 0) Then
+				Dim closeIndex As Integer = value.IndexOf("}"c, startIndex)
 				Dim key As String = value.Substring(startIndex, closeIndex - startIndex)
 
 				value = value.Replace(value.Substring(startIndex - 1, closeIndex - startIndex + 2), _
