@@ -650,12 +650,12 @@ Public Class BaseEmploymentHistoryTableControlRow
     ''' </remarks>
     ''' <returns>a string that represents the final redirect URL</returns>
     Public Overrides Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean) As String
-        ' Both overloads ignore includeSession and evaluate with this row as the context.
+        ' Both overloads evaluate with this row as the context.
         Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
     End Function
     
     Public Overrides Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, includeSession As Boolean) As String
-        Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+        Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
     End Function
     
     Public Overrides Function EvaluateExpressions(url As String, arg As String, bEncrypt As Boolean) As String

@@ -1043,7 +1043,7 @@ Public Class BaseEducationRecordControl
         End Function
 
         Public Overrides Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, includeSession As Boolean) As String
-            Return Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+            Return Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
         End Function
 
         Public Overrides Function EvaluateExpressions(url As String, arg As String, bEncrypt As Boolean) As String

@@ -659,13 +659,12 @@ Public Class BaseUserRoleTableControlRow
         End Property
              
         Public Overrides Function ModifyRedirectUrl(url As String, arg as String , bEncrypt as Boolean) as String
-            ' Both overloads ignore includeSession and hand this row to the page's expression
-            ' evaluation.
+            ' Both overloads hand this row to the page's expression evaluation.
             Return Page.EvaluateExpressions(url,arg,bEncrypt,Me)
         End Function
 
         Public Overrides Function ModifyRedirectUrl(url As String, arg as String, bEncrypt as Boolean, includeSession as Boolean) as String
-            Return Page.EvaluateExpressions(url,arg,bEncrypt,Me)
+            Return Page.EvaluateExpressions(url,arg,bEncrypt,Me,includeSession)
         End Function
         Public Overrides Function EvaluateExpressions(url As string, arg as String, bEncrypt as Boolean) as String
             Dim rec as UserRoleRecord = Nothing

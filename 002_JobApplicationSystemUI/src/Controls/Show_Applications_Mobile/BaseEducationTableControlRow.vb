@@ -625,7 +625,7 @@ Public Class BaseEducationTableControlRow
 
         Public Overrides Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, includeSession As Boolean) As String
     
-            Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+            Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
     
         End Function
 

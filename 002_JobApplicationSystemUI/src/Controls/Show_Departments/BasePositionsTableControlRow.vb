@@ -616,8 +616,7 @@ Public Class BasePositionsTableControlRow
     End Function
     
     Public Overrides Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, includeSession as Boolean) As String
-      ' includeSession is accepted here but is not passed on.
-      Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+      Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
     End Function
     
     Public Overrides Function EvaluateExpressions(url As String, arg As String, bEncrypt As Boolean) As String

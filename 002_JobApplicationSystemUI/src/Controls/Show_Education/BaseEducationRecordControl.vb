@@ -1347,7 +1347,7 @@ Public Class BaseEducationRecordControl
   ''' </summary>
   ''' <remarks>This method will be removed in a later release. Use EvaluateExpressions instead.</remarks>
   Public Overrides Function ModifyRedirectUrl(url As String, arg As String, ByVal bEncrypt As Boolean, ByVal includeSession As Boolean) As String
-    Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+    Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
   End Function
 
 

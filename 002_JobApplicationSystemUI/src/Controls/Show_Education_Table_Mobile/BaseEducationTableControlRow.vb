@@ -540,7 +540,7 @@ Public Class BaseEducationTableControlRow
         Return Page.EvaluateExpressions(url, arg, bEncrypt, Me)
     End Function
     Public Overrides Function ModifyRedirectUrl(url As String, arg As String, ByVal bEncrypt As Boolean, includeSession As Boolean) As String
-        Return Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+        Return Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
     End Function
     Public Overrides Function EvaluateExpressions(url As String, arg As String, ByVal bEncrypt As Boolean) As String
         Dim rec As EducationRecord = Nothing

@@ -1161,7 +1161,7 @@ Public Class BaseJobOpeningsRecordControl
       End Function
 
       Public Overrides Function ModifyRedirectUrl(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean, ByVal includeSession As Boolean) As String
-        Return Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+        Return Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
 
       End Function
 

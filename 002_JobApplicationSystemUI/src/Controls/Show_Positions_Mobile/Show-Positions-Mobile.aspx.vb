@@ -920,7 +920,7 @@ Namespace Controls.Show_Positions_Mobile
     End Function
 
     Public Overrides Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, ByVal includeSession As Boolean) As String
-        Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+        Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
     End Function
 
     Public Overrides Function EvaluateExpressions(url As String, arg As String, bEncrypt As Boolean) As String

@@ -626,7 +626,7 @@ Namespace Controls.Show_Role
         End Function
 
         Public Overrides Function ModifyRedirectUrl(url As String, arg As String, ByVal bEncrypt As Boolean, includeSession As Boolean ) As String
-            Return Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+            Return Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
         End Function
 
         Public Overrides Function EvaluateExpressions(url As String, arg As String, ByVal bEncrypt As Boolean) As String

@@ -1032,7 +1032,7 @@ Public Class BaseRoleRecordControl
     End Function
 
     Public Overloads Overrides Function ModifyRedirectUrl(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean, ByVal includeSession As Boolean) As String
-        Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+        Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
     End Function
 
     Public Overloads Overrides Function EvaluateExpressions(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean) As String

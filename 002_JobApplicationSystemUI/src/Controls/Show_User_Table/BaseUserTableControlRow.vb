@@ -709,7 +709,7 @@ Public Class BaseUserTableControlRow
     End Function
     
     Public Overrides Function ModifyRedirectUrl(url As String, ByVal arg As String, ByVal bEncrypt As Boolean, ByVal includeSession As Boolean) As String
-      Return Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+      Return Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
     End Function
     
     Public Overrides Function EvaluateExpressions(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean) As String

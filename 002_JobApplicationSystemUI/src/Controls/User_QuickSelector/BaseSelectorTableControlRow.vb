@@ -494,7 +494,7 @@ Namespace Controls.User_QuickSelector
     End Function
     
     Public Overrides Overloads Function ModifyRedirectUrl(url As String, ByVal arg As String, bEncrypt As Boolean, includeSession As Boolean) As String
-      Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+      Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
     End Function
 
     Public Overrides Overloads Function EvaluateExpressions(url As String, arg As String, bEncrypt As Boolean) As String
