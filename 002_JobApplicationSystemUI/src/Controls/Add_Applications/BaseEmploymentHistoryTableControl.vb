@@ -521,14 +521,14 @@ Public Class BaseEmploymentHistoryTableControl
             ' Get the index where prefix was found.
             If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And Not index = 0 Then
                 ' Look for the word which starts with the prefix text.
-                Dim regex1 As Regex = New Regex(AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+                Dim regex1 As Regex = New Regex(AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If regex1.IsMatch(resultItem) Then
                     index = regex1.Match(resultItem).Index
                     isFound = True
                 End If
                 ' If the character at index is not a space, look for the beginning of the word.
-                If resultItem(index).ToString() <> " " Then
-                    Dim regex2 As Regex = New Regex("\\S*" + AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+                If index >= 0 AndAlso resultItem(index).ToString() <> " " Then
+                    Dim regex2 As Regex = New Regex("\S*" + AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     If regex2.IsMatch(resultItem) Then
                         index = regex2.Match(resultItem).Index
                         isFound = True
@@ -540,7 +540,7 @@ Public Class BaseEmploymentHistoryTableControl
             If index = 0 Or isFound Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
                 If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
                     ' Expression to find the beginning of the word containing the prefix.
-                    Dim wordStartRegex As Regex = New Regex("\\S*" + prefixText, RegexOptions.IgnoreCase)
+                    Dim wordStartRegex As Regex = New Regex("\S*" + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso wordStartRegex.IsMatch(resultItem) Then
                         index = wordStartRegex.Match(resultItem).Index
                         isFound = True
@@ -574,10 +574,12 @@ Public Class BaseEmploymentHistoryTableControl
                 ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                     ' Expression to find the end of the word containing the prefix.
                     Dim spaceRegex As Regex = New Regex("\s", RegexOptions.IgnoreCase)
-                    ' The window ends at the first whitespace after the match start, or at the end
+                    ' The window ends at the first whitespace after the end of the match, or at the end
                     ' of the item if there is none.
-                    If spaceRegex.IsMatch(resultItem, index + 1) Then
-                        index = spaceRegex.Match(resultItem, index + 1).Index
+                    Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(index, 0), StringComparison.CurrentCultureIgnoreCase)
+                    If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), index + 1) Else endOfMatch = index + 1
+                    If spaceRegex.IsMatch(resultItem, endOfMatch) Then
+                        index = spaceRegex.Match(resultItem, endOfMatch).Index
                     Else
                         index = resultItem.Length
                     End If

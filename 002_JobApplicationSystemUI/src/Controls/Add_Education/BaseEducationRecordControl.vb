@@ -585,14 +585,14 @@ Public Class BaseEducationRecordControl
             ' In word-start mode, a match that is not at position 0 counts only if it follows one
             ' of the word separators.
             If BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And displayItemStart <> 0 Then
-                Dim regexPattern As String = AutoTypeAheadWordSeparators & prefixText
+                Dim regexPattern As String = AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText)
                 regex = New System.Text.RegularExpressions.Regex(regexPattern, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If regex.IsMatch(resultItem) Then
                     displayItemStart = regex.Match(resultItem).Index
                     matchSearchValue = True
                 End If
-                If resultItem(displayItemStart).ToString <> " " Then
-                    Dim regexSecondPattern As String = "\\S*" & AutoTypeAheadWordSeparators & prefixText
+                If displayItemStart >= 0 AndAlso resultItem(displayItemStart).ToString <> " " Then
+                    Dim regexSecondPattern As String = "\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText)
                     secondregex = New System.Text.RegularExpressions.Regex(regexSecondPattern, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                     If secondregex.IsMatch(resultItem) Then
                         displayItemStart = secondregex.Match(resultItem).Index
@@ -606,7 +606,7 @@ Public Class BaseEducationRecordControl
             ' characters around the match.
             If (displayItemStart = 0 Or matchSearchValue) Or BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
                 If BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                    Dim anywhereInStringRegex As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\\S*" & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                    Dim anywhereInStringRegex As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\S*" & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                     If BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
                         If anywhereInStringRegex.IsMatch(resultItem) Then
                             displayItemStart = anywhereInStringRegex.Match(resultItem).Index
@@ -646,11 +646,13 @@ Public Class BaseEducationRecordControl
                         displayResultItem = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, displayItemStart - displayColumnStart, displayItemStart - displayColumnStart + columnLength, BaseClasses.Utils.StringUtils.Direction.both)
                     End If
                 ElseIf BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
-                    ' Here the window ends at the first whitespace after the match start, or at
+                    ' Here the window ends at the first whitespace after the end of the match, or at
                     ' the end of the item when there is none.
                     Dim endRegex As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                    If endRegex.IsMatch(resultItem, displayItemStart + 1) Then
-                        displayItemStart = endRegex.Match(resultItem, displayItemStart + 1).Index
+                    Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(displayItemStart, 0), StringComparison.CurrentCultureIgnoreCase)
+                    If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), displayItemStart + 1) Else endOfMatch = displayItemStart + 1
+                    If endRegex.IsMatch(resultItem, endOfMatch) Then
+                        displayItemStart = endRegex.Match(resultItem, endOfMatch).Index
                     Else
                         displayItemStart = resultItem.Length
                     End If

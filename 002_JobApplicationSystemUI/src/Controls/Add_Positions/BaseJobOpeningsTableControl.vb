@@ -595,17 +595,17 @@ Public Class BaseJobOpeningsTableControl
 
             ' Matching the prefixText with words in result starting with the prefixText
             Dim Match_Found As Boolean = False
-            ' Word-start matching runs only when the prefix does not already start the item. Both
-            ' AutoTypeAheadWordSeparators and prefixText go into the pattern as is, so characters
-            ' such as "(" or "*" act as regex syntax.
+            ' Word-start matching runs only when the prefix does not already start the item.
+            ' AutoTypeAheadWordSeparators goes into the pattern as regex text; prefixText is
+            ' escaped, so characters such as "(" or "*" in it are matched literally.
             If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And MatchIndex <> 0 Then
-                Dim regexWholeWord As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                Dim regexWholeWord As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If regexWholeWord.IsMatch(resultItem) Then
                     MatchIndex = regexWholeWord.Match(resultItem).Index
                     Match_Found = True
                 End If
-                If Not (resultItem(MatchIndex).ToString() = " ") Then
-                    Dim regexSubWord As New System.Text.RegularExpressions.Regex(("\\S*" & (AutoTypeAheadWordSeparators & prefixText)), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                If MatchIndex >= 0 AndAlso Not (resultItem(MatchIndex).ToString() = " ") Then
+                    Dim regexSubWord As New System.Text.RegularExpressions.Regex(("\S*" & (AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText))), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                     If regexSubWord.IsMatch(resultItem) Then
                         MatchIndex = regexSubWord.Match(resultItem).Index
                         Match_Found = True
@@ -629,7 +629,7 @@ Public Class BaseJobOpeningsTableControl
                     ' of that word is calculated to show remaining matched characters on target box
 
 
-                    Dim subWordRegex As New System.Text.RegularExpressions.Regex(("\\S*" & prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                    Dim subWordRegex As New System.Text.RegularExpressions.Regex(("\S*" & System.Text.RegularExpressions.Regex.Escape(prefixText)), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                     If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
                         If subWordRegex.IsMatch(resultItem) Then
                             MatchIndex = subWordRegex.Match(resultItem).Index
@@ -676,11 +676,13 @@ Public Class BaseJobOpeningsTableControl
                             ' of the first whitespace character is calculated to show remaining
                             ' matched characters on the UITextbox 
                             Dim wordRegex As New System.Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                            ' The window is extended to the first whitespace after the match
-                            ' start. Example: "Senior Java Developer" with the match at 7 finds
+                            ' The window is extended to the first whitespace after the end of
+                            ' the match. Example: "Senior Java Developer" with the match at 7 finds
                             ' the space at 11. Since 11 <= 20, the result is "Senior Java".
-                            If wordRegex.IsMatch(resultItem, (MatchIndex + 1)) Then
-                                MatchIndex = wordRegex.Match(resultItem, (MatchIndex + 1)).Index
+                            Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(MatchIndex, 0), StringComparison.CurrentCultureIgnoreCase)
+                            If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), MatchIndex + 1) Else endOfMatch = MatchIndex + 1
+                            If wordRegex.IsMatch(resultItem, endOfMatch) Then
+                                MatchIndex = wordRegex.Match(resultItem, endOfMatch).Index
                             Else
                                 ' If space not found, show till end
                                 MatchIndex = resultItem.Length

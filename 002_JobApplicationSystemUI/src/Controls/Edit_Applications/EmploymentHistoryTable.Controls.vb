@@ -644,14 +644,14 @@ Public Class BaseEmploymentHistoryTableControl
             ' The regex is built as AutoTypeAheadWordSeparators followed by prefixText, so the
             ' match must start right after a separator.
             If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And Not (startPosition = 0) Then
-                Dim rgxWordsSSW As Regex = New Regex(AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+                Dim rgxWordsSSW As Regex = New Regex(AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If rgxWordsSSW.IsMatch(resultItem) Then
                     startPosition = rgxWordsSSW.Match(resultItem).Index
                     wordsStartingWithSearchString = True
                 End If
                 'show full string along with search string incase search string is found in between of a word
-                If Not resultItem(startPosition).ToString = " " Then
-                    Dim rgxWhole As Regex = New Regex("\\S*" + AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+                If startPosition >= 0 AndAlso Not resultItem(startPosition).ToString = " " Then
+                    Dim rgxWhole As Regex = New Regex("\S*" + AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     If rgxWhole.IsMatch(resultItem) Then
                         startPosition = rgxWhole.Match(resultItem).Index
                         wordsStartingWithSearchString = True
@@ -663,7 +663,7 @@ Public Class BaseEmploymentHistoryTableControl
             If (startPosition = 0 Or wordsStartingWithSearchString) Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
 
                 If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                    Dim rgxWhole As Regex = New Regex("\\S*" + prefixText, RegexOptions.IgnoreCase)
+                    Dim rgxWhole As Regex = New Regex("\S*" + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso rgxWhole.IsMatch(resultItem) Then
                         startPosition = rgxWhole.Match(resultItem).Index
                         wordsStartingWithSearchString = True
@@ -702,10 +702,12 @@ Public Class BaseEmploymentHistoryTableControl
 
                 ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                     Dim rgxWhole As Regex = New Regex("\s", RegexOptions.IgnoreCase)
-                    ' The end is moved to the first whitespace after the match start, so the
+                    ' The end is moved to the first whitespace after the end of the match, so the
                     ' suggestion ends with the whole matched word.
-                    If rgxWhole.IsMatch(resultItem, startPosition + 1) Then
-                        startPosition = rgxWhole.Match(resultItem, startPosition + 1).Index
+                    Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(startPosition, 0), StringComparison.CurrentCultureIgnoreCase)
+                    If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), startPosition + 1) Else endOfMatch = startPosition + 1
+                    If rgxWhole.IsMatch(resultItem, endOfMatch) Then
+                        startPosition = rgxWhole.Match(resultItem, endOfMatch).Index
                     Else
                         startPosition = resultItem.Length
                     End If

@@ -659,14 +659,14 @@ Partial Public Class BaseUserRoleTableControl
         If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And startIndex <> 0 Then
           ' autoTypeAheadWordSeparators is pasted into the pattern as regex text, so it must be a
           ' valid pattern fragment such as a character class.
-          Dim substringRegEx = New System.Text.RegularExpressions.Regex(autoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+          Dim substringRegEx = New System.Text.RegularExpressions.Regex(autoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
           If substringRegEx.IsMatch(resultItem) Then
             startIndex = substringRegEx.Match(resultItem).Index
             substringFound = True
           End If
           ' If there is no leading space, then check if stringStartsWithSearchString by attempting to find start of string.
-          If resultItem.Chars(startIndex).ToString() <> " " Then
-            Dim substringRegEx2 = New System.Text.RegularExpressions.Regex("\\S*" & autoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+          If startIndex >= 0 AndAlso resultItem.Chars(startIndex).ToString() <> " " Then
+            Dim substringRegEx2 = New System.Text.RegularExpressions.Regex("\S*" & autoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
             If substringRegEx2.IsMatch(resultItem) Then
               startIndex = substringRegEx2.Match(resultItem).Index
               substringFound = True
@@ -679,7 +679,7 @@ Partial Public Class BaseUserRoleTableControl
         If startIndex = 0 Or substringFound Or StringUtils.InvariantLCase(AutoTypeAheadSearch).Equals("anywhereinstring") Then
           If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
             ' Catch all sequence of non-space characters preceding prefixText.
-            Dim substringRegEx2 As New System.Text.RegularExpressions.Regex("\\S*" & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+            Dim substringRegEx2 As New System.Text.RegularExpressions.Regex("\S*" & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
             If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") _
             AndAlso substringRegEx2.IsMatch(resultItem) Then
               startIndex = substringRegEx2.Match(resultItem).Index
@@ -718,10 +718,12 @@ Partial Public Class BaseUserRoleTableControl
           ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
             ' AtEndOfMatchedString option
             Dim substringRegEx2 As New System.Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-            ' The end moves to the first whitespace after the match start, or to the string end.
+            ' The end moves to the first whitespace after the end of the match, or to the string end.
             ' Example: "Senior Project Manager" with the match at 7 ends at 14, giving "Senior
             ' Project" when columnLength is at least 14.
-            If substringRegEx2.IsMatch(resultItem, startIndex + 1) Then startIndex = substringRegEx2.Match(resultItem, startIndex + 1).Index Else startIndex = resultItem.Length
+            Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(startIndex, 0), StringComparison.CurrentCultureIgnoreCase)
+            If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), startIndex + 1) Else endOfMatch = startIndex + 1
+            If substringRegEx2.IsMatch(resultItem, endOfMatch) Then startIndex = substringRegEx2.Match(resultItem, endOfMatch).Index Else startIndex = resultItem.Length
             If startIndex > Len(resultItem) Then startIndex = Len(resultItem)
             If startIndex <= columnLength Then
               displaySuggestion = resultItem.Substring(0, startIndex)

@@ -836,16 +836,15 @@ Public Class BaseSelectorTableControl
 
         didAdd = False
         ' In word-start mode, a match that is not at position 0 is searched again as separator +
-        ' prefix. prefixText goes into the pattern unescaped, so regex characters in it act as
-        ' pattern syntax.
+        ' prefix. prefixText is escaped, so regex characters in it are matched literally.
         If BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And placeFound <> 0 Then
-            regEx = New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators + prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+            regEx = New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators + System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
             If regEx.IsMatch(resultItem) Then
                 placeFound = regEx.Match(resultItem).Index
                 displayFromBeginningOfSentence = True
             End If
-            If resultItem(placeFound).ToString <> " " Then
-                regEx2 = New System.Text.RegularExpressions.Regex("\\S*" + AutoTypeAheadWordSeparators + prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+            If placeFound >= 0 AndAlso resultItem(placeFound).ToString <> " " Then
+                regEx2 = New System.Text.RegularExpressions.Regex("\S*" + AutoTypeAheadWordSeparators + System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If regEx2.IsMatch(resultItem) Then
                     placeFound = regEx2.Match(resultItem).Index
                     displayFromBeginningOfSentence = True
@@ -864,7 +863,7 @@ Public Class BaseSelectorTableControl
             '
             If BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
                 Dim regEx3 As System.Text.RegularExpressions.Regex
-                regEx3 = New System.Text.RegularExpressions.Regex("\\S*" + prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                regEx3 = New System.Text.RegularExpressions.Regex("\S*" + System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 
                 If BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso regEx3.IsMatch(resultItem) Then
                     placeFound = regEx3.Match(resultItem).Index
@@ -905,12 +904,14 @@ Public Class BaseSelectorTableControl
                 End If
             ElseIf BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                 Dim regEx3 As System.Text.RegularExpressions.Regex
-                ' In end mode the suggestion runs to the first whitespace after the match start,
+                ' In end mode the suggestion runs to the first whitespace after the end of the match,
                 ' or to the end of the item. It then keeps at most columnLength characters ending
                 ' there.
                 regEx3 = New System.Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                If regEx3.IsMatch(resultItem, placeFound + 1) Then
-                    placeFound = regEx3.Match(resultItem, placeFound + 1).Index
+                Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(placeFound, 0), StringComparison.CurrentCultureIgnoreCase)
+                If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), placeFound + 1) Else endOfMatch = placeFound + 1
+                If regEx3.IsMatch(resultItem, endOfMatch) Then
+                    placeFound = regEx3.Match(resultItem, endOfMatch).Index
                 Else
                     placeFound = resultItem.Length
                 End If
