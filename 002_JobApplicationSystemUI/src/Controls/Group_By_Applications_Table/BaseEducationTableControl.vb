@@ -529,13 +529,13 @@ Public Class BaseEducationTableControl
                 Dim contraintRecordCheckBoxList As Boolean = False
 
                 If Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And firstIndexOf <> 0 Then
-                    Dim wordsStartingWithinString As New Regex(AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+                    Dim wordsStartingWithinString As New Regex(AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     If wordsStartingWithinString.IsMatch(resultItem) Then
                         firstIndexOf = wordsStartingWithinString.Match(resultItem).Index()
                         hasWordsStartingWith = True
                     End If
-                    If Not resultItem(firstIndexOf).ToString() = " " Then
-                        Dim wordStartingWithinStringForVietnam As New Regex("\\S*" + AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+                    If firstIndexOf >= 0 AndAlso Not resultItem(firstIndexOf).ToString() = " " Then
+                        Dim wordStartingWithinStringForVietnam As New Regex("\S*" + AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                         If wordStartingWithinStringForVietnam.IsMatch(resultItem) Then
                             firstIndexOf = wordStartingWithinStringForVietnam.Match(resultItem).Index()
                             hasWordsStartingWith = True
@@ -547,7 +547,7 @@ Public Class BaseEducationTableControl
                 ' with the prefix, or in "anywhereinstring" mode.
                 If firstIndexOf = 0 Or hasWordsStartingWith Or Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
                     If Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                        Dim wordStartWithinString As New Regex("\\S*" + prefixText, RegexOptions.IgnoreCase)
+                        Dim wordStartWithinString As New Regex("\S*" + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                         If Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
 
                             If wordStartWithinString.IsMatch(resultItem) Then
@@ -590,8 +590,10 @@ Public Class BaseEducationTableControl
                         ' The shown text is extended to the next whitespace after the match, or to
                         ' the end of the item. If longer than columnLength, only the last
                         ' columnLength characters before that point are kept.
-                        If spaceMatch.IsMatch(resultItem, firstIndexOf + 1) Then
-                            firstIndexOf = spaceMatch.Match(resultItem, firstIndexOf + 1).Index()
+                        Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(firstIndexOf, 0), System.StringComparison.CurrentCultureIgnoreCase)
+                        If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), firstIndexOf + 1) Else endOfMatch = firstIndexOf + 1
+                        If spaceMatch.IsMatch(resultItem, endOfMatch) Then
+                            firstIndexOf = spaceMatch.Match(resultItem, endOfMatch).Index()
                         Else
                             firstIndexOf = resultItem.Length()
                         End If

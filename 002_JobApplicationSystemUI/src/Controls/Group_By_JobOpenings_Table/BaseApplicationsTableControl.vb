@@ -537,13 +537,13 @@ Public Class BaseApplicationsTableControl
       'Add the entire resultItem if searching along words starting with search string ordering of string
       If BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And Not startOfSearchValue = 0 Then
         'Find words in the resultItem containing the prefixText and its location
-        Dim matchInstanceOfPrefixText As New Regex(AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+        Dim matchInstanceOfPrefixText As New Regex(AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
         If matchInstanceOfPrefixText.IsMatch(resultItem) Then
           startOfSearchValue = matchInstanceOfPrefixText.Match(resultItem).Index
           append = True
         End If
-        If Not resultItem(startOfSearchValue).ToString() = " " Then
-          Dim matchInstanceOfPrefixTextFromStartOfWord As New Regex("\\S*" + AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+        If startOfSearchValue >= 0 AndAlso Not resultItem(startOfSearchValue).ToString() = " " Then
+          Dim matchInstanceOfPrefixTextFromStartOfWord As New Regex("\S*" + AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
           If matchInstanceOfPrefixTextFromStartOfWord.IsMatch(resultItem) Then
             startOfSearchValue = matchInstanceOfPrefixTextFromStartOfWord.Match(resultItem).Index
             append = True
@@ -558,7 +558,7 @@ Public Class BaseApplicationsTableControl
 				If BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
           
           'Searching anywhere in string and start of search value is not at the beginning of the word then start at beginning of word.
-          Dim targetWord As New Regex("\\S*" + prefixText, RegexOptions.IgnoreCase)
+          Dim targetWord As New Regex("\S*" + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
           If BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso targetWord.IsMatch(resultItem) Then
           startOfSearchValue = targetWord.Match(resultItem).Index
           append = True
@@ -605,8 +605,10 @@ Public Class BaseApplicationsTableControl
           ' The end point is moved to the next whitespace after the match, so the shown text ends
           ' at the end of the found word. With no following whitespace it runs to the end of the
           ' string.
-          If EndOfFoundTextInResultItem.IsMatch(resultItem, startOfSearchValue + 1) Then
-            startOfSearchValue = EndOfFoundTextInResultItem.Match(resultItem, startOfSearchValue + 1).Index
+          Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(startOfSearchValue, 0), StringComparison.CurrentCultureIgnoreCase)
+          If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), startOfSearchValue + 1) Else endOfMatch = startOfSearchValue + 1
+          If EndOfFoundTextInResultItem.IsMatch(resultItem, endOfMatch) Then
+            startOfSearchValue = EndOfFoundTextInResultItem.Match(resultItem, endOfMatch).Index
           Else
             startOfSearchValue = resultItem.Length
           End If

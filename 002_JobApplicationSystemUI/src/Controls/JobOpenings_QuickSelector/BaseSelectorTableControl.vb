@@ -798,14 +798,14 @@ Public Class BaseSelectorTableControl
         ' In word-start mode, a match that is not at position 0 is searched again as separator
         ' plus prefix, so only matches at a word start qualify.
         If (Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And Not prefixIndex = 0) Then
-            Dim findWordRegex = New Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+            Dim findWordRegex = New Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 
             If (findWordRegex.IsMatch(resultItem)) Then
                 prefixIndex = findWordRegex.Match(resultItem).Index
                 isMatchWord = True
             End If
-            If (Not resultItem.Chars(prefixIndex).ToString = " ") Then
-                Dim findWordRegex2 = New Text.RegularExpressions.Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+            If (prefixIndex >= 0 AndAlso Not resultItem.Chars(prefixIndex).ToString = " ") Then
+                Dim findWordRegex2 = New Text.RegularExpressions.Regex("\S*" & AutoTypeAheadWordSeparators & Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If (findWordRegex2.IsMatch(resultItem)) Then
                     prefixIndex = findWordRegex2.Match(resultItem).Index
                     isMatchWord = True
@@ -817,7 +817,7 @@ Public Class BaseSelectorTableControl
             ' Display string as whole word
             ' If AutoTypeAheadDisplayFoundText is "At beginning of matched string", the displayed text should follow the found string 
             If Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                Dim findWholeWordRegex As Text.RegularExpressions.Regex = New Text.RegularExpressions.Regex("\\S*" & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                Dim findWholeWordRegex As Text.RegularExpressions.Regex = New Text.RegularExpressions.Regex("\S*" & Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso findWholeWordRegex.IsMatch(resultItem) Then
                     prefixIndex = findWholeWordRegex.Match(resultItem).Index
                     isMatchWord = True
@@ -859,8 +859,10 @@ Public Class BaseSelectorTableControl
                 ' If AutoTypeAheadDisplayFoundText is "At end of matched string", the displayed text should lead to the found string
                     ' Display string as whole word
                     Dim findWholeWordsRegex As Text.RegularExpressions.Regex = New Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                    If findWholeWordsRegex.IsMatch(resultItem, prefixIndex + 1) Then
-                        prefixIndex = findWholeWordsRegex.Match(resultItem, prefixIndex + 1).Index
+                    Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(prefixIndex, 0), StringComparison.CurrentCultureIgnoreCase)
+                    If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), prefixIndex + 1) Else endOfMatch = prefixIndex + 1
+                    If findWholeWordsRegex.IsMatch(resultItem, endOfMatch) Then
+                        prefixIndex = findWholeWordsRegex.Match(resultItem, endOfMatch).Index
                     Else
                         prefixIndex = resultItem.Length
                     End If

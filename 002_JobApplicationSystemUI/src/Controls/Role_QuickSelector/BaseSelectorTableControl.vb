@@ -841,14 +841,14 @@ Namespace Controls.Role_QuickSelector
       'make sure that the split result begins with prefix string
       If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And Not indexOfSearchString = 0 Then
 
-        Dim wordSeparators As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+        Dim wordSeparators As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
         If wordSeparators.IsMatch(resultItem) Then
           indexOfSearchString = wordSeparators.Match(resultItem).Index
           match = True
         End If
 
-        If Not resultItem.Chars(indexOfSearchString).ToString() = " " Then
-          Dim wordSeparatorsFirst As New System.Text.RegularExpressions.Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+        If indexOfSearchString >= 0 AndAlso Not resultItem.Chars(indexOfSearchString).ToString() = " " Then
+          Dim wordSeparatorsFirst As New System.Text.RegularExpressions.Regex("\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
           If wordSeparatorsFirst.IsMatch(resultItem) Then
             indexOfSearchString = wordSeparatorsFirst.Match(resultItem).Index
             match = True
@@ -862,7 +862,7 @@ Namespace Controls.Role_QuickSelector
       If indexOfSearchString = 0 Or match = True Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
 
         If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-          Dim wordSeparatorsFirst As New System.Text.RegularExpressions.Regex("\\S*" & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+          Dim wordSeparatorsFirst As New System.Text.RegularExpressions.Regex("\S*" & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
           If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
             If wordSeparatorsFirst.IsMatch(resultItem) Then
               indexOfSearchString = wordSeparatorsFirst.Match(resultItem).Index
@@ -902,11 +902,13 @@ Namespace Controls.Role_QuickSelector
 
           ' Display the prefix text as match when prefix text is at the end of the match string
         ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
-          ' In end mode the display runs up to the first whitespace after the match start, or to
+          ' In end mode the display runs up to the first whitespace after the matched text, or to
           ' the end of the text if there is none.
           Dim wordSeparatorsFirst As New System.Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-          If wordSeparatorsFirst.IsMatch(resultItem, indexOfSearchString + 1) Then
-            indexOfSearchString = wordSeparatorsFirst.Match(resultItem, indexOfSearchString + 1).Index
+          Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(indexOfSearchString, 0), System.StringComparison.CurrentCultureIgnoreCase)
+          If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), indexOfSearchString + 1) Else endOfMatch = indexOfSearchString + 1
+          If wordSeparatorsFirst.IsMatch(resultItem, endOfMatch) Then
+            indexOfSearchString = wordSeparatorsFirst.Match(resultItem, endOfMatch).Index
           Else
             indexOfSearchString = resultItem.Length
           End If

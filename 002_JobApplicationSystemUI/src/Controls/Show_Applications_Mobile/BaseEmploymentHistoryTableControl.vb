@@ -611,17 +611,17 @@ Public Class BaseEmploymentHistoryTableControl
        
             'First check if there are any words in the resultitem that START with the search string
             If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And Not foundPos = 0 Then
-                ' AutoTypeAheadWordSeparators and prefixText are joined into a regex pattern
-                ' without escaping. Separators must be given as regex text, and regex characters
-                ' in the prefix act as syntax.
-                Dim regexp As Regex = New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                ' AutoTypeAheadWordSeparators and the escaped prefixText are joined into a regex
+                ' pattern. Separators must be given as regex text; the prefix is matched as
+                ' literal text.
+                Dim regexp As Regex = New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If regexp.IsMatch(resultItem) Then
                     foundPos = regexp.Match(resultItem).Index
                     foundTextAtWordStartingWithSearch = True
                 End If
 
-                If Not (resultItem.Chars(foundPos) = " ") Then
-                    Dim reg As Regex = New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                If foundPos >= 0 AndAlso Not (resultItem.Chars(foundPos) = " ") Then
+                    Dim reg As Regex = New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     If reg.IsMatch(resultItem) Then
                         foundPos = reg.Match(resultItem).Index
                         foundTextAtWordStartingWithSearch = True
@@ -636,7 +636,7 @@ Public Class BaseEmploymentHistoryTableControl
 
                 If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
 
-                    Dim regText As Regex = New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+                    Dim regText As Regex = New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso regText.IsMatch(resultItem) Then
                         foundPos = regText.Match(resultItem).Index
                         foundTextAtWordStartingWithSearch = True
@@ -676,10 +676,12 @@ Public Class BaseEmploymentHistoryTableControl
                     End If
                 ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                     Dim regText As Regex = New Regex("\s", RegexOptions.IgnoreCase)
-                    ' Moves the end to the first whitespace after the match start, or to the
+                    ' Moves the end to the first whitespace after the matched text, or to the
                     ' item's end. Up to columnLength characters ending there are kept.
-                    If regText.IsMatch(resultItem, foundPos + 1) Then
-                        foundPos = regText.Match(resultItem, foundPos + 1).Index
+                    Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(foundPos, 0), System.StringComparison.CurrentCultureIgnoreCase)
+                    If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), foundPos + 1) Else endOfMatch = foundPos + 1
+                    If regText.IsMatch(resultItem, endOfMatch) Then
+                        foundPos = regText.Match(resultItem, endOfMatch).Index
                     Else
                         foundPos = resultItem.Length
                     End If

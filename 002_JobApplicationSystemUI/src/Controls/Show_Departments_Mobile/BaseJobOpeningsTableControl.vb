@@ -602,15 +602,14 @@ Public Overridable Function CreateWhereClause() As WhereClause
         ' prefix.
         If Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And index <> 0 Then
             ' Find a (space or configured character) followed by word starts with (case independent) prefix text. 
-            Dim regex As New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+            Dim regex As New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
             If regex.IsMatch(resultItem) Then
                 index = regex.Match(resultItem).Index
                 isRegExMatchFound = True
             End If
-            If (Not resultItem.Chars(index).ToString = " ") Then
+            If (index >= 0 AndAlso Not resultItem.Chars(index).ToString = " ") Then
                 ' Find last separator character followed by non-empty string followed by search string 
-                ' Note that the first parameter "\\S*" uses non-Regex separator "\" intentionally to send in a non-Regex string in the first parameter.
-                Dim defaultregex As New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                Dim defaultregex As New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If defaultregex.IsMatch(resultItem) Then
                     index = defaultregex.Match(resultItem).Index
                     isRegExMatchFound = True
@@ -638,7 +637,7 @@ Public Overridable Function CreateWhereClause() As WhereClause
                 ' Check if either search is set to "String Anywhere" or cursor is at the end (CaseEnd=-2) for Display option.
                 ' Start the string at the Matching point and proceed forward (In both Column matching cases)
                 ' Check if there is a separator character located earlier in the sentence (before prefix text).
-                Dim defaultregex As New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+                Dim defaultregex As New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso defaultregex.IsMatch(resultItem) Then
                     index = defaultregex.Match(resultItem).Index
                     isRegExMatchFound = True
@@ -681,8 +680,10 @@ Public Overridable Function CreateWhereClause() As WhereClause
                 Dim regexEnd As New Regex("\s", RegexOptions.IgnoreCase)
                 ' The window is extended to the end of the word that holds the match, or to the
                 ' end of the item when no whitespace follows.
-                If regexEnd.IsMatch(resultItem, index + 1) Then
-                    index = regexEnd.Match(resultItem, index + 1).Index
+                Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(index, 0), System.StringComparison.CurrentCultureIgnoreCase)
+                If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), index + 1) Else endOfMatch = index + 1
+                If regexEnd.IsMatch(resultItem, endOfMatch) Then
+                    index = regexEnd.Match(resultItem, endOfMatch).Index
                 Else
                     index = resultItem.Length
                 End If

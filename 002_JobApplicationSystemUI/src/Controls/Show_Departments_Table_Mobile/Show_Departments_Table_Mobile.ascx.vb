@@ -757,13 +757,13 @@ AddHandler Me.NameFilter.SelectedIndexChanged, AddressOf NameFilter_SelectedInde
             ' In word-start mode, a match that is not at position 0 is searched again as a
             ' separator followed by the prefix, so that it lands on a word start.
             If (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And (matchedIndex <> 0))
-  	        Dim startPattern As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+  	        Dim startPattern As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If (startPattern.IsMatch(resultItem)) Then
                     matchedIndex = startPattern.Match(resultItem).Index
                     bMatched = True
   	    End If
-                If (resultItem(matchedIndex).ToString <> " ")
-                    Dim regStartPattern As New System.Text.RegularExpressions.Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                If (matchedIndex >= 0 AndAlso resultItem(matchedIndex).ToString <> " ")
+                    Dim regStartPattern As New System.Text.RegularExpressions.Regex("\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                     If (regStartPattern.IsMatch(resultItem)) Then
                         matchedIndex = regStartPattern.Match(resultItem).Index
                         bMatched = True
@@ -775,7 +775,7 @@ AddHandler Me.NameFilter.SelectedIndexChanged, AddressOf NameFilter_SelectedInde
             If (matchedIndex = 0 or bMatched = True or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring")) Then
 
                 If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                    Dim startPattern As New System.Text.RegularExpressions.Regex( "\\S*" & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                    Dim startPattern As New System.Text.RegularExpressions.Regex( "\S*" & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                     If( StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso startPattern.IsMatch(resultItem)) Then
                         matchedIndex = startPattern.Match(resultItem).Index
                         bMatched = True
@@ -822,8 +822,10 @@ AddHandler Me.NameFilter.SelectedIndexChanged, AddressOf NameFilter_SelectedInde
                     ' The end mode extends the match to the next whitespace after it, or to the
                     ' end of the item, and then takes up to columnLength characters ending there.
                     Dim RegAnySpace As New System.Text.RegularExpressions.Regex( "\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                    If (RegAnySpace.IsMatch(resultItem, matchedIndex + 1)) Then
-                        matchedIndex = RegAnySpace.Match(resultItem, matchedIndex + 1).Index
+                    Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(matchedIndex, 0), StringComparison.CurrentCultureIgnoreCase)
+                    If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), matchedIndex + 1) Else endOfMatch = matchedIndex + 1
+                    If (RegAnySpace.IsMatch(resultItem, endOfMatch)) Then
+                        matchedIndex = RegAnySpace.Match(resultItem, endOfMatch).Index
                     Else
                         matchedIndex = resultItem.Length
                     End If

@@ -757,15 +757,15 @@ Public Class BaseEducationRecordControl
     ' In the words-starting-with mode, a match that is not at position 0 only counts when the
     ' prefix follows one of the word separator characters.
     If (BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And prefixIndex <> 0) Then
-      Dim prefixRegEx As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+      Dim prefixRegEx As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
       If (prefixRegEx.IsMatch(resultItem)) Then
         prefixIndex = prefixRegEx.Match(resultItem).Index
         foundWord = True
       End If
 
-      If (resultItem.Chars(prefixIndex).ToString() <> " ") Then
+      If (prefixIndex >= 0 AndAlso resultItem.Chars(prefixIndex).ToString() <> " ") Then
         ' We didn't find a match yet, try starting from the beginning
-        Dim anywordSearchRegEx As New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+        Dim anywordSearchRegEx As New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
         If (anywordSearchRegEx.IsMatch(resultItem)) Then
           prefixIndex = anywordSearchRegEx.Match(resultItem).Index
           foundWord = True
@@ -781,7 +781,7 @@ Public Class BaseEducationRecordControl
       ' *** Get the display text to show based on the preference (set in the web.config)
       If (BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring")) Then
         ' Matched string will be displayed in the suggestion at the beginning
-        Dim anywhereRegEx As New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+        Dim anywhereRegEx As New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
         If BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso anywhereRegEx.IsMatch(resultItem) Then
           prefixIndex = anywhereRegEx.Match(resultItem).Index
           foundWord = True
@@ -829,8 +829,10 @@ Public Class BaseEducationRecordControl
         Dim endOfWordRegEx As New Regex("\s", RegexOptions.IgnoreCase)
         ' The end of the matched word is the first whitespace after prefixIndex, or the end of the
         ' string when there is none.
-        If (endOfWordRegEx.IsMatch(resultItem, prefixIndex + 1)) Then
-          prefixIndex = endOfWordRegEx.Match(resultItem, prefixIndex + 1).Index
+        Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(prefixIndex, 0), StringComparison.CurrentCultureIgnoreCase)
+        If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), prefixIndex + 1) Else endOfMatch = prefixIndex + 1
+        If (endOfWordRegEx.IsMatch(resultItem, endOfMatch)) Then
+          prefixIndex = endOfWordRegEx.Match(resultItem, endOfMatch).Index
         Else
           prefixIndex = resultItem.Length
         End If

@@ -637,16 +637,16 @@ Public Class BaseJobOpeningsRecordControl
 
             ' create a new Regex with an alternative characters at the start of the word
             ' find the first char that is followed by the search string
-            Dim wordSeparatorExpression As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+            Dim wordSeparatorExpression As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
             If wordSeparatorExpression.IsMatch(resultItem) Then
                 startPos = wordSeparatorExpression.Match(resultItem).Index
                 foundWordStartSeparator = True
             End If
 
             ' if the match was not from the first character in the string
-            If Not resultItem.Chars(startPos).ToString = " " Then
+            If startPos >= 0 AndAlso Not resultItem.Chars(startPos).ToString = " " Then
                 ' peek at the rest of the word
-                Dim wordExpression As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                Dim wordExpression As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If wordExpression.IsMatch(resultItem) Then
                     startPos = wordExpression.Match(resultItem).Index
                     foundWordStartSeparator = True
@@ -665,7 +665,7 @@ Public Class BaseJobOpeningsRecordControl
                 ' if the string is less than the set length to display
 
                 ' peek at the start of the word when the search is anywhere in the string
-                Dim wordPeekExpression As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\\S*" & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                Dim wordPeekExpression As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\S*" & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso _
                     wordPeekExpression.IsMatch(resultItem) Then
                     startPos = wordPeekExpression.Match(resultItem).Index
@@ -725,8 +725,10 @@ Public Class BaseJobOpeningsRecordControl
 
                 ' find next white space (word boundary)
                 Dim spaceExpr As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                If spaceExpr.IsMatch(resultItem, startPos + 1) Then
-                    startPos = (spaceExpr.Match(resultItem, startPos + 1)).Index
+                Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(startPos, 0), StringComparison.CurrentCultureIgnoreCase)
+                If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), startPos + 1) Else endOfMatch = startPos + 1
+                If spaceExpr.IsMatch(resultItem, endOfMatch) Then
+                    startPos = (spaceExpr.Match(resultItem, endOfMatch)).Index
                 Else
                     startPos = resultItem.Length
                 End If

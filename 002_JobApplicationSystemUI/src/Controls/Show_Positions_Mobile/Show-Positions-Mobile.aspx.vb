@@ -446,9 +446,9 @@ Namespace Controls.Show_Positions_Mobile
 
         ' Add left delimeter to the prefix if words having the prefixText in their middle or end need to be matched.
         If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And index <> 0 Then
-            ' prefixText and AutoTypeAheadWordSeparators are joined into the pattern unescaped, so
-            ' regex metacharacters in either change what matches.
-            matchTwo = New Regex((AutoTypeAheadWordSeparators + prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+            ' AutoTypeAheadWordSeparators is joined into the pattern as regex text. prefixText is
+            ' escaped, so regex metacharacters in it are matched literally.
+            matchTwo = New Regex((AutoTypeAheadWordSeparators + Regex.Escape(prefixText)), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
             If matchTwo.IsMatch(resultItem) Then
                 index = matchTwo.Match(resultItem).Index
                 matchstart = True
@@ -456,8 +456,8 @@ Namespace Controls.Show_Positions_Mobile
 
             ' This check is for handling the case: ' ABC'
             ' if the delimeter is not <space> and the word starts with the <delimeter>.
-            If resultItem(index).ToString() <> " " Then
-                matchOne = New Regex((("\\S*" + AutoTypeAheadWordSeparators) + prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+            If index >= 0 AndAlso resultItem(index).ToString() <> " " Then
+                matchOne = New Regex((("\S*" + AutoTypeAheadWordSeparators) + Regex.Escape(prefixText)), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If matchOne.IsMatch(resultItem) Then
                     index = matchOne.Match(resultItem).Index
                     matchstart = True
@@ -474,7 +474,7 @@ Namespace Controls.Show_Positions_Mobile
         If index = 0 Or matchstart Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
             If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
                 ' By default display the text from beginning of the prefixtext.
-                Dim matchstartDelim As Regex = New Regex("\\S*" + prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                Dim matchstartDelim As Regex = New Regex("\S*" + Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 
                 If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso matchstartDelim.IsMatch(resultItem) Then
                     index = matchstartDelim.Match(resultItem).Index
@@ -522,8 +522,10 @@ Namespace Controls.Show_Positions_Mobile
 
                 ' Check the index of the next <space> from the current index.
                 ' The next word in the text would start after the <space>
-                If White.IsMatch(resultItem, index + 1) Then
-                    index = White.Match(resultItem, index + 1).Index
+                Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(index, 0), System.StringComparison.CurrentCultureIgnoreCase)
+                If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), index + 1) Else endOfMatch = index + 1
+                If White.IsMatch(resultItem, endOfMatch) Then
+                    index = White.Match(resultItem, endOfMatch).Index
                 Else
                     ' If there are no words after the prefixtext then return the index at the length of resultItem.
                     index = resultItem.Length

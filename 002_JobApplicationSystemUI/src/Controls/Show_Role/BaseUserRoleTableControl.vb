@@ -671,7 +671,7 @@ Public Class BaseUserRoleTableControl
             ' AutoTypeAheadWordSeparators is used as a regex fragment placed before the prefix.
             If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And Not matchIndex = 0 Then
                
-               Dim regExpWordsStartFilter As Regex = New Regex(AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+               Dim regExpWordsStartFilter As Regex = New Regex(AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     
                If regExpWordsStartFilter.IsMatch(resultItem) Then
                     matchIndex = regExpWordsStartFilter.Match(resultItem).Index
@@ -680,10 +680,10 @@ Public Class BaseUserRoleTableControl
             
                ' When the match does not begin at a space, matchIndex is moved back to the start
                ' of the token holding the separator and prefix.
-               If Not resultItem.Chars(matchIndex).ToString() = " " Then
+               If matchIndex >= 0 AndAlso Not resultItem.Chars(matchIndex).ToString() = " " Then
                
                      ' Need to go to start of each token
-                     Dim regExpTokenStart As Regex = New Regex("\\S*" + (AutoTypeAheadWordSeparators + prefixText), RegexOptions.IgnoreCase)
+                     Dim regExpTokenStart As Regex = New Regex("\S*" + (AutoTypeAheadWordSeparators + Regex.Escape(prefixText)), RegexOptions.IgnoreCase)
                     
                      If regExpTokenStart.IsMatch(resultItem) Then
                           matchIndex = regExpTokenStart.Match(resultItem).Index
@@ -710,7 +710,7 @@ Public Class BaseUserRoleTableControl
                 If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
                     ' atBeginningOfMatchedString
                     
-                    Dim regExpMatchToEndOfString As Regex = New Regex("\\S*" + prefixText, RegexOptions.IgnoreCase)
+                    Dim regExpMatchToEndOfString As Regex = New Regex("\S*" + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     
                ' In anywhere mode the start is pulled back to the beginning of the word containing
                ' the match.
@@ -764,8 +764,10 @@ Public Class BaseUserRoleTableControl
                     
                     ' The visible text ends at the first whitespace after the match, or at the end
                     ' of the item.
-                    If regExprMatchFirstSpaceAfterMatch.IsMatch(resultItem, matchIndex + 1) Then
-                         matchIndex = regExprMatchFirstSpaceAfterMatch.Match(resultItem, matchIndex + 1).Index
+                    Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(matchIndex, 0), StringComparison.CurrentCultureIgnoreCase)
+                    If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), matchIndex + 1) Else endOfMatch = matchIndex + 1
+                    If regExprMatchFirstSpaceAfterMatch.IsMatch(resultItem, endOfMatch) Then
+                         matchIndex = regExprMatchFirstSpaceAfterMatch.Match(resultItem, endOfMatch).Index
                     Else
                          matchIndex = resultItem.Length
                     End If

@@ -474,7 +474,7 @@ Public Class BaseRoleRecordControl
       If ((StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring")) And (pos <> 0)) Then
         ' Find the index of AutoTypeAheadWordSeparator + searchText in the string. 
         ' If found, remove all the characters before that, including the AutoTypeAheadWordSepartor
-        Dim searchStringRegex As Regex = New Regex((AutoTypeAheadWordSeparators & prefixText), RegexOptions.Ignorecase)
+        Dim searchStringRegex As Regex = New Regex((AutoTypeAheadWordSeparators & Regex.Escape(prefixText)), RegexOptions.Ignorecase)
                 If (searchStringRegex.IsMatch(resultItem)) Then
           ' Change the position to the start position of the matched search string
           pos = searchStringRegex.Match(resultItem).Index
@@ -485,10 +485,10 @@ Public Class BaseRoleRecordControl
           ' used for the beginning of the search phrase.  
           isSearchStringMatching = true
         End If
-        If (resultItem.Chars(pos).ToString <> " ") Then
+        If (pos >= 0 AndAlso resultItem.Chars(pos).ToString <> " ") Then
           ' In this case, the match string may be a part of the first word.
           ' For example "yBui" in "buy"
-          Dim firstWordRegex As Regex = New Regex(("\S*" & (AutoTypeAheadWordSeparators & prefixText)), RegexOptions.Ignorecase)
+          Dim firstWordRegex As Regex = New Regex(("\S*" & (AutoTypeAheadWordSeparators & Regex.Escape(prefixText))), RegexOptions.Ignorecase)
           If (firstWordRegex.IsMatch(resultItem)) Then
             pos = firstWordRegex.Match(resultItem).Index
             isSearchStringMatching = true
@@ -498,7 +498,7 @@ Public Class BaseRoleRecordControl
       ' Added to handle AnyWhereInString Search
       If ((pos = 0) Or (isSearchStringMatching) Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring")) Then
         If (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring")) Then
-          Dim searchStringRegex As Regex = New Regex(("\S*" & prefixText), RegexOptions.IgnoreCase)
+          Dim searchStringRegex As Regex = New Regex(("\S*" & Regex.Escape(prefixText)), RegexOptions.IgnoreCase)
           If ((StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso searchStringRegex.IsMatch(resultItem))) Then
             pos = searchStringRegex.Match(resultItem).Index
             isSearchStringMatching = true
@@ -546,10 +546,12 @@ Public Class BaseRoleRecordControl
         ElseIf (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring")) Then
           ' returns substring with whole words
           Dim spaceRegex As Regex = New Regex("\s", RegexOptions.IgnoreCase)
-          ' This moves pos to the first whitespace after the match start, so the cut ends on a
+          ' This moves pos to the first whitespace after the matched text, so the cut ends on a
           ' whole word. With no later whitespace, the cut ends at the end of the string.
-          If (spaceRegex.IsMatch(resultItem, (pos + 1))) Then
-            pos = spaceRegex.Match(resultItem, (pos + 1)).Index
+          Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(pos, 0), StringComparison.CurrentCultureIgnoreCase)
+          If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), pos + 1) Else endOfMatch = pos + 1
+          If (spaceRegex.IsMatch(resultItem, endOfMatch)) Then
+            pos = spaceRegex.Match(resultItem, endOfMatch).Index
           Else
             pos = resultItem.Length
           End If

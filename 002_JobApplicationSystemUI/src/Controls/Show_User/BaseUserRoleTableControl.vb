@@ -628,14 +628,14 @@ Public Class BaseUserRoleTableControl
 
                 ' The word-separator pattern is put in front of the prefix so that a match can
                 ' only start at a word boundary.
-                Dim anyWordStartsWithPrefixText As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & prefixText, Text.RegularExpressions.RegexOptions.IgnoreCase)
+                Dim anyWordStartsWithPrefixText As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), Text.RegularExpressions.RegexOptions.IgnoreCase)
 
                 If (anyWordStartsWithPrefixText.IsMatch(resultItem)) Then
                     indexPosition = anyWordStartsWithPrefixText.Match(resultItem).Index
                     matchFound = True
                 End If
-                If (Not resultItem.Chars(indexPosition).ToString() = " ") Then
-                    Dim checkNonSpaceBeforeWordSeparator As New System.Text.RegularExpressions.Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, Text.RegularExpressions.RegexOptions.IgnoreCase)
+                If (indexPosition >= 0 AndAlso Not resultItem.Chars(indexPosition).ToString() = " ") Then
+                    Dim checkNonSpaceBeforeWordSeparator As New System.Text.RegularExpressions.Regex("\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), Text.RegularExpressions.RegexOptions.IgnoreCase)
                     If (checkNonSpaceBeforeWordSeparator.IsMatch(resultItem)) Then
                         indexPosition = checkNonSpaceBeforeWordSeparator.Match(resultItem).Index
                         matchFound = True
@@ -651,7 +651,7 @@ Public Class BaseUserRoleTableControl
                 ' Find the text to be displayed where the search text is found.
                 If (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring")) Then
 
-                    Dim anyWordStartsWithPrefixText As New System.Text.RegularExpressions.Regex("\\S*" & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                    Dim anyWordStartsWithPrefixText As New System.Text.RegularExpressions.Regex("\S*" & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 
                     If ((StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring")) AndAlso anyWordStartsWithPrefixText.IsMatch(resultItem)) Then
                         indexPosition = anyWordStartsWithPrefixText.Match(resultItem).Index
@@ -687,10 +687,12 @@ Public Class BaseUserRoleTableControl
                     End If
                 ElseIf (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring")) Then
                     Dim matchWhiteSpace As New System.Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                    ' For this mode the cut point moves to the first whitespace after the match
-                    ' start, or to the end of the item when no whitespace follows.
-                    If (matchWhiteSpace.IsMatch(resultItem, indexPosition + 1)) Then
-                        indexPosition = matchWhiteSpace.Match(resultItem, indexPosition + 1).Index
+                    ' For this mode the cut point moves to the first whitespace after the matched
+                    ' text, or to the end of the item when no whitespace follows.
+                    Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(indexPosition, 0), StringComparison.CurrentCultureIgnoreCase)
+                    If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), indexPosition + 1) Else endOfMatch = indexPosition + 1
+                    If (matchWhiteSpace.IsMatch(resultItem, endOfMatch)) Then
+                        indexPosition = matchWhiteSpace.Match(resultItem, endOfMatch).Index
                     Else
                         indexPosition = resultItem.Length
                     End If

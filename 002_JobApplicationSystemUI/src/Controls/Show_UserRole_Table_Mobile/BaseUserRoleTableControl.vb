@@ -734,13 +734,13 @@ Public Class BaseUserRoleTableControl
         If (Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And substringIndex <> 0)
             ' The separators pattern and prefixText are joined into one regular expression. A
             ' match moves substringIndex to the start of that word-boundary match.
-            Dim regexWordsStartingWith As New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+            Dim regexWordsStartingWith As New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
             If regexWordsStartingWith.IsMatch(resultItem) then
                 substringIndex = regexWordsStartingWith.Match(resultItem).Index
                 foundMatchAttheBeginingOfWord = true
             End If
-            If resultItem(substringIndex).ToString() <> " "
-                Dim regexWordsStartingWithNonWordCharPrior As New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+            If substringIndex >= 0 AndAlso resultItem(substringIndex).ToString() <> " "
+                Dim regexWordsStartingWithNonWordCharPrior As New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If regexWordsStartingWithNonWordCharPrior.IsMatch(resultItem) then
                     substringIndex = regexWordsStartingWithNonWordCharPrior.Match(resultItem).Index
                     foundMatchAttheBeginingOfWord = true
@@ -756,7 +756,7 @@ Public Class BaseUserRoleTableControl
             'find the default substring to display
             If Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring")
 
-                Dim regexBeginingOfString As New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+                Dim regexBeginingOfString As New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") andALso regexBeginingOfString.IsMatch(resultItem) then
                     substringIndex = regexBeginingOfString.Match(resultItem).Index
                     foundMatchAttheBeginingOfWord = true
@@ -797,8 +797,10 @@ Public Class BaseUserRoleTableControl
                 ' The shown text ends at the first whitespace after the match, or at the end of
                 ' the text. Example: "Senior Admin Role" with a match at 7 ends at index 12 and
                 ' shows "Senior Admin" when columnLength is at least 12.
-                If regexWhiteSpace.IsMatch(resultItem, substringIndex + 1)
-                    substringIndex = regexWhiteSpace.Match(resultItem, substringIndex + 1).Index
+                Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(substringIndex, 0), System.StringComparison.CurrentCultureIgnoreCase)
+                If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), substringIndex + 1) Else endOfMatch = substringIndex + 1
+                If regexWhiteSpace.IsMatch(resultItem, endOfMatch)
+                    substringIndex = regexWhiteSpace.Match(resultItem, endOfMatch).Index
                 Else
                     substringIndex = resultItem.Length
                 End If

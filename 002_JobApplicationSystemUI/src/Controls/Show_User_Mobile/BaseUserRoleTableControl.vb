@@ -624,15 +624,15 @@ End Function
         ' pattern followed by the prefix matches. The index then moves to that match.
         If (Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And index <> 0) Then
             ' Find all words that start with search key
-            Dim regExMatchStartWithPrefixText As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+            Dim regExMatchStartWithPrefixText As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
             If regExMatchStartWithPrefixText.IsMatch(resultItem) Then
                 ' Extracts all words that start with prefix text
                 index = regExMatchStartWithPrefixText.Match(resultItem).Index()
                 found = True
             End If
-            If resultItem.Chars(index).ToString() <> " " Then
+            If index >= 0 AndAlso resultItem.Chars(index).ToString() <> " " Then
                 ' Match for word boundary
-                Dim regExMatchWordBoundary As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                Dim regExMatchWordBoundary As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If regExMatchWordBoundary.IsMatch(resultItem) Then
                     index = regExMatchWordBoundary.Match(resultItem).Index()
                     found = True
@@ -647,7 +647,7 @@ End Function
             'Set result length to be displayed
             If Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
                 'Match first word that includes search key
-                Dim regExMatchFromSearchTerm As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\\S*" & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                Dim regExMatchFromSearchTerm As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\S*" & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
                     If regExMatchFromSearchTerm.IsMatch(resultItem) Then
                         index = regExMatchFromSearchTerm.Match(resultItem).Index()
@@ -691,10 +691,12 @@ End Function
                 'Match the first word ending with search key
      
                 Dim regExMatchEndWithPrefixText As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                ' Extends to the first whitespace after the match start, or to the end of the
+                ' Extends to the first whitespace after the matched text, or to the end of the
                 ' text. The text is then cut to the last columnLength characters ending there.
-                If regExMatchEndWithPrefixText.IsMatch(resultItem, index + 1) Then
-                    index = regExMatchEndWithPrefixText.Match(resultItem, index + 1).Index
+                Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(index, 0), System.StringComparison.CurrentCultureIgnoreCase)
+                If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), index + 1) Else endOfMatch = index + 1
+                If regExMatchEndWithPrefixText.IsMatch(resultItem, endOfMatch) Then
+                    index = regExMatchEndWithPrefixText.Match(resultItem, endOfMatch).Index
                 Else
                     index = resultItem.Length
                 End If

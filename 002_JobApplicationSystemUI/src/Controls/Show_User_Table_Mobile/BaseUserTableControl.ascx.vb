@@ -752,7 +752,7 @@ Public Class BaseUserTableControl
           If (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And idx <> 0)
 
               Dim wholeWordRegExp As Regex
-              wholeWordRegExp = New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+              wholeWordRegExp = New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
 
               'Note that matching starts from the beginning of resultItem (as least recently used)
               If (wholeWordRegExp.IsMatch(resultItem))
@@ -763,10 +763,10 @@ Public Class BaseUserTableControl
               End if
 
               ' Match should NOT begin at word start,  Try to match from whole text instead.
-                If (resultItem(idx).ToString() <> " ")
+                If (idx >= 0 AndAlso resultItem(idx).ToString() <> " ")
 
-                  Dim wholeWordSeparator As Regex = New Regex("\\S*" & _
-                        AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                  Dim wholeWordSeparator As Regex = New Regex("\S*" & _
+                        AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
 
               'Note that matching starts from the beginning of resultItem (as least recently used)
               If (wholeWordSeparator.IsMatch(resultItem))
@@ -784,8 +784,8 @@ Public Class BaseUserTableControl
           ' while also containing the matched portion somewhere in the string
            If (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring"))
             ' means include remainder of the string starting from the first occurence of prefix
-            Dim prefixTextInAnywhereSearchRegEx As Regex = New Regex("\\S*" & _
-                        prefixText, RegexOptions.IgnoreCase)
+            Dim prefixTextInAnywhereSearchRegEx As Regex = New Regex("\S*" & _
+                        Regex.Escape(prefixText), RegexOptions.IgnoreCase)
 
             ' if this value is calculated then find alternative best guess of the most recent occurence
             ' of the prefix (this is done because the start of the search results could be coming form 
@@ -859,8 +859,10 @@ Public Class BaseUserTableControl
         Dim wholeEndWordRegExp As Regex = New Regex("\s", RegexOptions.IgnoreCase)
         
             ' find first whole word index after end of prefix string
-            If (wholeEndWordRegExp.IsMatch(resultItem, idx + 1)) Then
-                idx = wholeEndWordRegExp.Match(resultItem, idx + 1).Index
+            Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(idx, 0), StringComparison.CurrentCultureIgnoreCase)
+            If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), idx + 1) Else endOfMatch = idx + 1
+            If (wholeEndWordRegExp.IsMatch(resultItem, endOfMatch)) Then
+                idx = wholeEndWordRegExp.Match(resultItem, endOfMatch).Index
             Else
                 idx = resultItem.Length
             End If

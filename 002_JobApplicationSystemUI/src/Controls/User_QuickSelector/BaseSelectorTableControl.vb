@@ -801,15 +801,15 @@ Public Class BaseSelectorTableControl
 			'If Auto type ahead is set to "word starts with search string" and the string begins with the prefix, display full string (beginning at 1st character in string).
 			'Otherwise, look at the index where the prefix appears (words variable) and try to show words before and after that.
 			If  (BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring")) And Not (words = 0) Then
-				wordStartsWith = New Regex( AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+				wordStartsWith = New Regex( AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
 				If wordStartsWith.IsMatch(resultItem) Then
 					words = wordStartsWith.Match(resultItem).Index
 					prefixFound = true
 				End If
 
 				'If search string is joined to a white space delimited word with a punctuation mark, break up the two words
-				If Not resultItem.Chars(words).ToString() = " " Then
-					wordEndsWith = New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+				If words >= 0 AndAlso Not resultItem.Chars(words).ToString() = " " Then
+					wordEndsWith = New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
 					If wordEndsWith.IsMatch(resultItem) Then
 						words = wordEndsWith.Match(resultItem).Index
 						prefixFound = true
@@ -827,7 +827,7 @@ Public Class BaseSelectorTableControl
                 'To preserve "whole words", cut off any beginning letters before the end of previous word. Display starting at the first whole word acheived. Max length of characters
                 'displayed cannot exceed width of column (defined in columnLength)
 				If BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-					Dim wordStartsWithRegex As Regex = New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+					Dim wordStartsWithRegex As Regex = New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
 					If BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso wordStartsWithRegex.IsMatch(resultItem) Then
 						words = wordStartsWithRegex.Match(resultItem).Index
 						prefixFound = true
@@ -864,8 +864,10 @@ Public Class BaseSelectorTableControl
 					' Extend to the first whitespace after the match so the matched word is shown
 					' in full. For example, "Anna Maria Lee" with prefix "Mar" and the match at 5
 					' ends at 10, giving "Anna Maria".
-					If nextWhiteSpace.IsMatch(resultItem, (words + 1)) Then
-						words = nextWhiteSpace.Match(resultItem, (words + 1)).Index
+					Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(words, 0), StringComparison.CurrentCultureIgnoreCase)
+					If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), words + 1) Else endOfMatch = words + 1
+					If nextWhiteSpace.IsMatch(resultItem, endOfMatch) Then
+						words = nextWhiteSpace.Match(resultItem, endOfMatch).Index
 					Else
 						words = resultItem.Length
 					End If
