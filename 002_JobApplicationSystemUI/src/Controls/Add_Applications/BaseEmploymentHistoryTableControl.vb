@@ -842,7 +842,7 @@ Public Class BaseEmploymentHistoryTableControl
             Me.SaveToSession(Me.OrderSort2, Me.OrderSort2.SelectedValue)
 
             ' Save table control properties to the session.
-            If Me.CurrentSortOrder IsNot Nothing AndAlso TypeOf Me.CurrentSortOrder Is GeoOrderBy Then
+            If Me.CurrentSortOrder IsNot Nothing Then
                 Me.SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString())
             End If
 

@@ -989,7 +989,7 @@ Public Class BaseJobOpeningsTableControl
             
             Me.SaveToSession(Me.OrderSort1, Me.OrderSort1.SelectedValue)
                 
-                If (Not Me.CurrentSortOrder Is Nothing) AndAlso TypeOf Me.CurrentSortOrder Is GeoOrderBy Then
+                If (Not Me.CurrentSortOrder Is Nothing) Then
                     Me.SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString())
                 End If
                 

@@ -1036,8 +1036,7 @@ Public Class BaseEmploymentHistoryTableControl
                   
             Me.SaveToSession(Me.OrderSort2, Me.OrderSort2.SelectedValue)
 
-            ' The sort order goes to session only when it is a GeoOrderBy.
-            If Not (Me.CurrentSortOrder Is Nothing) AndAlso TypeOf Me.CurrentSortOrder Is BaseClasses.Data.GeoOrderBy Then
+            If Not (Me.CurrentSortOrder Is Nothing) Then
 				Me.SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString())
 			End If
             

@@ -1050,9 +1050,7 @@ Partial Public Class BaseUserRoleTableControl
         Me.SaveToSession(Me.OrderSort1, Me.OrderSort1.SelectedValue)
                 
         
-        ' Only a GeoOrderBy is written to session here; other sort orders travel in view state
-        ' through SaveViewState.
-        If Not Me.CurrentSortOrder Is Nothing AndAlso TypeOf Me.CurrentSortOrder is GeoOrderBy Then
+        If Not Me.CurrentSortOrder Is Nothing Then
           Me.SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString())
         End If
           

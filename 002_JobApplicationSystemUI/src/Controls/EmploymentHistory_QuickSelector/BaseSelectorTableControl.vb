@@ -597,7 +597,7 @@ Public Class BaseSelectorTableControl
                     ' before it, dropping the partial last word. For example, "Sales man..."
                     ' becomes "Sales man" and then "Sales". With no whitespace, i stops at 0 and
                     ' the text is kept.
-                    While Not Char.IsWhiteSpace(Me.Search.Text(i)) AndAlso i > 0
+                    While i > 0 AndAlso Not Char.IsWhiteSpace(Me.Search.Text(i))
                         i = i - 1
                     End While
                     If i > 0 Then
@@ -712,16 +712,16 @@ Public Class BaseSelectorTableControl
             End If
             ' Special Processing for "..", this needs to be tripped off only 
             ' if it has any preceding text other than space.
-            If searchText.EndsWith("...") Then
-                phrase = searchText.Substring(0, searchText.Length - 3)
+            If phrase.EndsWith("...") Then
+                phrase = phrase.Substring(0, phrase.Length - 3)
 
                 'travel back from the end of the string until first blank space 
-                Dim i As Integer = searchText.Length - 1
-                While Not Char.IsWhiteSpace(searchText(i)) AndAlso i > 0
+                Dim i As Integer = phrase.Length - 1
+                While i > 0 AndAlso Not Char.IsWhiteSpace(phrase(i))
                     i = i - 1
                 End While
                 If i > 0 Then
-                    searchText = searchText.Substring(0, i)
+                    phrase = phrase.Substring(0, i)
                 End If
             End If
 

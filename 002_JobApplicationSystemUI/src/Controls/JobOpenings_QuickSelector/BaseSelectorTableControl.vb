@@ -622,7 +622,7 @@ Public Class BaseSelectorTableControl
                 If Me.Search.Text.EndsWith("...") Then
                     Me.Search.Text = Me.Search.Text.Substring(0, Me.Search.Text.Length - 3)
                     Dim i As Integer = Me.Search.Text.Length - 1
-                    While (Not Char.IsWhiteSpace(Me.Search.Text.Chars(i))) AndAlso i > 0
+                    While i > 0 AndAlso (Not Char.IsWhiteSpace(Me.Search.Text.Chars(i)))
                         i = CType(i - 1, Integer)
                     End While
                     If i > 0 Then
@@ -690,14 +690,14 @@ Public Class BaseSelectorTableControl
             If searchText.StartsWith("...") Then
                 temp = searchText.Substring(3, searchText.Length - 3)
             End If
-            If searchText.EndsWith("...") Then
-                temp = searchText.Substring(0, searchText.Length - 3)
-                Dim i As Integer = searchText.Length - 1
-                While (Not Char.IsWhiteSpace(searchText.Chars(i))) AndAlso i > 0
+            If temp.EndsWith("...") Then
+                temp = temp.Substring(0, temp.Length - 3)
+                Dim i As Integer = temp.Length - 1
+                While i > 0 AndAlso (Not Char.IsWhiteSpace(temp.Chars(i)))
                     i = CType(i - 1, Integer)
                 End While
                 If i > 0 Then
-                    searchText = searchText.Substring(0, i)
+                    temp = temp.Substring(0, i)
                 End If
             End If
             temp = temp.Trim()

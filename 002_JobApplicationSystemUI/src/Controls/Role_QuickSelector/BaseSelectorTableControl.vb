@@ -661,7 +661,7 @@ Namespace Controls.Role_QuickSelector
           If Search.Text.EndsWith("...") Then
             Search.Text = Search.Text.Substring(0, Search.Text.Length - 3)
             Dim i As Integer = Search.Text.Length - 1
-            Do While Not Char.IsWhiteSpace(Search.Text.Chars(i)) AndAlso i > 0
+            Do While i > 0 AndAlso Not Char.IsWhiteSpace(Search.Text.Chars(i))
               i -= 1
             Loop
             If i > 0 Then
@@ -724,14 +724,14 @@ Namespace Controls.Role_QuickSelector
         End If
 
         'cut off the last "..."
-        If searchText.EndsWith("...") Then
-          sText = searchText.Substring(0, searchText.Length - 3)
-          Dim i As Integer = searchText.Length - 1
-          Do While Not Char.IsWhiteSpace(searchText.Chars(i)) AndAlso i > 0
+        If sText.EndsWith("...") Then
+          sText = sText.Substring(0, sText.Length - 3)
+          Dim i As Integer = sText.Length - 1
+          Do While i > 0 AndAlso Not Char.IsWhiteSpace(sText.Chars(i))
             i -= 1
           Loop
           If i > 0 Then
-            searchText = searchText.Substring(0, i)
+            sText = sText.Substring(0, i)
           End If
         End If
 

@@ -295,12 +295,12 @@ AddHandler Me.NameFilter.SelectedIndexChanged, AddressOf NameFilter_SelectedInde
 
             ' Added to populate first 100 rows according when Infinite Scroll/Mobile Scroll is enabled
             Dim repInfinite As System.Web.UI.WebControls.Repeater
-            ' The outer repeater gets 101 placeholder items (0 To 100 is inclusive) only while on
-            ' the first page. Each item holds an inner repeater, and every later page binds into
-            ' the slot at its PageIndex. That leaves slots only for page indexes 0 to 100.
-            If (Me.PageIndex = 0) Then
+            ' The outer repeater gets placeholder items, at least 101 (0 To 100 is inclusive), only
+            ' on the first page or for a page past its last item. Each item holds an inner
+            ' repeater, and every later page binds into the slot at its PageIndex.
+            If (Me.PageIndex = 0 OrElse Me.PageIndex >= rep.Items.Count) Then
                 Dim dArray = New List(Of Object)()
-                For i As Integer = 0 To 100
+                For i As Integer = 0 To Math.Max(100, Me.PageIndex)
                     dArray.Add(New Object())
                 Next
                 rep.DataSource = dArray
@@ -582,7 +582,7 @@ AddHandler Me.NameFilter.SelectedIndexChanged, AddressOf NameFilter_SelectedInde
                         If Me.SearchText.Text.EndsWith("...") Then
                             Me.SearchText.Text = Me.SearchText.Text.Substring(0, Me.SearchText.Text.Length - 3)
                             Dim index As Integer = Me.SearchText.Text.Length - 1
-                            While (Not Char.IsWhiteSpace(Me.SearchText.Text.Chars(index)) AndAlso index > 0)
+                            While (index > 0 AndAlso Not Char.IsWhiteSpace(Me.SearchText.Text.Chars(index)))
                                 index = index - 1
                             End While
 
@@ -643,15 +643,15 @@ AddHandler Me.NameFilter.SelectedIndexChanged, AddressOf NameFilter_SelectedInde
                     modSearchText = searchText.Substring(3, searchText.Length-3)
                 End If
 
-                If searchText.EndsWith("...") Then
-                    modSearchText = searchText.Substring(0, searchText.Length-3)
-                    Dim index As Integer = searchText.Length-1
-                    While (Not Char.IsWhiteSpace(searchText.Chars(index)) AndAlso  index > 0)
+                If modSearchText.EndsWith("...") Then
+                    modSearchText = modSearchText.Substring(0, modSearchText.Length-3)
+                    Dim index As Integer = modSearchText.Length-1
+                    While (index > 0 AndAlso Not Char.IsWhiteSpace(modSearchText.Chars(index)))
                         index = index - 1
                     End While
 
                     If index > 0 Then
-                        searchText = searchText.Substring(0, index)
+                        modSearchText = modSearchText.Substring(0, index)
                     End If
                 End If
                 modSearchText = modSearchText.Trim
@@ -1187,7 +1187,7 @@ AddHandler Me.NameFilter.SelectedIndexChanged, AddressOf NameFilter_SelectedInde
             SaveToSession(Me.NameFilter, Me.NameFilter.SelectedValue)
             SaveToSession(Me.SearchText, Me.SearchText.Text)
 			
-			If Not (Me.CurrentSortOrder Is Nothing) AndAlso TypeOf Me.CurrentSortOrder Is GeoOrderBy Then
+			If Not (Me.CurrentSortOrder Is Nothing) Then
                 SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString())
             End If
 

@@ -107,11 +107,12 @@ Public Class BaseEmploymentHistoryTableControl
             Return
           End If
 
-          ' The outer repeater holds one placeholder item a page (0 to 100), bound on the first
-          ' page only, so that later pages land in their own slot below the earlier ones.
-          If (Me.PageIndex = 0) Then
+          ' The outer repeater holds one placeholder item a page (at least 0 to 100), bound on the
+          ' first page, or for a page past its last item, so that later pages land in their own
+          ' slot below the earlier ones.
+          If (Me.PageIndex = 0 OrElse Me.PageIndex >= mainRepeater.Items.Count) Then
                Dim records As New List(Of Object)()
-               For x As Integer = 0 To 100
+               For x As Integer = 0 To Math.Max(100, Me.PageIndex)
                     records.Add(New Object())
                Next
                mainRepeater.DataSource = records

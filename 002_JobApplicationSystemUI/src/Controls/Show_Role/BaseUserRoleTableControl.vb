@@ -1034,9 +1034,7 @@ Public Class BaseUserRoleTableControl
             Me.SaveToSession(Me.OrderSort1, Me.OrderSort1.SelectedValue)
                 
             
-            ' Order_By is written only when the sort is a GeoOrderBy. For other sorts the stored
-            ' value is not replaced.
-            If Not Me.CurrentSortOrder Is Nothing AndAlso TypeOf Me.CurrentSortOrder Is GeoOrderBy Then
+            If Not Me.CurrentSortOrder Is Nothing Then
                 Me.SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString())
             End If
             Me.SaveToSession(Me, "Page_Index", Me.PageIndex.ToString())

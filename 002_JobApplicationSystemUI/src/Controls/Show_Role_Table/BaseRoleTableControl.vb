@@ -329,7 +329,7 @@ Public Class BaseRoleTableControl
                     If SearchText.Text.EndsWith("...") Then
                         SearchText.Text = SearchText.Text.Substring(0, SearchText.Text.Length - 3)
                         Dim intBlank As Integer = SearchText.Text.Length - 1
-                        Do While Not (Char.IsWhiteSpace(SearchText.Text(intBlank))) AndAlso (intBlank > 0)
+                        Do While (intBlank > 0) AndAlso Not (Char.IsWhiteSpace(SearchText.Text(intBlank)))
                             intBlank -= 1
                         Loop
                         If intBlank > 0 Then

@@ -955,9 +955,7 @@ Public Class BaseUserRoleTableControl
   
             Me.SaveToSession(Me.OrderSort1, Me.OrderSort1.SelectedValue)
           
-            ' Order_By is written to session only when the current sort is a geographic sort. In
-            ' all other cases the sort travels through view state.
-            If Me.CurrentSortOrder IsNot Nothing AndAlso TypeOf Me.CurrentSortOrder Is GeoOrderBy Then
+            If Me.CurrentSortOrder IsNot Nothing Then
                 Me.SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString())
             End If
             Me.SaveToSession(Me, "Page_Index", Me.PageIndex.ToString())

@@ -369,22 +369,21 @@ Public Class BaseUserRoleTableControl
                     If (_Repeater Is Nothing) Then Return
 
                     ' On the first page, bind one placeholder item per page of records
-                    If Me.PageIndex = 0 Then
+                    If Me.PageIndex = 0 OrElse Me.PageIndex >= _Repeater.Items.Count Then
                         Dim pageItems As New List(Of Object)()
-                        ' 0 To 100 is inclusive, so this adds 101 placeholder items, one per page
-                        ' slot for page-by-page loading. Example: with a page size of 20, the
-                        ' slots cover at most 2020 records.
-                        For pageItemIndex As Integer = 0 To 100
+                        ' This adds at least 101 placeholder items (0 To 100 is inclusive), one
+                        ' per page slot for page-by-page loading, and one more for each page
+                        ' past index 100 that is asked for.
+                        For pageItemIndex As Integer = 0 To Math.Max(100, Me.PageIndex)
                             pageItems.Add(New Object())
                         Next
                         _Repeater.DataSource = pageItems
                         _Repeater.DataBind()
                     End If
 
-                    ' The outer repeater's placeholders are bound once, when PageIndex is 0; each
-                    ' later page binds its records into the inner repeater of item
-                    ' Items(PageIndex). This works only while PageIndex is between 0 and 100,
-                    ' because only 101 placeholder items exist.
+                    ' The outer repeater's placeholders are bound when PageIndex is 0, or past
+                    ' the last item; each later page binds its records into the inner repeater
+                    ' of item Items(PageIndex).
                     Dim _Repeater1 As Repeater = CType(BaseClasses.Utils.MiscUtils.FindControlRecursively(_Repeater.Items(Me.PageIndex), "UserRoleTableControlRepeater1"), Repeater)
                     _Repeater1.DataSource = Me.DataSource
                     _Repeater1.DataBind()
@@ -1363,9 +1362,7 @@ Public Class BaseUserRoleTableControl
                   Me.SaveToSession(Me.UserIDFilter, Me.UserIDFilter.SelectedValue)
 
 
-            ' Order_By is written to session only for a GeoOrderBy. Other sort orders are carried
-            ' between postbacks by view state (UserRoleTableControl_OrderBy).
-            If Me.CurrentSortOrder IsNot Nothing AndAlso TypeOf(Me.CurrentSortOrder) Is BaseClasses.Data.GeoOrderBy Then
+            If Me.CurrentSortOrder IsNot Nothing Then
                 Me.SaveToSession(Me,"Order_By", Me.CurrentSortOrder.ToXmlString())
             End If
 

@@ -269,14 +269,14 @@ Public Class BaseUserTableControl
       End If
     
       Dim rptDataList As List(Of Object)
-      If Me.PageIndex = 0 Then
+      If Me.PageIndex = 0 OrElse Me.PageIndex >= recCtlRepeater.Items.Count Then
         rptDataList = New List(Of Object)()
 
-        ' The outer repeater always gets 101 placeholder items, one per page. The current page's
-        ' rows are bound into the item at PageIndex, which must therefore stay within 0 to 100. It
-        ' is rebuilt only on the first page, so later pages add their rows to the items already
+        ' The outer repeater gets one placeholder item per page, at least 101 (0 to 100). The
+        ' current page's rows are bound into the item at PageIndex. It is rebuilt on the first page,
+        ' and for a page past its last item, so other pages add their rows to the items already
         ' rendered.
-        For i As Integer = 0 To 100
+        For i As Integer = 0 To Math.Max(100, Me.PageIndex)
           rptDataList.Add(New Object())
         Next i
 
@@ -547,7 +547,7 @@ Public Class BaseUserTableControl
             
             ' Search for the last word and remove it only is is incomplete.            
             Dim index as Integer = SearchText.Text.Length - 1
-            While (NOT char.IsWhiteSpace(Me.SearchText.Text(index)) AndAlso index > 0)
+            While (index > 0 AndAlso NOT char.IsWhiteSpace(Me.SearchText.Text(index)))
                 index = index - 1
             End While
             If index > 0
@@ -612,15 +612,15 @@ Public Class BaseUserTableControl
           paramValue = searchText.Substring(3, searchText.Length - 3)
 
         End If
-        If searchText.EndsWith("...") Then
-          paramValue = searchText.Substring(0, searchText.Length - 3)
+        If paramValue.EndsWith("...") Then
+          paramValue = paramValue.Substring(0, paramValue.Length - 3)
                       
-            Dim index as Integer = searchText.Length - 1
-            While (NOT char.IsWhiteSpace(searchText.Chars(index)) AndAlso index > 0)
+            Dim index as Integer = paramValue.Length - 1
+            While (index > 0 AndAlso NOT char.IsWhiteSpace(paramValue.Chars(index)))
                 index = index - 1
             End While
             If index > 0
-                searchText = searchText.Substring(0, index)
+                paramValue = paramValue.Substring(0, index)
             End If           
 	    
         End If
@@ -1226,7 +1226,7 @@ Public Class BaseUserTableControl
     Me.SaveToSession(Me.SearchText, Me.SearchText.Text)      
 
       
-      If Not (Me.CurrentSortOrder Is Nothing) AndAlso TypeOf Me.CurrentSortOrder Is GeoOrderBy Then 
+      If Not (Me.CurrentSortOrder Is Nothing) Then 
       Me.SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString())      
       End If
       Me.SaveToSession(Me, "Page_Index", Me.PageIndex.ToString())

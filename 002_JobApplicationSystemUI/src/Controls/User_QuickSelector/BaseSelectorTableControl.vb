@@ -616,7 +616,7 @@ Public Class BaseSelectorTableControl
 
 						'Trim whitespace.
 						Dim lastPosition As Integer = Me.Search.Text.Length - 1 
-						While(Not Char.IsWhiteSpace(Me.Search.Text.Chars(lastPosition)) AndAlso lastPosition > 0)
+						While(lastPosition > 0 AndAlso Not Char.IsWhiteSpace(Me.Search.Text.Chars(lastPosition)))
 							lastPosition = lastPosition - 1
 						End While
 						If lastPosition > 0
@@ -689,15 +689,15 @@ Public Class BaseSelectorTableControl
 					searchExpression = searchText.Substring(3, searchText.Length - 3)
 				End If
 
-				If searchText.EndsWith("...") Then
-					searchExpression = searchText.Substring(0, searchText.Length - 3)
+				If searchExpression.EndsWith("...") Then
+					searchExpression = searchExpression.Substring(0, searchExpression.Length - 3)
 					'Trim whitespace.
-					Dim lastPosition As Integer = searchText.Length - 1 
-					While(Not Char.IsWhiteSpace(searchText.Chars(lastPosition)) AndAlso lastPosition > 0)
+					Dim lastPosition As Integer = searchExpression.Length - 1 
+					While(lastPosition > 0 AndAlso Not Char.IsWhiteSpace(searchExpression.Chars(lastPosition)))
 						lastPosition = lastPosition - 1
 					End While
 					If lastPosition > 0
-						searchText = searchText.Substring(0, lastPosition)
+						searchExpression = searchExpression.Substring(0, lastPosition)
 					End If
 				End If
 				searchExpression = searchExpression.Trim()
