@@ -1084,10 +1084,13 @@ Public Class BaseEducationRecordControl
         End Function
 
         Public Overridable Function GetRecord() As EducationRecord
-            ' When no record is loaded, a blank unsaved record is returned, so callers never get
-            ' Nothing.
+            ' When no record is loaded or kept in RecordUniqueId, a blank unsaved record is returned,
+            ' so callers never get Nothing.
             If Not Me.DataSource Is Nothing Then
                 Return Me.DataSource
+            End If
+            If Not Me.RecordUniqueId Is Nothing AndAlso Me.RecordUniqueId.Trim <> "" Then
+                Return BaseEducationTable.GetRecord(Me.RecordUniqueId, True)
             End If
             Return New EducationRecord()
         End Function

@@ -205,11 +205,10 @@ Public Class BaseUserRoleTableControlRow
                 Else
                     value = Me.PreviousUIData(Me.RoleID.ID).ToString()
                 End If
-            End If
-
-            ' Order of precedence: a RoleID set on the record comes first. A saved record with no
-            ' RoleID gives no value. No record, or an unsaved one, gets the column default.
-            If Not Me.DataSource Is Nothing AndAlso Me.DataSource.RoleIDSpecified Then
+            ' Order of precedence: the value kept from the previous request, then a RoleID set on the
+            ' record. A saved record with no RoleID gives no value. No record, or an unsaved one, gets
+            ' the column default.
+            ElseIf Not Me.DataSource Is Nothing AndAlso Me.DataSource.RoleIDSpecified Then
                 value = Me.DataSource.RoleID.ToString()
 
             ElseIf Not Me.DataSource Is Nothing AndAlso Me.DataSource.IsCreated Then
