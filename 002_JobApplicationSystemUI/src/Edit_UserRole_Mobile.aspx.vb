@@ -204,7 +204,7 @@ Partial Public Class Edit_UserRole_Mobile
     Public Shared Function GetImage_Base(ByVal tableName As String, ByVal recordID As String, ByVal columnName As String, ByVal title As String, ByVal closeBtnText As String, _
                                                ByVal persist As Boolean, ByVal popupWindowHeight As Integer, ByVal popupWindowWidth As Integer, ByVal popupWindowScrollBar As Boolean) As Object()
 
-        Dim puStr As String = "<IMG alt =""" & title & """ src =""../Shared/ExportFieldValue.aspx?Table=" & tableName & "&Field=" & columnName & "&Record=" & recordID & """/>"
+        Dim puStr As String = "<IMG alt =""" & HttpUtility.HtmlAttributeEncode(title) & """ src =""../Shared/ExportFieldValue.aspx?Table=" & HttpUtility.HtmlAttributeEncode(tableName) & "&Field=" & HttpUtility.HtmlAttributeEncode(columnName) & "&Record=" & HttpUtility.HtmlAttributeEncode(recordID) & """/>"
         Return New Object() {title, closeBtnText, puStr, persist, popupWindowWidth, popupWindowHeight, popupWindowScrollBar, Nothing}
 
     End Function

@@ -193,8 +193,8 @@ Public Class HeaderMobile
         Public Shared Function GetImage_Base(ByVal tableName As String, ByVal recordID As String, ByVal columnName As String, _
 ByVal title As String, ByVal closeBtnText As String, ByVal persist As Boolean, ByVal popupWindowHeight As Integer, ByVal popupWindowWidth As Integer, ByVal popupWindowScrollBar As Boolean) As Object()
 
-            Dim fieldData As String = "<IMG alt =""" + title + """ src =""../Shared/ExportFieldValue.aspx?Table=" + tableName + _
-               "&Field=" + columnName + "&Record=" + recordID + """/>"
+            Dim fieldData As String = "<IMG alt =""" + System.Web.HttpUtility.HtmlAttributeEncode(title) + """ src =""../Shared/ExportFieldValue.aspx?Table=" + System.Web.HttpUtility.HtmlAttributeEncode(tableName) + _
+               "&Field=" + System.Web.HttpUtility.HtmlAttributeEncode(columnName) + "&Record=" + System.Web.HttpUtility.HtmlAttributeEncode(recordID) + """/>"
 
             Return New Object() {title, closeBtnText, fieldData, persist, popupWindowWidth, popupWindowHeight, popupWindowScrollBar, Nothing}
         End Function

@@ -141,7 +141,7 @@ Public Shared Function GetImage(ByVal tableName As String, ByVal recordID As Str
     End Function
 
         Public Shared Function GetImage_Base(ByVal tableName As String, ByVal recordID As String, ByVal columnName As String, ByVal title As String, ByVal closeBtnText As String, ByVal persist As Boolean, ByVal popupWindowHeight As Integer, ByVal popupWindowWidth As Integer, ByVal popupWindowScrollBar As Boolean) As Object()
-            Dim image_path As String = "<IMG alt =""" + title + """ src =""../Shared/ExportFieldValue.aspx?Table=" + tableName + "&Field=" + columnName + "&Record=" + recordID + """/>"
+            Dim image_path As String = "<IMG alt =""" + HttpUtility.HtmlAttributeEncode(title) + """ src =""../Shared/ExportFieldValue.aspx?Table=" + HttpUtility.HtmlAttributeEncode(tableName) + "&Field=" + HttpUtility.HtmlAttributeEncode(columnName) + "&Record=" + HttpUtility.HtmlAttributeEncode(recordID) + """/>"
             Return New Object(7) {title, closeBtnText, image_path, persist, popupWindowWidth, popupWindowHeight, popupWindowScrollBar, Nothing}
         End Function
     Public Sub SetControl_Base(ByVal control As String)

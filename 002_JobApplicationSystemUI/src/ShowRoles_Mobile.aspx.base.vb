@@ -60,9 +60,9 @@ Partial Public Class Show_Role_Mobile
         Public Shared Function GetImage_Base(ByVal tableName As String, ByVal recordID As String, ByVal columnName As String, 
                   ByVal title As String, ByVal closeBtnText As String, ByVal persist As Boolean, ByVal popupWindowHeight As Integer, ByVal popupWindowWidth As Integer, ByVal popupWindowScrollBar As Boolean) As Object()
 
-            Dim tag As String = "<IMG alt =""" & title & _
-                """ src =""../Shared/ExportFieldValue.aspx?Table=" & tableName & _
-                "&Field=" & columnName & "&Record=" & recordID & """/>"
+            Dim tag As String = "<IMG alt =""" & HttpUtility.HtmlAttributeEncode(title) & _
+                """ src =""../Shared/ExportFieldValue.aspx?Table=" & HttpUtility.HtmlAttributeEncode(tableName) & _
+                "&Field=" & HttpUtility.HtmlAttributeEncode(columnName) & "&Record=" & HttpUtility.HtmlAttributeEncode(recordID) & """/>"
 
             Return New object(7) {title, closeBtnText, tag, persist, popupWindowWidth, popupWindowHeight, popupWindowScrollBar, Nothing}
         End Function

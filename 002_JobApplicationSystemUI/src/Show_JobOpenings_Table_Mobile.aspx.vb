@@ -209,7 +209,7 @@ Public Class Show_JobOpenings_Table_Mobile
 	Public Shared Function GetImage_Base(ByVal tableName As String, ByVal recordID As String, ByVal columnName As String, ByVal title As String, ByVal closeBtnText As String, ByVal persist As Boolean, ByVal popupWindowHeight As Integer, ByVal popupWindowWidth As Integer, ByVal popupWindowScrollBar As Boolean) As Object()
         Dim strFieldValue As String
 		
-		Dim src As String = "<IMG alt =""" & title & """ src =""../Shared/ExportFieldValue.aspx?Table=" & tableName & "&Field=" & columnName & "&Record=" & recordID & """/>"
+		Dim src As String = "<IMG alt =""" & HttpUtility.HtmlAttributeEncode(title) & """ src =""../Shared/ExportFieldValue.aspx?Table=" & HttpUtility.HtmlAttributeEncode(tableName) & "&Field=" & HttpUtility.HtmlAttributeEncode(columnName) & "&Record=" & HttpUtility.HtmlAttributeEncode(recordID) & """/>"
 		strFieldValue = src
 		
         Return New Object() {title, closeBtnText, strFieldValue, persist, popupWindowWidth, popupWindowHeight, popupWindowScrollBar, Nothing}

@@ -232,7 +232,7 @@ Public Class InfinitePagination
                     ByVal popupWindowWidth As Integer, ByVal popupWindowScrollBar As Boolean) As Object()
 
         Dim recStr As String
-        recStr = "<IMG alt =""" & title & """ src =""../Shared/ExportFieldValue.aspx?Table=" & tableName & "&Field=" & columnName & "&Record=" & recordID & """/>"
+        recStr = "<IMG alt =""" & HttpUtility.HtmlAttributeEncode(title) & """ src =""../Shared/ExportFieldValue.aspx?Table=" & HttpUtility.HtmlAttributeEncode(tableName) & "&Field=" & HttpUtility.HtmlAttributeEncode(columnName) & "&Record=" & HttpUtility.HtmlAttributeEncode(recordID) & """/>"
         Return New Object() {title, closeBtnText, recStr, persist, popupWindowWidth, _
     popupWindowHeight, popupWindowScrollBar, Nothing}
     End Function

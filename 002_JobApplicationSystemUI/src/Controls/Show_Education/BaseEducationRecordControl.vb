@@ -207,10 +207,10 @@ Public Class BaseEducationRecordControl
             Else 
               ValueText = DataSource.ApplicationID.ToString()
             End If
-              Me.ApplicationID.Text = ValueText
+              Me.ApplicationID.Text = System.Web.HttpUtility.HtmlEncode(ValueText)
           ' The display text may carry <wbr/> tags. They are removed so the tooltip shows plain
           ' text.
-          Me.ApplicationID.ToolTip = "Go to " & Me.ApplicationID.Text.Replace("<wbr/>","")
+          Me.ApplicationID.ToolTip = "Go to " & ValueText.Replace("<wbr/>","")
           Else ' Not specified
             ' With no ApplicationID, the link shows the formatted default value and its ToolTip is
             ' left as it was.

@@ -181,9 +181,9 @@ Public Class BaseJobOpeningsRecordControl
               End If
 
 
-              Me.DepartmentID.Text = formattedValue
+              Me.DepartmentID.Text = HttpUtility.HtmlEncode(formattedValue)
 
-              Me.DepartmentID.ToolTip = "Go to " & Me.DepartmentID.Text.Replace("<wbr/>", "")
+              Me.DepartmentID.ToolTip = "Go to " & formattedValue.Replace("<wbr/>", "")
 
           Else
             ' there is no data source - bind to the default for the column
@@ -293,9 +293,9 @@ Public Class BaseJobOpeningsRecordControl
               End If
 
 
-              Me.JobPosition.Text = formattedValue
+              Me.JobPosition.Text = HttpUtility.HtmlEncode(formattedValue)
 
-              Me.JobPosition.ToolTip = "Go to " & Me.JobPosition.Text.Replace("<wbr/>", "")
+              Me.JobPosition.ToolTip = "Go to " & formattedValue.Replace("<wbr/>", "")
 
           Else
             ' there is no data source - bind to the default for the column

@@ -1457,7 +1457,7 @@ Public Class BaseUserRoleTableControl
         Dim jsNewButtonUrl As String = url + "&RedirectStyle=" + Page.Encrypt("Popup", True) + "&Target=" + Page.Encrypt(BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "UserRoleTableControl_PostbackTracker").ClientID, True)
            
                 Dim NewButton_JavaScript As String = ""
-        NewButton_JavaScript = "initializePopupPage2(document.getElementById('" + BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "UserRoleTableControl_PostbackTracker").ClientID + "'), '" + jsNewButtonUrl + "', true, event);"
+        NewButton_JavaScript = "initializePopupPage2(document.getElementById('" + BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "UserRoleTableControl_PostbackTracker").ClientID + "'), '" + HttpUtility.JavaScriptStringEncode(jsNewButtonUrl) + "', true, event);"
                 ' A startup script opens the popup after the postback instead of using
                 ' Response.Redirect, so the page keeps its scroll position.
                 ScriptManager.RegisterStartupScript(Me, Me.GetType(), "NewButton_Click", NewButton_JavaScript, true)
