@@ -27,6 +27,11 @@ Public Class DepartmentsPositionsJobOpeningsTests
         Assert.Equal(2, SiteSession.Cells(s.Click("_PageSizeButton"), "Name").Count)
         Assert.True(SiteSession.Cells(s.Click("_NextPage"), "Name").Count > 2)
 
+        ' Dots alone (a shortened suggestion's ellipses) leave nothing to search for: the whole list.
+        s.SetField("SearchText", "......")
+        html = s.Click("SearchButton")
+        Assert.DoesNotContain("Index was outside the bounds of the array.", html)
+        Assert.Contains("Engineering", SiteSession.Cells(html, "Name"))
         s.SetField("SearchText", "Fin")
         Assert.Equal({"Finance"}, SiteSession.Cells(s.Click("SearchButton"), "Name"))
         html = s.Click("ViewRowButton")
@@ -149,6 +154,29 @@ Public Class DepartmentsPositionsJobOpeningsTests
         Assert.Contains("Keep the books", html)
         Assert.Contains("Finance", html)
         Assert.Contains("Peter", SiteSession.Cells(html, "FirstName"))
+    End Sub
+
+    <Fact>
+    Public Sub JobOpenings_TypeAheadSuggestsTextWithRegexCharacters()
+        Dim s = SiteSession.SignedIn()
+        Dim department = Unique("C++ Lab"), title = Unique("Senior C++ Engineer")
+        s.Open("Departments/Show-Departments-Table-Mobile.aspx")
+        s.Click("NewButton")
+        s.SetField("Name", department)
+        s.Click("SaveButton")
+        s.Open("Positions/Show-Positions-Table-Mobile.aspx")
+        s.Click("NewButton")
+        s.SetField("Title", title)
+        s.Click("SaveButton")
+        s.Open("JobOpenings/Show-JobOpenings-Table-Mobile.aspx")
+        Dim html = s.Click("NewButton")
+        s.SetField("JobPosition", UserRoleTests.OptionValue(html, "JobPosition", title))
+        s.SetField("DepartmentID", UserRoleTests.OptionValue(html, "DepartmentID", department))
+        s.Click("SaveButton")
+
+        ' The department's name starts with the typed text, and the position's title holds it after a word break.
+        Dim answer = s.CallPageMethod("JobOpenings/Show-JobOpenings-Table-Mobile.aspx/GetAutoCompletionList_SearchText", "{""prefixText"":""C++"",""count"":10}")
+        Assert.Contains("""Senior C++ Engineer""", answer)
     End Sub
 
     <Fact>

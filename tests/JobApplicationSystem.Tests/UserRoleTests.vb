@@ -10,7 +10,7 @@ Public Class UserRoleTests
     End Function
 
     ' The value of the option shown as text in the list whose name ends with id.
-    Private Shared Function OptionValue(html As String, id As String, text As String) As String
+    Friend Shared Function OptionValue(html As String, id As String, text As String) As String
         Dim list As Match = Regex.Match(html, "<select[^>]*name=""[^""]*\$" & id & """.*?</select>", RegexOptions.Singleline)
         Dim item As Match = Regex.Match(list.Value, "value=""([^""]*)"">" & Regex.Escape(System.Net.WebUtility.HtmlEncode(text)) & "<")
         Assert.True(item.Success, text & " is not offered in " & id)
@@ -149,6 +149,17 @@ Public Class UserRoleTests
         Assert.Contains("/Role/Show-Role-Mobile.aspx", s.Url)
         Assert.Contains("Administrator", Plain(html))
         Assert.Contains("Admin, Ada", SiteSession.Cells(html, "UserId0"))
+    End Sub
+
+    <Fact>
+    Public Sub Role_SortIsKeptOnComingBackToTheList()
+        Dim s = SiteSession.SignedIn()
+        s.Open("Role/Show-Role-Table-Mobile.aspx")
+        s.SetField("OrderSort", "RoleName Desc")
+        s.Click("OrderSort")
+        s.Click("ViewRowButton")
+        Dim names = SiteSession.Cells(s.Open("Role/Show-Role-Table-Mobile.aspx"), "RoleName")
+        Assert.Equal({"Recruiter", "Administrator"}, names.FindAll(Function(n) n = "Recruiter" OrElse n = "Administrator"))
     End Sub
 
     <Fact>
