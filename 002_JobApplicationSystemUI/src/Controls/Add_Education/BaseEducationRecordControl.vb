@@ -585,14 +585,14 @@ Public Class BaseEducationRecordControl
             ' In word-start mode, a match that is not at position 0 counts only if it follows one
             ' of the word separators.
             If BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And displayItemStart <> 0 Then
-                Dim regexPattern As String = AutoTypeAheadWordSeparators & prefixText
+                Dim regexPattern As String = AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText)
                 regex = New System.Text.RegularExpressions.Regex(regexPattern, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If regex.IsMatch(resultItem) Then
                     displayItemStart = regex.Match(resultItem).Index
                     matchSearchValue = True
                 End If
-                If resultItem(displayItemStart).ToString <> " " Then
-                    Dim regexSecondPattern As String = "\\S*" & AutoTypeAheadWordSeparators & prefixText
+                If displayItemStart >= 0 AndAlso resultItem(displayItemStart).ToString <> " " Then
+                    Dim regexSecondPattern As String = "\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText)
                     secondregex = New System.Text.RegularExpressions.Regex(regexSecondPattern, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                     If secondregex.IsMatch(resultItem) Then
                         displayItemStart = secondregex.Match(resultItem).Index
@@ -606,7 +606,7 @@ Public Class BaseEducationRecordControl
             ' characters around the match.
             If (displayItemStart = 0 Or matchSearchValue) Or BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
                 If BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                    Dim anywhereInStringRegex As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\\S*" & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                    Dim anywhereInStringRegex As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\S*" & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                     If BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
                         If anywhereInStringRegex.IsMatch(resultItem) Then
                             displayItemStart = anywhereInStringRegex.Match(resultItem).Index
@@ -646,11 +646,13 @@ Public Class BaseEducationRecordControl
                         displayResultItem = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, displayItemStart - displayColumnStart, displayItemStart - displayColumnStart + columnLength, BaseClasses.Utils.StringUtils.Direction.both)
                     End If
                 ElseIf BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
-                    ' Here the window ends at the first whitespace after the match start, or at
+                    ' Here the window ends at the first whitespace after the end of the match, or at
                     ' the end of the item when there is none.
                     Dim endRegex As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                    If endRegex.IsMatch(resultItem, displayItemStart + 1) Then
-                        displayItemStart = endRegex.Match(resultItem, displayItemStart + 1).Index
+                    Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(displayItemStart, 0), StringComparison.CurrentCultureIgnoreCase)
+                    If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), displayItemStart + 1) Else endOfMatch = displayItemStart + 1
+                    If endRegex.IsMatch(resultItem, endOfMatch) Then
+                        displayItemStart = endRegex.Match(resultItem, endOfMatch).Index
                     Else
                         displayItemStart = resultItem.Length
                     End If
@@ -1043,7 +1045,7 @@ Public Class BaseEducationRecordControl
         End Function
 
         Public Overrides Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, includeSession As Boolean) As String
-            Return Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+            Return Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
         End Function
 
         Public Overrides Function EvaluateExpressions(url As String, arg As String, bEncrypt As Boolean) As String
@@ -1082,10 +1084,13 @@ Public Class BaseEducationRecordControl
         End Function
 
         Public Overridable Function GetRecord() As EducationRecord
-            ' When no record is loaded, a blank unsaved record is returned, so callers never get
-            ' Nothing.
+            ' When no record is loaded or kept in RecordUniqueId, a blank unsaved record is returned,
+            ' so callers never get Nothing.
             If Not Me.DataSource Is Nothing Then
                 Return Me.DataSource
+            End If
+            If Not Me.RecordUniqueId Is Nothing AndAlso Me.RecordUniqueId.Trim <> "" Then
+                Return BaseEducationTable.GetRecord(Me.RecordUniqueId, True)
             End If
             Return New EducationRecord()
         End Function

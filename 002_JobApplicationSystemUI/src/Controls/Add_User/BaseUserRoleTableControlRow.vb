@@ -205,11 +205,10 @@ Public Class BaseUserRoleTableControlRow
                 Else
                     value = Me.PreviousUIData(Me.RoleID.ID).ToString()
                 End If
-            End If
-
-            ' Order of precedence: a RoleID set on the record comes first. A saved record with no
-            ' RoleID gives no value. No record, or an unsaved one, gets the column default.
-            If Not Me.DataSource Is Nothing AndAlso Me.DataSource.RoleIDSpecified Then
+            ' Order of precedence: the value kept from the previous request, then a RoleID set on the
+            ' record. A saved record with no RoleID gives no value. No record, or an unsaved one, gets
+            ' the column default.
+            ElseIf Not Me.DataSource Is Nothing AndAlso Me.DataSource.RoleIDSpecified Then
                 value = Me.DataSource.RoleID.ToString()
 
             ElseIf Not Me.DataSource Is Nothing AndAlso Me.DataSource.IsCreated Then
@@ -659,13 +658,12 @@ Public Class BaseUserRoleTableControlRow
         End Property
              
         Public Overrides Function ModifyRedirectUrl(url As String, arg as String , bEncrypt as Boolean) as String
-            ' Both overloads ignore includeSession and hand this row to the page's expression
-            ' evaluation.
+            ' Both overloads hand this row to the page's expression evaluation.
             Return Page.EvaluateExpressions(url,arg,bEncrypt,Me)
         End Function
 
         Public Overrides Function ModifyRedirectUrl(url As String, arg as String, bEncrypt as Boolean, includeSession as Boolean) as String
-            Return Page.EvaluateExpressions(url,arg,bEncrypt,Me)
+            Return Page.EvaluateExpressions(url,arg,bEncrypt,Me,includeSession)
         End Function
         Public Overrides Function EvaluateExpressions(url As string, arg as String, bEncrypt as Boolean) as String
             Dim rec as UserRoleRecord = Nothing

@@ -597,7 +597,7 @@ Public Class BaseSelectorTableControl
                     ' before it, dropping the partial last word. For example, "Sales man..."
                     ' becomes "Sales man" and then "Sales". With no whitespace, i stops at 0 and
                     ' the text is kept.
-                    While Not Char.IsWhiteSpace(Me.Search.Text(i)) AndAlso i > 0
+                    While i > 0 AndAlso Not Char.IsWhiteSpace(Me.Search.Text(i))
                         i = i - 1
                     End While
                     If i > 0 Then
@@ -712,16 +712,16 @@ Public Class BaseSelectorTableControl
             End If
             ' Special Processing for "..", this needs to be tripped off only 
             ' if it has any preceding text other than space.
-            If searchText.EndsWith("...") Then
-                phrase = searchText.Substring(0, searchText.Length - 3)
+            If phrase.EndsWith("...") Then
+                phrase = phrase.Substring(0, phrase.Length - 3)
 
                 'travel back from the end of the string until first blank space 
-                Dim i As Integer = searchText.Length - 1
-                While Not Char.IsWhiteSpace(searchText(i)) AndAlso i > 0
+                Dim i As Integer = phrase.Length - 1
+                While i > 0 AndAlso Not Char.IsWhiteSpace(phrase(i))
                     i = i - 1
                 End While
                 If i > 0 Then
-                    searchText = searchText.Substring(0, i)
+                    phrase = phrase.Substring(0, i)
                 End If
             End If
 
@@ -836,16 +836,15 @@ Public Class BaseSelectorTableControl
 
         didAdd = False
         ' In word-start mode, a match that is not at position 0 is searched again as separator +
-        ' prefix. prefixText goes into the pattern unescaped, so regex characters in it act as
-        ' pattern syntax.
+        ' prefix. prefixText is escaped, so regex characters in it are matched literally.
         If BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And placeFound <> 0 Then
-            regEx = New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators + prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+            regEx = New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators + System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
             If regEx.IsMatch(resultItem) Then
                 placeFound = regEx.Match(resultItem).Index
                 displayFromBeginningOfSentence = True
             End If
-            If resultItem(placeFound).ToString <> " " Then
-                regEx2 = New System.Text.RegularExpressions.Regex("\\S*" + AutoTypeAheadWordSeparators + prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+            If placeFound >= 0 AndAlso resultItem(placeFound).ToString <> " " Then
+                regEx2 = New System.Text.RegularExpressions.Regex("\S*" + AutoTypeAheadWordSeparators + System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If regEx2.IsMatch(resultItem) Then
                     placeFound = regEx2.Match(resultItem).Index
                     displayFromBeginningOfSentence = True
@@ -864,7 +863,7 @@ Public Class BaseSelectorTableControl
             '
             If BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
                 Dim regEx3 As System.Text.RegularExpressions.Regex
-                regEx3 = New System.Text.RegularExpressions.Regex("\\S*" + prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                regEx3 = New System.Text.RegularExpressions.Regex("\S*" + System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 
                 If BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso regEx3.IsMatch(resultItem) Then
                     placeFound = regEx3.Match(resultItem).Index
@@ -905,12 +904,14 @@ Public Class BaseSelectorTableControl
                 End If
             ElseIf BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                 Dim regEx3 As System.Text.RegularExpressions.Regex
-                ' In end mode the suggestion runs to the first whitespace after the match start,
+                ' In end mode the suggestion runs to the first whitespace after the end of the match,
                 ' or to the end of the item. It then keeps at most columnLength characters ending
                 ' there.
                 regEx3 = New System.Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                If regEx3.IsMatch(resultItem, placeFound + 1) Then
-                    placeFound = regEx3.Match(resultItem, placeFound + 1).Index
+                Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(placeFound, 0), StringComparison.CurrentCultureIgnoreCase)
+                If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), placeFound + 1) Else endOfMatch = placeFound + 1
+                If regEx3.IsMatch(resultItem, endOfMatch) Then
+                    placeFound = regEx3.Match(resultItem, endOfMatch).Index
                 Else
                     placeFound = resultItem.Length
                 End If

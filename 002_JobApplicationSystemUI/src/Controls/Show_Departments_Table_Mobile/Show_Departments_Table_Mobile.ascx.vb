@@ -295,12 +295,12 @@ AddHandler Me.NameFilter.SelectedIndexChanged, AddressOf NameFilter_SelectedInde
 
             ' Added to populate first 100 rows according when Infinite Scroll/Mobile Scroll is enabled
             Dim repInfinite As System.Web.UI.WebControls.Repeater
-            ' The outer repeater gets 101 placeholder items (0 To 100 is inclusive) only while on
-            ' the first page. Each item holds an inner repeater, and every later page binds into
-            ' the slot at its PageIndex. That leaves slots only for page indexes 0 to 100.
-            If (Me.PageIndex = 0) Then
+            ' The outer repeater gets placeholder items, at least 101 (0 To 100 is inclusive), only
+            ' on the first page or for a page past its last item. Each item holds an inner
+            ' repeater, and every later page binds into the slot at its PageIndex.
+            If (Me.PageIndex = 0 OrElse Me.PageIndex >= rep.Items.Count) Then
                 Dim dArray = New List(Of Object)()
-                For i As Integer = 0 To 100
+                For i As Integer = 0 To Math.Max(100, Me.PageIndex)
                     dArray.Add(New Object())
                 Next
                 rep.DataSource = dArray
@@ -582,7 +582,7 @@ AddHandler Me.NameFilter.SelectedIndexChanged, AddressOf NameFilter_SelectedInde
                         If Me.SearchText.Text.EndsWith("...") Then
                             Me.SearchText.Text = Me.SearchText.Text.Substring(0, Me.SearchText.Text.Length - 3)
                             Dim index As Integer = Me.SearchText.Text.Length - 1
-                            While (Not Char.IsWhiteSpace(Me.SearchText.Text.Chars(index)) AndAlso index > 0)
+                            While (index > 0 AndAlso Not Char.IsWhiteSpace(Me.SearchText.Text.Chars(index)))
                                 index = index - 1
                             End While
 
@@ -643,15 +643,15 @@ AddHandler Me.NameFilter.SelectedIndexChanged, AddressOf NameFilter_SelectedInde
                     modSearchText = searchText.Substring(3, searchText.Length-3)
                 End If
 
-                If searchText.EndsWith("...") Then
-                    modSearchText = searchText.Substring(0, searchText.Length-3)
-                    Dim index As Integer = searchText.Length-1
-                    While (Not Char.IsWhiteSpace(searchText.Chars(index)) AndAlso  index > 0)
+                If modSearchText.EndsWith("...") Then
+                    modSearchText = modSearchText.Substring(0, modSearchText.Length-3)
+                    Dim index As Integer = modSearchText.Length-1
+                    While (index > 0 AndAlso Not Char.IsWhiteSpace(modSearchText.Chars(index)))
                         index = index - 1
                     End While
 
                     If index > 0 Then
-                        searchText = searchText.Substring(0, index)
+                        modSearchText = modSearchText.Substring(0, index)
                     End If
                 End If
                 modSearchText = modSearchText.Trim
@@ -757,13 +757,13 @@ AddHandler Me.NameFilter.SelectedIndexChanged, AddressOf NameFilter_SelectedInde
             ' In word-start mode, a match that is not at position 0 is searched again as a
             ' separator followed by the prefix, so that it lands on a word start.
             If (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And (matchedIndex <> 0))
-  	        Dim startPattern As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+  	        Dim startPattern As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If (startPattern.IsMatch(resultItem)) Then
                     matchedIndex = startPattern.Match(resultItem).Index
                     bMatched = True
   	    End If
-                If (resultItem(matchedIndex).ToString <> " ")
-                    Dim regStartPattern As New System.Text.RegularExpressions.Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                If (matchedIndex >= 0 AndAlso resultItem(matchedIndex).ToString <> " ")
+                    Dim regStartPattern As New System.Text.RegularExpressions.Regex("\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                     If (regStartPattern.IsMatch(resultItem)) Then
                         matchedIndex = regStartPattern.Match(resultItem).Index
                         bMatched = True
@@ -775,7 +775,7 @@ AddHandler Me.NameFilter.SelectedIndexChanged, AddressOf NameFilter_SelectedInde
             If (matchedIndex = 0 or bMatched = True or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring")) Then
 
                 If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                    Dim startPattern As New System.Text.RegularExpressions.Regex( "\\S*" & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                    Dim startPattern As New System.Text.RegularExpressions.Regex( "\S*" & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                     If( StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso startPattern.IsMatch(resultItem)) Then
                         matchedIndex = startPattern.Match(resultItem).Index
                         bMatched = True
@@ -822,8 +822,10 @@ AddHandler Me.NameFilter.SelectedIndexChanged, AddressOf NameFilter_SelectedInde
                     ' The end mode extends the match to the next whitespace after it, or to the
                     ' end of the item, and then takes up to columnLength characters ending there.
                     Dim RegAnySpace As New System.Text.RegularExpressions.Regex( "\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                    If (RegAnySpace.IsMatch(resultItem, matchedIndex + 1)) Then
-                        matchedIndex = RegAnySpace.Match(resultItem, matchedIndex + 1).Index
+                    Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(matchedIndex, 0), StringComparison.CurrentCultureIgnoreCase)
+                    If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), matchedIndex + 1) Else endOfMatch = matchedIndex + 1
+                    If (RegAnySpace.IsMatch(resultItem, endOfMatch)) Then
+                        matchedIndex = RegAnySpace.Match(resultItem, endOfMatch).Index
                     Else
                         matchedIndex = resultItem.Length
                     End If
@@ -1185,7 +1187,7 @@ AddHandler Me.NameFilter.SelectedIndexChanged, AddressOf NameFilter_SelectedInde
             SaveToSession(Me.NameFilter, Me.NameFilter.SelectedValue)
             SaveToSession(Me.SearchText, Me.SearchText.Text)
 			
-			If Not (Me.CurrentSortOrder Is Nothing) AndAlso TypeOf Me.CurrentSortOrder Is GeoOrderBy Then
+			If Not (Me.CurrentSortOrder Is Nothing) Then
                 SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString())
             End If
 

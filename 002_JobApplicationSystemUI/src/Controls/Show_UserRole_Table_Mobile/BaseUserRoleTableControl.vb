@@ -369,22 +369,21 @@ Public Class BaseUserRoleTableControl
                     If (_Repeater Is Nothing) Then Return
 
                     ' On the first page, bind one placeholder item per page of records
-                    If Me.PageIndex = 0 Then
+                    If Me.PageIndex = 0 OrElse Me.PageIndex >= _Repeater.Items.Count Then
                         Dim pageItems As New List(Of Object)()
-                        ' 0 To 100 is inclusive, so this adds 101 placeholder items, one per page
-                        ' slot for page-by-page loading. Example: with a page size of 20, the
-                        ' slots cover at most 2020 records.
-                        For pageItemIndex As Integer = 0 To 100
+                        ' This adds at least 101 placeholder items (0 To 100 is inclusive), one
+                        ' per page slot for page-by-page loading, and one more for each page
+                        ' past index 100 that is asked for.
+                        For pageItemIndex As Integer = 0 To Math.Max(100, Me.PageIndex)
                             pageItems.Add(New Object())
                         Next
                         _Repeater.DataSource = pageItems
                         _Repeater.DataBind()
                     End If
 
-                    ' The outer repeater's placeholders are bound once, when PageIndex is 0; each
-                    ' later page binds its records into the inner repeater of item
-                    ' Items(PageIndex). This works only while PageIndex is between 0 and 100,
-                    ' because only 101 placeholder items exist.
+                    ' The outer repeater's placeholders are bound when PageIndex is 0, or past
+                    ' the last item; each later page binds its records into the inner repeater
+                    ' of item Items(PageIndex).
                     Dim _Repeater1 As Repeater = CType(BaseClasses.Utils.MiscUtils.FindControlRecursively(_Repeater.Items(Me.PageIndex), "UserRoleTableControlRepeater1"), Repeater)
                     _Repeater1.DataSource = Me.DataSource
                     _Repeater1.DataBind()
@@ -734,13 +733,13 @@ Public Class BaseUserRoleTableControl
         If (Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And substringIndex <> 0)
             ' The separators pattern and prefixText are joined into one regular expression. A
             ' match moves substringIndex to the start of that word-boundary match.
-            Dim regexWordsStartingWith As New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+            Dim regexWordsStartingWith As New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
             If regexWordsStartingWith.IsMatch(resultItem) then
                 substringIndex = regexWordsStartingWith.Match(resultItem).Index
                 foundMatchAttheBeginingOfWord = true
             End If
-            If resultItem(substringIndex).ToString() <> " "
-                Dim regexWordsStartingWithNonWordCharPrior As New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+            If substringIndex >= 0 AndAlso resultItem(substringIndex).ToString() <> " "
+                Dim regexWordsStartingWithNonWordCharPrior As New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If regexWordsStartingWithNonWordCharPrior.IsMatch(resultItem) then
                     substringIndex = regexWordsStartingWithNonWordCharPrior.Match(resultItem).Index
                     foundMatchAttheBeginingOfWord = true
@@ -756,7 +755,7 @@ Public Class BaseUserRoleTableControl
             'find the default substring to display
             If Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring")
 
-                Dim regexBeginingOfString As New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+                Dim regexBeginingOfString As New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") andALso regexBeginingOfString.IsMatch(resultItem) then
                     substringIndex = regexBeginingOfString.Match(resultItem).Index
                     foundMatchAttheBeginingOfWord = true
@@ -797,8 +796,10 @@ Public Class BaseUserRoleTableControl
                 ' The shown text ends at the first whitespace after the match, or at the end of
                 ' the text. Example: "Senior Admin Role" with a match at 7 ends at index 12 and
                 ' shows "Senior Admin" when columnLength is at least 12.
-                If regexWhiteSpace.IsMatch(resultItem, substringIndex + 1)
-                    substringIndex = regexWhiteSpace.Match(resultItem, substringIndex + 1).Index
+                Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(substringIndex, 0), System.StringComparison.CurrentCultureIgnoreCase)
+                If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), substringIndex + 1) Else endOfMatch = substringIndex + 1
+                If regexWhiteSpace.IsMatch(resultItem, endOfMatch)
+                    substringIndex = regexWhiteSpace.Match(resultItem, endOfMatch).Index
                 Else
                     substringIndex = resultItem.Length
                 End If
@@ -1361,9 +1362,7 @@ Public Class BaseUserRoleTableControl
                   Me.SaveToSession(Me.UserIDFilter, Me.UserIDFilter.SelectedValue)
 
 
-            ' Order_By is written to session only for a GeoOrderBy. Other sort orders are carried
-            ' between postbacks by view state (UserRoleTableControl_OrderBy).
-            If Me.CurrentSortOrder IsNot Nothing AndAlso TypeOf(Me.CurrentSortOrder) Is BaseClasses.Data.GeoOrderBy Then
+            If Me.CurrentSortOrder IsNot Nothing Then
                 Me.SaveToSession(Me,"Order_By", Me.CurrentSortOrder.ToXmlString())
             End If
 

@@ -269,14 +269,14 @@ Public Class BaseUserTableControl
       End If
     
       Dim rptDataList As List(Of Object)
-      If Me.PageIndex = 0 Then
+      If Me.PageIndex = 0 OrElse Me.PageIndex >= recCtlRepeater.Items.Count Then
         rptDataList = New List(Of Object)()
 
-        ' The outer repeater always gets 101 placeholder items, one per page. The current page's
-        ' rows are bound into the item at PageIndex, which must therefore stay within 0 to 100. It
-        ' is rebuilt only on the first page, so later pages add their rows to the items already
+        ' The outer repeater gets one placeholder item per page, at least 101 (0 to 100). The
+        ' current page's rows are bound into the item at PageIndex. It is rebuilt on the first page,
+        ' and for a page past its last item, so other pages add their rows to the items already
         ' rendered.
-        For i As Integer = 0 To 100
+        For i As Integer = 0 To Math.Max(100, Me.PageIndex)
           rptDataList.Add(New Object())
         Next i
 
@@ -547,7 +547,7 @@ Public Class BaseUserTableControl
             
             ' Search for the last word and remove it only is is incomplete.            
             Dim index as Integer = SearchText.Text.Length - 1
-            While (NOT char.IsWhiteSpace(Me.SearchText.Text(index)) AndAlso index > 0)
+            While (index > 0 AndAlso NOT char.IsWhiteSpace(Me.SearchText.Text(index)))
                 index = index - 1
             End While
             If index > 0
@@ -612,15 +612,15 @@ Public Class BaseUserTableControl
           paramValue = searchText.Substring(3, searchText.Length - 3)
 
         End If
-        If searchText.EndsWith("...") Then
-          paramValue = searchText.Substring(0, searchText.Length - 3)
+        If paramValue.EndsWith("...") Then
+          paramValue = paramValue.Substring(0, paramValue.Length - 3)
                       
-            Dim index as Integer = searchText.Length - 1
-            While (NOT char.IsWhiteSpace(searchText.Chars(index)) AndAlso index > 0)
+            Dim index as Integer = paramValue.Length - 1
+            While (index > 0 AndAlso NOT char.IsWhiteSpace(paramValue.Chars(index)))
                 index = index - 1
             End While
             If index > 0
-                searchText = searchText.Substring(0, index)
+                paramValue = paramValue.Substring(0, index)
             End If           
 	    
         End If
@@ -752,7 +752,7 @@ Public Class BaseUserTableControl
           If (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And idx <> 0)
 
               Dim wholeWordRegExp As Regex
-              wholeWordRegExp = New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+              wholeWordRegExp = New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
 
               'Note that matching starts from the beginning of resultItem (as least recently used)
               If (wholeWordRegExp.IsMatch(resultItem))
@@ -763,10 +763,10 @@ Public Class BaseUserTableControl
               End if
 
               ' Match should NOT begin at word start,  Try to match from whole text instead.
-                If (resultItem(idx).ToString() <> " ")
+                If (idx >= 0 AndAlso resultItem(idx).ToString() <> " ")
 
-                  Dim wholeWordSeparator As Regex = New Regex("\\S*" & _
-                        AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                  Dim wholeWordSeparator As Regex = New Regex("\S*" & _
+                        AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
 
               'Note that matching starts from the beginning of resultItem (as least recently used)
               If (wholeWordSeparator.IsMatch(resultItem))
@@ -784,8 +784,8 @@ Public Class BaseUserTableControl
           ' while also containing the matched portion somewhere in the string
            If (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring"))
             ' means include remainder of the string starting from the first occurence of prefix
-            Dim prefixTextInAnywhereSearchRegEx As Regex = New Regex("\\S*" & _
-                        prefixText, RegexOptions.IgnoreCase)
+            Dim prefixTextInAnywhereSearchRegEx As Regex = New Regex("\S*" & _
+                        Regex.Escape(prefixText), RegexOptions.IgnoreCase)
 
             ' if this value is calculated then find alternative best guess of the most recent occurence
             ' of the prefix (this is done because the start of the search results could be coming form 
@@ -859,8 +859,10 @@ Public Class BaseUserTableControl
         Dim wholeEndWordRegExp As Regex = New Regex("\s", RegexOptions.IgnoreCase)
         
             ' find first whole word index after end of prefix string
-            If (wholeEndWordRegExp.IsMatch(resultItem, idx + 1)) Then
-                idx = wholeEndWordRegExp.Match(resultItem, idx + 1).Index
+            Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(idx, 0), StringComparison.CurrentCultureIgnoreCase)
+            If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), idx + 1) Else endOfMatch = idx + 1
+            If (wholeEndWordRegExp.IsMatch(resultItem, endOfMatch)) Then
+                idx = wholeEndWordRegExp.Match(resultItem, endOfMatch).Index
             Else
                 idx = resultItem.Length
             End If
@@ -1224,7 +1226,7 @@ Public Class BaseUserTableControl
     Me.SaveToSession(Me.SearchText, Me.SearchText.Text)      
 
       
-      If Not (Me.CurrentSortOrder Is Nothing) AndAlso TypeOf Me.CurrentSortOrder Is GeoOrderBy Then 
+      If Not (Me.CurrentSortOrder Is Nothing) Then 
       Me.SaveToSession(Me, "Order_By", Me.CurrentSortOrder.ToXmlString())      
       End If
       Me.SaveToSession(Me, "Page_Index", Me.PageIndex.ToString())
