@@ -23,10 +23,10 @@ Public Class ExportFieldValue
         Me.Response.Clear()
         Me.Response.ContentType = ContentTypeOf(data)
         If data IsNot Nothing Then Me.Response.OutputStream.Write(data, 0, data.Length)
-        ' The bytes are sent, and nothing the page might write after End follows them.
+        ' The bytes are sent, and nothing the page might write afterwards follows them.
         Me.Response.Flush()
         Me.Response.SuppressContent = True
-        Me.Response.End()
+        Me.Context.ApplicationInstance.CompleteRequest()
     End Sub
 
     ''' <summary>The MIME type of the image the data holds, as its decoder names it; application/octet-stream for other files.</summary>

@@ -202,11 +202,12 @@ Public MustInherit Class ExportToExcelBaseClass
         Catch ex As Exception
             Throw ex
         End Try
-        ' The workbook is sent, and whatever the page writes afterwards is dropped: a Catch that takes
-        ' the exception of response.End may let the page go on (under Mono).
+        ' The workbook is sent, and whatever the page writes afterwards is dropped. The request is
+        ' completed rather than ended: under Mono the abort of response.End after a flush made the worker
+        ' thread fail a later request.
         response.Flush()
         response.SuppressContent = True
-        response.End()
+        HttpContext.Current.ApplicationInstance.CompleteRequest()
 
     End Sub
 

@@ -55,12 +55,13 @@ Namespace Global.JobApplicationSystem
             Me._columnsInRow = 0
         End Sub
 
-        ' Sends what was written and ends the request; whatever the page writes afterwards is dropped, as a
-        ' Catch that takes the exception of response.End may let the page go on (under Mono).
+        ' Sends what was written and completes the request; whatever the page writes afterwards is dropped.
+        ' The request is not ended with response.End: under Mono its abort after a flush made the worker
+        ' thread fail a later request.
         Public Sub FinishExport(ByVal response As HttpResponse)
             response.Flush()
             response.SuppressContent = True
-            response.End()
+            HttpContext.Current.ApplicationInstance.CompleteRequest()
         End Sub
 
     End Class

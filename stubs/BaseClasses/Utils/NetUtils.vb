@@ -51,9 +51,9 @@ Namespace BaseClasses.Utils
         End Function
 
         ''' <summary>
-        ''' Sends data (from offset onward) as a file download named fileName; the response ends
-        ''' afterwards when endResponse is True, and whatever the page writes after it is dropped (a Catch
-        ''' that takes the exception of End may let the page go on under Mono).
+        ''' Sends data (from offset onward) as a file download named fileName; the request is completed
+        ''' afterwards when endResponse is True, and whatever the page writes after it is dropped (not ended
+        ''' with End: under Mono its abort after a flush made the worker thread fail a later request).
         ''' </summary>
         Public Shared Sub WriteResponseBinaryAttachment(ByVal response As HttpResponse, ByVal fileName As String, ByVal data As Byte(), ByVal offset As Integer, ByVal endResponse As Boolean)
             response.Clear()
@@ -65,7 +65,7 @@ Namespace BaseClasses.Utils
             response.Flush()
             If endResponse Then
                 response.SuppressContent = True
-                response.End()
+                HttpContext.Current.ApplicationInstance.CompleteRequest()
             End If
         End Sub
 
