@@ -1023,10 +1023,7 @@ End Sub
     End Function
     
     Public Overrides Overloads Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, includeSession As Boolean) As String
-        If includeSession Then
-            Return Page.EvaluateExpressions(url, arg, bEncrypt, Me)
-        End If
-        Return EvaluateExpressions(url, arg, bEncrypt, False)
+        Return Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
     End Function
     
     Public Overrides Overloads Function EvaluateExpressions(url As String, arg As String, bEncrypt As Boolean) As String

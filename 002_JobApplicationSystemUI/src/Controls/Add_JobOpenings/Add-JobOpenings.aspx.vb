@@ -1103,10 +1103,7 @@ Private _PreviousUIData As New Hashtable
         End Function
 
         Public Overrides Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, includeSession As Boolean) As String 
-              If Not includeSession Then
-                  Return Me.EvaluateExpressions(url, arg, bEncrypt, False)
-              End If
-              Return Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+              Return Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
         End Function
 
         ''' <summary>

@@ -827,11 +827,7 @@ Public Class BasePositionsRecordControl
         End Function
         
         Public overloads Overrides Function ModifyRedirectUrl(url As String, arg As String, ByVal bEncrypt As Boolean, includeSession As Boolean) As String
-        
-            If Not includeSession Then
-                Return EvaluateExpressions(url, arg, bEncrypt, False)
-            End If
-            Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+            Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
         End Function
 
         Public Overloads Overrides Function EvaluateExpressions(url As String, arg As String, ByVal bEncrypt As Boolean) As String

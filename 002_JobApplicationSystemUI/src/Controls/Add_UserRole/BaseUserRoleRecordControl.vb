@@ -797,10 +797,7 @@ Namespace Controls.Add_UserRole
     End Function
 
     Public Overrides Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, includeSession As Boolean) As String
-      If Not includeSession Then
-        Return Me.EvaluateExpressions(url, arg, bEncrypt, False)
-      End If
-      Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+      Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
     End Function
 
     Public Overrides Function EvaluateExpressions(url As String, arg As String, bEncrypt As Boolean) As String

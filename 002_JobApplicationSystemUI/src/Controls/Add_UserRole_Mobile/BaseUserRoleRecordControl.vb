@@ -947,15 +947,11 @@ Public Class BaseUserRoleRecordControl
 	End Function
 
     ''' <summary>
-    ''' When includeSession is True, this overload evaluates exactly like the three-argument one.
-    ''' Otherwise the control's own evaluation runs without session values.
+    ''' The page evaluates the expressions with this control as the context, including session values
+    ''' only when includeSession is True.
     ''' </summary>
     Public Overloads Overrides Function ModifyRedirectUrl(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean, ByVal includeSession As Boolean) As String
-		If includeSession Then
-			Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
-		Else
-			Return Me.EvaluateExpressions(url, arg, bEncrypt, False)
-		End If
+		Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
 	End Function
 
     Public Overloads Overrides Function EvaluateExpressions(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean) As String

@@ -467,10 +467,7 @@ Public Class BaseSelectorTableControlRow
 			Return Page.EvaluateExpressions(url, arg, bEncrypt, Me)
 		End Function
 		Public Overrides Overloads Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, includeSession As Boolean) As String
-			If Not includeSession Then
-				Return Me.EvaluateExpressions(url, arg, bEncrypt, False)
-			End If
-			Return Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+			Return Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
 		End Function
 
 		Public Overrides Overloads Function EvaluateExpressions(url As String, arg As String, bEncrypt As Boolean) As String

@@ -585,10 +585,7 @@ End Function
 ' To customize this functionality, you should override the following overload methods
 '    EvaluateExpressions in SelectorTableControlRow
 Public Overrides Function ModifyRedirectUrl(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean, ByVal includeSession As Boolean) As String
-    If Not includeSession Then
-        Return Me.EvaluateExpressions(url, arg, bEncrypt, False)
-    End If
-    Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+    Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
 End Function
 
     ' Evaluates the expression and returns the output

@@ -846,8 +846,7 @@ Namespace Controls.Edit_Departments
     End Function  
     
     Overrides Public Function ModifyRedirectUrl(url As String, arg As String, bEncrypt As Boolean, includeSession As Boolean) As String
-      If Not includeSession Then Return Me.EvaluateExpressions(url, arg, bEncrypt, False)
-      Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+      Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
     End Function  
 
     Overrides Public Function EvaluateExpressions(url As String, arg As String, bEncrypt As Boolean) As String

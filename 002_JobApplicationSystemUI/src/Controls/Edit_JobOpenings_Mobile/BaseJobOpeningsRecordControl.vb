@@ -1454,8 +1454,7 @@ Public Class BaseJobOpeningsRecordControl
     End Function
     
     Public Overrides Function ModifyRedirectUrl(url As String,ByVal arg As String, ByVal bEncrypt As Boolean, includeSession As Boolean) As String
-        If Not includeSession Then Return Me.EvaluateExpressions(url, arg, bEncrypt, False)
-        Return Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+        Return Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
     End Function
     
     Public Overrides Function EvaluateExpressions(url As String, ByVal arg As String, ByVal bEncrypt As Boolean) As String

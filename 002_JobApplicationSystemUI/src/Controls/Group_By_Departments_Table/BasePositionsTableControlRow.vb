@@ -530,10 +530,7 @@ Public Class BasePositionsTableControlRow
   End Function
 
   Public Overrides Function ModifyRedirectUrl(url As String, arg As String, ByVal bEncrypt As Boolean, ByVal includeSession As Boolean) As String
-    If includeSession Then
-      Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
-    End If
-    Return Me.EvaluateExpressions(url, arg, bEncrypt, False)
+    Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
   End Function
 
   Public Overrides Function EvaluateExpressions( url As String,  arg As String, ByVal bEncrypt As Boolean) As String

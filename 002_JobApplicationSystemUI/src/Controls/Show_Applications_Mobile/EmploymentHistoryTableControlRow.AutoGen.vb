@@ -661,10 +661,7 @@ Public Class BaseEmploymentHistoryTableControlRow
         End Function
         
         Public Overrides Function ModifyRedirectUrl(url As String, arg As String, ByVal bEncrypt As Boolean, includeSession As Boolean) As String
-            If Not includeSession Then
-                Return EvaluateExpressions(url, arg, bEncrypt, False)
-            End If
-            Return Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+            Return Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
         End Function
         
         Public Overrides Function EvaluateExpressions(url As String, arg As String, ByVal bEncrypt As Boolean) As String

@@ -529,11 +529,7 @@ Public Class BasePositionsTableControlRow
     Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
   End Function
    Public Overrides Function ModifyRedirectUrl(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean, ByVal includeSession As Boolean) As String
-    ' Base clases will override this to modify the url.
-    If Not includeSession Then
-      Return Me.EvaluateExpressions(url, arg, bEncrypt, False)
-    End If
-    Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me)
+    Return Me.Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
    End Function
 
     Public Overrides Function EvaluateExpressions(ByVal url As String, ByVal arg As String, ByVal bEncrypt As Boolean) As String
