@@ -106,18 +106,7 @@ Public Class DesktopDepartmentsTests
         s.TickRow("PositionsTableControl", "Title1", title, True, "SaveButton")
 
         ' Engineering's row: untick the new position, then Software Developer, whose opening has an application.
-        s.SetField("ShowSelectedFilter", "--ANY--")
-        Dim html = s.Click("ShowSelectedFilter")
-        Dim items As New List(Of String)
-        For Each position In {title, "Software Developer"}
-            Dim m = Regex.Match(html, "name=""([^""]*SelectRow1)""[^>]*AddRemoveValuesForMTM\([^)]*, &#39;([^&]*(?:&(?!#39;)[^&]*)*)&#39;\);""(?:(?!</tr>).)*?<td class=""Title1"">" & Regex.Escape(position) & "</td>", RegexOptions.Singleline)
-            Assert.True(m.Success, position & " has no check box")
-            Dim key = """" & WebUtility.HtmlDecode(m.Groups(2).Value).Replace("""", "\""") & """"
-            s.SetField(m.Groups(1).Value, "")
-            items.Add("{""Text"":" & key & ",""Value"":" & key & ",""Selected"":true}")
-        Next
-        s.SetField("_RemoveValuesPositionsTableControl", "{""Items"":[" & String.Join(",", items) & "]}")
-        Assert.Contains("FOREIGN KEY constraint failed", s.Click("SaveButton"))
+        Assert.Contains("FOREIGN KEY constraint failed", s.TickRows("PositionsTableControl", "Title1", {title, "Software Developer"}, False, "SaveButton"))
         ' The failed save removes neither opening.
         Assert.Contains(title, SiteSession.Cells(SiteSession.SignedIn().Open(List), "Title1"))
     End Sub

@@ -222,12 +222,22 @@ Public Class SiteSession
     ''' does, and saves with saveButton; returns the HTML.
     ''' </summary>
     Public Function TickRow(tableControl As String, cell As String, text As String, tick As Boolean, saveButton As String) As String
+        Return TickRows(tableControl, cell, {text}, tick, saveButton)
+    End Function
+
+    ''' <summary>As TickRow, for the rows of each of texts, in this order, saved at once.</summary>
+    Public Function TickRows(tableControl As String, cell As String, texts As String(), tick As Boolean, saveButton As String) As String
         SetField("ShowSelectedFilter", "--ANY--")
-        Dim m As Match = Regex.Match(Click("ShowSelectedFilter"), "name=""([^""]*SelectRow1)""[^>]*AddRemoveValuesForMTM\([^)]*, &#39;([^&]*(?:&(?!#39;)[^&]*)*)&#39;\);""(?:(?!</tr>).)*?<td class=""" & cell & """>" & Regex.Escape(text) & "</td>", RegexOptions.Singleline)
-        If Not m.Success Then Throw New ArgumentException(text & " has no check box on " & Url)
-        Dim key As String = """" & WebUtility.HtmlDecode(m.Groups(2).Value).Replace("""", "\""") & """"
-        SetField(m.Groups(1).Value, If(tick, "on", ""))
-        SetField(If(tick, "_AddValues", "_RemoveValues") & tableControl, "{""Items"":[{""Text"":" & key & ",""Value"":" & key & ",""Selected"":true}]}")
+        Dim html As String = Click("ShowSelectedFilter")
+        Dim items As New List(Of String)
+        For Each text As String In texts
+            Dim m As Match = Regex.Match(html, "name=""([^""]*SelectRow1)""[^>]*AddRemoveValuesForMTM\([^)]*, &#39;([^&]*(?:&(?!#39;)[^&]*)*)&#39;\);""(?:(?!</tr>).)*?<td class=""" & cell & """>" & Regex.Escape(text) & "</td>", RegexOptions.Singleline)
+            If Not m.Success Then Throw New ArgumentException(text & " has no check box on " & Url)
+            Dim key As String = """" & WebUtility.HtmlDecode(m.Groups(2).Value).Replace("""", "\""") & """"
+            SetField(m.Groups(1).Value, If(tick, "on", ""))
+            items.Add("{""Text"":" & key & ",""Value"":" & key & ",""Selected"":true}")
+        Next
+        SetField(If(tick, "_AddValues", "_RemoveValues") & tableControl, "{""Items"":[" & String.Join(",", items) & "]}")
         Return Click(saveButton)
     End Function
 
