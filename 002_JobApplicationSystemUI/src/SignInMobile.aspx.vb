@@ -386,9 +386,9 @@ Public Class SignInMobile
         Dim dest As String = BaseClasses.Configuration.ApplicationSettings.Current.MobileForgotUserPageUrl
         If Not String.IsNullOrEmpty(UserName.Text) Then
             If dest.Contains("?") Then
-                dest += "&Username=" + UserName.Text
+                dest += "&Username=" + System.Web.HttpUtility.UrlEncode(UserName.Text)
             Else
-                dest += "?Username=" + UserName.Text
+                dest += "?Username=" + System.Web.HttpUtility.UrlEncode(UserName.Text)
             End If
         End If
 
@@ -860,10 +860,10 @@ Public Class SignInMobile
         End If
 
         If Me.SuccessURLParam IsNot Nothing AndAlso Me.SuccessURLParam.Trim.Length > 0 Then
-            redirectUrl &= "&" & Me.SuccessURLParam & "=" & Me.SuccessURL
+            redirectUrl &= "&" & Page.Server.UrlEncode(Me.SuccessURLParam) & "=" & Page.Server.UrlEncode(Me.SuccessURL)
         End If
         If Trim(loginUserName) <> "" Then
-            redirectUrl = redirectUrl & "&UserName=" & Trim(loginUserName)
+            redirectUrl = redirectUrl & "&UserName=" & Page.Server.UrlEncode(Trim(loginUserName))
         End If
         redirectUrl = redirectUrl & "&mode=yes"
         If Trim(Page.Request("MasterPage")) <> "" Then
@@ -920,14 +920,10 @@ Public Class SignInMobile
 
 
         Me.UserName.Text = Me.Page.Request.QueryString("UserName")
-        If Not IsNothing(Me.UserName.Text) Then
-            Me.UserName.Text = Me.Page.Server.HtmlEncode(Me.UserName.Text)
-        End If
         If Me.SuccessURLParam IsNot Nothing AndAlso Me.SuccessURLParam.Trim.Length > 0 Then
             Me.SuccessURL = Me.Page.Request.QueryString(Me.SuccessURLParam.Trim)
             If Me.SuccessURL IsNot Nothing Then
                 Me.SuccessURL = Me.SuccessURL.Trim
-                Me.SuccessURL = Me.Page.Server.HtmlEncode(Me.SuccessURL)
             End If
         End If
 
