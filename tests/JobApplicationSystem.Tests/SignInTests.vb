@@ -28,7 +28,7 @@ Public Class SignInTests
 
     <Fact>
     Public Sub WrongPasswordOrNoUserNameStaysOnSignInAndSaysWhy()
-        For Each attempt As String() In {New String() {"admin", "wrong"}, New String() {"", "admin"}}
+        For Each attempt As String() In {New String() {"admin", "wrong"}, New String() {"", "admin"}, New String() {"O'Brien & Co", "wrong"}}
             Dim s As New SiteSession()
             s.Open("Security/SignInMobile.aspx")
             Dim greeting As String = LabelText(s.Html, "LoginMessage")
@@ -39,6 +39,8 @@ Public Class SignInTests
             Dim message As String = LabelText(s.Html, "LoginMessage")
             Assert.False(String.IsNullOrEmpty(message))
             Assert.NotEqual(greeting, message)
+            Dim nameField As String = Regex.Match(s.Html, "<input[^>]*name=""[^""]*UserName""[^>]*>").Value
+            Assert.Equal(attempt(0), System.Net.WebUtility.HtmlDecode(Regex.Match(nameField, "value=""([^""]*)""").Groups(1).Value))
         Next
     End Sub
 
