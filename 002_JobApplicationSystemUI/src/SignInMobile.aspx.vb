@@ -386,9 +386,9 @@ Public Class SignInMobile
         Dim dest As String = BaseClasses.Configuration.ApplicationSettings.Current.MobileForgotUserPageUrl
         If Not String.IsNullOrEmpty(UserName.Text) Then
             If dest.Contains("?") Then
-                dest += "&Username=" + System.Web.HttpUtility.UrlEncode(UserName.Text)
+                dest += "&Username=" + Page.Server.UrlEncode(UserName.Text)
             Else
-                dest += "?Username=" + System.Web.HttpUtility.UrlEncode(UserName.Text)
+                dest += "?Username=" + Page.Server.UrlEncode(UserName.Text)
             End If
         End If
 
