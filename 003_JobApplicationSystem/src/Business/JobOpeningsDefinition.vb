@@ -345,15 +345,3 @@ Public Class JobOpeningsDefinition
 End Class
 
 End Namespace
-
-Namespace Data
-
-''' <summary>
-''' Declares nothing of its own. All members come from BaseJobOpeningsSqlTable. It lives in the Data
-''' namespace, while the definition above lives in Business.
-''' </summary>
-Public Class JobOpeningsSqlTable
-	Inherits BaseJobOpeningsSqlTable
-End Class
-
-End Namespace
