@@ -9,8 +9,4 @@ Public Class RoleSqlTable
     Inherits BaseRoleSqlTable
 	
 End Class	' RoleSqlTable
-
-Public Class BaseFormulaUtils
-	Inherits BaseFormulaUtilsGEN
-End Class
 End Namespace

@@ -1,0 +1,6 @@
+Namespace Data
+
+Public Class BaseFormulaUtils
+	Inherits BaseFormulaUtilsGEN
+End Class
+End Namespace
