@@ -565,8 +565,7 @@ Public Class BaseDepartmentsTable
            _PrimaryKeyRecord.SetString(PhotoValue, Me.PhotoColumn)
            _PrimaryKeyRecord.Create()
 
-           Dim id As BaseClasses.Data.KeyValue = _PrimaryKeyRecord.GetID
-           Return id
+           Return _PrimaryKeyRecord.GetID
        End Function
 
        ''' <summary>
@@ -589,7 +588,7 @@ Public Class BaseDepartmentsTable
            ' throws matters.
            Dim bRetVal As Boolean = True
            Try
-               Dim dr As DepartmentsRecord = GetRecord(kv, False)
+               GetRecord(kv, False)
            Catch e As Exception
                bRetVal = False
            End Try

@@ -795,9 +795,7 @@ End Property
       ' Create must run before GetID so that the returned key belongs to the stored record.
       rec.Create()
       
-      Dim key As KeyValue = rec.GetID()
-      
-      Return key
+      Return rec.GetID()
   End Function
 
   Public Shared Sub DeleteRecord(ByVal kv As KeyValue)

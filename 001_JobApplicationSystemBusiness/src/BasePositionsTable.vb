@@ -705,13 +705,9 @@ Public Class BasePositionsTable
 		' Photo is an ImageColumn but is still assigned from a string.
 		rec.SetString(PhotoValue, PhotoColumn)
 		
-        Dim result As KeyValue
-        
 		rec.Create()
 
-        result = rec.GetID()
-    
-        Return result
+        Return rec.GetID()
 	End Function
 
     
@@ -726,7 +722,7 @@ Public Class BasePositionsTable
 		Dim result As Boolean = True
 		Try 
 			' just do a select on all the primary key values.
-			Dim temp As BaseRecord = GetRecord(kv, False)
+			GetRecord(kv, False)
 		Catch ex As Exception
 			result = False
 		End Try
