@@ -70,7 +70,7 @@ Public Class BaseEmploymentHistoryRecord
 
 		' Check if record is read-only
 		If (thisTyped IsNot Nothing) Then
-			Dim isReadOnly As Boolean = (thisTyped).IsReadOnly
+			Dim isReadOnly As Boolean = thisTyped.IsReadOnly
 		End If
     End Sub
 			

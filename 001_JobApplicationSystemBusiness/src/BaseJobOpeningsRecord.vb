@@ -54,7 +54,7 @@ End Function
     Public Function GetID0FieldValue() As Integer
     
     ' There is no null check here. Test ID0Specified first when the column may hold no value.
-    Return CType(Me.GetValue(TableUtils.ID0Column).ToInt32(),Integer)
+    Return Me.GetValue(TableUtils.ID0Column).ToInt32()
   End Function
 
 Public Function GetJobPositionValue() As ColumnValue
@@ -67,7 +67,7 @@ End Function
     ''' </summary>
     Public Function GetJobPositionFieldValue() As Integer
     
-    Return CType(Me.GetValue(TableUtils.JobPositionColumn).ToInt32(),Integer)
+    Return Me.GetValue(TableUtils.JobPositionColumn).ToInt32()
   End Function
 
   ''' <summary>
@@ -127,7 +127,7 @@ End Function
     
     ' A DateTime result cannot express a null. Check OpenDateSpecified before relying on this
     ' value.
-    Return CType(Me.GetValue(TableUtils.OpenDateColumn).ToDateTime(),DateTime)
+    Return Me.GetValue(TableUtils.OpenDateColumn).ToDateTime()
   End Function
 
   ''' <summary>
@@ -163,7 +163,7 @@ End Function
     ''' </summary>
     Public Function GetExpirationDateFieldValue() As DateTime
     
-    Return CType(Me.GetValue(TableUtils.ExpirationDateColumn).ToDateTime(),DateTime)
+    Return Me.GetValue(TableUtils.ExpirationDateColumn).ToDateTime()
   End Function
 
   ''' <summary>
@@ -199,7 +199,7 @@ End Function
     ''' </summary>
     Public Function GetDescriptionFieldValue() As String
     
-    Return CType(Me.GetValue(TableUtils.DescriptionColumn).ToString(),String)
+    Return Me.GetValue(TableUtils.DescriptionColumn).ToString()
   End Function
 
   ''' <summary>
@@ -232,7 +232,7 @@ End Function
     ''' </summary>
     Public Function GetDepartmentIDFieldValue() As Integer
     
-    Return CType(Me.GetValue(TableUtils.DepartmentIDColumn).ToInt32(),Integer)
+    Return Me.GetValue(TableUtils.DepartmentIDColumn).ToInt32()
   End Function
 
   ''' <summary>
@@ -284,7 +284,7 @@ End Function
     ''' </summary>
     Public Property ID0() As Integer
     Get
-    Return CType(Me.GetValue(TableUtils.ID0Column).ToInt32(),Integer)
+    Return Me.GetValue(TableUtils.ID0Column).ToInt32()
     End Get
     Set
     ' An Integer can never be Nothing, so this setter always stores a value. To clear the field,
@@ -324,7 +324,7 @@ End Function
     ''' </summary>
     Public Property JobPosition() As Integer
     Get
-    Return CType(Me.GetValue(TableUtils.JobPositionColumn).ToInt32(),Integer)
+    Return Me.GetValue(TableUtils.JobPositionColumn).ToInt32()
     End Get
     Set
     Me.SetValue(new ColumnValue(value), TableUtils.JobPositionColumn)
@@ -358,7 +358,7 @@ End Function
     ''' </summary>
     Public Property OpenDate() As DateTime
     Get
-    Return CType(Me.GetValue(TableUtils.OpenDateColumn).ToDateTime(),DateTime)
+    Return Me.GetValue(TableUtils.OpenDateColumn).ToDateTime()
     End Get
     Set
     Me.SetValue(new ColumnValue(value), TableUtils.OpenDateColumn)
@@ -392,7 +392,7 @@ End Function
     ''' </summary>
     Public Property ExpirationDate() As DateTime
     Get
-    Return CType(Me.GetValue(TableUtils.ExpirationDateColumn).ToDateTime(),DateTime)
+    Return Me.GetValue(TableUtils.ExpirationDateColumn).ToDateTime()
     End Get
     Set
     Me.SetValue(new ColumnValue(value), TableUtils.ExpirationDateColumn)
@@ -426,7 +426,7 @@ End Function
     ''' </summary>
     Public Property Description() As String
     Get
-    Return CType(Me.GetValue(TableUtils.DescriptionColumn).ToString(),String)
+    Return Me.GetValue(TableUtils.DescriptionColumn).ToString()
     End Get
     Set
     Me.SetString(value, TableUtils.DescriptionColumn)
@@ -460,7 +460,7 @@ End Function
     ''' </summary>
     Public Property DepartmentID() As Integer
     Get
-    Return CType(Me.GetValue(TableUtils.DepartmentIDColumn).ToInt32(),Integer)
+    Return Me.GetValue(TableUtils.DepartmentIDColumn).ToInt32()
     End Get
     Set
     Me.SetValue(new ColumnValue(value), TableUtils.DepartmentIDColumn)

@@ -37,7 +37,7 @@ Public Class BasePositionsRecord
     ''' table the source used.
     ''' </summary>
     Protected Sub New(ByVal [record] As PrimaryKeyRecord)
-        MyBase.New(CType([Record], PrimaryKeyRecord), TableUtils)
+        MyBase.New([record], TableUtils)
     End Sub
 	#End Region
     ''' <summary>

@@ -119,7 +119,7 @@ Public Class BaseRoleRecord
     End Function
 
     Public Function GetRoleIDFieldValue() As Int32
-        Return CType(MyBase.GetValue(TableUtils.RoleIDColumn).ToInt32(), Int32)
+        Return MyBase.GetValue(TableUtils.RoleIDColumn).ToInt32()
     End Function
 
     Public Function GetRoleNameValue() As BaseClasses.Data.ColumnValue
@@ -127,7 +127,7 @@ Public Class BaseRoleRecord
     End Function
 
     Public Function GetRoleNameFieldValue() As String
-        Return CType(MyBase.GetValue(TableUtils.RoleNameColumn).ToString(), String)
+        Return MyBase.GetValue(TableUtils.RoleNameColumn).ToString()
     End Function
 
     Public Sub SetRoleNameFieldValue(ByVal val As BaseClasses.Data.ColumnValue)
@@ -147,7 +147,7 @@ Public Class BaseRoleRecord
     Public Property RoleID() As Int32
         Get
             ' Reads the same column as GetRoleIDFieldValue.
-            Return CType(Me.GetValue(Me.TableUtils.RoleIDColumn).ToInt32(), Int32)
+            Return Me.GetValue(Me.TableUtils.RoleIDColumn).ToInt32()
         End Get
         Set(ByVal value As Int32)
             Me.SetValue(New BaseClasses.Data.ColumnValue(value), Me.TableUtils.RoleIDColumn)
@@ -174,7 +174,7 @@ Public Class BaseRoleRecord
 
     Public Property RoleName() As String
         Get
-            Return CType(Me.GetValue(Me.TableUtils.RoleNameColumn).ToString(), String)
+            Return Me.GetValue(Me.TableUtils.RoleNameColumn).ToString()
         End Get
         Set(ByVal value As String)
             MyBase.SetString(value, Me.TableUtils.RoleNameColumn)
