@@ -1206,10 +1206,10 @@ Public Class BaseEducationTable
         End If
         Dim pattern As String = fkey.PrimaryKeyDisplayColumns
         If pattern.Trim.StartsWith("=") Then
-            Dim formula As String = fkey.PrimaryKeyTableDefinition.TableCodeName
+            Dim tableCodeName As String = fkey.PrimaryKeyTableDefinition.TableCodeName
             ' The referenced table is looked up by its code name. If no table object is returned,
             ' the record stays Nothing and the result is "".
-            Dim customTable as BaseClasses.Data.PrimaryKeyTable = CType(DatabaseObjects.GetTableObject(formula), BaseClasses.Data.PrimaryKeyTable)
+            Dim customTable as BaseClasses.Data.PrimaryKeyTable = CType(DatabaseObjects.GetTableObject(tableCodeName), BaseClasses.Data.PrimaryKeyTable)
             Dim aRecord as BaseClasses.Data.BaseRecord = Nothing
             If Not customTable Is Nothing Then
                 ' Any failure while loading the referenced record is treated as a missing record,
@@ -1236,9 +1236,9 @@ Public Class BaseEducationTable
                     Return aRecord.Format(distCol)
                 End If
             Next
-            ' The record is bound under the table code name held in formula, matching the prefix
+            ' The record is bound under tableCodeName, matching the prefix
             ' stripped above.
-            Return EvaluateFormula(pattern, aRecord, formatPattern, formula)
+            Return EvaluateFormula(pattern, aRecord, formatPattern, tableCodeName)
         Else
             Return Nothing
         End If

@@ -813,14 +813,14 @@ Public Class BasePositionsTable
 		' col is not an expandable single-column foreign key, the result is Nothing.
 		If dispFormat.Trim.StartsWith("=") Then 
 		    
-			Dim formula As String = expandFK.PrimaryKeyTableDefinition.TableCodeName
+			Dim tableCodeName As String = expandFK.PrimaryKeyTableDefinition.TableCodeName
 
 			' Trim removes every leading and trailing "=", and the table-name prefix is stripped
 			' case-insensitively. For example, "= Dept.Name" with table code name "Dept" becomes
 			' "Name".
 			Dim fmla As String = dispFormat.Trim( New Char(){"="c} ).Trim()
-			If fmla.StartsWith(formula + ".", StringComparison.InvariantCultureIgnoreCase ) Then
-				fmla = fmla.Substring( formula.Length + 1)
+			If fmla.StartsWith(tableCodeName + ".", StringComparison.InvariantCultureIgnoreCase ) Then
+				fmla = fmla.Substring( tableCodeName.Length + 1)
 			End If
 			
 			For Each col0 As BaseColumn In expandFK.PrimaryKeyTableDefinition.Columns
@@ -865,11 +865,11 @@ Public Class BasePositionsTable
 			
 			' there is at least one column in the display format.  
 			' we need to get the record for it.
-			Dim formula As String = expandFK.PrimaryKeyTableDefinition.TableCodeName
+			Dim tableCodeName As String = expandFK.PrimaryKeyTableDefinition.TableCodeName
 			
 			' If no table object is registered under the code name, rec stays Nothing and the
 			' result is "".
-			Dim tbl As PrimaryKeyTable = CType(DatabaseObjects.GetTableObject(formula),PrimaryKeyTable)
+			Dim tbl As PrimaryKeyTable = CType(DatabaseObjects.GetTableObject(tableCodeName),PrimaryKeyTable)
 			Dim rec As BaseRecord = Nothing
 			If Not IsNothing(tbl) Then
 			    Try
@@ -887,11 +887,11 @@ Public Class BasePositionsTable
 				Return ""
 			End If
 			
-			formula = expandFK.PrimaryKeyTableDefinition.TableCodeName
+			tableCodeName = expandFK.PrimaryKeyTableDefinition.TableCodeName
 
 			Dim fmla As String = dispFormat.Trim( New Char(){"="c} ).Trim()
-			If fmla.StartsWith(formula + ".", StringComparison.InvariantCultureIgnoreCase ) Then
-				fmla = fmla.Substring( formula.Length + 1)
+			If fmla.StartsWith(tableCodeName + ".", StringComparison.InvariantCultureIgnoreCase ) Then
+				fmla = fmla.Substring( tableCodeName.Length + 1)
 			End If
 			
 			For Each col0 As BaseColumn In expandFK.PrimaryKeyTableDefinition.Columns
