@@ -782,15 +782,15 @@ Public Class BaseJobOpeningsTable
         ' Only display formulas starting with "=" are resolved; any other value returns Nothing.
         ' The Trim requires PrimaryKeyDisplayColumns not to be Nothing.
         If displayFormula.Trim().StartsWith("=") Then
-            Dim colName As String = fk.PrimaryKeyTableDefinition.TableCodeName
+            Dim tableCodeName As String = fk.PrimaryKeyTableDefinition.TableCodeName
             ' Trim("="c) strips '=' characters from both ends, then spaces. For example, "=
             ' Departments.Name" with a key table code name of "Departments" becomes
             ' "Departments.Name" here and "Name" after the prefix check below.
             Dim columnName As String = displayFormula.Trim("="c).Trim()
             ' check for formula like this -> = Table.Column where Table is first part of the column name
             ' also lets handle formulas like =Column -> get column from the same table
-            If columnName.StartsWith(colName + ".", StringComparison.InvariantCultureIgnoreCase) Then
-                columnName = columnName.Substring(colName.Length + 1)
+            If columnName.StartsWith(tableCodeName + ".", StringComparison.InvariantCultureIgnoreCase) Then
+                columnName = columnName.Substring(tableCodeName.Length + 1)
             End If
             ' Only an exact match against a column CodeName is formatted directly. Anything else,
             ' such as an expression, falls through to the formula evaluator.
@@ -821,15 +821,15 @@ Public Class BaseJobOpeningsTable
 
         Dim displayFormula As String = fk.PrimaryKeyDisplayColumns
         If displayFormula.Trim().StartsWith("=") Then
-            Dim colName As String = fk.PrimaryKeyTableDefinition.TableCodeName
-            Dim table As PrimaryKeyTable = CType(DatabaseObjects.GetTableObject(colName), PrimaryKeyTable)
-            Dim record As BaseRecord = CType(Nothing, BaseRecord)
+            Dim tableCodeName As String = fk.PrimaryKeyTableDefinition.TableCodeName
+            Dim table As PrimaryKeyTable = CType(DatabaseObjects.GetTableObject(tableCodeName), PrimaryKeyTable)
+            Dim record As BaseRecord = Nothing
             If (Not table Is Nothing) Then
                 Try  'This way of getting primary key may not work for composite primary key, in that case, return Nothing
                     ' Any exception from the lookup is swallowed and treated as no record.
                     record = CType(table.GetRecordData(keyValue, False), BaseRecord)
                 Catch ex As Exception
-                    record = CType(Nothing, BaseRecord)
+                    record = Nothing
                 End Try
             End If
 
@@ -844,8 +844,8 @@ Public Class BaseJobOpeningsTable
             Dim columnName As String = displayFormula.Trim("="c).Trim()
             ' check for formula like this -> = Table.Column where Table is first part of the column name
             ' also lets handle formulas like =Column -> get column from the same table
-            If columnName.StartsWith(colName + ".", StringComparison.InvariantCultureIgnoreCase) Then
-                columnName = columnName.Substring(colName.Length + 1)
+            If columnName.StartsWith(tableCodeName + ".", StringComparison.InvariantCultureIgnoreCase) Then
+                columnName = columnName.Substring(tableCodeName.Length + 1)
             End If
             For Each column As BaseColumn In fk.PrimaryKeyTableDefinition.Columns
                 If columnName = column.CodeName Then
