@@ -159,15 +159,15 @@ Inherits PrimaryKeyTable
     ' assignment would read from Nothing.
     Me.TableDefinition.AdapterMetaData = Me.DataAdapter.AdapterMetaData
 
-    ' These casts rely on the column list being filled by InitializeTableDefinition. A
-    ' definition whose column types differ makes the cast throw during construction.
-    CType(Me.UserId0Column, NumberColumn).CodeName = "UserId0"
-    CType(Me.UserName0Column, StringColumn).CodeName = "UserName0"
-    CType(Me.PasswordColumn, PasswordColumn).CodeName = "Password"
-    CType(Me.FirstnameColumn, StringColumn).CodeName = "Firstname"
-    CType(Me.LastnameColumn, StringColumn).CodeName = "Lastname"
-    CType(Me.EmailColumn, EmailColumn).CodeName = "Email"
-    CType(Me.PhoneColumn, StringColumn).CodeName = "Phone"
+    ' These rely on the column list being filled by InitializeTableDefinition. A definition
+    ' whose column types differ makes the column properties' casts throw during construction.
+    Me.UserId0Column.CodeName = "UserId0"
+    Me.UserName0Column.CodeName = "UserName0"
+    Me.PasswordColumn.CodeName = "Password"
+    Me.FirstnameColumn.CodeName = "Firstname"
+    Me.LastnameColumn.CodeName = "Lastname"
+    Me.EmailColumn.CodeName = "Email"
+    Me.PhoneColumn.CodeName = "Phone"
 
 
   End Sub
