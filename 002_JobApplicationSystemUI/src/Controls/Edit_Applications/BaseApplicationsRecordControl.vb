@@ -1110,10 +1110,10 @@ Public Overridable Sub SetWorkPhone()
                     Return foundInString
                 End If
                 ' The snippet is cut at the first line break after the match.
-                Dim tehRegEx As New System.Text.RegularExpressions.Regex("(\r\n|\n)", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                Dim newLineRegEx As New System.Text.RegularExpressions.Regex("(\r\n|\n)", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 Dim endPos As Integer = -1
-                If (tehRegEx.IsMatch(substringItem, startPos)) Then
-                    endPos = tehRegEx.Match(substringItem, startPos).Index
+                If (newLineRegEx.IsMatch(substringItem, startPos)) Then
+                    endPos = newLineRegEx.Match(substringItem, startPos).Index
                 End If
                 If (endPos > -1) Then
                     substringItem = substringItem.Substring(0, endPos)

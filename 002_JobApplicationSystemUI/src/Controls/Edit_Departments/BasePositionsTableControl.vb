@@ -381,11 +381,11 @@ Public Class BasePositionsTableControl
             'Compare rows present in addValue in case something goes back and populate
             If Not IsNothing(listItemCollection2) = True Then
             For Each li As ListItem In listItemCollection2
-            Dim jasonSubString As String = li.ToString()
+            Dim jsonSubString As String = li.ToString()
             ' Each hidden entry has the form "positionKey;departmentKey". Part 0 is the position
             ' key and part 1 the parent department key, and both are compared through their "ID"
             ' column.
-            Dim arr() As String = jasonSubString.Split(";"C)
+            Dim arr() As String = jsonSubString.Split(";"C)
 
             If recKey = KeyValue.XmlToKey(arr(0)).ColumnValueByName("ID") AndAlso parentRecordPrimaryKey = KeyValue.XmlToKey(arr(1)).ColumnValueByName("ID") Then
             recControl.SelectRow1.Checked = True
@@ -397,8 +397,8 @@ Public Class BasePositionsTableControl
             'Compare rows present in removeValue in case something goes back and populate
             If Not IsNothing(listItemCollection1) = True Then
             For Each li As ListItem In listItemCollection1
-            Dim jasonSubString As String = li.ToString()
-            Dim arr() As String = jasonSubString.Split(";"C)
+            Dim jsonSubString As String = li.ToString()
+            Dim arr() As String = jsonSubString.Split(";"C)
 
             If recKey = KeyValue.XmlToKey(arr(0)).ColumnValueByName("ID") AndAlso parentRecordPrimaryKey = KeyValue.XmlToKey(arr(1)).ColumnValueByName("ID") Then
             recControl.SelectRow1.Checked = False
@@ -658,8 +658,8 @@ Public Class BasePositionsTableControl
     Dim newlistItemCollection1 As New System.Web.UI.WebControls.ListItemCollection()
     If Not IsNothing(listItemCollection2) = True Then
     For Each li As ListItem In listItemCollection2
-      Dim jasonSubString As String = li.ToString()
-      Dim arr() As String = jasonSubString.Split(";"c)
+      Dim jsonSubString As String = li.ToString()
+      Dim arr() As String = jsonSubString.Split(";"c)
 
       ' For example, with department ID "5" current, entries whose part 1 key has ID "5" are
       ' dropped and entries for "7" are copied across unchanged.
@@ -671,8 +671,8 @@ Public Class BasePositionsTableControl
     
     If Not IsNothing(listItemCollection1) = True Then
     For Each li As ListItem In listItemCollection1
-      Dim jasonSubString As String = li.ToString()
-      Dim arr() As String = jasonSubString.Split(";"c)
+      Dim jsonSubString As String = li.ToString()
+      Dim arr() As String = jsonSubString.Split(";"c)
 
       If parentPrimaryKey <> KeyValue.XmlToKey(arr(1)).ColumnValueByName("ID") Then
         newlistItemCollection1.Add(li)
@@ -2130,9 +2130,9 @@ Public Class BasePositionsTableControl
         Dim words1() As String = Split(SelVal1)
         If SelVal1 <> "" Then
           SelVal1 = SelVal1.Replace(words1(words1.Length - 1), "").TrimEnd()
-          For Each ColumnNam As BaseColumn In PositionsTable.GetColumns()
-            If ColumnNam.Name.ToUpper() = SelVal1 Then
-              SelVal1 = ColumnNam.InternalName.ToString()
+          For Each column As BaseColumn In PositionsTable.GetColumns()
+            If column.Name.ToUpper() = SelVal1 Then
+              SelVal1 = column.InternalName.ToString()
             End If
           Next
         End If

@@ -237,13 +237,13 @@ Public Class BaseApplicationsTableControl
 
         Public Overridable  Function GetRecords(ByVal join As BaseFilter, ByVal where As WhereClause, ByVal orderBy As OrderBy, ByVal pageIndex As Integer, ByVal pageSize As Integer) As ApplicationsRecord()
             'Needed only in the formatJson method: adding foreignKeyFields to a single record
-            Dim selctedColumns As New ColumnList()
-            If selctedColumns.Count = 0 Then
+            Dim selectedColumns As New ColumnList()
+            If selectedColumns.Count = 0 Then
                 Return ApplicationsTable.GetRecords(join, where, orderBy, Me.PageIndex, Me.PageSize)
             Else
                 Dim table As ApplicationsTable = New ApplicationsTable
                 table.SelectedColumns.Clear()
-                table.SelectedColumns.AddRange(selctedColumns)
+                table.SelectedColumns.AddRange(selectedColumns)
                 orderBy.ExpandForeignKeyColums = False
                 Dim pList As ArrayList = table.GetRecordList(join, where.GetFilter, Nothing, orderBy, pageIndex, pageSize)
                 Return pList.ToArray(GetType(ApplicationsRecord))
@@ -251,13 +251,13 @@ Public Class BaseApplicationsTableControl
         End Function
         Public Overridable  Function GetRecordCount(ByVal join As BaseFilter, ByVal where As WhereClause) As Integer
             'Needed only in the formatJson method: adding foreignKeyFields to a single record
-            Dim selctedColumns As New ColumnList()
-            If selctedColumns.Count = 0 Then
+            Dim selectedColumns As New ColumnList()
+            If selectedColumns.Count = 0 Then
                 Return ApplicationsTable.GetRecordCount(join, where)
             Else
                 Dim table As ApplicationsTable = New ApplicationsTable
                 table.SelectedColumns.Clear()
-                table.SelectedColumns.AddRange(selctedColumns)
+                table.SelectedColumns.AddRange(selectedColumns)
                 Return table.GetRecordListCount(join, where.GetFilter, Nothing, Nothing)
             End If
         End Function

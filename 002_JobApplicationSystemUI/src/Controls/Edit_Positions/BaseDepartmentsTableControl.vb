@@ -2295,11 +2295,11 @@ End If
   
       Me.SaveToSession(Me.OrderSort1, Me.OrderSort1.SelectedValue)
           
-       Dim NameFilterSelctedList As ArrayList = BaseClasses.Utils.MiscUtils.GetSelectedValueList(NameFilter, Nothing)       
+       Dim NameFilterSelectedList As ArrayList = BaseClasses.Utils.MiscUtils.GetSelectedValueList(NameFilter, Nothing)       
        Dim NameFilterSelectedListAsString As String = ""
-       If Not IsNothing (NameFilterSelctedList)
+       If Not IsNothing (NameFilterSelectedList)
                Dim NameFilterSelectedItem As String
-               For Each NameFilterSelectedItem  In NameFilterSelctedList
+               For Each NameFilterSelectedItem  In NameFilterSelectedList
                         ' Each name gets a comma in front of it, so {"Sales", "HR"} is stored as
                         ' ",Sales,HR". Every reader must skip the leading empty entry. With no
                         ' selection, "" is stored.
@@ -2339,11 +2339,11 @@ End If
   
       Me.SaveToSession(Me.OrderSort1, Me.OrderSort1.SelectedValue)
           
-       Dim NameFilterSelctedList As ArrayList = BaseClasses.Utils.MiscUtils.GetSelectedValueList(NameFilter, Nothing)       
+       Dim NameFilterSelectedList As ArrayList = BaseClasses.Utils.MiscUtils.GetSelectedValueList(NameFilter, Nothing)       
        Dim NameFilterSelectedListAsString As String = ""
-       If Not IsNothing (NameFilterSelctedList)
+       If Not IsNothing (NameFilterSelectedList)
                Dim NameFilterSelectedItem As String
-               For Each NameFilterSelectedItem  In NameFilterSelctedList
+               For Each NameFilterSelectedItem  In NameFilterSelectedList
                         NameFilterSelectedListAsString = NameFilterSelectedListAsString & "," & NameFilterSelectedItem
                Next
        End If    
@@ -2397,22 +2397,22 @@ End If
         End If
   
         Dim paginationSummary As Control = Me.FindControl("Pagination")
-        Dim paigantionMode As String = ""
+        Dim paginationMode As String = ""
         If paginationSummary IsNot Nothing Then
             Dim modeControl As Control = paginationSummary.FindControl("_Summary")
             If modeControl IsNot Nothing Then
                 If CType(modeControl, TextBox).Text.Equals("Infinite Pagination") Then
-                    paigantionMode = "Infinite Pagination"
+                    paginationMode = "Infinite Pagination"
                 End If
                 If CType(modeControl, TextBox).Text.Equals("Infinite Pagination Mobile") Then
-                    paigantionMode = "Infinite Pagination Mobile"
+                    paginationMode = "Infinite Pagination Mobile"
                 End If
             End If
         End If
         ' Load the page index from the view state for all pagination modes except infinite pagination
         ' Reset the page index for infinite pagination mobile mode when its not loaded in iframe
-        If Not paigantionMode.Equals("Infinite Pagination") Then
-            If ((Not Page.ClientQueryString.Contains("InfiIframe")) AndAlso (paigantionMode.Equals("Infinite Pagination Mobile"))) Then
+        If Not paginationMode.Equals("Infinite Pagination") Then
+            If ((Not Page.ClientQueryString.Contains("InfiIframe")) AndAlso (paginationMode.Equals("Infinite Pagination Mobile"))) Then
                 ViewState("Page_Index") = 0
             End If
             ' SaveViewState stores an Integer. CType turns it into a String here and back into an

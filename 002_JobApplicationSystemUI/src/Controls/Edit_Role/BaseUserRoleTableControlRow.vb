@@ -328,16 +328,16 @@ Public Class BaseUserRoleTableControlRow
     LoadData()
 
         ' The parent is found by control ID anywhere on the page, not by walking up from this row.
-        Dim rcParent13 As RoleRecordControl = CType(Page.FindControlRecursively("RoleRecordControl"), RoleRecordControl)
-    If IsNothing(rcParent13) = False AndAlso IsNothing(rcParent13.DataSource) Then
-      rcParent13.LoadData()
+        Dim parentControl As RoleRecordControl = CType(Page.FindControlRecursively("RoleRecordControl"), RoleRecordControl)
+    If IsNothing(parentControl) = False AndAlso IsNothing(parentControl.DataSource) Then
+      parentControl.LoadData()
     End If
 
-    If IsNothing(rcParent13) OrElse IsNothing(rcParent13.DataSource) Then
+    If IsNothing(parentControl) OrElse IsNothing(parentControl.DataSource) Then
       Throw New Exception(Page.GetResourceValue("Err:NoParentRecId", "JobApplicationSystem"))
     End If
 
-    Me.DataSource.RoleID = rcParent13.DataSource.RoleID
+    Me.DataSource.RoleID = parentControl.DataSource.RoleID
 
     ' Validate the data before saving
     Me.Validate()
