@@ -150,16 +150,16 @@ Public Class BaseJobOpeningsRecordControl
         End If
         
 		
-        Dim c1 As ApplicationsTableControl
+        Dim recApplicationsTableControl As ApplicationsTableControl
         Dim trackActive As Boolean = False
     
 	
         ' Setup the filter and sort order for on this page for ApplicationsTableControl)
-        c1 = DirectCast(MiscUtils.FindControlRecursively(Page, "ApplicationsTableControl"), ApplicationsTableControl)
+        recApplicationsTableControl = DirectCast(MiscUtils.FindControlRecursively(Page, "ApplicationsTableControl"), ApplicationsTableControl)
         ' On a page refresh the applications grid is reset before the relationship controls are
         ' set.
         If trackActive OrElse Page.IsPageRefresh() Then
-            c1.ResetControl()
+            recApplicationsTableControl.ResetControl()
         End If
         
         ' Setting the Relationship Controls

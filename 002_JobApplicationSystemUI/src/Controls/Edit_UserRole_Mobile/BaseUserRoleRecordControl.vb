@@ -560,39 +560,39 @@ Public Class BaseUserRoleRecordControl
                     End If
                 End If
 
-                Dim idx7 As Integer = finalResultItem.IndexOf(prefixText, StringComparison.CurrentCultureIgnoreCase)
+                Dim prefixTextIndex As Integer = finalResultItem.IndexOf(prefixText, StringComparison.CurrentCultureIgnoreCase)
 
                 ' Trimming can cut the match away. The item is then dropped and False returned.
-                If (idx7 < 0) Then
+                If (prefixTextIndex < 0) Then
                     Return False
                 End If
 
                 Dim re1 As RegularExpressions.Regex = New RegularExpressions.Regex("(\r\n|\n)", RegularExpressions.RegexOptions.IgnoreCase)
 
-                Dim m0LineBreakS As Integer = (-1)
+                Dim lineBreakAfterIndex As Integer = (-1)
 
-                ' Cutting at the first line break after the match keeps idx7 valid for the
+                ' Cutting at the first line break after the match keeps prefixTextIndex valid for the
                 ' leftward search below.
-                If re1.IsMatch(finalResultItem, idx7) Then
-                    m0LineBreakS = re1.Match(finalResultItem, idx7).Index
+                If re1.IsMatch(finalResultItem, prefixTextIndex) Then
+                    lineBreakAfterIndex = re1.Match(finalResultItem, prefixTextIndex).Index
                 End If
 
-                If (m0LineBreakS > (-1)) Then
-                    finalResultItem = finalResultItem.Substring(0, m0LineBreakS)
+                If (lineBreakAfterIndex > (-1)) Then
+                    finalResultItem = finalResultItem.Substring(0, lineBreakAfterIndex)
 
                 End If
 
-                ' RightToLeft searches leftward from idx7, so this finds the last line break
+                ' RightToLeft searches leftward from prefixTextIndex, so this finds the last line break
                 ' before the match, leaving one line.
                 Dim re2 As RegularExpressions.Regex = New RegularExpressions.Regex("(\r\n|\n)", RegularExpressions.RegexOptions.IgnoreCase Or RegularExpressions.RegexOptions.RightToLeft)
 
-                Dim m1LineBreakE As Integer = (-1)
-                If re2.IsMatch(finalResultItem, idx7) Then
-                    m1LineBreakE = re2.Match(finalResultItem, idx7).Index
+                Dim lineBreakBeforeIndex As Integer = (-1)
+                If re2.IsMatch(finalResultItem, prefixTextIndex) Then
+                    lineBreakBeforeIndex = re2.Match(finalResultItem, prefixTextIndex).Index
                 End If
 
-                If (m1LineBreakE > (-1)) Then
-                    finalResultItem = finalResultItem.Substring(m1LineBreakE + re2.Match(finalResultItem, idx7).Length) 
+                If (lineBreakBeforeIndex > (-1)) Then
+                    finalResultItem = finalResultItem.Substring(lineBreakBeforeIndex + re2.Match(finalResultItem, prefixTextIndex).Length) 
                 End If
                 
                 ' Empty snippets and ones already in resultList are skipped, so results stay
