@@ -596,14 +596,14 @@ Public Class BaseDepartmentsRecordControl
 
 		' Both sides are upper-cased with the current culture. The result is -1 when the prefix is
 		' absent and 0 when the item starts with it; later branches depend on that 0.
-		Dim Search As Integer = resultItem.ToUpper(System.Threading.Thread.CurrentThread.CurrentCulture).IndexOf(prefixText.ToUpper(System.Threading.Thread.CurrentThread.CurrentCulture))
+		Dim matchIndex As Integer = resultItem.ToUpper(System.Threading.Thread.CurrentThread.CurrentCulture).IndexOf(prefixText.ToUpper(System.Threading.Thread.CurrentThread.CurrentCulture))
 
 		Dim ReturnText As String = ""
 		Dim WordFound As Boolean = False
 		Dim TextAdded As Boolean = False
 
 		' Display any words in the search string that start with the prefix text, if the setting is WordsStartingwithPrefixText
-		If BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals(BaseClasses.Utils.StringUtils.InvariantLCase("WordsStartingwithSearchString")) And Not Search = 0 Then
+		If BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals(BaseClasses.Utils.StringUtils.InvariantLCase("WordsStartingwithSearchString")) And Not matchIndex = 0 Then
 		
 			' Search for the occurence of prefix text after a word separator, for example if the Search String is "JOB" and
 			' the ResultItem is "BIG JOB PROPOSAL ON JOB ROAD" then first match of "JOB" should be at "JOB PROPOSAL" and then at "JOB ROAD"
@@ -612,15 +612,15 @@ Public Class BaseDepartmentsRecordControl
 			' Reg1 finds the first place where a word separator is followed by the prefix, so a
 			' match at the start of a later word wins over one inside a word.
 			If Reg1.IsMatch(resultItem) Then
-				Search = Reg1.Match(resultItem).Index
+				matchIndex = Reg1.Match(resultItem).Index
 				WordFound = True
 			End If
 
-			If Search >= 0 AndAlso Not resultItem.Chars(Search).ToString() = " " Then
+			If matchIndex >= 0 AndAlso Not resultItem.Chars(matchIndex).ToString() = " " Then
 
 				Dim Reg2 As New System.Text.RegularExpressions.Regex("\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 				If Reg2.IsMatch(resultItem) Then
-					Search = Reg2.Match(resultItem).Index
+					matchIndex = Reg2.Match(resultItem).Index
 					WordFound = True
 				End If
 			End If
@@ -632,10 +632,10 @@ Public Class BaseDepartmentsRecordControl
 		' if you have a link <a href="link">Linktext</a Then searching for href shold not match.
 		' similary for BR tags, they are replaced by a space, so there could be a case where an extra space could exist ignore these
 		' 
-		If Search = 0 Or WordFound Or BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals(BaseClasses.Utils.StringUtils.InvariantLCase("AnywhereInString")) = True Then
+		If matchIndex = 0 Or WordFound Or BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals(BaseClasses.Utils.StringUtils.InvariantLCase("AnywhereInString")) = True Then
 
 
-			' In this mode the suggestion starts at the match. If the text from Search to the end
+			' In this mode the suggestion starts at the match. If the text from matchIndex to the end
 			' is longer than columnLength, it is cut to whole words going forward.
 			If BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals(BaseClasses.Utils.StringUtils.InvariantLCase("AtBeginningOfMatchedString")) Then
 
@@ -645,65 +645,65 @@ Public Class BaseDepartmentsRecordControl
 
 				If BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals(BaseClasses.Utils.StringUtils.InvariantLCase("AnywhereInString")) = True Then
 					If Reg2.IsMatch(resultItem) Then
-						Search = Reg2.Match(resultItem).Index
+						matchIndex = Reg2.Match(resultItem).Index
 						WordFound = True
 					End If
 				End If
 
-				' For example, an item of length 50 with Search 10 and columnLength 30 leaves 40
+				' For example, an item of length 50 with matchIndex 10 and columnLength 30 leaves 40
 				' characters, which is more than 30. The text is then cut between positions 10 and
 				' 40.
-				If Len(resultItem) - Search <= columnLength Then
-					If Search = 0 Then
+				If Len(resultItem) - matchIndex <= columnLength Then
+					If matchIndex = 0 Then
 						ReturnText = resultItem
 					Else
-						ReturnText = resultItem.Substring( Search )
+						ReturnText = resultItem.Substring( matchIndex )
 					End If
 				Else
-					ReturnText = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Search, Search + columnLength, BaseClasses.Utils.StringUtils.Direction.forward)
+					ReturnText = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, matchIndex, matchIndex + columnLength, BaseClasses.Utils.StringUtils.Direction.forward)
 				End If
 			ElseIf BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals(BaseClasses.Utils.StringUtils.InvariantLCase("InMiddleOfMatchedString")) Then
 				' CInt rounds half to even. columnLength 30 gives 15, and columnLength 25 gives
 				' 12, not 13.
-				Dim prefixLength As Integer = CInt(columnLength / 2)
+				Dim halfColumnLength As Integer = CInt(columnLength / 2)
 				If Len(resultItem) <= columnLength Then
 					ReturnText = resultItem
 
-				ElseIf Search + Len(prefixText) >= Len( resultItem ) - 1 OrElse Len( resultItem ) - Search < prefixLength Then
+				ElseIf matchIndex + Len(prefixText) >= Len( resultItem ) - 1 OrElse Len( resultItem ) - matchIndex < halfColumnLength Then
 					' When the match sits near the end, the window is the last columnLength
 					' characters, cut backward to whole words.
 					ReturnText = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Len( resultItem ) - 1 - columnLength, Len( resultItem ) - 1, BaseClasses.Utils.StringUtils.Direction.backward)
-				ElseIf Search <= prefixLength Then		
+				ElseIf matchIndex <= halfColumnLength Then		
 					' When the match is within the first half window, the window is simply the
 					' first columnLength characters.
 					ReturnText = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, BaseClasses.Utils.StringUtils.Direction.forward)
 				
 				Else
-					' Otherwise the match is roughly centred. For example, Search 40, prefixLength
+					' Otherwise the match is roughly centred. For example, matchIndex 40, halfColumnLength
 					' 15 and columnLength 30 give a window from 25 to 55.
-					ReturnText = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Search - prefixLength, Search - prefixLength + columnLength, BaseClasses.Utils.StringUtils.Direction.both)
+					ReturnText = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, matchIndex - halfColumnLength, matchIndex - halfColumnLength + columnLength, BaseClasses.Utils.StringUtils.Direction.both)
 				End If
 			ElseIf BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals(BaseClasses.Utils.StringUtils.InvariantLCase("AtEndOfMatchedString")) Then 					
 				Dim Reg1 As New System.Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 				
 				' This looks for the next whitespace after the end of the match, so the suggestion ends
 				' at the end of the matched word. With none found, it ends at the end of the item.
-				Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(Search, 0), System.StringComparison.CurrentCultureIgnoreCase)
-				If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), Search + 1) Else endOfMatch = Search + 1
+				Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(matchIndex, 0), System.StringComparison.CurrentCultureIgnoreCase)
+				If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), matchIndex + 1) Else endOfMatch = matchIndex + 1
 				If Reg1.IsMatch(resultItem, endOfMatch) Then
-					Search = Reg1.Match(resultItem, endOfMatch).Index
+					matchIndex = Reg1.Match(resultItem, endOfMatch).Index
 				Else
-					Search = resultItem.Length
+					matchIndex = resultItem.Length
 				End If
 				
-				If Search > Len(resultItem) Then Search = Len(resultItem)
+				If matchIndex > Len(resultItem) Then matchIndex = Len(resultItem)
 					
 				' If the end point falls within columnLength, the text from the start is kept
 				' whole. Otherwise the columnLength characters before the end point are kept.
-				If Search <= columnLength Then
-					ReturnText = resultItem.Substring( 0, Search)
+				If matchIndex <= columnLength Then
+					ReturnText = resultItem.Substring( 0, matchIndex)
 				Else 
-					ReturnText = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Search - columnLength, Search, BaseClasses.Utils.StringUtils.Direction.backward)
+					ReturnText = BaseClasses.Utils.StringUtils.GetSubstringWithWholeWords(resultItem, matchIndex - columnLength, matchIndex, BaseClasses.Utils.StringUtils.Direction.backward)
 				End If
 			
 			End If				
