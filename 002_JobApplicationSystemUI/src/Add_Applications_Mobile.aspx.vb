@@ -166,8 +166,7 @@ Public Class Add_Applications_Mobile
         Return New Object() {title, closeBtnText, imageSrc, persist, popupWindowWidth, popupWindowHeight, popupWindowScrollBar, Nothing}
     End Function
     Public Sub SetControl_Base(ByVal control as String)
-        Dim tempVar As String = control
-        If tempVar = "ApplicationsRecordControl" Then
+        If control = "ApplicationsRecordControl" Then
             Me.SetApplicationsRecordControl()
         End If
     End Sub

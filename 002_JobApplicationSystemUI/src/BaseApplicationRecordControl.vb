@@ -176,7 +176,7 @@ Public Class BaseApplicationRecordControl
                 If pkRec Is Nothing OrElse Not rec.IsCreated OrElse pkRec.GetID() Is Nothing Then
                     Return Nothing
                 End If
-                Return CStr(pkRec.GetID().ToXmlString())
+                Return pkRec.GetID().ToXmlString()
             Case "FV"
                 If name Is Nothing Then
                     Return Nothing

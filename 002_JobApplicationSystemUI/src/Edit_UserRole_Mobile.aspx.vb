@@ -46,8 +46,7 @@ Partial Public Class Edit_UserRole_Mobile
     End Sub
 
     Protected Overrides Function SaveViewState() As Object
-        Dim baseState As Object = SaveViewState_Base()
-        Return baseState
+        Return SaveViewState_Base()
     End Function
 
     Public Sub Page_PreRender(ByVal sender As Object, ByVal e As EventArgs) Handles Me.PreRender

@@ -136,7 +136,7 @@ Public Class Menu_Item_HighlightedVertical
 			
 			' Return values as array here. 
 			' This is required because the WebMehtod expects one return value.
-			Return New Object() {title, closeBtnText, fieldValue, persist, CInt(popupWindowWidth), CInt(popupWindowHeight), popupWindowScrollBar}
+			Return New Object() {title, closeBtnText, fieldValue, persist, popupWindowWidth, popupWindowHeight, popupWindowScrollBar}
 			
 		End Function
 
@@ -146,7 +146,7 @@ Public Class Menu_Item_HighlightedVertical
 	
 			' Return values as array here. 
 			' This is required because the WebMehtod expects one return value.
-			Return New Object() {title, closeBtnText, imageValue, persist, CInt(popupWindowWidth), CInt(popupWindowHeight), popupWindowScrollBar, Nothing}
+			Return New Object() {title, closeBtnText, imageValue, persist, popupWindowWidth, popupWindowHeight, popupWindowScrollBar, Nothing}
 			
 		End Function
  

@@ -203,20 +203,18 @@ Protected Sub Page_InitializeEventHandlers_Base(ByVal sender As Object, ByVal e 
 Public Shared Function GetRecordFieldValue_Base(ByVal tableName As String, ByVal recordID As String, ByVal columnName As String, ByVal fieldName As String, ByVal title As String, ByVal closeBtnText As String, ByVal persist As Boolean, ByVal popupWindowHeight As Integer, ByVal popupWindowWidth As Integer, ByVal popupWindowScrollBar As Boolean) As Object()
 
         If Not IsNothing(recordID)
-            recordID = CStr(HttpUtility.UrlDecode(recordID))
+            recordID = HttpUtility.UrlDecode(recordID)
         End If
 
         Dim value As String = MiscUtils.GetFieldData(tableName, recordID, columnName)
         value = NetUtils.EncodeStringForHtmlDisplay(value)
-        Dim row As Object() = { title, closeBtnText, value, persist, popupWindowWidth, popupWindowHeight, popupWindowScrollBar }
-        Return row
+        Return New Object() { title, closeBtnText, value, persist, popupWindowWidth, popupWindowHeight, popupWindowScrollBar }
     End Function
 
     Public Shared Function GetImage_Base(ByVal tableName As String, ByVal recordID As String, ByVal columnName As String, ByVal title As String, ByVal closeBtnText As String, ByVal persist As Boolean, ByVal popupWindowHeight As Integer, ByVal popupWindowWidth As Integer, ByVal popupWindowScrollBar As Boolean) As Object()
 
         Dim value As String = "<IMG alt =""" + HttpUtility.HtmlAttributeEncode(title) + """ src =""../Shared/ExportFieldValue.aspx?Table=" + HttpUtility.HtmlAttributeEncode(tableName) + "&amp;" + "Field=" + HttpUtility.HtmlAttributeEncode(columnName) + "&amp;" + "Record=" + HttpUtility.HtmlAttributeEncode(recordID) + """/>"
-        Dim row As Object() = { title, closeBtnText, value, persist, popupWindowWidth, popupWindowHeight, popupWindowScrollBar, Nothing }
-        Return row
+        Return New Object() { title, closeBtnText, value, persist, popupWindowWidth, popupWindowHeight, popupWindowScrollBar, Nothing }
     End Function
 
   ' This function sets up the edit controls.

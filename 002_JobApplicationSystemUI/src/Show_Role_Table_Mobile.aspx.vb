@@ -236,8 +236,7 @@ End Sub
       Dim value As String = BaseClasses.Utils.MiscUtils.GetFieldData(tableName, recordID, columnName)
       value = BaseClasses.Utils.NetUtils.EncodeStringForHtmlDisplay(value)
 
-      Dim ret As Object() = {title, closeBtnText, value, persist, popupWindowWidth, popupWindowHeight, popupWindowScrollBar}
-      Return ret
+      Return New Object() {title, closeBtnText, value, persist, popupWindowWidth, popupWindowHeight, popupWindowScrollBar}
     End Function
 
 
@@ -245,8 +244,7 @@ End Sub
 
       Dim imageString As String = "<IMG alt =""" & System.Web.HttpUtility.HtmlAttributeEncode(title) & """ src =""../Shared/ExportFieldValue.aspx?Table=" & System.Web.HttpUtility.HtmlAttributeEncode(tableName) & "&Field=" & System.Web.HttpUtility.HtmlAttributeEncode(columnName) & "&Record=" & System.Web.HttpUtility.HtmlAttributeEncode(recordID) & """/>"
 
-      Dim ret As Object() = {title, closeBtnText, imageString, persist, popupWindowWidth, popupWindowHeight, popupWindowScrollBar, Nothing}
-      Return ret
+      Return New Object() {title, closeBtnText, imageString, persist, popupWindowWidth, popupWindowHeight, popupWindowScrollBar, Nothing}
     End Function
 
 

@@ -308,11 +308,9 @@ End Sub
     End Function
     Public Sub SetControl_Base(ByVal control as String)
 
-           Dim crt As String =  control
-           
-                If crt = "UserRecordControl" Then
+                If control = "UserRecordControl" Then
                     SetUserRecordControl()
-                ElseIf crt = "UserRoleTableControl" Then
+                ElseIf control = "UserRoleTableControl" Then
                     SetUserRoleTableControl()
                 End If
 
