@@ -22,11 +22,11 @@ Partial Public Class Add_EmploymentHistory_Mobile
         Me.ClearControlsFromSession()
     
         System.Web.HttpContext.Current.Session("isd_geo_location") = "<location><error>LOCATION_ERROR_DISABLED</error></location>"
-        Dim healpText As New HtmlControls.HtmlGenericControl("script")
-        healpText.Attributes.Add("type", "text/javascript")
-        healpText.InnerHtml = "var iframeName = """";var bolea = ""False"";if(window.frameElement != null){iframeName =window.frameElement.id;}if(iframeName.indexOf(""Infiniteframe"") == -1){bolea = ""True"";}if (bolea == ""False"") {window.alert = function() {};}"
-        healpText.ID = "InfiScript"
-        Page.Header.Controls.Add(healpText)
+        Dim infiScript As New HtmlControls.HtmlGenericControl("script")
+        infiScript.Attributes.Add("type", "text/javascript")
+        infiScript.InnerHtml = "var iframeName = """";var bolea = ""False"";if(window.frameElement != null){iframeName =window.frameElement.id;}if(iframeName.indexOf(""Infiniteframe"") == -1){bolea = ""True"";}if (bolea == ""False"") {window.alert = function() {};}"
+        infiScript.ID = "InfiScript"
+        Page.Header.Controls.Add(infiScript)
     
     End Sub
 
@@ -35,8 +35,8 @@ Partial Public Class Add_EmploymentHistory_Mobile
 
     Protected Overridable Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If Me.FindControlRecursively("Infiniteframe") Is Nothing Then
-            Dim pageHelpControl As Control = Me.FindControlRecursively("InfiScript")
-            Me.Page.Header.Controls.Remove(pageHelpControl)
+            Dim infiScript As Control = Me.FindControlRecursively("InfiScript")
+            Me.Page.Header.Controls.Remove(infiScript)
         End If
     
         Me.Authorize("")

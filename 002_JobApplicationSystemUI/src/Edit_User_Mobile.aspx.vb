@@ -178,8 +178,8 @@ Partial Public Class Edit_User_Mobile
     ' To customize, override this method in Edit_User_Mobile.aspx.vb
     Protected Overridable Sub Page_Load( ByVal sender As Object,  ByVal e As System.EventArgs) Handles Me.Load
         If Me.FindControlRecursively("Infiniteframe") Is Nothing Then
-            Dim infiScrip As Control = Me.FindControlRecursively("InfiScript") 
-            Me.Page.Header.Controls.Remove(infiScrip)
+            Dim infiScript As Control = Me.FindControlRecursively("InfiScript") 
+            Me.Page.Header.Controls.Remove(infiScript)
         End If
         
         Me.Authorize("")

@@ -276,8 +276,8 @@ Public Sub Page_PreRender_Base(ByVal sender As Object, ByVal e As System.EventAr
 
     Public Shared Function GetAutoCompletionList_SearchText_Base(ByVal prefixText As String, ByVal count As Integer) As String()
         
-        Dim wsObj As New JobApplicationSystem.UI.Controls.Show_Education_Table_Mobile.EducationTableControl()
-        Return wsObj.GetAutoCompletionList_SearchText(prefixText, count)
+        Dim tableControl As New JobApplicationSystem.UI.Controls.Show_Education_Table_Mobile.EducationTableControl()
+        Return tableControl.GetAutoCompletionList_SearchText(prefixText, count)
         
     End Function
 
@@ -326,21 +326,21 @@ Public Sub LoadData_Base()
 
 ' This formula evaluator evaluates formulas based on the given data source record and variables.
 Public Overridable Function EvaluateFormula_Base(ByVal formula As String, ByVal dataSourceForEvaluate As BaseClasses.Data.BaseRecord, ByVal format As String, ByVal variables As System.Collections.Generic.IDictionary(Of String, Object), ByVal includeDS As Boolean) As String
-    Dim wse As New FormulaEvaluator(Nothing)
+    Dim evaluator As New FormulaEvaluator(Nothing)
 
     Dim var As KeyValuePair(Of String, Object)
 
     If Not variables Is Nothing Then
         For Each var In variables
-            wse.Variables.Add(var.Key, var.Value)
+            evaluator.Variables.Add(var.Key, var.Value)
         Next
     End If
-    wse.CallingControl = Me
+    evaluator.CallingControl = Me
        ' Evaluate the formula.
 
-    wse.DataSource = dataSourceForEvaluate
+    evaluator.DataSource = dataSourceForEvaluate
 
-    Dim o As Object = wse.Evaluate(formula)
+    Dim o As Object = evaluator.Evaluate(formula)
 
     If o Is Nothing Then
         Return ""

@@ -139,9 +139,9 @@ Partial Public Class ThemeButtonMobile
     
         If(Not (variables Is Nothing))Then
             ' Add the set of predefined variables. Currently we are not using this feature.
-            Dim vare As IEnumerator(Of KeyValuePair(Of String, Object)) = variables.GetEnumerator()
-            Do While vare.MoveNext()
-                eval.Variables.Add(vare.Current.Key, vare.Current.Value)
+            Dim enumerator As IEnumerator(Of KeyValuePair(Of String, Object)) = variables.GetEnumerator()
+            Do While enumerator.MoveNext()
+                eval.Variables.Add(enumerator.Current.Key, enumerator.Current.Value)
             Loop
         End If
         
