@@ -203,20 +203,18 @@ Protected Sub Page_InitializeEventHandlers_Base(ByVal sender As Object, ByVal e 
 Public Shared Function GetRecordFieldValue_Base(ByVal tableName As String, ByVal recordID As String, ByVal columnName As String, ByVal fieldName As String, ByVal title As String, ByVal closeBtnText As String, ByVal persist As Boolean, ByVal popupWindowHeight As Integer, ByVal popupWindowWidth As Integer, ByVal popupWindowScrollBar As Boolean) As Object()
 
         If Not IsNothing(recordID)
-            recordID = CStr(HttpUtility.UrlDecode(recordID))
+            recordID = HttpUtility.UrlDecode(recordID)
         End If
 
         Dim value As String = MiscUtils.GetFieldData(tableName, recordID, columnName)
         value = NetUtils.EncodeStringForHtmlDisplay(value)
-        Dim row As Object() = { title, closeBtnText, value, persist, popupWindowWidth, popupWindowHeight, popupWindowScrollBar }
-        Return row
+        Return New Object() { title, closeBtnText, value, persist, popupWindowWidth, popupWindowHeight, popupWindowScrollBar }
     End Function
 
     Public Shared Function GetImage_Base(ByVal tableName As String, ByVal recordID As String, ByVal columnName As String, ByVal title As String, ByVal closeBtnText As String, ByVal persist As Boolean, ByVal popupWindowHeight As Integer, ByVal popupWindowWidth As Integer, ByVal popupWindowScrollBar As Boolean) As Object()
 
         Dim value As String = "<IMG alt =""" + HttpUtility.HtmlAttributeEncode(title) + """ src =""../Shared/ExportFieldValue.aspx?Table=" + HttpUtility.HtmlAttributeEncode(tableName) + "&amp;" + "Field=" + HttpUtility.HtmlAttributeEncode(columnName) + "&amp;" + "Record=" + HttpUtility.HtmlAttributeEncode(recordID) + """/>"
-        Dim row As Object() = { title, closeBtnText, value, persist, popupWindowWidth, popupWindowHeight, popupWindowScrollBar, Nothing }
-        Return row
+        Return New Object() { title, closeBtnText, value, persist, popupWindowWidth, popupWindowHeight, popupWindowScrollBar, Nothing }
     End Function
 
   ' This function sets up the edit controls.
@@ -278,8 +276,8 @@ Public Sub Page_PreRender_Base(ByVal sender As Object, ByVal e As System.EventAr
 
     Public Shared Function GetAutoCompletionList_SearchText_Base(ByVal prefixText As String, ByVal count As Integer) As String()
         
-        Dim wsObj As New JobApplicationSystem.UI.Controls.Show_Education_Table_Mobile.EducationTableControl()
-        Return wsObj.GetAutoCompletionList_SearchText(prefixText, count)
+        Dim tableControl As New JobApplicationSystem.UI.Controls.Show_Education_Table_Mobile.EducationTableControl()
+        Return tableControl.GetAutoCompletionList_SearchText(prefixText, count)
         
     End Function
 
@@ -328,21 +326,21 @@ Public Sub LoadData_Base()
 
 ' This formula evaluator evaluates formulas based on the given data source record and variables.
 Public Overridable Function EvaluateFormula_Base(ByVal formula As String, ByVal dataSourceForEvaluate As BaseClasses.Data.BaseRecord, ByVal format As String, ByVal variables As System.Collections.Generic.IDictionary(Of String, Object), ByVal includeDS As Boolean) As String
-    Dim wse As New FormulaEvaluator(Nothing)
+    Dim evaluator As New FormulaEvaluator(Nothing)
 
     Dim var As KeyValuePair(Of String, Object)
 
     If Not variables Is Nothing Then
         For Each var In variables
-            wse.Variables.Add(var.Key, var.Value)
+            evaluator.Variables.Add(var.Key, var.Value)
         Next
     End If
-    wse.CallingControl = Me
+    evaluator.CallingControl = Me
        ' Evaluate the formula.
 
-    wse.DataSource = dataSourceForEvaluate
+    evaluator.DataSource = dataSourceForEvaluate
 
-    Dim o As Object = wse.Evaluate(formula)
+    Dim o As Object = evaluator.Evaluate(formula)
 
     If o Is Nothing Then
         Return ""
