@@ -6,7 +6,7 @@ Imports System.Web.UI.WebControls
 
 Namespace Controls.Show_Applications_Table_Mobile
 
-  Partial Public Class ApplicationsTableControl
+  Public Class ApplicationsTableControl
     Inherits BaseApplicationsTableControl
 
     ' Please add your customization for ApplicationsTableControl Here.
