@@ -682,33 +682,33 @@ Public Class BaseEducationTableControl
                     ' Rows hidden by a deferred delete are skipped. Only fields with text are
                     ' parsed, so empty inputs leave the new record's defaults.
                     If rc.Visible AndAlso rc.IsNewRecord() Then
-                        Dim rsh As New EducationRecord()
+                        Dim rec As New EducationRecord()
                         If rc.AttendedFrom.Text <> "" Then
-                            rsh.Parse(rc.AttendedFrom.Text, BaseEducationTable.AttendedFrom)
+                            rec.Parse(rc.AttendedFrom.Text, BaseEducationTable.AttendedFrom)
                         End If
                         If rc.AttendedTo.Text <> "" Then
-                            rsh.Parse(rc.AttendedTo.Text, BaseEducationTable.AttendedTo)
+                            rec.Parse(rc.AttendedTo.Text, BaseEducationTable.AttendedTo)
                         End If
                         If rc.CreditHoursCompleted.Text <> "" Then
-                            rsh.Parse(rc.CreditHoursCompleted.Text, BaseEducationTable.CreditHoursCompleted)
+                            rec.Parse(rc.CreditHoursCompleted.Text, BaseEducationTable.CreditHoursCompleted)
                         End If
                         If rc.Graduate.Text <> "" Then
-                            rsh.Parse(rc.Graduate.Text, BaseEducationTable.Graduate)
+                            rec.Parse(rc.Graduate.Text, BaseEducationTable.Graduate)
                         End If
                         If rc.Major.Text <> "" Then
-                            rsh.Parse(rc.Major.Text, BaseEducationTable.Major)
+                            rec.Parse(rc.Major.Text, BaseEducationTable.Major)
                         End If
                         If rc.Minor.Text <> "" Then
-                            rsh.Parse(rc.Minor.Text, BaseEducationTable.Minor)
+                            rec.Parse(rc.Minor.Text, BaseEducationTable.Minor)
                         End If
                         If rc.SchoolLocation.Text <> "" Then
-                            rsh.Parse(rc.SchoolLocation.Text, BaseEducationTable.SchoolLocation)
+                            rec.Parse(rc.SchoolLocation.Text, BaseEducationTable.SchoolLocation)
                         End If
                         If rc.SchoolName.Text <> "" Then
-                            rsh.Parse(rc.SchoolName.Text, BaseEducationTable.SchoolName)
+                            rec.Parse(rc.SchoolName.Text, BaseEducationTable.SchoolName)
                         End If
                         newUIDataList.Add(rc.PreservedUIData())
-                        newRecordList.Add(rsh)
+                        newRecordList.Add(rec)
                     End If
                 Next
             End If

@@ -493,10 +493,10 @@ Public Class BaseEmploymentHistoryTableControl
     
     
         Dim focusRecId As String = CType(HttpContext.Current.Session("AppRelativeVirtualPath"), String)
-    Dim os As String = DirectCast(HttpContext.Current.Session("EmploymentHistoryTableControlWhereClause"), String)
+    Dim selectedKeyValue As String = DirectCast(HttpContext.Current.Session("EmploymentHistoryTableControlWhereClause"), String)
     ' The EmploymentHistoryTableControlWhereClause denotes if session variable contains data
-        If (os IsNot Nothing AndAlso BaseClasses.Data.KeyValue.IsXmlKey(os)) Then
-            Dim qs As BaseClasses.Data.KeyValue = BaseClasses.Data.KeyValue.XmlToKey(os)
+        If (selectedKeyValue IsNot Nothing AndAlso BaseClasses.Data.KeyValue.IsXmlKey(selectedKeyValue)) Then
+            Dim qs As BaseClasses.Data.KeyValue = BaseClasses.Data.KeyValue.XmlToKey(selectedKeyValue)
             If Not IsNothing(qs) Then
                 ' The ApplicantID filter is added only when the saved key holds that column.
                 ' Otherwise the returned clause has no conditions.

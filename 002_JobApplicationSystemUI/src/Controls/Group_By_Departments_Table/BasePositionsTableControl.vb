@@ -585,10 +585,10 @@ Namespace Controls.Group_By_Departments_Table
     Public Overridable Function GetParentControlPrimaryKey() As String
 
       ' Retrieve the record id from the parent record control
-      Dim rrc As DepartmentsTableControlRow = CType(MiscUtils.GetParentControlObject(Me, "DepartmentsTableControlRow"), DepartmentsTableControlRow)
+      Dim parentRow As DepartmentsTableControlRow = CType(MiscUtils.GetParentControlObject(Me, "DepartmentsTableControlRow"), DepartmentsTableControlRow)
       Dim _ParentPrimaryKey As String = ""
-      If Not IsNothing(rrc) AndAlso Not IsNothing(rrc.GetRecord()) AndAlso rrc.GetRecord.IsCreated Then
-        _ParentPrimaryKey = rrc.GetRecord.ID0.ToString()
+      If Not IsNothing(parentRow) AndAlso Not IsNothing(parentRow.GetRecord()) AndAlso parentRow.GetRecord.IsCreated Then
+        _ParentPrimaryKey = parentRow.GetRecord.ID0.ToString()
       End If
 
       Return _ParentPrimaryKey

@@ -60,8 +60,8 @@ Namespace Controls.Show_Applications_Mobile
             ' to the DataSource table control property.
             Try
                 ' Get the filter from the join table
-                Dim pred As CompoundFilter
-                pred = Me.CreateCompoundJoinFilter()
+                Dim join As CompoundFilter
+                join = Me.CreateCompoundJoinFilter()
 
                 ' The WHERE clause will be empty when displaying all records in table.
                 Dim wc As WhereClause = CreateWhereClause()
@@ -122,7 +122,7 @@ Namespace Controls.Show_Applications_Mobile
                     Me.DataSource = DirectCast(selectList.ToArray(GetType(EducationRecord)), EducationRecord())
                 Else
                     ' Get the records from the database
-                    Me.DataSource = Me.GetRecords(pred, wc, sortOrder, Me.PageIndex, Me.PageSize)
+                    Me.DataSource = Me.GetRecords(join, wc, sortOrder, Me.PageIndex, Me.PageSize)
                 End If
 
                 ' When the page holds no created records and the last page was not already
@@ -640,7 +640,7 @@ Namespace Controls.Show_Applications_Mobile
         Protected Overridable Sub AddNewRecords()
 
             Dim newRecordList As ArrayList = New ArrayList()
-            Dim UIDataData As List(Of Hashtable) = New List(Of Hashtable)
+            Dim newUIDataList As List(Of Hashtable) = New List(Of Hashtable)
             ' Loop though all the record controls and if the record control
             ' does not have a unique record id set, then create a record
             ' and add to the list.
@@ -669,7 +669,7 @@ Namespace Controls.Show_Applications_Mobile
                         If recControl.SchoolName.Text <> "" Then
                             rec.Parse(recControl.SchoolName.Text, EducationTable.SchoolName)
                         End If
-                        UIDataData.Add(recControl.PreservedUIData())
+                        newUIDataList.Add(recControl.PreservedUIData())
                         newRecordList.Add(rec)
                     End If
                 Next
@@ -680,7 +680,7 @@ Namespace Controls.Show_Applications_Mobile
             ' front.
             For index = 1 To Me.AddNewRecord
                 newRecordList.Insert(0, New EducationRecord())
-                UIDataData.Insert(0, New Hashtable())
+                newUIDataList.Insert(0, New Hashtable())
             Next
             ' Reset so that a later LoadData in the same request does not insert the blank rows a
             ' second time.
@@ -696,8 +696,8 @@ Namespace Controls.Show_Applications_Mobile
                 Me.DataSource = DirectCast(finalList.ToArray(GetType(EducationRecord)), EducationRecord())
             End If
 
-            If UIDataData.Count > 0 Then
-                Me.UIData.InsertRange(0, UIDataData)
+            If newUIDataList.Count > 0 Then
+                Me.UIData.InsertRange(0, newUIDataList)
             End If
 
         End Sub

@@ -312,13 +312,13 @@ Public Class BaseApplicationsTableControl
                 ' placeholder objects from 0 to PageIndex, at least 101 (0 to 100 inclusive). They
                 ' exist only so that its items, and the header rows inside them, can be bound
                 ' against.
-                Dim l1 As New List(Of Object)()
+                Dim records As New List(Of Object)()
                 Dim i As Integer
                 For i = 0 To Math.Max(100, Me.PageIndex)
-                    l1.Add(New Object())
+                    records.Add(New Object())
                 Next
 
-                rep1.DataSource = l1
+                rep1.DataSource = records
                 rep1.DataBind()
 
             End If

@@ -420,16 +420,16 @@ Public Class BasePositionsTableControl
             Me.BindPaginationControls()
 
             ' If a server side table exists
-            Dim tableSS As System.Web.UI.WebControls.Repeater = _
+            Dim rep As System.Web.UI.WebControls.Repeater = _
                      CType( _
                            BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "PositionsTableControlRepeater") _
                        , System.Web.UI.WebControls.Repeater _
                     )
-            If tableSS Is Nothing Then
+            If rep Is Nothing Then
                 Exit Sub
             End If
-            tableSS.DataSource = Me.DataSource
-            tableSS.DataBind()
+            rep.DataSource = Me.DataSource
+            rep.DataBind()
 
             ' Prepare javascript array of select status to optimize client state 
             Dim strDepartmentsTableControlRowID As String = GetParentControlPrimaryKey()
@@ -445,7 +445,7 @@ Public Class BasePositionsTableControl
             Dim rowIndex As Integer = 0
 
             Dim elem As RepeaterItem
-            For Each elem In tableSS.Items
+            For Each elem In rep.Items
                 Dim TableRow As PositionsTableControlRow = CType(elem.FindControl("PositionsTableControlRow"), PositionsTableControlRow)
           
                 ' The repeater was bound to this same array just above, so item order matches
@@ -509,7 +509,7 @@ Public Class BasePositionsTableControl
             ' IDs, so one row is enough.
             Dim duplicateIds As New ArrayList()
       
-            For Each elem In tableSS.Items
+            For Each elem In rep.Items
                 Dim TableRow As PositionsTableControlRow = CType(elem.FindControl("PositionsTableControlRow"), PositionsTableControlRow)
           
                 duplicateIds.Add(TableRow.Photo1.ID)

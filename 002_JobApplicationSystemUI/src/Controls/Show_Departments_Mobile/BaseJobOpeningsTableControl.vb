@@ -332,7 +332,7 @@ Public Overridable Function EvaluateFormula(ByVal formula As String _
         e.Variables.Clear()
 
         ' Add Variables
-        Dim _tempVar As Object
+        Dim result As Object
         If Not variables Is Nothing Then
             For Each kvp As KeyValuePair(Of String, Object) In variables
                 e.Variables.Add(kvp.Key, kvp.Value)
@@ -344,17 +344,17 @@ Public Overridable Function EvaluateFormula(ByVal formula As String _
         e.CallingControl = Me
 
         ' Evaluate the formula.
-        _tempVar = e.Evaluate(formula)
+        result = e.Evaluate(formula)
         ' A null result is shown as an empty string and is never formatted.
-        If _tempVar Is Nothing Then
+        If result Is Nothing Then
             Return ""
         ElseIf (Not String.IsNullOrEmpty(format)) Then
             ' Apply the format string.
             If (String.IsNullOrEmpty(formula) OrElse formula.IndexOf("Format(") < 0) Then
-                Return BaseFormulaUtilsGEN.Format(_tempVar, format)
+                Return BaseFormulaUtilsGEN.Format(result, format)
             End If
         End If
-        Return _tempVar.ToString()
+        Return result.ToString()
     End Function
 
 Public Overridable Function EvaluateFormula(ByVal formula As String _

@@ -1251,17 +1251,17 @@ Public Class BaseEducationTableControl
             End If
 
             
-                    Dim pageIndex_ALIAS As String = CType(ViewState("Page_Index"), String)
-                    If (pageIndex_ALIAS IsNot Nothing) Then
-                        Me.PageIndex = CType(pageIndex_ALIAS, Integer)
+                    Dim pageIndexValue As String = CType(ViewState("Page_Index"), String)
+                    If (pageIndexValue IsNot Nothing) Then
+                        Me.PageIndex = CType(pageIndexValue, Integer)
                     End If 
         End If
 
-        Dim pageSize_ALIAS As String = CType(ViewState("Page_Size"), String)
+        Dim pageSizeValue As String = CType(ViewState("Page_Size"), String)
 
 
-        If (pageSize_ALIAS IsNot Nothing) Then
-            Me.PageSize = CType(pageSize_ALIAS, Integer)
+        If (pageSizeValue IsNot Nothing) Then
+            Me.PageSize = CType(pageSizeValue, Integer)
         End If
 
 

@@ -235,9 +235,9 @@ Public Class BaseEducationTableControlRow
         End If
         e.CallingControl = Me
 
-        Dim __result As Object = e.Evaluate(formula)
+        Dim result As Object = e.Evaluate(formula)
 
-        If __result Is Nothing Then
+        If result Is Nothing Then
             ' A null result is returned as "" rather than Nothing.
             Return ""
         Else
@@ -245,11 +245,11 @@ Public Class BaseEducationTableControlRow
                 ' The format is applied only when the formula does not already call Format(, so
                 ' the value is not formatted twice.
                 If String.IsNullOrEmpty(formula) OrElse formula.IndexOf("Format(") < 0 Then
-                    Return BaseFormulaUtilsGEN.Format(__result, format)
+                    Return BaseFormulaUtilsGEN.Format(result, format)
                 End If
             End If
 
-            Return __result.ToString
+            Return result.ToString
         End If
     End Function
 

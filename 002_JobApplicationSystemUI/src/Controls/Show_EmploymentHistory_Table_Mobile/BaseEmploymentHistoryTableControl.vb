@@ -1174,13 +1174,13 @@ Public Class BaseEmploymentHistoryTableControl
                         ' across batches.
                         If itemCount < maxItems AndAlso Me.ApplicantIDFilter.Items.FindByValue(itemValue) Is Nothing
 
-                            Dim isDKEA As Boolean
-                            isDKEA = EmploymentHistoryTable.Instance.TableDefinition.IsExpandableNonCompositeForeignKey(EmploymentHistoryTable.ApplicantID)
-                            If (isDKEA AndAlso EmploymentHistoryTable.ApplicantID.IsApplyDisplayAs) Then 
+                            Dim isExpandableNonCompositeForeignKey As Boolean
+                            isExpandableNonCompositeForeignKey = EmploymentHistoryTable.Instance.TableDefinition.IsExpandableNonCompositeForeignKey(EmploymentHistoryTable.ApplicantID)
+                            If (isExpandableNonCompositeForeignKey AndAlso EmploymentHistoryTable.ApplicantID.IsApplyDisplayAs) Then 
                                 itemText = EmploymentHistoryTable.GetDFKA(rec, EmploymentHistoryTable.ApplicantID)
                             End If
 
-                            If (Not isDKEA Or String.IsNullOrEmpty(itemText)) Then
+                            If (Not isExpandableNonCompositeForeignKey Or String.IsNullOrEmpty(itemText)) Then
                                 itemText = rec.Format(ApplicationsTable.ID0)
                             End If
 
