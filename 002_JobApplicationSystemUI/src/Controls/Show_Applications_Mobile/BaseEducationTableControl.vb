@@ -184,8 +184,7 @@ Namespace Controls.Show_Applications_Mobile
                 Dim dc As EducationTable = New EducationTable()
                 dc.SelectedColumns.Clear()
                 dc.SelectedColumns.AddRange(cols)
-                Dim count As Integer = dc.GetRecordListCount(join, where.GetFilter(), Nothing, Nothing)
-                Return count
+                Return CInt(dc.GetRecordListCount(join, where.GetFilter(), Nothing, Nothing))
 
             End If
         End Function

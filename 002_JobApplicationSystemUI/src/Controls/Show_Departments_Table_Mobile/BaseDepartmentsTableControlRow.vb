@@ -296,8 +296,8 @@ Public Class BaseDepartmentsTableControlRow
                 
                 
         ' The parent table is flagged too, so it rebinds and shows the saved values on PreRender.
-        CType(CType(Utils.MiscUtils.GetParentControlObject(Me, "DepartmentsTableControl"), UI.Controls.Show_Departments_Table_Mobile.DepartmentsTableControl), UI.Controls.Show_Departments_Table_Mobile.DepartmentsTableControl).DataChanged = True
-        CType(CType(Utils.MiscUtils.GetParentControlObject(Me, "DepartmentsTableControl"), UI.Controls.Show_Departments_Table_Mobile.DepartmentsTableControl), UI.Controls.Show_Departments_Table_Mobile.DepartmentsTableControl).ResetData = True
+        CType(Utils.MiscUtils.GetParentControlObject(Me, "DepartmentsTableControl"), UI.Controls.Show_Departments_Table_Mobile.DepartmentsTableControl).DataChanged = True
+        CType(Utils.MiscUtils.GetParentControlObject(Me, "DepartmentsTableControl"), UI.Controls.Show_Departments_Table_Mobile.DepartmentsTableControl).ResetData = True
             
             
             End If
@@ -356,8 +356,8 @@ Public Class BaseDepartmentsTableControlRow
 
                 
         ' The parent table is flagged so the deleted row disappears on its rebind.
-        CType(CType(Utils.MiscUtils.GetParentControlObject(Me, "DepartmentsTableControl"), UI.Controls.Show_Departments_Table_Mobile.DepartmentsTableControl), UI.Controls.Show_Departments_Table_Mobile.DepartmentsTableControl).DataChanged = True
-        CType(CType(Utils.MiscUtils.GetParentControlObject(Me, "DepartmentsTableControl"), UI.Controls.Show_Departments_Table_Mobile.DepartmentsTableControl), UI.Controls.Show_Departments_Table_Mobile.DepartmentsTableControl).ResetData = True
+        CType(Utils.MiscUtils.GetParentControlObject(Me, "DepartmentsTableControl"), UI.Controls.Show_Departments_Table_Mobile.DepartmentsTableControl).DataChanged = True
+        CType(Utils.MiscUtils.GetParentControlObject(Me, "DepartmentsTableControl"), UI.Controls.Show_Departments_Table_Mobile.DepartmentsTableControl).ResetData = True
 
         End Sub
         
