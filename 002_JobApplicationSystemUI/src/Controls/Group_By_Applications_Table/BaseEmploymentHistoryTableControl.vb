@@ -458,9 +458,9 @@ Public Class BaseEmploymentHistoryTableControl
         Dim bCompare As Boolean = False
         Dim search As KeyValue = New KeyValue()
         Dim where1 As KeyValue = Nothing
-        Dim datarecord1 As ApplicationsTableControlRow = DirectCast(BaseClasses.Utils.MiscUtils.GetParentControlObject(Me, "ApplicationsTableControlRow"), ApplicationsTableControlRow)
-        If Not IsNothing(datarecord1) AndAlso Not IsNothing(datarecord1.GetRecord()) AndAlso Not IsNothing(DirectCast(datarecord1.GetRecord(), BaseApplicationsRecord).ID0) Then
-        wc.iAND(EmploymentHistoryTable.ApplicantID, BaseFilter.ComparisonOperator.EqualsTo, DirectCast(datarecord1.GetRecord(), BaseApplicationsRecord).ID0.ToString())
+        Dim parentRowControl As ApplicationsTableControlRow = DirectCast(BaseClasses.Utils.MiscUtils.GetParentControlObject(Me, "ApplicationsTableControlRow"), ApplicationsTableControlRow)
+        If Not IsNothing(parentRowControl) AndAlso Not IsNothing(parentRowControl.GetRecord()) AndAlso Not IsNothing(DirectCast(parentRowControl.GetRecord(), BaseApplicationsRecord).ID0) Then
+        wc.iAND(EmploymentHistoryTable.ApplicantID, BaseFilter.ComparisonOperator.EqualsTo, DirectCast(parentRowControl.GetRecord(), BaseApplicationsRecord).ID0.ToString())
         Else
         ' Return an empty WHERE clause so that the query is not run
         ' because the Parent row might not be initialized yet.
@@ -493,10 +493,10 @@ Public Class BaseEmploymentHistoryTableControl
     
     
         Dim focusRecId As String = CType(HttpContext.Current.Session("AppRelativeVirtualPath"), String)
-    Dim selectedKeyValue As String = DirectCast(HttpContext.Current.Session("EmploymentHistoryTableControlWhereClause"), String)
+    Dim selectedRecordKeyValue As String = DirectCast(HttpContext.Current.Session("EmploymentHistoryTableControlWhereClause"), String)
     ' The EmploymentHistoryTableControlWhereClause denotes if session variable contains data
-        If (selectedKeyValue IsNot Nothing AndAlso BaseClasses.Data.KeyValue.IsXmlKey(selectedKeyValue)) Then
-            Dim qs As BaseClasses.Data.KeyValue = BaseClasses.Data.KeyValue.XmlToKey(selectedKeyValue)
+        If (selectedRecordKeyValue IsNot Nothing AndAlso BaseClasses.Data.KeyValue.IsXmlKey(selectedRecordKeyValue)) Then
+            Dim qs As BaseClasses.Data.KeyValue = BaseClasses.Data.KeyValue.XmlToKey(selectedRecordKeyValue)
             If Not IsNothing(qs) Then
                 ' The ApplicantID filter is added only when the saved key holds that column.
                 ' Otherwise the returned clause has no conditions.

@@ -502,11 +502,11 @@ Public Class BaseApplicationsTableControl
       Dim hasFilters As Boolean = False
       Dim hasSearch As Boolean = False
     
-      Dim filterArray As String = DirectCast(System.Web.HttpContext.Current.Session("ApplicationsTableControlWhereClause"),String)
+      Dim selectedRecordKeyValue As String = DirectCast(System.Web.HttpContext.Current.Session("ApplicationsTableControlWhereClause"),String)
       ' This check ignores a missing or non-key session value. Only the JobOpeningID column is
       ' carried into the search filter.
-      If filterArray IsNot Nothing AndAlso BaseClasses.Data.KeyValue.IsXmlKey(filterArray) Then
-        Dim keys As KeyValue = KeyValue.XmlToKey(filterArray) 
+      If selectedRecordKeyValue IsNot Nothing AndAlso BaseClasses.Data.KeyValue.IsXmlKey(selectedRecordKeyValue) Then
+        Dim keys As KeyValue = KeyValue.XmlToKey(selectedRecordKeyValue) 
         If Not IsNothing(keys) AndAlso keys.ContainsColumn(BaseApplicationsTable.JobOpeningID) Then
           wc.iAND(BaseApplicationsTable.JobOpeningID, BaseFilter.ComparisonOperator.EqualsTo, keys.GetColumnValue(BaseApplicationsTable.JobOpeningID).ToString())
       End If

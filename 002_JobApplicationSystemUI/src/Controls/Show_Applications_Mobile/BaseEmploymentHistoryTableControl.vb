@@ -525,14 +525,14 @@ Public Class BaseEmploymentHistoryTableControl
             Dim joinTableFilterApplied As Boolean = False
             Dim searchClauseApplied As Boolean = False
             Dim filterClauseApplied As Boolean = False
-            Dim guidStrings As KeyValue = New KeyValue
+            Dim selectedRecordKeyValue As KeyValue = New KeyValue
           
                     
             Dim _ApplicationsRecordControl As ApplicationsRecordControl = DirectCast(MiscUtils.FindControlRecursively(Me.Page, "ApplicationsRecordControl"), ApplicationsRecordControl)
 
             If Not IsNothing(_ApplicationsRecordControl) AndAlso Not IsNothing(_ApplicationsRecordControl.GetRecord) AndAlso _ApplicationsRecordControl.GetRecord.IsCreated AndAlso Not IsNothing(CType(_ApplicationsRecordControl.GetRecord, ApplicationsRecord).ID0) Then
                 wc.iAND(EmploymentHistoryTable.ApplicantID, BaseFilter.ComparisonOperator.EqualsTo, CType(_ApplicationsRecordControl.GetRecord, ApplicationsRecord).ID0.ToString)
-                guidStrings.AddElement(EmploymentHistoryTable.ApplicantID.InternalName, CType(_ApplicationsRecordControl.GetRecord, ApplicationsRecord).ID0.ToString)
+                selectedRecordKeyValue.AddElement(EmploymentHistoryTable.ApplicantID.InternalName, CType(_ApplicationsRecordControl.GetRecord, ApplicationsRecord).ID0.ToString)
             Else
                 wc.RunQuery = False
                 Return wc
@@ -540,7 +540,7 @@ Public Class BaseEmploymentHistoryTableControl
 
             ' Stored under a fixed session key for the search overload below, which rebuilds the
             ' ApplicantID filter from this value instead of from the page.
-            System.Web.HttpContext.Current.Session("EmploymentHistoryTableControlWhereClause") = guidStrings.ToXmlString 'Persist for other tables
+            System.Web.HttpContext.Current.Session("EmploymentHistoryTableControlWhereClause") = selectedRecordKeyValue.ToXmlString 'Persist for other tables
 
             Return wc
 
@@ -564,11 +564,11 @@ Public Class BaseEmploymentHistoryTableControl
             Dim searchClauseApplied As Boolean = False
             Dim filterClauseApplied As Boolean = False
           
-            Dim guidStrings As String = DirectCast(HttpContext.Current.Session("EmploymentHistoryTableControlWhereClause"), String)
-            If Not guidStrings Is Nothing AndAlso KeyValue.IsXmlKey(guidStrings) Then
-                Dim guids As KeyValue = KeyValue.XmlToKey(guidStrings)
-                If Not IsNothing(guids) AndAlso guids.ContainsColumn(EmploymentHistoryTable.ApplicantID) Then
-                    wc.iAND(EmploymentHistoryTable.ApplicantID, BaseFilter.ComparisonOperator.EqualsTo, guids.GetColumnValue(EmploymentHistoryTable.ApplicantID).ToString)
+            Dim selectedRecordKeyValue As String = DirectCast(HttpContext.Current.Session("EmploymentHistoryTableControlWhereClause"), String)
+            If Not selectedRecordKeyValue Is Nothing AndAlso KeyValue.IsXmlKey(selectedRecordKeyValue) Then
+                Dim keys As KeyValue = KeyValue.XmlToKey(selectedRecordKeyValue)
+                If Not IsNothing(keys) AndAlso keys.ContainsColumn(EmploymentHistoryTable.ApplicantID) Then
+                    wc.iAND(EmploymentHistoryTable.ApplicantID, BaseFilter.ComparisonOperator.EqualsTo, keys.GetColumnValue(EmploymentHistoryTable.ApplicantID).ToString)
                 End If
             End If
 
