@@ -466,7 +466,7 @@ Namespace Controls.Show_Applications_Gallery
 
         Public Overrides Function ModifyRedirectUrl(ByVal url As String, ByVal arg As String, _
             ByVal bEncrypt As Boolean) As String
-            Return Page.EvaluateExpressions(url, arg, bEncrypt, CType(Me, Control))
+            Return Page.EvaluateExpressions(url, arg, bEncrypt, Me)
         End Function
 
         Public Overrides Function ModifyRedirectUrl(ByVal url As String, ByVal arg As String, _
