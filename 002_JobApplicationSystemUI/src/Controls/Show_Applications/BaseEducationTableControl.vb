@@ -1500,22 +1500,22 @@ Public Class BaseEducationTableControl
     ''' SCHOOLNAME, then the column's internal name, sorted descending.
     ''' </summary>
     Protected Overridable Sub OrderSort1_SelectedIndexChanged(sender as Object, args as System.EventArgs)
-        Dim columnNameName as String 
-        columnNameName = OrderSort1.SelectedValue.ToUpper()
-        Dim words as String() = Split(columnNameName, " ", -1, CompareMethod.Binary)
-        If columnNameName <> "" Then
-            columnNameName = columnNameName.Replace(words(words.Length -1), "").TrimEnd()
+        Dim sortColumnName as String 
+        sortColumnName = OrderSort1.SelectedValue.ToUpper()
+        Dim words as String() = Split(sortColumnName, " ", -1, CompareMethod.Binary)
+        If sortColumnName <> "" Then
+            sortColumnName = sortColumnName.Replace(words(words.Length -1), "").TrimEnd()
             For Each col As BaseClasses.Data.BaseColumn in EducationTable.GetColumns()
-                If col.Name.ToUpper() = columnNameName Then
-                   columnNameName = col.InternalName.ToString()
+                If col.Name.ToUpper() = sortColumnName Then
+                   sortColumnName = col.InternalName.ToString()
                 End If    
             Next
         End If
-        Dim currentColumnInSort As OrderByItem = CurrentSortOrder.Find(EducationTable.GetColumnByName(columnNameName))
+        Dim currentColumnInSort As OrderByItem = CurrentSortOrder.Find(EducationTable.GetColumnByName(sortColumnName))
         If currentColumnInSort Is Nothing Or Not CurrentSortOrder.Items Is Nothing Then
             ' The existing sort is cleared only when the chosen name resolves to a column. A
             ' single-column sort then replaces it.
-            If EducationTable.GetColumnByName(columnNameName) IsNot Nothing Then
+            If EducationTable.GetColumnByName(sortColumnName) IsNot Nothing Then
                 Me.CurrentSortOrder.Reset()
             End If
             ' A GeoOrderBy is swapped for a plain OrderBy before a column sort is added to it.
@@ -1523,11 +1523,11 @@ Public Class BaseEducationTableControl
                 Me.CurrentSortOrder = New OrderBy(true, false)
             End If
 
-            If columnNameName <> "--PLEASE_SELECT--" AndAlso EducationTable.GetColumnByName(columnNameName) IsNot Nothing Then
+            If sortColumnName <> "--PLEASE_SELECT--" AndAlso EducationTable.GetColumnByName(sortColumnName) IsNot Nothing Then
                 If words(words.Length -1).Contains("ASC") Then
-                    Me.CurrentSortOrder.Add(EducationTable.GetColumnByName(columnNameName), OrderByItem.OrderDir.Asc)
+                    Me.CurrentSortOrder.Add(EducationTable.GetColumnByName(sortColumnName), OrderByItem.OrderDir.Asc)
                 ElseIf words(words.Length -1).Contains("DESC") Then
-                    Me.CurrentSortOrder.Add(EducationTable.GetColumnByName(columnNameName), OrderByItem.OrderDir.Desc)
+                    Me.CurrentSortOrder.Add(EducationTable.GetColumnByName(sortColumnName), OrderByItem.OrderDir.Desc)
                 End If
             End If
         End If
