@@ -142,8 +142,7 @@ Namespace BaseClasses.Data
         ''' <summary>A copy of the record (its values and state).</summary>
         Public Shared Function Copy(Of T As BaseRecord)(ByVal record As T, ByVal deep As Boolean) As T
             If record Is Nothing Then Return Nothing
-            Dim result As T = CType(record.MemberwiseCloneRecord(), T)
-            Return result
+            Return CType(record.MemberwiseCloneRecord(), T)
         End Function
 
         ''' <summary>True for the prefixes of URL expressions that name no control: resource text (Txt) and NoUrlEncode.</summary>
