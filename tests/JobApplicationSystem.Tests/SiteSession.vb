@@ -4,7 +4,6 @@ Imports System.Net
 Imports System.Net.Sockets
 Imports System.Text
 Imports System.Text.RegularExpressions
-Imports System.Web
 ' The page tests share one site and one database: test classes run one after another.
 <Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
 
