@@ -1,7 +1,7 @@
 Namespace Controls.Add_Applications
 
 ''' <summary>
-''' Rows of EmploymentHistoryTableControl; the piece in EmploymentHistoryTableControlRow.2.vb overrides
+''' Rows of EmploymentHistoryTableControl; the piece in EmploymentHistoryTableControlRow.Overrides.vb overrides
 ''' LoadData, EvaluateFormula and RegisterPostback.
 ''' </summary>
 Partial Public Class EmploymentHistoryTableControlRow

@@ -1,8 +1,0 @@
-Namespace Controls.Add_Applications
-
-Partial Public Class EmploymentHistoryTableControlRow
-    Inherits BaseEmploymentHistoryTableControlRow
-
-End Class
-
-End Namespace
