@@ -142,7 +142,6 @@ Public Class BaseEducationRecordControl
                     Me.RecordUniqueId = Me.DataSource.GetID.ToXmlString()
                 End If
             End If
-            Dim dummyVariable As Boolean = False
 
         End Sub
 
