@@ -390,7 +390,7 @@ Public Class BaseApplicationsRecordControl
            JobOpeningID.SetFieldMaxLength(50)
           
             Dim whereParams As IDictionary(Of String, Object) = new Dictionary(Of String, Object)()
-            Dim wghf As New FormulaEvaluator(Nothing)
+            Dim evaluator As New FormulaEvaluator(Nothing)
           
           ' If there is a value in the hidden field or in the URL, set the data in the QuickSelector
           If Not selectedValue Is Nothing AndAlso Not selectedValue.Trim = "" AndAlso Not MiscUtils.SetSelectedValue(JobOpeningID, selectedValue) AndAlso 

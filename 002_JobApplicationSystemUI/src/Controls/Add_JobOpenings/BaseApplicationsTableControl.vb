@@ -284,8 +284,8 @@ Public Class BaseApplicationsTableControl
             orderBy.ExpandForeignKeyColums = False
 
             
-            Dim foo As ArrayList = dummy.GetRecordList(join, [where].GetFilter(), Nothing, orderBy, pageIndex, pageSize)
-            Return DirectCast(foo.ToArray(GetType(ApplicationsRecord)), ApplicationsRecord())
+            Dim recordList As ArrayList = dummy.GetRecordList(join, [where].GetFilter(), Nothing, orderBy, pageIndex, pageSize)
+            Return DirectCast(recordList.ToArray(GetType(ApplicationsRecord)), ApplicationsRecord())
         End Function
     
         ''' The Get Record Count call accessor method.
@@ -612,15 +612,15 @@ Public Class BaseApplicationsTableControl
             Dim AndSearch As Boolean = False
             Dim OrSearch As Boolean = False
             Dim appRelativeVirtualPath As String = CType(HttpContext.Current.Session("AppRelativeVirtualPath"),String)
-            Dim commandName As String = DirectCast(HttpContext.Current.Session("ApplicationsTableControlWhereClause"),String)
+            Dim sessionWhereClause As String = DirectCast(HttpContext.Current.Session("ApplicationsTableControlWhereClause"),String)
 
             ' The filter comes only from the session key written by the other overload. Without
             ' it, the clause has no conditions.
-            If commandName IsNot Nothing AndAlso KeyValue.IsXmlKey(commandName) Then
-                Dim usc As KeyValue = KeyValue.XmlToKey(commandName)
-                If Not IsNothing(usc) AndAlso usc.ContainsColumn(ApplicationsTable.JobOpeningID) Then
+            If sessionWhereClause IsNot Nothing AndAlso KeyValue.IsXmlKey(sessionWhereClause) Then
+                Dim selectedRecordKey As KeyValue = KeyValue.XmlToKey(sessionWhereClause)
+                If Not IsNothing(selectedRecordKey) AndAlso selectedRecordKey.ContainsColumn(ApplicationsTable.JobOpeningID) Then
                     
-                    wc.iAND(ApplicationsTable.JobOpeningID, BaseFilter.ComparisonOperator.EqualsTo, usc.GetColumnValue(ApplicationsTable.JobOpeningID).ToString())
+                    wc.iAND(ApplicationsTable.JobOpeningID, BaseFilter.ComparisonOperator.EqualsTo, selectedRecordKey.GetColumnValue(ApplicationsTable.JobOpeningID).ToString())
                     
                 End If
             End If

@@ -596,19 +596,19 @@ Public Class BaseUserRoleTableControl
 
         
 
-        Dim dfkaKey As KeyValue = New KeyValue()
+        Dim selectedRecordKey As KeyValue = New KeyValue()
 
-        Dim recordFilterResult As RoleRecordControl _
+        Dim parentRecordControl As RoleRecordControl _
                 = CType(BaseClasses.Utils.MiscUtils.FindControlRecursively(Me.Page, "RoleRecordControl"), _
                     RoleRecordControl)
 
         ' The list is scoped to the RoleID of the RoleRecordControl on the same page. A missing,
         ' uncreated or ID-less parent record turns the query off instead of listing every role's
         ' users.
-        If Not IsNothing(recordFilterResult) AndAlso Not IsNothing((recordFilterResult.GetRecord())) AndAlso (recordFilterResult.GetRecord()).IsCreated _
-                AndAlso Not IsNothing((recordFilterResult.GetRecord()).RoleID) Then
-            wc.iAND(BaseUserRoleTable.RoleID, BaseFilter.ComparisonOperator.EqualsTo, (recordFilterResult.GetRecord()).RoleID.ToString())
-            dfkaKey.AddElement(BaseUserRoleTable.RoleID.InternalName, (recordFilterResult.GetRecord()).RoleID.ToString())
+        If Not IsNothing(parentRecordControl) AndAlso Not IsNothing((parentRecordControl.GetRecord())) AndAlso (parentRecordControl.GetRecord()).IsCreated _
+                AndAlso Not IsNothing((parentRecordControl.GetRecord()).RoleID) Then
+            wc.iAND(BaseUserRoleTable.RoleID, BaseFilter.ComparisonOperator.EqualsTo, (parentRecordControl.GetRecord()).RoleID.ToString())
+            selectedRecordKey.AddElement(BaseUserRoleTable.RoleID.InternalName, (parentRecordControl.GetRecord()).RoleID.ToString())
 
         Else
             wc.RunQuery = False
@@ -618,9 +618,9 @@ Public Class BaseUserRoleTableControl
 
         ' The RoleID key is kept in Session so the search-text overload can rebuild the same
         ' filter without finding RoleRecordControl.
-        Dim serializedDfkaKey As String = dfkaKey.ToXmlString()
+        Dim selectedRecordKeyXml As String = selectedRecordKey.ToXmlString()
         ' Save the record key in the Session.
-        Web.HttpContext.Current.Session("UserRoleTableControlWhereClause") = serializedDfkaKey
+        Web.HttpContext.Current.Session("UserRoleTableControlWhereClause") = selectedRecordKeyXml
         Return wc
     End Function
 
@@ -637,18 +637,18 @@ Public Class BaseUserRoleTableControl
         
 
         Dim appRelativeVirtualPath As String = CType(HttpContext.Current.Session("AppRelativeVirtualPath"), String)
-        Dim serializedDfkaKey As String = DirectCast(HttpContext.Current.Session("UserRoleTableControlWhereClause"), String)
+        Dim selectedRecordKeyXml As String = DirectCast(HttpContext.Current.Session("UserRoleTableControlWhereClause"), String)
 
         ' When the Session holds no valid XML key, or the key lacks RoleID, the returned clause
         ' has no RoleID condition.
-        If Not serializedDfkaKey Is Nothing AndAlso KeyValue.IsXmlKey(serializedDfkaKey) Then
+        If Not selectedRecordKeyXml Is Nothing AndAlso KeyValue.IsXmlKey(selectedRecordKeyXml) Then
 
             ' Get the key that was stored in the Session. 
-            Dim dfkaKey As KeyValue = KeyValue.XmlToKey(serializedDfkaKey)
+            Dim selectedRecordKey As KeyValue = KeyValue.XmlToKey(selectedRecordKeyXml)
 
             ' Check if the record key is null - this means an All selection.
-            If Not IsNothing(dfkaKey) AndAlso dfkaKey.ContainsColumn(BaseUserRoleTable.RoleID) Then
-                wc.iAND(BaseUserRoleTable.RoleID, BaseFilter.ComparisonOperator.EqualsTo, dfkaKey.GetColumnValue(BaseUserRoleTable.RoleID).ToString())
+            If Not IsNothing(selectedRecordKey) AndAlso selectedRecordKey.ContainsColumn(BaseUserRoleTable.RoleID) Then
+                wc.iAND(BaseUserRoleTable.RoleID, BaseFilter.ComparisonOperator.EqualsTo, selectedRecordKey.GetColumnValue(BaseUserRoleTable.RoleID).ToString())
             End If
 
         End If

@@ -227,9 +227,9 @@ Public Class BaseUserRoleTableControlRow
   
             Me.RoleID.SetFieldMaxLength(50)
         
-            Dim filter As System.Collections.Generic.IDictionary(Of String, Object) = New System.Collections.Generic.Dictionary(Of String, Object)
+            Dim variables As System.Collections.Generic.IDictionary(Of String, Object) = New System.Collections.Generic.Dictionary(Of String, Object)
 
-            Dim v As FormulaEvaluator = New FormulaEvaluator(Nothing)
+            Dim evaluator As FormulaEvaluator = New FormulaEvaluator(Nothing)
 
         
             ' The value matches neither an item value nor a display text. It is looked up in the
@@ -253,7 +253,7 @@ Public Class BaseUserRoleTableControlRow
                     ' Asks for at most one record (start 0, length 1). Only an exact single match
                     ' is used.
                     rec = RoleTable.GetRecords(wc, New OrderBy(False, False), 0, 1)
-                    filter = New System.Collections.Generic.Dictionary(Of String, Object)
+                    variables = New System.Collections.Generic.Dictionary(Of String, Object)
                     If Not rec Is Nothing AndAlso rec.Length = 1 Then
                         Dim roleRec As RoleRecord = rec(0)
                         Dim val As String = Nothing
