@@ -674,13 +674,13 @@ Private _PreviousUIData As New Hashtable
 
             Dim CurrentFilterRemoved As Boolean = False
             Dim FromQueryString As Boolean = False
-            Dim QueryStringText As String
+            Dim appRelativeVirtualPath As String
 
             ' To customize, override this method in JobOpeningsRecordControl,
             Business.JobOpeningsTable.Instance.InnerFilter = Nothing
             Dim wc As WhereClause = New WhereClause()
 
-            QueryStringText = CType(System.Web.HttpContext.Current.Session("AppRelativeVirtualPath"), String)
+            appRelativeVirtualPath = CType(System.Web.HttpContext.Current.Session("AppRelativeVirtualPath"), String)
 
             Return wc
         End Function

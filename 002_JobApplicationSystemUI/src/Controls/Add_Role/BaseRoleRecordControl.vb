@@ -300,13 +300,13 @@ Public Class BaseRoleRecordControl
 	' 3. User selected tab.
 	' 4. Stored procedure.
 
-		Dim stdPartName As String
+		Dim appRelativeVirtualPath As String
 
 		Dim needToHandle, needToProcessQuery As Boolean
 		needToHandle = False
 		needToProcessQuery = False
 
-        stdPartName = CType(HttpContext.Current.Session("AppRelativeVirtualPath"), String)
+        appRelativeVirtualPath = CType(HttpContext.Current.Session("AppRelativeVirtualPath"), String)
 
 		Return wc
 	End Function

@@ -366,11 +366,11 @@ Public Class BaseRoleRecordControl
         ' Optimization: Set the InnerFilter for the master query to filter out rows from joins
         ' which will be excluded by the where clause.
         RoleTable.Instance.InnerFilter = Nothing
-        Dim startIndex As String
+        Dim appRelativeVirtualPath As String
         Dim isSessionClear As Boolean = False
         Dim wc As WhereClause = New WhereClause
     
-        startIndex = CStr(HttpContext.Current.Session("AppRelativeVirtualPath"))
+        appRelativeVirtualPath = CStr(HttpContext.Current.Session("AppRelativeVirtualPath"))
         Return wc
     
         

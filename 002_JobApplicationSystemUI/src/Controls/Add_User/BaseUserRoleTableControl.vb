@@ -692,7 +692,7 @@ Public Class BaseUserRoleTableControl
 
         Public Overridable Function CreateWhereClause(ByVal searchText As String, ByVal fromSearchControl As String, ByVal AutoTypeAheadSearch As String, ByVal AutoTypeAheadWordSeparators As String) As WhereClause
             UserRoleTable.Instance.InnerFilter = Nothing
-            Dim wc As WhereClause = New WhereClause(), mainFileName As String = CType(HttpContext.Current.Session("AppRelativeVirtualPath"), String)
+            Dim wc As WhereClause = New WhereClause(), appRelativeVirtualPath As String = CType(HttpContext.Current.Session("AppRelativeVirtualPath"), String)
 
             ' CreateSearchWhereClause Start
 

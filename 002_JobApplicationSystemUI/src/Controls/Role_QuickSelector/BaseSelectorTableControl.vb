@@ -711,7 +711,7 @@ Namespace Controls.Role_QuickSelector
 
       Dim wc As New WhereClause()
       Dim whereClauseAdded As Boolean = False
-      Dim nextPageURL As String = CStr(System.Web.HttpContext.Current.Session("AppRelativeVirtualPath"))
+      Dim appRelativeVirtualPath As String = CStr(System.Web.HttpContext.Current.Session("AppRelativeVirtualPath"))
 
       ' This overload serves the type-ahead list and filters only when the caller names the
       ' "Search" control.
