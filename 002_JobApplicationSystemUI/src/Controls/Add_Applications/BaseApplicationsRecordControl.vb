@@ -1071,7 +1071,7 @@ SSNLabel.Text = EvaluateFormula("""Social Security""")
       ''' </summary>
       Public Overridable Function FormatSuggestions(ByVal prefixText As String, ByVal resultItem As String, ByVal columnLength as Integer, ByVal AutoTypeAheadDisplayFoundText As String, ByVal autoTypeAheadSearch As String, ByVal AutoTypeAheadWordSeparators As String, ByVal resultList As ArrayList, ByVal stripHTML As Boolean) as Boolean
          'This function extracts the proper substring which contains the search string. For a column. This formatted substring will be added to the list
-      Dim quotientValue as Integer
+      Dim halfColumnLength as Integer
         Dim searchPatternFound as Boolean 'Flag to indicate whether a proper match is found based on the search criteria
 
         ' If the StripHTML property is true, remove the HTML tags from PrefixText and resultItem
@@ -1159,20 +1159,20 @@ SSNLabel.Text = EvaluateFormula("""Social Security""")
         ' Formatting   AutoTypeAheadDisplayFoundText   OtherString SearchString
 
       ' Divide column length by 2
-      quotientValue = CInt(columnLength / 2)
+      halfColumnLength = CInt(columnLength / 2)
 
       If Len(resultItem) <= columnLength Then
         ' The first half of the column will get the first half of the column length and the other half will get the second half of the column length
                 ' What if the searchstring is in the beginning.
         formattedSearchResult  = resultItem
-            ElseIf startPosition + Len(prefixText) >= Len(resultItem) - 1 OrElse Len(resultItem) - startPosition < quotientValue Then
+            ElseIf startPosition + Len(prefixText) >= Len(resultItem) - 1 OrElse Len(resultItem) - startPosition < halfColumnLength Then
         'When search string is at the end of the text we show the rest of the string and align it to the end of the column
         formattedSearchResult = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Backward)
       Else
-        If startPosition <= quotientValue Then
+        If startPosition <= halfColumnLength Then
           formattedSearchResult  = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
         Else
-          formattedSearchResult  = StringUtils.GetSubstringWithWholeWords(resultItem, startPosition - quotientValue, startPosition - quotientValue + columnLength, StringUtils.Direction.Both)
+          formattedSearchResult  = StringUtils.GetSubstringWithWholeWords(resultItem, startPosition - halfColumnLength, startPosition - halfColumnLength + columnLength, StringUtils.Direction.Both)
         End If
       End If
 

@@ -647,21 +647,21 @@ Public Class BaseEmploymentHistoryRecordControl
                 
                 ElseIf (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring")) Then
                     
-                    ' CInt rounds halves to even, so columnLength 25 gives extraChars 12 and
+                    ' CInt rounds halves to even, so columnLength 25 gives halfColumnLength 12 and
                     ' columnLength 30 gives 15.
-                    Dim extraChars As Integer = CInt(columnLength / 2)
+                    Dim halfColumnLength As Integer = CInt(columnLength / 2)
                     If (Len(resultItem) <= columnLength) Then
                         originalItem = resultItem
                     Else
                         ' A match near the end shows the last columnLength characters, and a match
-                        ' within extraChars of the start shows the first columnLength. Otherwise
-                        ' the window starts extraChars before the match.
-                        If (CInt(indexOfPrefix + Len(prefixText)) >= Len(resultItem) - 1) OrElse (Len(resultItem) - indexOfPrefix) < extraChars Then
+                        ' within halfColumnLength of the start shows the first columnLength. Otherwise
+                        ' the window starts halfColumnLength before the match.
+                        If (CInt(indexOfPrefix + Len(prefixText)) >= Len(resultItem) - 1) OrElse (Len(resultItem) - indexOfPrefix) < halfColumnLength Then
                             originalItem = StringUtils.GetSubstringWithWholeWords(resultItem, CInt(Len(resultItem) - 1 - columnLength), CInt(Len(resultItem) - 1), StringUtils.Direction.Backward)
-                        ElseIf (indexOfPrefix <= extraChars) Then
+                        ElseIf (indexOfPrefix <= halfColumnLength) Then
                             originalItem = StringUtils.GetSubstringWithWholeWords(resultItem, 0, CInt(0) + columnLength, StringUtils.Direction.Forward)
                         Else
-                            originalItem = StringUtils.GetSubstringWithWholeWords(resultItem, CInt(indexOfPrefix) - extraChars, CInt(indexOfPrefix) - extraChars + columnLength, StringUtils.Direction.Both)
+                            originalItem = StringUtils.GetSubstringWithWholeWords(resultItem, CInt(indexOfPrefix) - halfColumnLength, CInt(indexOfPrefix) - halfColumnLength + columnLength, StringUtils.Direction.Both)
                         End If
                         
                     End If
@@ -700,22 +700,22 @@ Public Class BaseEmploymentHistoryRecordControl
                 
                 ' The suggestion is cut at the first line break after the match and after the last
                 ' line break before it, so only the line holding the match remains.
-                Dim indexOf_100 As New Regex("(" & vbCrLf & "|" & vbLf & ")", RegexOptions.IgnoreCase)
+                Dim newLineRegex As New Regex("(" & vbCrLf & "|" & vbLf & ")", RegexOptions.IgnoreCase)
                 Dim nIndex1 As Integer = -1
-                If (indexOf_100.IsMatch(originalItem, indexOf)) Then
-                    nIndex1 = (indexOf_100.Match(originalItem, indexOf)).Index
+                If (newLineRegex.IsMatch(originalItem, indexOf)) Then
+                    nIndex1 = (newLineRegex.Match(originalItem, indexOf)).Index
                 End If
                 If nIndex1 > -1 Then
                     originalItem = originalItem.Substring(0, nIndex1)
                 End If
             
-                Dim indexOf_200 As New Regex("(" & vbCrLf & "|" & vbLf & ")", RegexOptions.IgnoreCase Or RegexOptions.RightToLeft)
+                Dim newLineReverseRegex As New Regex("(" & vbCrLf & "|" & vbLf & ")", RegexOptions.IgnoreCase Or RegexOptions.RightToLeft)
                 Dim nIndex2 As Integer = -1
-                If (indexOf_200.IsMatch(originalItem, indexOf)) Then
-                    nIndex2 = (indexOf_200.Match(originalItem, indexOf)).Index
+                If (newLineReverseRegex.IsMatch(originalItem, indexOf)) Then
+                    nIndex2 = (newLineReverseRegex.Match(originalItem, indexOf)).Index
                 End If
                 If (nIndex2 > -1) Then
-                    originalItem = originalItem.Substring(nIndex2 + (indexOf_200.Match(originalItem, indexOf)).Length)
+                    originalItem = originalItem.Substring(nIndex2 + (newLineReverseRegex.Match(originalItem, indexOf)).Length)
                     
                 End If
             

@@ -420,15 +420,15 @@ Public Class BaseUserRecordControl
                         itemToAdd = StringUtils.GetSubstringWithWholeWords(resultItem, index, index + columnLength, StringUtils.Direction.forward)
                     End If
                 ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring") Then
-                    Dim subtract As Integer = CInt(columnLength / 2)
+                    Dim halfColumnLength As Integer = CInt(columnLength / 2)
                     If Len(resultItem) <= columnLength Then
                         itemToAdd = resultItem
-                    ElseIf index + Len(prefixText) >= Len(resultItem) - 1 OrElse Len(resultItem) - index < subtract Then
+                    ElseIf index + Len(prefixText) >= Len(resultItem) - 1 OrElse Len(resultItem) - index < halfColumnLength Then
                         itemToAdd = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.backward)
-                    ElseIf index <= subtract Then
+                    ElseIf index <= halfColumnLength Then
                         itemToAdd = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.forward)
                     Else
-                        itemToAdd = StringUtils.GetSubstringWithWholeWords(resultItem, index - subtract, index - subtract + columnLength, StringUtils.Direction.both)
+                        itemToAdd = StringUtils.GetSubstringWithWholeWords(resultItem, index - halfColumnLength, index - halfColumnLength + columnLength, StringUtils.Direction.both)
                     End If
                 ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                     Dim whitespaceRegex As Regex = New Regex("\s", RegexOptions.IgnoreCase)

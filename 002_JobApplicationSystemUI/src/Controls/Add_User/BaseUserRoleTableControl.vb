@@ -666,14 +666,14 @@ Public Class BaseUserRoleTableControl
             Dim isSubquery As Boolean = False
             Dim filterKey As New KeyValue()
 
-            Dim id_filter_rec As UserRecordControl = CType(MiscUtils.FindControlRecursively(Me.Page, "UserRecordControl"), UserRecordControl)
+            Dim parentRecordControl As UserRecordControl = CType(MiscUtils.FindControlRecursively(Me.Page, "UserRecordControl"), UserRecordControl)
 
             ' The table is filtered only when the parent UserRecordControl has a created record
             ' with a UserId0. Otherwise RunQuery is False and LoadData shows an empty list; any
             ' new rows are still added.
-            If (Not IsNothing(id_filter_rec) AndAlso Not IsNothing(id_filter_rec.GetRecord()) AndAlso id_filter_rec.GetRecord().IsCreated AndAlso Not IsNothing(id_filter_rec.GetRecord().UserId0)) Then
-                wc.iAND(UserRoleTable.UserId0, BaseFilter.ComparisonOperator.EqualsTo, id_filter_rec.GetRecord().UserId0.ToString())
-                filterKey.AddElement(UserRoleTable.UserId0.InternalName, id_filter_rec.GetRecord().UserId0.ToString())
+            If (Not IsNothing(parentRecordControl) AndAlso Not IsNothing(parentRecordControl.GetRecord()) AndAlso parentRecordControl.GetRecord().IsCreated AndAlso Not IsNothing(parentRecordControl.GetRecord().UserId0)) Then
+                wc.iAND(UserRoleTable.UserId0, BaseFilter.ComparisonOperator.EqualsTo, parentRecordControl.GetRecord().UserId0.ToString())
+                filterKey.AddElement(UserRoleTable.UserId0.InternalName, parentRecordControl.GetRecord().UserId0.ToString())
             Else
                 wc.RunQuery = False
                 Return wc
@@ -1486,19 +1486,19 @@ Public Class BaseUserRoleTableControl
             ' last token gives the direction, and the rest is matched case-insensitively against
             ' column names to get the internal name. For "--PLEASE_SELECT--" the only token is
             ' removed, leaving "".
-            Dim sortExpession As String = Me.OrderSort1.SelectedValue.ToUpper()
-            Dim sortExpressionItems() As String = Split(sortExpession)
-            If sortExpession <> "" Then
-                sortExpession = sortExpession.Replace(sortExpressionItems(sortExpressionItems.Length - 1), "").TrimEnd()
+            Dim sortExpression As String = Me.OrderSort1.SelectedValue.ToUpper()
+            Dim sortExpressionItems() As String = Split(sortExpression)
+            If sortExpression <> "" Then
+                sortExpression = sortExpression.Replace(sortExpressionItems(sortExpressionItems.Length - 1), "").TrimEnd()
                 For Each item As BaseClasses.Data.BaseColumn In UserRoleTable.GetColumns()
-                    If item.Name.ToUpper() = sortExpession Then
-                        sortExpession = item.InternalName.ToString()
+                    If item.Name.ToUpper() = sortExpression Then
+                        sortExpression = item.InternalName.ToString()
                     End If
                 Next
             End If
-            sortItem = Me.CurrentSortOrder.Find(UserRoleTable.GetColumnByName(sortExpession))
+            sortItem = Me.CurrentSortOrder.Find(UserRoleTable.GetColumnByName(sortExpression))
             If sortItem Is Nothing Or Me.CurrentSortOrder.Items IsNot Nothing Then
-                If UserRoleTable.GetColumnByName(sortExpession) IsNot Nothing Then
+                If UserRoleTable.GetColumnByName(sortExpression) IsNot Nothing Then
                     ' The sort is reset only when a column was resolved, so choosing an entry
                     ' replaces the previous sort rather than adding a second key.
                     Me.CurrentSortOrder.Reset()
@@ -1507,12 +1507,12 @@ Public Class BaseUserRoleTableControl
                 If TypeOf Me.CurrentSortOrder Is BaseClasses.Data.GeoOrderBy Then
                     Me.CurrentSortOrder = New OrderBy(True, False)
                 End If
-                If sortExpession <> "--PLEASE_SELECT--" AndAlso UserRoleTable.GetColumnByName(sortExpession) IsNot Nothing Then
+                If sortExpression <> "--PLEASE_SELECT--" AndAlso UserRoleTable.GetColumnByName(sortExpression) IsNot Nothing Then
                     If sortExpressionItems(sortExpressionItems.Length - 1).Contains("ASC") Then
-                        Me.CurrentSortOrder.Add(UserRoleTable.GetColumnByName(sortExpession), OrderByItem.OrderDir.Asc)
+                        Me.CurrentSortOrder.Add(UserRoleTable.GetColumnByName(sortExpression), OrderByItem.OrderDir.Asc)
                     Else
                         If sortExpressionItems(sortExpressionItems.Length - 1).Contains("DESC") Then
-                            Me.CurrentSortOrder.Add(UserRoleTable.GetColumnByName(sortExpession), OrderByItem.OrderDir.Desc)
+                            Me.CurrentSortOrder.Add(UserRoleTable.GetColumnByName(sortExpression), OrderByItem.OrderDir.Desc)
                         End If
                     End If
                 End If

@@ -884,10 +884,10 @@ Public Class BaseSelectorTableControl
                     formattedResult = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, placeFound, placeFound + columnLength, Utils.StringUtils.Direction.Forward)
                 End If
             ElseIf BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring") Then
-                Dim findMiddleWord As Integer
+                Dim halfColumnLength As Integer
                 ' CInt rounds half to even: a columnLength of 30 gives 15, and 15 gives 8, since
                 ' 7.5 rounds to 8.
-                findMiddleWord = CInt(columnLength / 2)
+                halfColumnLength = CInt(columnLength / 2)
                 ' This picks the window. A short string is shown whole. A match near the end shows
                 ' the last columnLength characters. A match within the first half shows the start.
                 ' Otherwise the window starts half a column before the match. For example,
@@ -895,12 +895,12 @@ Public Class BaseSelectorTableControl
                 ' words.
                 If CInt(Microsoft.VisualBasic.Len(resultItem)) <= columnLength Then
                     formattedResult = resultItem
-                ElseIf placeFound + CInt(Microsoft.VisualBasic.Len(prefixText)) >= CInt(Microsoft.VisualBasic.Len(resultItem)) - 1 OrElse CInt(Microsoft.VisualBasic.Len(resultItem)) - placeFound < findMiddleWord Then
+                ElseIf placeFound + CInt(Microsoft.VisualBasic.Len(prefixText)) >= CInt(Microsoft.VisualBasic.Len(resultItem)) - 1 OrElse CInt(Microsoft.VisualBasic.Len(resultItem)) - placeFound < halfColumnLength Then
                     formattedResult = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, CInt(Microsoft.VisualBasic.Len(resultItem)) - 1 - columnLength, CInt(Microsoft.VisualBasic.Len(resultItem)) - 1, Utils.StringUtils.Direction.Backward)
-                ElseIf placeFound <= findMiddleWord Then
+                ElseIf placeFound <= halfColumnLength Then
                     formattedResult = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, Utils.StringUtils.Direction.Forward)
                 Else
-                    formattedResult = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, placeFound - findMiddleWord, placeFound - findMiddleWord + columnLength, Utils.StringUtils.Direction.Both)
+                    formattedResult = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, placeFound - halfColumnLength, placeFound - halfColumnLength + columnLength, Utils.StringUtils.Direction.Both)
                 End If
             ElseIf BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                 Dim regEx3 As System.Text.RegularExpressions.Regex

@@ -1608,7 +1608,7 @@ Public Class BaseSelectorTableControl
 
             Dim stmp As String = ""
             Dim duplicateIndexDisplayText As New List(Of String)
-            Dim duplciateIndexDisplayTextDic As New Dictionary(Of Integer, String)
+            Dim duplicateIndexDisplayTextDic As New Dictionary(Of Integer, String)
             Dim ds As BaseClasses.Data.BaseRecord
             Dim column As BaseClasses.Data.BaseColumn
             For i As Integer = 0 To Me.DataSource.Length - 1
@@ -1644,12 +1644,12 @@ Public Class BaseSelectorTableControl
                         For Each kvp As KeyValuePair(Of Integer, String) In Me._QuickSelectorDisplayText
                             If kvp.Value = stmp Then
                                 Dim indexfieldColumn As BaseClasses.Data.BaseColumn = ds.TableAccess.TableDefinition.ColumnList.GetByAnyName(Me.Page.GetDecryptedURLParameter("IndexField"))
-                                Dim indexfied As String = CType(Me.DataSource(kvp.Key), BaseClasses.Data.PrimaryKeyRecord).GetValue(indexfieldColumn).ToString
-                                If indexfied <> "" Then
-                                    If duplciateIndexDisplayTextDic.ContainsKey(kvp.Key) Then
-                                        duplciateIndexDisplayTextDic(kvp.Key) = kvp.Value & " (" & indexfied & ")"
+                                Dim indexFieldValue As String = CType(Me.DataSource(kvp.Key), BaseClasses.Data.PrimaryKeyRecord).GetValue(indexfieldColumn).ToString
+                                If indexFieldValue <> "" Then
+                                    If duplicateIndexDisplayTextDic.ContainsKey(kvp.Key) Then
+                                        duplicateIndexDisplayTextDic(kvp.Key) = kvp.Value & " (" & indexFieldValue & ")"
                                     Else
-                                        duplciateIndexDisplayTextDic.Add(kvp.Key, kvp.Value & " (" & indexfied & ")")
+                                        duplicateIndexDisplayTextDic.Add(kvp.Key, kvp.Value & " (" & indexFieldValue & ")")
                                     End If
                                 End If
                             End If
@@ -1661,9 +1661,9 @@ Public Class BaseSelectorTableControl
             Next
 
             ' merge two dic
-            Dim emun As Dictionary(Of Integer, String).Enumerator = duplciateIndexDisplayTextDic.GetEnumerator
-            While emun.MoveNext
-                Me._QuickSelectorDisplayText(emun.Current.Key) = emun.Current.Value
+            Dim dupEnum As Dictionary(Of Integer, String).Enumerator = duplicateIndexDisplayTextDic.GetEnumerator
+            While dupEnum.MoveNext
+                Me._QuickSelectorDisplayText(dupEnum.Current.Key) = dupEnum.Current.Value
             End While
         End If
         ' find row index

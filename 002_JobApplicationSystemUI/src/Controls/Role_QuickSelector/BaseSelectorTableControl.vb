@@ -883,21 +883,21 @@ Namespace Controls.Role_QuickSelector
           ' To display the prefix text appear in the middle of the match string
         ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring") Then
           ' CInt rounds half to even, so a column length of 25 gives 12 and 27 gives 14.
-          Dim persetmin As Integer = CInt(columnLength / 2)
+          Dim halfColumnLength As Integer = CInt(columnLength / 2)
           If Len(resultItem) <= columnLength Then 'If Entire string can fit display the complete result string
             wordBoundary = resultItem
 
             'This condition handles only if result string cannot be shown completely from the point where search string begins.
             'Display text begins at last word of the result.
-          ElseIf indexOfSearchString + Len(prefixText) >= Len(resultItem) - 1 OrElse Len(resultItem) - indexOfSearchString < persetmin Then
+          ElseIf indexOfSearchString + Len(prefixText) >= Len(resultItem) - 1 OrElse Len(resultItem) - indexOfSearchString < halfColumnLength Then
 
             wordBoundary = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Backward)
-          ElseIf indexOfSearchString <= persetmin Then
+          ElseIf indexOfSearchString <= halfColumnLength Then
             wordBoundary = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
           Else
             ' Otherwise the window is centred on the match: it starts half a column length before
             ' it and spans columnLength characters.
-            wordBoundary = StringUtils.GetSubstringWithWholeWords(resultItem, indexOfSearchString - persetmin, indexOfSearchString - persetmin + columnLength, StringUtils.Direction.Both)
+            wordBoundary = StringUtils.GetSubstringWithWholeWords(resultItem, indexOfSearchString - halfColumnLength, indexOfSearchString - halfColumnLength + columnLength, StringUtils.Direction.Both)
           End If
 
           ' Display the prefix text as match when prefix text is at the end of the match string
