@@ -639,10 +639,10 @@ Public Class BaseEmploymentHistoryRecordControl
                         If (indexOfPrefix = 0) Then
                             originalItem = resultItem
                         Else
-                            originalItem = resultItem.Substring(CInt(indexOfPrefix))
+                            originalItem = resultItem.Substring(indexOfPrefix)
                         End If
                     Else
-                        originalItem = StringUtils.GetSubstringWithWholeWords(resultItem, indexOfPrefix, CInt(indexOfPrefix) + columnLength, StringUtils.Direction.Forward)
+                        originalItem = StringUtils.GetSubstringWithWholeWords(resultItem, indexOfPrefix, indexOfPrefix + columnLength, StringUtils.Direction.Forward)
                     End If
                 
                 ElseIf (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring")) Then
@@ -656,12 +656,12 @@ Public Class BaseEmploymentHistoryRecordControl
                         ' A match near the end shows the last columnLength characters, and a match
                         ' within halfColumnLength of the start shows the first columnLength. Otherwise
                         ' the window starts halfColumnLength before the match.
-                        If (CInt(indexOfPrefix + Len(prefixText)) >= Len(resultItem) - 1) OrElse (Len(resultItem) - indexOfPrefix) < halfColumnLength Then
-                            originalItem = StringUtils.GetSubstringWithWholeWords(resultItem, CInt(Len(resultItem) - 1 - columnLength), CInt(Len(resultItem) - 1), StringUtils.Direction.Backward)
+                        If (indexOfPrefix + Len(prefixText) >= Len(resultItem) - 1) OrElse (Len(resultItem) - indexOfPrefix) < halfColumnLength Then
+                            originalItem = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Backward)
                         ElseIf (indexOfPrefix <= halfColumnLength) Then
-                            originalItem = StringUtils.GetSubstringWithWholeWords(resultItem, 0, CInt(0) + columnLength, StringUtils.Direction.Forward)
+                            originalItem = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
                         Else
-                            originalItem = StringUtils.GetSubstringWithWholeWords(resultItem, CInt(indexOfPrefix) - halfColumnLength, CInt(indexOfPrefix) - halfColumnLength + columnLength, StringUtils.Direction.Both)
+                            originalItem = StringUtils.GetSubstringWithWholeWords(resultItem, indexOfPrefix - halfColumnLength, indexOfPrefix - halfColumnLength + columnLength, StringUtils.Direction.Both)
                         End If
                         
                     End If
@@ -684,9 +684,9 @@ Public Class BaseEmploymentHistoryRecordControl
                     End If
                     
                     If (indexOfPrefix <= columnLength) Then
-                        originalItem = resultItem.Substring(0, CInt(indexOfPrefix))
+                        originalItem = resultItem.Substring(0, indexOfPrefix)
                     Else
-                        originalItem = StringUtils.GetSubstringWithWholeWords(resultItem, CInt(indexOfPrefix) - columnLength, CInt(indexOfPrefix), StringUtils.Direction.Backward)
+                        originalItem = StringUtils.GetSubstringWithWholeWords(resultItem, indexOfPrefix - columnLength, indexOfPrefix, StringUtils.Direction.Backward)
                     End If
                  
                 End If

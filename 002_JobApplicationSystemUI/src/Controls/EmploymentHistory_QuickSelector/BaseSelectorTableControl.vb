@@ -874,7 +874,7 @@ Public Class BaseSelectorTableControl
                 ' For example, with columnLength 20, a 50-character item and placeFound 10 leave
                 ' 40 characters, so words from 10 up to 30 are kept. A 25-character item would
                 ' show everything from position 10.
-                If CInt(Microsoft.VisualBasic.Len(resultItem)) - placeFound <= columnLength Then
+                If Microsoft.VisualBasic.Len(resultItem) - placeFound <= columnLength Then
                     If placeFound = 0 Then
                         formattedResult = resultItem
                     Else
@@ -893,10 +893,10 @@ Public Class BaseSelectorTableControl
                 ' Otherwise the window starts half a column before the match. For example,
                 ' columnLength 30 and placeFound 40 use characters 25 to 55, trimmed to whole
                 ' words.
-                If CInt(Microsoft.VisualBasic.Len(resultItem)) <= columnLength Then
+                If Microsoft.VisualBasic.Len(resultItem) <= columnLength Then
                     formattedResult = resultItem
-                ElseIf placeFound + CInt(Microsoft.VisualBasic.Len(prefixText)) >= CInt(Microsoft.VisualBasic.Len(resultItem)) - 1 OrElse CInt(Microsoft.VisualBasic.Len(resultItem)) - placeFound < halfColumnLength Then
-                    formattedResult = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, CInt(Microsoft.VisualBasic.Len(resultItem)) - 1 - columnLength, CInt(Microsoft.VisualBasic.Len(resultItem)) - 1, Utils.StringUtils.Direction.Backward)
+                ElseIf placeFound + Microsoft.VisualBasic.Len(prefixText) >= Microsoft.VisualBasic.Len(resultItem) - 1 OrElse Microsoft.VisualBasic.Len(resultItem) - placeFound < halfColumnLength Then
+                    formattedResult = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Microsoft.VisualBasic.Len(resultItem) - 1 - columnLength, Microsoft.VisualBasic.Len(resultItem) - 1, Utils.StringUtils.Direction.Backward)
                 ElseIf placeFound <= halfColumnLength Then
                     formattedResult = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, Utils.StringUtils.Direction.Forward)
                 Else
@@ -916,8 +916,8 @@ Public Class BaseSelectorTableControl
                     placeFound = resultItem.Length
                 End If
 
-                If placeFound > CInt(Microsoft.VisualBasic.Len(resultItem)) Then
-                    placeFound = CInt(Microsoft.VisualBasic.Len(resultItem))
+                If placeFound > Microsoft.VisualBasic.Len(resultItem) Then
+                    placeFound = Microsoft.VisualBasic.Len(resultItem)
                 End If
                 If placeFound <= columnLength Then
                     formattedResult = resultItem.Substring(0, placeFound)

@@ -623,7 +623,7 @@ Public Class BaseSelectorTableControl
                     Me.Search.Text = Me.Search.Text.Substring(0, Me.Search.Text.Length - 3)
                     Dim i As Integer = Me.Search.Text.Length - 1
                     While i > 0 AndAlso (Not Char.IsWhiteSpace(Me.Search.Text.Chars(i)))
-                        i = CType(i - 1, Integer)
+                        i = i - 1
                     End While
                     If i > 0 Then
                         Me.Search.Text = Me.Search.Text.Substring(0, i)
@@ -694,7 +694,7 @@ Public Class BaseSelectorTableControl
                 temp = temp.Substring(0, temp.Length - 3)
                 Dim i As Integer = temp.Length - 1
                 While i > 0 AndAlso (Not Char.IsWhiteSpace(temp.Chars(i)))
-                    i = CType(i - 1, Integer)
+                    i = i - 1
                 End While
                 If i > 0 Then
                     temp = temp.Substring(0, i)
