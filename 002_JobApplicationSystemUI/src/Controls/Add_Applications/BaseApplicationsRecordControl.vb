@@ -424,9 +424,9 @@ Public Class BaseApplicationsRecordControl
               
                     fieldValue = foreignRec.ID0.ToString()
               
-                  Dim bT As Boolean = ApplicationsTable.Instance.TableDefinition.IsExpandableNonCompositeForeignKey(BaseApplicationsTable.JobOpeningID)
+                  Dim isExpandable As Boolean = ApplicationsTable.Instance.TableDefinition.IsExpandableNonCompositeForeignKey(BaseApplicationsTable.JobOpeningID)
                   
-                    If (bT AndAlso BaseApplicationsTable.JobOpeningID.IsApplyDisplayAs) Then
+                    If (isExpandable AndAlso BaseApplicationsTable.JobOpeningID.IsApplyDisplayAs) Then
 
                         ' If DisplayAs is defined, use it
                         foreignCaptionValue = BaseApplicationsTable.GetDFKA(CType(foreignRec, BaseClasses.Data.BaseRecord), BaseApplicationsTable.JobOpeningID)
@@ -435,7 +435,7 @@ Public Class BaseApplicationsRecordControl
                         ' If the key is not an expandable non-composite foreign key, or no
                         ' DisplayAs caption came back, the caption falls back to the formatted
                         ' opening ID.
-                        If Not bT Or String.IsNullOrEmpty(foreignCaptionValue) Then
+                        If Not isExpandable Or String.IsNullOrEmpty(foreignCaptionValue) Then
             
                     foreignCaptionValue = foreignRec.Format(BaseJobOpeningsTable.ID0)
                          End If
