@@ -480,7 +480,7 @@ Public Class BaseEducationTableControl
             EducationTable.Instance.InnerFilter = Nothing
             Dim wc As BaseClasses.Data.WhereClause = New BaseClasses.Data.WhereClause()
 			
-			Dim _kv as BaseClasses.Data.KeyValue = New BaseClasses.Data.KeyValue()
+			Dim selectedRecordKey as BaseClasses.Data.KeyValue = New BaseClasses.Data.KeyValue()
 			Dim appRecordControl As ApplicationsRecordControl = Nothing
 			appRecordControl = DirectCast(BaseClasses.Utils.MiscUtils.FindControlRecursively(Me.Page, "ApplicationsRecordControl"), ApplicationsRecordControl)
 			If IsNothing(appRecordControl) OrElse IsNothing(appRecordControl.GetRecord) OrElse Not appRecordControl.GetRecord.IsCreated OrElse IsNothing(CType(appRecordControl.GetRecord, BaseApplicationsRecord).ID0) Then
@@ -488,12 +488,12 @@ Public Class BaseEducationTableControl
 					Return wc
 			End If
 		    wc.iAND(BaseEducationTable.ApplicationID, BaseFilter.ComparisonOperator.EqualsTo, CType(appRecordControl.GetRecord, BaseApplicationsRecord).ID0.ToString)
-			_kv.AddElement(BaseEducationTable.ApplicationID.InternalName, CType(appRecordControl.GetRecord, BaseApplicationsRecord).ID0.ToString)
+			selectedRecordKey.AddElement(BaseEducationTable.ApplicationID.InternalName, CType(appRecordControl.GetRecord, BaseApplicationsRecord).ID0.ToString)
 			
 			' The ApplicationID key is stored in session so that the four-argument overload can
 			' rebuild the same filter. That overload reads the key back instead of looking up
 			' ApplicationsRecordControl.
-			System.Web.HttpContext.Current.Session("EducationTableControlWhereClause") = _kv.ToXmlString()
+			System.Web.HttpContext.Current.Session("EducationTableControlWhereClause") = selectedRecordKey.ToXmlString()
 			Return wc
         End Function
         
@@ -506,9 +506,9 @@ Public Class BaseEducationTableControl
             EducationTable.Instance.InnerFilter = Nothing
             Dim wc As BaseClasses.Data.WhereClause = New BaseClasses.Data.WhereClause()
 			
-			Dim _defaultWhereClause As String = DirectCast(System.Web.HttpContext.Current.Session("EducationTableControlWhereClause"), String)
-			If (Not _defaultWhereClause Is Nothing) AndAlso KeyValue.IsXmlKey(_defaultWhereClause) Then
-			    Dim kv As KeyValue = KeyValue.XmlToKey(_defaultWhereClause)
+			Dim sessionWhereClause As String = DirectCast(System.Web.HttpContext.Current.Session("EducationTableControlWhereClause"), String)
+			If (Not sessionWhereClause Is Nothing) AndAlso KeyValue.IsXmlKey(sessionWhereClause) Then
+			    Dim kv As KeyValue = KeyValue.XmlToKey(sessionWhereClause)
 			    If Not IsNothing(kv) AndAlso kv.ContainsColumn(BaseEducationTable.ApplicationID) Then
 				    wc.iAND(BaseEducationTable.ApplicationID, BaseFilter.ComparisonOperator.EqualsTo, kv.GetColumnValue(BaseEducationTable.ApplicationID).ToString)					
 				End If
@@ -1006,28 +1006,28 @@ Public Class BaseEducationTableControl
             End If
                   
             Dim pageIndexText As String
-            Dim _SummaryExist As Control
-            Dim _PaginationType As String = ""        
-            _SummaryExist = Me.FindControl("Pagination")
-            If _SummaryExist IsNot Nothing Then
-              Dim summaryCtrl As Control = _SummaryExist.FindControl("_Summary")
+            Dim paginationControl As Control
+            Dim paginationType As String = ""        
+            paginationControl = Me.FindControl("Pagination")
+            If paginationControl IsNot Nothing Then
+              Dim summaryCtrl As Control = paginationControl.FindControl("_Summary")
               If summaryCtrl IsNot Nothing Then
                 ' The pagination type is read from the text of the "_Summary" text box inside
                 ' Pagination.
                 If  DirectCast(summaryCtrl, System.Web.UI.WebControls.TextBox).Text.Equals("Infinite Pagination") Then
-                   _PaginationType = "Infinite Pagination"
+                   paginationType = "Infinite Pagination"
                 End If            
                 If DirectCast(summaryCtrl, System.Web.UI.WebControls.TextBox).Text.Equals("Infinite Pagination Mobile") Then
-                  _PaginationType = "Infinite Pagination Mobile"
+                  paginationType = "Infinite Pagination Mobile"
                 End If                
               End If
             
             End If
             ' The page index is restored except under "Infinite Pagination". "Infinite Pagination
             ' Mobile" starts again at page 0 unless the query string contains InfiIframe.
-            If Not _PaginationType.Equals("Infinite Pagination") Then  
+            If Not paginationType.Equals("Infinite Pagination") Then  
                 If Not Me.Page.ClientQueryString.Contains("InfiIframe") Then 
-                    If _PaginationType.Equals("Infinite Pagination Mobile") Then
+                    If paginationType.Equals("Infinite Pagination Mobile") Then
                       ViewState("Page_Index") = 0
                     End If
                 End If

@@ -139,8 +139,8 @@ Namespace Controls.Add_Departments
       If Not Me.DataSource Is Nothing AndAlso Me.DataSource.NameSpecified = True Then
         ' A name that has a value is shown formatted. Otherwise the column default is shown
         ' formatted.
-        Dim formattedValue2 As String = Me.DataSource.Format(DepartmentsTable.Name)
-        Me.Name.Text = formattedValue2
+        Dim formattedValue As String = Me.DataSource.Format(DepartmentsTable.Name)
+        Me.Name.Text = formattedValue
       Else
         Me.Name.Text = DepartmentsTable.Name.Format(DepartmentsTable.Name.DefaultValue)
       End If

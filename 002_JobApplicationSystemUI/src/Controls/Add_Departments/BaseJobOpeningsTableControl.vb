@@ -494,8 +494,8 @@ Public Class BaseJobOpeningsTableControl
    End Sub
 
     Public Overridable Function CreateCompoundJoinFilter() As CompoundFilter
-        Dim compoundFilter__1 As New CompoundFilter()
-        Return compoundFilter__1
+        Dim joinFilter As New CompoundFilter()
+        Return joinFilter
     End Function
 
     Public Overridable Function CreateOrderBy() As OrderBy
