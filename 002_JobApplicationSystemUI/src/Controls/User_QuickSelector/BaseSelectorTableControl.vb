@@ -1303,21 +1303,21 @@ Public Class BaseSelectorTableControl
 #Region "Event function for Add Button."
 		
         Public Overridable Sub AddButton_Click(ByVal sender As Object, ByVal args As EventArgs)
-			Dim dr As String = "../User/Add-User.aspx?TabVisible=" & "False" & "&" & "SaveAndNewVisible=" & "False"
+			Dim url As String = "../User/Add-User.aspx?TabVisible=" & "False" & "&" & "SaveAndNewVisible=" & "False"
 			If Me.Page.Request("RedirectStyle") <> "" Then 
-				dr &= "&RedirectStyle=" + Me.Page.Request("RedirectStyle")
+				url &= "&RedirectStyle=" + Me.Page.Request("RedirectStyle")
 			End If
 			Dim bClear As Boolean = True
 			Dim returnPage As String = ""
 				
 			Try
 				DbUtils.StartTransaction
-				dr = ModifyRedirectUrl(dr, "",  true)
-				dr = Me.Page.ModifyRedirectUrl(dr, "",  true)
+				url = ModifyRedirectUrl(url, "",  true)
+				url = Me.Page.ModifyRedirectUrl(url, "",  true)
 				' These parameters are passed through to the add page so it can return a value the
 				' same way. Split on a comma; the leading "&" is trimmed before joining.
-				Const par As String = "Target,IndexField,Formula,DFKA"
-				Dim params() As String = par.Split(Chr(44))
+				Const paramNames As String = "Target,IndexField,Formula,DFKA"
+				Dim params() As String = paramNames.Split(Chr(44))
 				Dim p As String = ""
 				
                 If params.Length > 0 Then
@@ -1329,11 +1329,11 @@ Public Class BaseSelectorTableControl
 					Next paramItem
 					p = p.TrimStart(Chr(38))
 					' Append to the existing query string if there is one, otherwise start one.
-					If dr.Contains("?") Then
+					If url.Contains("?") Then
 						
-						dr = dr + "&" + p
+						url = url + "&" + p
 					Else
-						dr = dr + "?" + p
+						url = url + "?" + p
 					End If
 				End If
 			Catch ex As Exception
@@ -1352,7 +1352,7 @@ Public Class BaseSelectorTableControl
 			' redirect happens.
 			If bClear Then
 				Me.Page.ShouldSaveControlsToSession = True 
-				Me.Page.Response.Redirect(dr)
+				Me.Page.Response.Redirect(url)
 			End If
         End Sub
         
