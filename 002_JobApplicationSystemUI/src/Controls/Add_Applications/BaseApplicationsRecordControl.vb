@@ -390,7 +390,7 @@ Public Class BaseApplicationsRecordControl
            JobOpeningID.SetFieldMaxLength(50)
           
             Dim whereParams As IDictionary(Of String, Object) = new Dictionary(Of String, Object)()
-            Dim wghf As New FormulaEvaluator(Nothing)
+            Dim evaluator As New FormulaEvaluator(Nothing)
           
           ' If there is a value in the hidden field or in the URL, set the data in the QuickSelector
           If Not selectedValue Is Nothing AndAlso Not selectedValue.Trim = "" AndAlso Not MiscUtils.SetSelectedValue(JobOpeningID, selectedValue) AndAlso 
@@ -424,9 +424,9 @@ Public Class BaseApplicationsRecordControl
               
                     fieldValue = foreignRec.ID0.ToString()
               
-                  Dim bT As Boolean = ApplicationsTable.Instance.TableDefinition.IsExpandableNonCompositeForeignKey(BaseApplicationsTable.JobOpeningID)
+                  Dim isExpandable As Boolean = ApplicationsTable.Instance.TableDefinition.IsExpandableNonCompositeForeignKey(BaseApplicationsTable.JobOpeningID)
                   
-                    If (bT AndAlso BaseApplicationsTable.JobOpeningID.IsApplyDisplayAs) Then
+                    If (isExpandable AndAlso BaseApplicationsTable.JobOpeningID.IsApplyDisplayAs) Then
 
                         ' If DisplayAs is defined, use it
                         foreignCaptionValue = BaseApplicationsTable.GetDFKA(CType(foreignRec, BaseClasses.Data.BaseRecord), BaseApplicationsTable.JobOpeningID)
@@ -435,7 +435,7 @@ Public Class BaseApplicationsRecordControl
                         ' If the key is not an expandable non-composite foreign key, or no
                         ' DisplayAs caption came back, the caption falls back to the formatted
                         ' opening ID.
-                        If Not bT Or String.IsNullOrEmpty(foreignCaptionValue) Then
+                        If Not isExpandable Or String.IsNullOrEmpty(foreignCaptionValue) Then
             
                     foreignCaptionValue = foreignRec.Format(BaseJobOpeningsTable.ID0)
                          End If
@@ -1071,7 +1071,7 @@ SSNLabel.Text = EvaluateFormula("""Social Security""")
       ''' </summary>
       Public Overridable Function FormatSuggestions(ByVal prefixText As String, ByVal resultItem As String, ByVal columnLength as Integer, ByVal AutoTypeAheadDisplayFoundText As String, ByVal autoTypeAheadSearch As String, ByVal AutoTypeAheadWordSeparators As String, ByVal resultList As ArrayList, ByVal stripHTML As Boolean) as Boolean
          'This function extracts the proper substring which contains the search string. For a column. This formatted substring will be added to the list
-      Dim quotientValue as Integer
+      Dim halfColumnLength as Integer
         Dim searchPatternFound as Boolean 'Flag to indicate whether a proper match is found based on the search criteria
 
         ' If the StripHTML property is true, remove the HTML tags from PrefixText and resultItem
@@ -1159,20 +1159,20 @@ SSNLabel.Text = EvaluateFormula("""Social Security""")
         ' Formatting   AutoTypeAheadDisplayFoundText   OtherString SearchString
 
       ' Divide column length by 2
-      quotientValue = CInt(columnLength / 2)
+      halfColumnLength = CInt(columnLength / 2)
 
       If Len(resultItem) <= columnLength Then
         ' The first half of the column will get the first half of the column length and the other half will get the second half of the column length
                 ' What if the searchstring is in the beginning.
         formattedSearchResult  = resultItem
-            ElseIf startPosition + Len(prefixText) >= Len(resultItem) - 1 OrElse Len(resultItem) - startPosition < quotientValue Then
+            ElseIf startPosition + Len(prefixText) >= Len(resultItem) - 1 OrElse Len(resultItem) - startPosition < halfColumnLength Then
         'When search string is at the end of the text we show the rest of the string and align it to the end of the column
         formattedSearchResult = StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, StringUtils.Direction.Backward)
       Else
-        If startPosition <= quotientValue Then
+        If startPosition <= halfColumnLength Then
           formattedSearchResult  = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
         Else
-          formattedSearchResult  = StringUtils.GetSubstringWithWholeWords(resultItem, startPosition - quotientValue, startPosition - quotientValue + columnLength, StringUtils.Direction.Both)
+          formattedSearchResult  = StringUtils.GetSubstringWithWholeWords(resultItem, startPosition - halfColumnLength, startPosition - halfColumnLength + columnLength, StringUtils.Direction.Both)
         End If
       End If
 
