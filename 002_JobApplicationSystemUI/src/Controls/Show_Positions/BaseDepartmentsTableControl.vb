@@ -954,14 +954,14 @@ Public Class BaseDepartmentsTableControl
 						End If
 					End If
 				End If
-				selectedValue = CType(Utils.MiscUtils.GetSelectedValue(SearchText, CType(GetFromSession(SearchText), String)), String)
+				selectedValue = Utils.MiscUtils.GetSelectedValue(SearchText, GetFromSession(SearchText))
 				If Utils.MiscUtils.IsValueSelected(SearchText)
 					Dim whereClauseSearch As WhereClause = New WhereClause()
 					Dim selectColumns as New ColumnList 
 					selectColumns.Add(JobApplicationSystem.Business.DepartmentsTable.Name, True)
 					selectColumns.Add(JobApplicationSystem.Business.DepartmentsTable.Image, True)
 					For Each selectedColumn As BaseClasses.Data.BaseColumn In selectColumns
-							whereClauseSearch.iOR(selectedColumn, BaseFilter.ComparisonOperator.Contains, CType(Utils.MiscUtils.GetSelectedValue(SearchText, CType(GetFromSession(SearchText), String)), String), True, False)
+							whereClauseSearch.iOR(selectedColumn, BaseFilter.ComparisonOperator.Contains, Utils.MiscUtils.GetSelectedValue(SearchText, GetFromSession(SearchText)), True, False)
 					Next
 					wc.iAND(whereClauseSearch)
 				End If

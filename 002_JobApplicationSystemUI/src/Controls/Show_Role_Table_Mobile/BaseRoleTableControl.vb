@@ -572,7 +572,7 @@ Public Class BaseRoleTableControl
 		e.CallingControl = Me
 		Dim retVal As Object = e.Evaluate(formula)
 		
-		If CType(retVal, Object) Is Nothing Then
+		If retVal Is Nothing Then
 		  Return ""
 		End If
 		' The format is only applied when the formula does not call Format( itself, so the value

@@ -370,7 +370,7 @@ Public Overridable Sub LoadData()
       tableAdapter.SelectedColumns.AddRange(sel)
 
       ' Get the data
-      Return CInt(tableAdapter.GetRecordListCount(join, [where].GetFilter(), CType(Nothing, GroupBy), CType(Nothing, OrderBy)))
+      Return CInt(tableAdapter.GetRecordListCount(join, [where].GetFilter(), Nothing, Nothing))
   
     End Function
 

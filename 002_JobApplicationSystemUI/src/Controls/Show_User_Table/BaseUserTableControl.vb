@@ -323,7 +323,7 @@ End Sub
             table.SelectedColumns.Clear()
             table.SelectedColumns.AddRange(selCols)
             
-            Return CType(table.GetRecordListCount(join, where.GetFilter(), CType(Nothing, GroupBy),  Nothing), Integer)
+            Return CType(table.GetRecordListCount(join, where.GetFilter(), Nothing,  Nothing), Integer)
 
         End Function
 
