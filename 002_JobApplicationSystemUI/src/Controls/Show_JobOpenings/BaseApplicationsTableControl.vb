@@ -400,8 +400,7 @@ Public Class BaseApplicationsTableControl
             End If
         End If
 
-        Dim str As String = value.ToString()
-        Return str
+        Return value.ToString()
     End Function
 
     Public Overridable Overloads Function EvaluateFormula(ByVal formula As String, ByVal dataSourceForEvaluate As BaseClasses.Data.BaseRecord, ByVal format As String, ByVal variables As System.Collections.Generic.IDictionary(Of String, Object), ByVal includeDS As Boolean) As String
