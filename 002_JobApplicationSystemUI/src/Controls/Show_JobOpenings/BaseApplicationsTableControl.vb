@@ -1388,15 +1388,15 @@ Public Class BaseApplicationsTableControl
                     expExcel.AddRowToExcelBook()
 
                     ordinal = 0
-                    Dim colb As Boolean = Nothing
+                    Dim isExpandableFK As Boolean = Nothing
 
                     For Each column As ExcelColumn In de1.ColumnList
                         If Not de1.IncludeInExport(column) Then Continue For
                         ' Foreign key columns shown as display text are looked up with GetDFKA;
                         ' when that returns Nothing, the record's formatted value is used.
-                        colb = column.DisplayColumn.TableDefinition.IsExpandableNonCompositeForeignKey(column.DisplayColumn)
+                        isExpandableFK = column.DisplayColumn.TableDefinition.IsExpandableNonCompositeForeignKey(column.DisplayColumn)
 
-                        If colb AndAlso column.DisplayColumn.IsApplyDisplayAs Then
+                        If isExpandableFK AndAlso column.DisplayColumn.IsApplyDisplayAs Then
                             rec = JobApplicationSystem.Business.ApplicationsTable.GetDFKA(record1.GetValue(column.DisplayColumn).ToString(), column.DisplayColumn, Nothing)
 
                             If rec Is Nothing Then

@@ -743,7 +743,7 @@ Public Class BaseJobOpeningsTableControl
         Public Overridable Function GetAutoCompletionList_SearchText(ByVal prefixText As String, ByVal count As Integer) As String()
 
             Dim AutoTypeAheadList As New ArrayList
-            Dim jfcf As BaseClasses.Data.CompoundFilter = Me.CreateCompoundJoinFilter()
+            Dim joinFilter As BaseClasses.Data.CompoundFilter = Me.CreateCompoundJoinFilter()
             ' A count of 0 means the default of 10.
             If (count = 0) Then
                 count = 10
@@ -753,14 +753,14 @@ Public Class BaseJobOpeningsTableControl
 
             ' Only the first count matching records are read. Repeated texts collapse into one
             ' suggestion, so fewer than count can come back.
-            Dim jobOpeningssArray() As JobApplicationSystem.Business.JobOpeningsRecord = Business.BaseJobOpeningsTable.GetRecords(jfcf, wc, Nothing, 0, count, count)
+            Dim jobOpeningsArray() As JobApplicationSystem.Business.JobOpeningsRecord = Business.BaseJobOpeningsTable.GetRecords(joinFilter, wc, Nothing, 0, count, count)
 
             Dim jobOpeningsRecord As Business.JobOpeningsRecord = Nothing
 
             Dim completionListText As String = ""
             Dim isSameDepartmentID_isSuggestionFound As Boolean = False
             Dim isSamePosition_isSuggestionFound As Boolean = False
-            For Each jobOpeningsRecord In jobOpeningssArray
+            For Each jobOpeningsRecord In jobOpeningsArray
                 If tempList.Count >= count Then
                     Exit For
                 End If

@@ -77,10 +77,10 @@ Public Class BaseJobOpeningsTableControl
       Dim joinFilter As CompoundFilter = CreateCompoundJoinFilter()
 
       ' The WHERE clause will be empty when displaying all records in table.
-      Dim wHERE As WhereClause = CreateWhereClause()
+      Dim wc As WhereClause = CreateWhereClause()
       ' RunQuery is False when no saved parent position exists. The table then shows no rows, only
       ' requested blank rows. Zero totals make BindPaginationControls disable Last and Next.
-      If wHERE IsNot Nothing AndAlso Not wHERE.RunQuery Then
+      If wc IsNot Nothing AndAlso Not wc.RunQuery Then
         ' Initialize an empty array of records
         Dim alist As New ArrayList(0)
         Me.DataSource = DirectCast(alist.ToArray(GetType(JobOpeningsRecord)), JobOpeningsRecord())
@@ -129,7 +129,7 @@ Public Class BaseJobOpeningsTableControl
           Me.DataSource = DirectCast(rArr.ToArray(GetType(JobOpeningsRecord)), JobOpeningsRecord())
         Else
           ' Get the records from the database
-          Me.DataSource = Me.GetRecords(joinFilter, wHERE, sortOrder, Me.PageIndex, Me.PageSize)
+          Me.DataSource = Me.GetRecords(joinFilter, wc, sortOrder, Me.PageIndex, Me.PageSize)
         End If
       
       ' A page past the end returns no created records, for example after deletes. In that case

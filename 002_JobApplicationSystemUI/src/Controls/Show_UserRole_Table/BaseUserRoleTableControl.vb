@@ -990,10 +990,10 @@ Public Overridable Sub LoadData()
       End If
 
        ' Do the search on resultItem again to remove any tags if necessary.
-       Dim openAcute As Integer = newResultItem.IndexOf(prefixText, StringComparison.CurrentCultureIgnoreCase)
+       Dim prefixIndex As Integer = newResultItem.IndexOf(prefixText, StringComparison.CurrentCultureIgnoreCase)
        ' The match is looked up again in the trimmed text, and nothing is added if the trimming
        ' lost it.
-       If openAcute < 0
+       If prefixIndex < 0
          'no match was found  -- should not happen in reality.
          Return false
        End If
@@ -1002,18 +1002,18 @@ Public Overridable Sub LoadData()
        ' "foo bar".
        Dim enterPosFromLeft As New Regex("(\r\n|\n)", RegexOptions.IgnoreCase)
        Dim index1 As Integer = -1
-       If (enterPosFromLeft.IsMatch(newResultItem, openAcute)) Then
-         index1 = enterPosFromLeft.Match(newResultItem, openAcute).Index
+       If (enterPosFromLeft.IsMatch(newResultItem, prefixIndex)) Then
+         index1 = enterPosFromLeft.Match(newResultItem, prefixIndex).Index
        End If
        If (index1 > -1) Then
          newResultItem = newResultItem.Substring(0, index1)
        End If
        Dim enterPosFromRight As New Regex("(\r\n|\n)", RegexOptions.IgnoreCase Or RegexOptions.RightToLeft)
        Dim index2 As Integer = -1
-       If (enterPosFromRight.IsMatch(newResultItem, openAcute)) Then
-         index2 = enterPosFromRight.Match(newResultItem, openAcute).Index 
+       If (enterPosFromRight.IsMatch(newResultItem, prefixIndex)) Then
+         index2 = enterPosFromRight.Match(newResultItem, prefixIndex).Index 
        End If
-       If (index2 > -1) Then newResultItem = newResultItem.Substring(index2 + enterPosFromRight.Match(newResultItem, openAcute).Length)
+       If (index2 > -1) Then newResultItem = newResultItem.Substring(index2 + enterPosFromRight.Match(newResultItem, prefixIndex).Length)
           
         ' Empty and duplicate entries are not added.
         If (Not String.IsNullOrEmpty(newResultItem) AndAlso Not resultList.Contains(newResultItem)) Then

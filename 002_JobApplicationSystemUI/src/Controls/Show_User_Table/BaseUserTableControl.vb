@@ -791,7 +791,7 @@ End Function
         ''' </summary>
         Public Overridable Function GetAutoCompletionList_SearchText(ByVal prefixText As String, ByVal count As Integer) As String()
             ' This function returns an array of possible auto completion values for the SearchText.   
-            Dim myLenArray As New ArrayList()
+            Dim resultList As New ArrayList()
             Dim joinFilter As CompoundFilter = CreateCompoundJoinFilter()
             If count = 0
             count = 10
@@ -804,7 +804,7 @@ End Function
             Dim fte As FullTextExpression
             Dim atLeastOneMatchExists As Boolean
             For Each rec In recs
-                If myLenArray.Count >= count
+                If resultList.Count >= count
                     Exit For
                 End If
         
@@ -820,15 +820,15 @@ End Function
                 If String.IsNullOrEmpty(ftePrefixText) OrElse Not item.ToUpper(System.Threading.Thread.CurrentThread.CurrentCulture).Contains(ftePrefixText.ToUpper(System.Threading.Thread.CurrentThread.CurrentCulture))
                     Continue For
                 End If
-                atLeastOneMatchExists = Me.FormatSuggestions(ftePrefixText, item, 50, "InMiddleOfMatchedString", "WordsStartingWithSearchString", "[^a-zA-Z0-9]", myLenArray, BaseUserTable.Lastname.IsFullTextSearchable)
+                atLeastOneMatchExists = Me.FormatSuggestions(ftePrefixText, item, 50, "InMiddleOfMatchedString", "WordsStartingWithSearchString", "[^a-zA-Z0-9]", resultList, BaseUserTable.Lastname.IsFullTextSearchable)
             Next
           
-            ' Sort the myLenArray List
-            myLenArray.Sort()
-            ' Copy the sorted values to automatchfoodList
-            Dim automatchfoodList(myLenArray.Count - 1) As String 
-            Array.Copy(myLenArray.ToArray(), automatchfoodList, myLenArray.Count)
-            Return automatchfoodList
+            ' Sort the resultList List
+            resultList.Sort()
+            ' Copy the sorted values to result
+            Dim result(resultList.Count - 1) As String 
+            Array.Copy(resultList.ToArray(), result, resultList.Count)
+            Return result
         End Function
 
         Public Overridable Function FormatSuggestions(ByVal prefixText As String, ByVal resultItem As String, ByVal columnLength As Integer, ByVal AutoTypeAheadDisplayFoundText As String, ByVal autoTypeAheadSearch As String, ByVal AutoTypeAheadWordSeparators As String, ByVal resultList As ArrayList) As Boolean
@@ -1435,12 +1435,12 @@ End Function
         Dim qsPaginationType As String = ""
         Dim paginationControl As Control = Me.FindControl("Pagination")
         If Not paginationControl Is Nothing Then
-        Dim pageSummay As Control = paginationControl.FindControl("_Summary")
-        If Not pageSummay Is Nothing Then
-            If CType(pageSummay, TextBox).Text.Equals("Infinite Pagination") Then
+        Dim pageSummary As Control = paginationControl.FindControl("_Summary")
+        If Not pageSummary Is Nothing Then
+            If CType(pageSummary, TextBox).Text.Equals("Infinite Pagination") Then
                 qsPaginationType = "Infinite Pagination"
             End If
-            If CType(pageSummay, TextBox).Text.Equals("Infinite Pagination Mobile") Then
+            If CType(pageSummary, TextBox).Text.Equals("Infinite Pagination Mobile") Then
                 qsPaginationType = "Infinite Pagination Mobile"
             End If
             
@@ -1545,10 +1545,10 @@ End Function
       End Sub
   
         Public Overridable Sub SetFiltersButton()
-      Dim iTSC As IThemeButtonWithArrow = CType(MiscUtils.FindControlRecursively(Me, "FiltersButton"), IThemeButtonWithArrow)
-      iTSC.ArrowImage.ImageUrl = "../Images/ButtonExpandArrow.png"
+      Dim themeButton As IThemeButtonWithArrow = CType(MiscUtils.FindControlRecursively(Me, "FiltersButton"), IThemeButtonWithArrow)
+      themeButton.ArrowImage.ImageUrl = "../Images/ButtonExpandArrow.png"
       If MiscUtils.IsValueSelected(LastnameFilter) Then
-        iTSC.ArrowImage.ImageUrl = "../Images/ButtonCheckmark.png"
+        themeButton.ArrowImage.ImageUrl = "../Images/ButtonCheckmark.png"
       End If
   
         End Sub
