@@ -283,7 +283,7 @@ Public Class BaseApplicationsTableControlRow
     ' Sets values in the UI controls from this record control
     Public Overridable Sub SetPhoto()
 
-        If Not (Me.DataSource Is Nothing) AndAlso (CType(Me.DataSource,JobApplicationSystem.Business.BaseApplicationsRecord).PhotoSpecified) Then
+        If Not (Me.DataSource Is Nothing) AndAlso (Me.DataSource.PhotoSpecified) Then
             ' The table name, column name and record key are each encrypted before being placed in
             ' the image URL. This reads the record's ID, so it runs only when a photo is present.
             Me.Photo.ImageUrl = Me.DataSource.FormatImageUrl(Business.ApplicationsTable.Photo, Me.Page.Encrypt("Applications", True), Me.Page.Encrypt("Photo", True), Me.Page.Encrypt(Me.DataSource.GetID.ToXmlString, True), 100)

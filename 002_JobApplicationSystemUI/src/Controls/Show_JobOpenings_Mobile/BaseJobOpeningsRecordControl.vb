@@ -1174,12 +1174,12 @@ ByVal resultList As ArrayList, ByVal stripHTML As Boolean) As Boolean
 
         Public Overrides Overloads Function ModifyRedirectUrl(url as String, arg as String, bEncrypt as Boolean) As String
 
-            Return Page.EvaluateExpressions(url, arg, bEncrypt, CType(Me, Control))
+            Return Page.EvaluateExpressions(url, arg, bEncrypt, Me)
 
         End Function
         Public Overrides Overloads Function ModifyRedirectUrl(url as String, arg as String, bEncrypt as Boolean, includeSession As Boolean) As String
 
-            Return Page.EvaluateExpressions(url, arg, bEncrypt, CType(Me, Control), includeSession)
+            Return Page.EvaluateExpressions(url, arg, bEncrypt, Me, includeSession)
 
         End Function
 

@@ -1609,7 +1609,7 @@ Public Class BaseJobOpeningsTableControl
                 Me.PageSize = Me.Pagination.GetCurrentPageSize
                 ' CurrentPage is 1-based, so its "0" for an empty table gives -1, which LoadData
                 ' clamps to 0. Non-numeric text throws and is reported below.
-                Me.PageIndex = CInt(Int32.Parse(Me.Pagination.CurrentPage.Text) - 1)
+                Me.PageIndex = Int32.Parse(Me.Pagination.CurrentPage.Text) - 1
 
             Catch ex As Exception
                 Me.Page.ErrorOnPage = True

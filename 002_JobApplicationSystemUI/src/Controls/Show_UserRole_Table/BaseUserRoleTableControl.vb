@@ -1820,7 +1820,7 @@ Public Overridable Sub LoadData()
     Me.ImportButton.PostBackUrl= "../Shared/SelectFileToImport.aspx?TableName=UserRole"
     ' Opens the import page in a 700 x 500 window centred on screen, with left = (availWidth -
     ' 700) / 2. Return false keeps the button from posting back.
-    Me.ImportButton.Attributes("onClick") = "window.open('" & Page.EncryptUrlParameter(Me.ImportButton.PostBackUrl) & "','importWindow', 'width=" + Ctype(700, String) + ", height=" + Ctype(500, String) + ",top=' +(screen.availHeight-" + Ctype(500, String) + ")/2 + ',left=' + (screen.availWidth-" +Ctype(700, String) + ")/2+ ', resizable=yes, scrollbars=yes,modal=yes'); return false;"
+    Me.ImportButton.Attributes("onClick") = "window.open('" & Page.EncryptUrlParameter(Me.ImportButton.PostBackUrl) & "','importWindow', 'width=700, height=500,top=' +(screen.availHeight-500)/2 + ',left=' + (screen.availWidth-700)/2+ ', resizable=yes, scrollbars=yes,modal=yes'); return false;"
   
     End Sub
     ''' <summary>
@@ -2585,7 +2585,7 @@ Public Overridable Sub LoadData()
             ' database to retrieve it.
             If (_TotalRecords < 0) Then
                 ' Get the total number of records to be displayed.
-                _TotalRecords = JobApplicationSystem.Business.BaseUserRoleTable.GetRecordCount(CType(CreateCompoundJoinFilter(),BaseFilter),CreateWhereClause())
+                _TotalRecords = JobApplicationSystem.Business.BaseUserRoleTable.GetRecordCount(CreateCompoundJoinFilter(),CreateWhereClause())
     
             End If
             Return _TotalRecords

@@ -901,7 +901,7 @@ End Function
     Protected Sub SaveControlsToSession_Ajax()
         ' Stores the page's app-relative path under a session key shared by every control that
         ' writes it. The search overload of CreateWhereClause reads it back.
-        System.Web.HttpContext.Current.Session("AppRelativeVirtualPath") = CType(Page, System.Web.UI.TemplateControl).AppRelativeVirtualPath
+        System.Web.HttpContext.Current.Session("AppRelativeVirtualPath") = Page.AppRelativeVirtualPath
     End Sub
     
     Protected Overrides Sub ClearControlsFromSession()
