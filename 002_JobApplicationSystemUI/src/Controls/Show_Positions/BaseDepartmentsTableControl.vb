@@ -1922,8 +1922,7 @@ Public Class BaseDepartmentsTableControl
 		Public Overridable Sub Pagination_NextPage_Click(ByVal sender As Object, ByVal args As System.Web.UI.ImageClickEventArgs)
 			' Setup sort and set DataChanged to True.
 			Try
-				Dim CurrentPageIndex As Integer = Me.PageIndex + 1
-				Me.PageIndex = CurrentPageIndex
+				Me.PageIndex += 1
 				Me.DataChanged = True
 						
 			Catch ex As Exception

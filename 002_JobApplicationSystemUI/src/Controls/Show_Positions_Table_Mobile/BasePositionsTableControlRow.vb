@@ -52,7 +52,7 @@ Public Class BasePositionsTableControlRow
   End Sub
   Public Overridable Sub LoadData()
     ' Read data from database.
-    If True AndAlso Not Me.RecordUniqueId Is Nothing AndAlso Me.RecordUniqueId.Trim <> "" Then
+    If Not Me.RecordUniqueId Is Nothing AndAlso Me.RecordUniqueId.Trim <> "" Then
     
       Me.DataSource = BasePositionsTable.GetRecord(Me.RecordUniqueId, True)
       
@@ -102,10 +102,9 @@ Public Class BasePositionsTableControlRow
 
     If Not Me.DataSource Is Nothing AndAlso Me.DataSource.PhotoSpecified Then
   
-      Dim imageUrl As String = Me.DataSource.FormatImageUrl(BasePositionsTable.Photo, Me.Page.Encrypt("Positions", True), Me.Page.Encrypt("Photo", True), Me.Page.Encrypt(Me.DataSource.GetID.ToXmlString(), True), 100)
+      Me.Photo.ImageUrl = Me.DataSource.FormatImageUrl(BasePositionsTable.Photo, Me.Page.Encrypt("Positions", True), Me.Page.Encrypt("Photo", True), Me.Page.Encrypt(Me.DataSource.GetID.ToXmlString(), True), 100)
   
    
-      Me.Photo.ImageUrl = imageUrl
       Me.Photo.Visible = True
     Else
       Me.Photo.Visible = False
