@@ -1,5 +1,5 @@
 Imports BaseClasses.Data
-Imports JobApplicationSystem.BusinessLogicLayer
+Imports JobApplicationSystem.Business
 Imports BaseClasses.Data.BaseFilter.ComparisonOperator
 
 
