@@ -339,9 +339,9 @@ Public Class BaseJobOpeningsTableControlRow
     End Function
 
     Public Overloads Overridable Function EvaluateFormula(ByVal formula As String _
-                                                          , ByVal DataSourceforEvaluate As BaseClasses.Data.BaseRecord) As String
+                                                          , ByVal dataSourceForEvaluate As BaseClasses.Data.BaseRecord) As String
 
-        Return EvaluateFormula(formula, DataSourceforEvaluate, Nothing)
+        Return EvaluateFormula(formula, dataSourceForEvaluate, Nothing)
         
     End Function
 

@@ -418,7 +418,7 @@ Public Class BaseUserRoleTableControl
             ByVal dataSourceForEvaluate As BaseRecord, _
             ByVal format As String, _
             ByVal variables As IDictionary(Of String, Object), _
-            ByVal IncludeDS As Boolean, _
+            ByVal includeDS As Boolean, _
             ByVal e As FormulaEvaluator _
         ) As String
             If e Is Nothing Then

@@ -756,7 +756,7 @@ Public Class BaseUserRoleTableControl
             If Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring")
 
                 Dim regexBeginingOfString As New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
-                If Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") andALso regexBeginingOfString.IsMatch(resultItem) then
+                If Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso regexBeginingOfString.IsMatch(resultItem) then
                     substringIndex = regexBeginingOfString.Match(resultItem).Index
                     foundMatchAttheBeginingOfWord = true
                 End If

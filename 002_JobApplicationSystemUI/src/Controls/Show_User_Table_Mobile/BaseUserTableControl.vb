@@ -733,7 +733,7 @@ Public Class BaseUserTableControl
     ''' <param name="resultList">output list: substring is appended to this if not already present</param>
     ''' <param name="stripHTML">should html tags be removed from the html before matching it with searchtext</param>
     ''' <returns>boolean which says whether value was appended to resultList</returns>
-    Public Overridable Function FormatSuggestions(ByVal prefixText As String, ByVal resultItem As String, ByVal columnLength As Integer, ByVal AutoTypeAheadDisplayFoundText As String, ByVal autoTypeAheadSearch As String, ByVal AutoTypeAheadWordSeparators As String, ByVal resultList As ArrayList, BYVal stripHTML As Boolean) As Boolean
+    Public Overridable Function FormatSuggestions(ByVal prefixText As String, ByVal resultItem As String, ByVal columnLength As Integer, ByVal AutoTypeAheadDisplayFoundText As String, ByVal autoTypeAheadSearch As String, ByVal AutoTypeAheadWordSeparators As String, ByVal resultList As ArrayList, ByVal stripHTML As Boolean) As Boolean
 
           ' HTML is removed from both strings so tags cannot prevent or shift a match.
           If (stripHTML) Then
