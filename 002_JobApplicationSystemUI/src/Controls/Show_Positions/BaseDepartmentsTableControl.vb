@@ -909,7 +909,7 @@ Public Class BaseDepartmentsTableControl
 								selectedItem.Value = "--PLEASE_SELECT--" Then
 		
 							If selectedIndex > 1 Then
-								Selecteditem.Selected = False
+								selectedItem.Selected = False
 							End If
 						End If
 					End If

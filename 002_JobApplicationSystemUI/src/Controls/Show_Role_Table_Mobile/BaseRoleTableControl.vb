@@ -1013,17 +1013,17 @@ Public Class BaseRoleTableControl
             ' Text no longer than the window is shown whole.
             If (Len(resultItem) <= columnLength) Then
             DisplayText = resultItem
-            ElseIf (index + Len(prefixText) >= (Len(resultItem) - 1)) OrElse (Len(resultItem) - index < endOfstring) Then   
+            ElseIf (index + Len(prefixText) >= (Len(resultItem) - 1)) OrElse (Len(resultItem) - index < endOfString) Then   
               ' A match near the end shows the last columnLength characters, cut backward at word
               ' boundaries.
               DisplayText =  Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, Utils.StringUtils.Direction.Backward)
-            ElseIf (index <= endOfstring)
+            ElseIf (index <= endOfString)
               ' A match within the first half window shows the window from the start.
               DisplayText = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, Utils.StringUtils.Direction.Forward)
             Else
                 ' Otherwise the window starts endOfString characters before the match, so the
                 ' match sits near its middle.
-                DisplayText = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, index - endOfstring, (index - endOfstring) + columnLength, Utils.StringUtils.Direction.Both)
+                DisplayText = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, index - endOfString, (index - endOfString) + columnLength, Utils.StringUtils.Direction.Both)
             End If
 
         ElseIf (Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring")) Then

@@ -1320,7 +1320,7 @@ Public Overridable Sub LoadData()
     End If
 
 	' Make sure we have not exceeded the max items to display
-	If fkeyValueCount >= maxItems Then
+	If fKeyValueCount >= maxItems Then
 	  Exit While
 	End If
 
@@ -1379,11 +1379,11 @@ Public Overridable Sub LoadData()
           
           
     ' Increment to maxItems counter.
-    fkeyValueCount += 1
+    fKeyValueCount += 1
           
       Next
       offset += 1
-    If (dvr.Length <> maxItems OrElse fkeyValueCount >= maxItems) Then
+    If (dvr.Length <> maxItems OrElse fKeyValueCount >= maxItems) Then
       Exit While
     End If
     End While
@@ -1448,7 +1448,7 @@ Public Overridable Sub LoadData()
     End If
 
 	' Make sure we have not exceeded the max items to display
-	If fkeyValueCount >= maxItems Then
+	If fKeyValueCount >= maxItems Then
 	  Exit While
 	End If
 
@@ -1500,11 +1500,11 @@ Public Overridable Sub LoadData()
           
           
     ' Increment to maxItems counter.
-    fkeyValueCount += 1
+    fKeyValueCount += 1
           
       Next
       offset += 1
-    If (dvr.Length <> maxItems OrElse fkeyValueCount >= maxItems) Then
+    If (dvr.Length <> maxItems OrElse fKeyValueCount >= maxItems) Then
       Exit While
     End If
     End While
