@@ -845,7 +845,7 @@ Public Class BaseJobOpeningsRecordControl
 
           Dim myCheckSum As String = CType(ViewState("CheckSum"), String)
           If myCheckSum IsNot Nothing AndAlso Not myCheckSum.Trim = "" Then
-            Me.CheckSum = CType(myCheckSum, String)
+            Me.CheckSum = myCheckSum
           End If
 
     End Sub

@@ -220,7 +220,7 @@ Public Class BaseApplicationsTableControlRow
     ' Sets values in the UI controls from this record control
     Public Overridable Sub SetFirstName()
 
-        If Not (Me.DataSource Is Nothing) AndAlso (CType(Me.DataSource,JobApplicationSystem.Business.BaseApplicationsRecord).FirstNameSpecified) Then
+        If Not (Me.DataSource Is Nothing) AndAlso (Me.DataSource.FirstNameSpecified) Then
       
         Dim formattedValue As String = Me.DataSource.Format(JobApplicationSystem.Business.ApplicationsTable.FirstName)
         formattedValue = HttpUtility.HtmlEncode(formattedValue)
@@ -253,7 +253,7 @@ Public Class BaseApplicationsTableControlRow
     ' Sets values in the UI controls from this record control
     Public Overridable Sub SetLastName()
 
-        If Not (Me.DataSource Is Nothing) AndAlso (CType(Me.DataSource,JobApplicationSystem.Business.BaseApplicationsRecord).LastNameSpecified) Then
+        If Not (Me.DataSource Is Nothing) AndAlso (Me.DataSource.LastNameSpecified) Then
       
         Dim formattedValue As String = Me.DataSource.Format(JobApplicationSystem.Business.ApplicationsTable.LastName)
         formattedValue = HttpUtility.HtmlEncode(formattedValue)

@@ -544,9 +544,9 @@ Public Class BaseUserRoleTableControl
 
         ' A negative _TotalPages means the count was not taken. Last stays enabled rather than
         ' forcing a count query. The field is read directly for the same reason.
-        If (CType(Me._TotalPages, Integer) < 0) Then
+        If (Me._TotalPages < 0) Then
             Me.Pagination.LastPage.Enabled = True
-        ElseIf (CType(Me._TotalPages, Integer) = 0) Then
+        ElseIf (Me._TotalPages = 0) Then
             Me.Pagination.LastPage.Enabled = False
         Else
             ' Example: 3 pages at index 2 disables Last. The TotalPages property is safe to read
@@ -555,9 +555,9 @@ Public Class BaseUserRoleTableControl
         End If
 
 
-        If (CType(Me._TotalPages, Integer) < 0) Then
+        If (Me._TotalPages < 0) Then
             Me.Pagination.NextPage.Enabled = True
-        ElseIf (CType(Me._TotalPages, Integer) = 0) Then
+        ElseIf (Me._TotalPages = 0) Then
             Me.Pagination.NextPage.Enabled = False
         Else
             Me.Pagination.NextPage.Enabled = Not (Me.PageIndex = Me.TotalPages - 1)

@@ -719,7 +719,7 @@ Public Class BaseRoleTableControl
 
                 If BaseRoleTable.GetRecordCount(joinFilter, selectedWhereClause) > 10000 Then
                     ' The trailing Nothing entry is skipped when writing cells.
-                    Dim columns As BaseColumn() = {BaseRoleTable.RoleName, CType(Nothing, BaseColumn)}
+                    Dim columns As BaseColumn() = {BaseRoleTable.RoleName, Nothing}
                     Dim twriter As ExportDataToCSV = New ExportDataToCSV(RoleTable.Instance, selectedWhereClause, sortOrder, columns)
                     twriter.StartExport(Me.Page.Response, True)
 

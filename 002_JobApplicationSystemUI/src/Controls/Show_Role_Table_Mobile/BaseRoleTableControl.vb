@@ -1276,7 +1276,7 @@ Public Class BaseRoleTableControl
             If RoleTable.RoleName.IsColumnValueTypeBoolean() Then
                 roleNameFilterItemText = roleNameFilterTextArrayItem
             Else
-                roleNameFilterItemText = RoleTable.RoleName.Format(CType(roleNameFilterTextArrayItem, String))
+                roleNameFilterItemText = RoleTable.RoleName.Format(roleNameFilterTextArrayItem)
             End If
 
             ' If the formatted value is Nothing then set it to an empty string.

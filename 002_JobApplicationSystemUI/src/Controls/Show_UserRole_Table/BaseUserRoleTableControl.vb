@@ -347,7 +347,7 @@ Public Overridable Sub LoadData()
       ' Get the data
       orderBy.ExpandForeignKeyColums = False
         
-      Dim recordList As ArrayList = tableAdapter.GetRecordList(join, [where].GetFilter(), CType(Nothing, GroupBy), orderBy, pageIndex, pageSize)
+      Dim recordList As ArrayList = tableAdapter.GetRecordList(join, [where].GetFilter(), Nothing, orderBy, pageIndex, pageSize)
 
       ' Turn the list into an array and return.
       Return DirectCast(recordList.ToArray(GetType(UserRoleRecord)), UserRoleRecord())

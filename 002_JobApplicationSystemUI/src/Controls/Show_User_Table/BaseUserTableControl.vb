@@ -300,7 +300,7 @@ End Sub
             table.SelectedColumns.AddRange(selCols)
             orderBy.ExpandForeignKeyColums = False
             
-            Dim recList As ArrayList = table.GetRecordList(join,where.GetFilter(),CType(Nothing, GroupBy),orderBy,pageIndex, pageSize)
+            Dim recList As ArrayList = table.GetRecordList(join,where.GetFilter(),Nothing,orderBy,pageIndex, pageSize)
             
             Return CType(recList.ToArray(GetType(UserRecord)), UserRecord())
             
@@ -1654,7 +1654,7 @@ End Function
         TotalRecords = BaseUserTable.GetRecordCount(joinFilter, selectedWhereClause)
         If TotalRecords > 10000 Then
             ' The trailing Nothing entry is skipped when writing cells.
-            Dim columns As BaseColumn()  =  {BaseUserTable.UserName0, BaseUserTable.Firstname, BaseUserTable.Lastname, BaseUserTable.Email, BaseUserTable.Phone, CType(Nothing, BaseColumn)}
+            Dim columns As BaseColumn()  =  {BaseUserTable.UserName0, BaseUserTable.Firstname, BaseUserTable.Lastname, BaseUserTable.Email, BaseUserTable.Phone, Nothing}
             Dim twriter As ExportDataToCSV = New ExportDataToCSV(UserTable.Instance, selectedWhereClause, sortOrder, columns)
             twriter.StartExport(Me.Page.Response, True)
 
