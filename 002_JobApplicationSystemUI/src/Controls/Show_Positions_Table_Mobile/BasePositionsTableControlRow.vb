@@ -152,7 +152,6 @@ Public Class BasePositionsTableControlRow
     ''' record.
     ''' </summary>
     Public Overridable Overloads Function EvaluateFormula(ByVal formula As String, ByVal dataSourceForEvaluate As BaseClasses.Data.BaseRecord, ByVal format As String, ByVal variables As IDictionary(Of String, Object), ByVal includeDS As Boolean, ByVal e As FormulaEvaluator) As String
-        Const Default_Level As String = ""
     
         If e Is Nothing Then
             e = New FormulaEvaluator
