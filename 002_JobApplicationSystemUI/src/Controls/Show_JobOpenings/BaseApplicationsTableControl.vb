@@ -400,8 +400,7 @@ Public Class BaseApplicationsTableControl
             End If
         End If
 
-        Dim str As String = value.ToString()
-        Return str
+        Return value.ToString()
     End Function
 
     Public Overridable Overloads Function EvaluateFormula(ByVal formula As String, ByVal dataSourceForEvaluate As BaseClasses.Data.BaseRecord, ByVal format As String, ByVal variables As System.Collections.Generic.IDictionary(Of String, Object), ByVal includeDS As Boolean) As String
@@ -1389,15 +1388,15 @@ Public Class BaseApplicationsTableControl
                     expExcel.AddRowToExcelBook()
 
                     ordinal = 0
-                    Dim colb As Boolean = Nothing
+                    Dim isExpandableFK As Boolean = Nothing
 
                     For Each column As ExcelColumn In de1.ColumnList
                         If Not de1.IncludeInExport(column) Then Continue For
                         ' Foreign key columns shown as display text are looked up with GetDFKA;
                         ' when that returns Nothing, the record's formatted value is used.
-                        colb = column.DisplayColumn.TableDefinition.IsExpandableNonCompositeForeignKey(column.DisplayColumn)
+                        isExpandableFK = column.DisplayColumn.TableDefinition.IsExpandableNonCompositeForeignKey(column.DisplayColumn)
 
-                        If colb AndAlso column.DisplayColumn.IsApplyDisplayAs Then
+                        If isExpandableFK AndAlso column.DisplayColumn.IsApplyDisplayAs Then
                             rec = JobApplicationSystem.Business.ApplicationsTable.GetDFKA(record1.GetValue(column.DisplayColumn).ToString(), column.DisplayColumn, Nothing)
 
                             If rec Is Nothing Then

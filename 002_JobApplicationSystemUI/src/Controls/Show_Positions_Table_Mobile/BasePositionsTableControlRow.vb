@@ -52,7 +52,7 @@ Public Class BasePositionsTableControlRow
   End Sub
   Public Overridable Sub LoadData()
     ' Read data from database.
-    If True AndAlso Not Me.RecordUniqueId Is Nothing AndAlso Me.RecordUniqueId.Trim <> "" Then
+    If Not Me.RecordUniqueId Is Nothing AndAlso Me.RecordUniqueId.Trim <> "" Then
     
       Me.DataSource = BasePositionsTable.GetRecord(Me.RecordUniqueId, True)
       
@@ -102,10 +102,9 @@ Public Class BasePositionsTableControlRow
 
     If Not Me.DataSource Is Nothing AndAlso Me.DataSource.PhotoSpecified Then
   
-      Dim imageUrl As String = Me.DataSource.FormatImageUrl(BasePositionsTable.Photo, Me.Page.Encrypt("Positions", True), Me.Page.Encrypt("Photo", True), Me.Page.Encrypt(Me.DataSource.GetID.ToXmlString(), True), 100)
+      Me.Photo.ImageUrl = Me.DataSource.FormatImageUrl(BasePositionsTable.Photo, Me.Page.Encrypt("Positions", True), Me.Page.Encrypt("Photo", True), Me.Page.Encrypt(Me.DataSource.GetID.ToXmlString(), True), 100)
   
    
-      Me.Photo.ImageUrl = imageUrl
       Me.Photo.Visible = True
     Else
       Me.Photo.Visible = False
@@ -153,7 +152,6 @@ Public Class BasePositionsTableControlRow
     ''' record.
     ''' </summary>
     Public Overridable Overloads Function EvaluateFormula(ByVal formula As String, ByVal dataSourceForEvaluate As BaseClasses.Data.BaseRecord, ByVal format As String, ByVal variables As IDictionary(Of String, Object), ByVal includeDS As Boolean, ByVal e As FormulaEvaluator) As String
-        Const Default_Level As String = ""
     
         If e Is Nothing Then
             e = New FormulaEvaluator

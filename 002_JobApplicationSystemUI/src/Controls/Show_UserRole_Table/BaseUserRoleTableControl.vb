@@ -347,7 +347,7 @@ Public Overridable Sub LoadData()
       ' Get the data
       orderBy.ExpandForeignKeyColums = False
         
-      Dim recordList As ArrayList = tableAdapter.GetRecordList(join, [where].GetFilter(), CType(Nothing, GroupBy), orderBy, pageIndex, pageSize)
+      Dim recordList As ArrayList = tableAdapter.GetRecordList(join, [where].GetFilter(), Nothing, orderBy, pageIndex, pageSize)
 
       ' Turn the list into an array and return.
       Return DirectCast(recordList.ToArray(GetType(UserRoleRecord)), UserRoleRecord())
@@ -370,7 +370,7 @@ Public Overridable Sub LoadData()
       tableAdapter.SelectedColumns.AddRange(sel)
 
       ' Get the data
-      Return CInt(tableAdapter.GetRecordListCount(join, [where].GetFilter(), CType(Nothing, GroupBy), CType(Nothing, OrderBy)))
+      Return CInt(tableAdapter.GetRecordListCount(join, [where].GetFilter(), Nothing, Nothing))
   
     End Function
 
@@ -990,10 +990,10 @@ Public Overridable Sub LoadData()
       End If
 
        ' Do the search on resultItem again to remove any tags if necessary.
-       Dim openAcute As Integer = newResultItem.IndexOf(prefixText, StringComparison.CurrentCultureIgnoreCase)
+       Dim prefixIndex As Integer = newResultItem.IndexOf(prefixText, StringComparison.CurrentCultureIgnoreCase)
        ' The match is looked up again in the trimmed text, and nothing is added if the trimming
        ' lost it.
-       If openAcute < 0
+       If prefixIndex < 0
          'no match was found  -- should not happen in reality.
          Return false
        End If
@@ -1002,18 +1002,18 @@ Public Overridable Sub LoadData()
        ' "foo bar".
        Dim enterPosFromLeft As New Regex("(\r\n|\n)", RegexOptions.IgnoreCase)
        Dim index1 As Integer = -1
-       If (enterPosFromLeft.IsMatch(newResultItem, openAcute)) Then
-         index1 = enterPosFromLeft.Match(newResultItem, openAcute).Index
+       If (enterPosFromLeft.IsMatch(newResultItem, prefixIndex)) Then
+         index1 = enterPosFromLeft.Match(newResultItem, prefixIndex).Index
        End If
        If (index1 > -1) Then
          newResultItem = newResultItem.Substring(0, index1)
        End If
        Dim enterPosFromRight As New Regex("(\r\n|\n)", RegexOptions.IgnoreCase Or RegexOptions.RightToLeft)
        Dim index2 As Integer = -1
-       If (enterPosFromRight.IsMatch(newResultItem, openAcute)) Then
-         index2 = enterPosFromRight.Match(newResultItem, openAcute).Index 
+       If (enterPosFromRight.IsMatch(newResultItem, prefixIndex)) Then
+         index2 = enterPosFromRight.Match(newResultItem, prefixIndex).Index 
        End If
-       If (index2 > -1) Then newResultItem = newResultItem.Substring(index2 + enterPosFromRight.Match(newResultItem, openAcute).Length)
+       If (index2 > -1) Then newResultItem = newResultItem.Substring(index2 + enterPosFromRight.Match(newResultItem, prefixIndex).Length)
           
         ' Empty and duplicate entries are not added.
         If (Not String.IsNullOrEmpty(newResultItem) AndAlso Not resultList.Contains(newResultItem)) Then
@@ -1320,7 +1320,7 @@ Public Overridable Sub LoadData()
     End If
 
 	' Make sure we have not exceeded the max items to display
-	If fkeyValueCount >= maxItems Then
+	If fKeyValueCount >= maxItems Then
 	  Exit While
 	End If
 
@@ -1379,11 +1379,11 @@ Public Overridable Sub LoadData()
           
           
     ' Increment to maxItems counter.
-    fkeyValueCount += 1
+    fKeyValueCount += 1
           
       Next
       offset += 1
-    If (dvr.Length <> maxItems OrElse fkeyValueCount >= maxItems) Then
+    If (dvr.Length <> maxItems OrElse fKeyValueCount >= maxItems) Then
       Exit While
     End If
     End While
@@ -1448,7 +1448,7 @@ Public Overridable Sub LoadData()
     End If
 
 	' Make sure we have not exceeded the max items to display
-	If fkeyValueCount >= maxItems Then
+	If fKeyValueCount >= maxItems Then
 	  Exit While
 	End If
 
@@ -1500,11 +1500,11 @@ Public Overridable Sub LoadData()
           
           
     ' Increment to maxItems counter.
-    fkeyValueCount += 1
+    fKeyValueCount += 1
           
       Next
       offset += 1
-    If (dvr.Length <> maxItems OrElse fkeyValueCount >= maxItems) Then
+    If (dvr.Length <> maxItems OrElse fKeyValueCount >= maxItems) Then
       Exit While
     End If
     End While
@@ -1820,7 +1820,7 @@ Public Overridable Sub LoadData()
     Me.ImportButton.PostBackUrl= "../Shared/SelectFileToImport.aspx?TableName=UserRole"
     ' Opens the import page in a 700 x 500 window centred on screen, with left = (availWidth -
     ' 700) / 2. Return false keeps the button from posting back.
-    Me.ImportButton.Attributes("onClick") = "window.open('" & Page.EncryptUrlParameter(Me.ImportButton.PostBackUrl) & "','importWindow', 'width=" + Ctype(700, String) + ", height=" + Ctype(500, String) + ",top=' +(screen.availHeight-" + Ctype(500, String) + ")/2 + ',left=' + (screen.availWidth-" +Ctype(700, String) + ")/2+ ', resizable=yes, scrollbars=yes,modal=yes'); return false;"
+    Me.ImportButton.Attributes("onClick") = "window.open('" & Page.EncryptUrlParameter(Me.ImportButton.PostBackUrl) & "','importWindow', 'width=700, height=500,top=' +(screen.availHeight-500)/2 + ',left=' + (screen.availWidth-700)/2+ ', resizable=yes, scrollbars=yes,modal=yes'); return false;"
   
     End Sub
     ''' <summary>
@@ -2585,7 +2585,7 @@ Public Overridable Sub LoadData()
             ' database to retrieve it.
             If (_TotalRecords < 0) Then
                 ' Get the total number of records to be displayed.
-                _TotalRecords = JobApplicationSystem.Business.BaseUserRoleTable.GetRecordCount(CType(CreateCompoundJoinFilter(),BaseFilter),CreateWhereClause())
+                _TotalRecords = JobApplicationSystem.Business.BaseUserRoleTable.GetRecordCount(CreateCompoundJoinFilter(),CreateWhereClause())
     
             End If
             Return _TotalRecords
