@@ -1,5 +1,5 @@
 Imports BaseClasses.Data
-Imports JobApplicationSystem.Business
+Imports JobApplicationSystem.BusinessLogicLayer
 Imports BaseClasses.Data.BaseFilter.ComparisonOperator
 
 

@@ -4,6 +4,7 @@ Imports BaseClasses.Web.UI.WebControls
 Imports JobApplicationSystem.Business
 Imports JobApplicationSystem.Data
 Imports BaseClasses.Data.BaseFilter
+Imports JobApplicationSystem.BusinessLogicLayer
 
 Namespace Controls.Show_User_Table_Mobile
 
