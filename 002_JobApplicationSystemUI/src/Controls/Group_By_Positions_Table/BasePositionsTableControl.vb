@@ -497,12 +497,12 @@ Public Class BasePositionsTableControl
         If columns.Count = 0 Then
             Return PositionsTable.GetRecords(join, where, orderBy, Me.PageIndex, Me.PageSize)
         Else
-            Dim tmp As PositionsTable = New PositionsTable
-            tmp.SelectedColumns.Clear
-            tmp.SelectedColumns.AddRange(columns)
+            Dim table As PositionsTable = New PositionsTable
+            table.SelectedColumns.Clear
+            table.SelectedColumns.AddRange(columns)
             
             orderBy.ExpandForeignKeyColums = False
-            Dim recordList As ArrayList = tmp.GetRecordList(join, where.GetFilter, Nothing, orderBy, pageIndex, pageSize)
+            Dim recordList As ArrayList = table.GetRecordList(join, where.GetFilter, Nothing, orderBy, pageIndex, pageSize)
             
             Return CType(recordList.ToArray(GetType(PositionsRecord)),PositionsRecord())
         End If
@@ -520,11 +520,11 @@ Public Class BasePositionsTableControl
         If columns.Count = 0 Then
             Return PositionsTable.GetRecordCount(join, where)
         Else
-            Dim tmp As PositionsTable = New PositionsTable
-            tmp.SelectedColumns.Clear
-            tmp.SelectedColumns.AddRange(columns)
+            Dim table As PositionsTable = New PositionsTable
+            table.SelectedColumns.Clear
+            table.SelectedColumns.AddRange(columns)
             
-            Return CInt(tmp.GetRecordListCount(join, where.GetFilter, Nothing, Nothing))
+            Return CInt(table.GetRecordListCount(join, where.GetFilter, Nothing, Nothing))
         End If
         
       End Function
@@ -1549,7 +1549,7 @@ Public Class BasePositionsTableControl
         Dim newListItem As ListItem
         Dim thisFormattedValue As String
         
-            Dim tmp3 As ArrayList = new ArrayList()
+            Dim listDuplicates As ArrayList = new ArrayList()
             For Each thisValue As String In dropDownSelectedRecords
                     If BasePositionsTable.Title0.IsColumnValueTypeBoolean
                         thisFormattedValue = thisValue
@@ -1575,7 +1575,7 @@ Public Class BasePositionsTableControl
                 ' item value cut to its first 38 characters.
                 newListItem = TitleFilter.Items.FindByText(thisFormattedValue)
                 If (Not IsNothing(newListItem)) Then
-                    tmp3.Add( thisFormattedValue )
+                    listDuplicates.Add( thisFormattedValue )
                     If (Not String.IsNullOrEmpty(newListItem.Value))
                         newListItem.Text = thisFormattedValue & _
                             " (ID " & newListItem.Value.Substring(0, Math.Min(newListItem.Value.Length, 38)) & ")"
@@ -1584,7 +1584,7 @@ Public Class BasePositionsTableControl
                 
                 newListItem = New ListItem (thisFormattedValue, thisValue)
                 Me.TitleFilter.Items.Add(newListItem)
-                If (tmp3.Contains(thisFormattedValue) AndAlso Not string.IsNullOrEmpty( thisValue ))
+                If (listDuplicates.Contains(thisFormattedValue) AndAlso Not string.IsNullOrEmpty( thisValue ))
                     newListItem.Text = thisFormattedValue & " (ID " & thisValue.Substring(0, Math.Min(thisValue.Length, 38)) & ")"
                 End If
                 
