@@ -233,8 +233,8 @@ AddHandler Me.NameFilter.SelectedIndexChanged, AddressOf NameFilter_SelectedInde
             
 			orderBy.ExpandForeignKeyColums = False
             
-			Dim _arr As ArrayList = t.GetRecordList(join, where.GetFilter(), Nothing, orderBy, pageIndex, pageSize)
-            Return CType(_arr.ToArray(GetType(JobApplicationSystem.Business.DepartmentsRecord)), JobApplicationSystem.Business.DepartmentsRecord())
+			Dim recList As ArrayList = t.GetRecordList(join, where.GetFilter(), Nothing, orderBy, pageIndex, pageSize)
+            Return CType(recList.ToArray(GetType(JobApplicationSystem.Business.DepartmentsRecord)), JobApplicationSystem.Business.DepartmentsRecord())
         End Function
 
         Public overridable Function GetRecordCount(ByVal join As BaseClasses.Data.BaseFilter, ByVal where as BaseClasses.Data.WhereClause) As Integer
@@ -695,13 +695,13 @@ AddHandler Me.NameFilter.SelectedIndexChanged, AddressOf NameFilter_SelectedInde
             End If
             Dim wc As WhereClause = Me.CreateWhereClause(prefixText, "SearchText", "WordsStartingWithSearchString", "[^a-zA-Z0-9]")
             Dim listOfRecords() As DepartmentsRecord = JobApplicationSystem.Business.BaseDepartmentsTable.GetRecords(join, wc, Nothing, 0, count, count)
-			Dim i As DepartmentsRecord = Nothing
-            For Each i In listOfRecords
+			Dim rec As DepartmentsRecord = Nothing
+            For Each rec In listOfRecords
                 'Get the first searchable field 
                 If alist.Count >= count Then
                     Exit For
                 End If
-				Dim formattedText As String = i.Format(JobApplicationSystem.Business.BaseDepartmentsTable.Name)
+				Dim formattedText As String = rec.Format(JobApplicationSystem.Business.BaseDepartmentsTable.Name)
 				If formattedText IsNot Nothing Then
 					Dim searchText As String = prefixText
 					' For a full-text searchable column, only the first non-excluded term of the
