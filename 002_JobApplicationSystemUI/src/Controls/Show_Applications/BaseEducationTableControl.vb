@@ -261,14 +261,14 @@ Public Class BaseEducationTableControl
         End If
 
         'Create instance of Query object.
-        Dim q As New EducationTable
+        Dim t As New EducationTable
         Dim qResults As ArrayList
-        q.SelectedColumns.Clear()
-        q.SelectedColumns.AddRange(selectColumns)
+        t.SelectedColumns.Clear()
+        t.SelectedColumns.AddRange(selectColumns)
         orderBy.ExpandForeignKeyColums = False
         ' Reduced-column path. Only the listed columns are selected, and sorting is not widened to
         ' foreign-key display columns.
-        qResults = q.GetRecordList(join, where.GetFilter(), Nothing, orderBy, pageIndex, pageSize)
+        qResults = t.GetRecordList(join, where.GetFilter(), Nothing, orderBy, pageIndex, pageSize)
         'END SELECT REDUCTION CODE
 
        Return DirectCast(qResults.ToArray(GetType(EducationRecord)), EducationRecord())
@@ -292,10 +292,10 @@ Public Class BaseEducationTableControl
         End If
 
         'Create instance of Query object.
-        Dim q As New EducationTable
-        q.SelectedColumns.Clear()
-        q.SelectedColumns.AddRange(selectColumns)
-        Return CInt(q.GetRecordListCount(join, where.GetFilter(), Nothing, Nothing))
+        Dim t As New EducationTable
+        t.SelectedColumns.Clear()
+        t.SelectedColumns.AddRange(selectColumns)
+        Return CInt(t.GetRecordListCount(join, where.GetFilter(), Nothing, Nothing))
         'END SELECT COUNT REDUCTION CODE
 
     End Function
