@@ -108,8 +108,8 @@ Public Overridable Sub LoadData()
         ' instantiated to only those that the user will actually use.
         Me.GetPageSize()
         
-        Dim _CurrentRecordCount As Integer
-        Dim _PageCount As Integer
+        Dim recordCount As Integer
+        Dim pageCount As Integer
         
         ' An already known _TotalRecords is reused. Otherwise a separate count query runs before
         ' the page query.
@@ -118,12 +118,12 @@ Public Overridable Sub LoadData()
           ' we know how many total records satisfy the WHERE clause of this query.  We'll run a query
           ' to get the count.  Yes, this will result in 2 DB queries being run for this data.
           
-          _CurrentRecordCount = If(_TotalRecords < 0, Me.GetRecordCount(CreateCompoundJoinFilter (), CreateWhereClause()), _TotalRecords)
+          recordCount = If(_TotalRecords < 0, Me.GetRecordCount(CreateCompoundJoinFilter (), CreateWhereClause()), _TotalRecords)
           ' VB's "/" divides as Double here, so a partial page counts as a whole one. For example,
           ' 45 records at 20 per page gives Ceiling(2.25) = 3 pages and PageIndex 2. Zero records
           ' gives PageIndex -1, which the clamp below turns into 0.
-          _PageCount = CInt(Math.Ceiling(_CurrentRecordCount / Me.PageSize))
-          Me.PageIndex = _PageCount - 1
+          pageCount = CInt(Math.Ceiling(recordCount / Me.PageSize))
+          Me.PageIndex = pageCount - 1
         End If
 
         ' Page index and size are clamped after the last-page step, before any rows are fetched.
@@ -200,42 +200,42 @@ End Sub
 
 Public Overridable Function GetRecords(ByVal join As BaseFilter, ByVal where As WhereClause, ByVal orderBy As OrderBy, ByVal pageIndex As Integer, ByVal pageSize As Integer) As JobOpeningsRecord()
 
-      Dim _recordList As ArrayList
-      Dim _selectedColumns As ColumnList = New ColumnList()
+      Dim recordList As ArrayList
+      Dim cols As ColumnList = New ColumnList()
 
       ' Retrieve the list of records.
-      If (_selectedColumns.Count = 0) Then
+      If (cols.Count = 0) Then
       
         Return BaseJobOpeningsTable.GetRecords(join, where, orderBy, Me.PageIndex, Me.PageSize)
         
       Else
-        Dim _dt As JobOpeningsTable = New JobOpeningsTable()
-        _dt.SelectedColumns.Clear()
-        _dt.SelectedColumns.AddRange(_selectedColumns)
+        Dim tbl As JobOpeningsTable = New JobOpeningsTable()
+        tbl.SelectedColumns.Clear()
+        tbl.SelectedColumns.AddRange(cols)
         orderBy.ExpandForeignKeyColums = false
-        _recordList = _dt.GetRecordList(join, where.GetFilter(), Nothing, orderBy, pageIndex, pageSize)
+        recordList = tbl.GetRecordList(join, where.GetFilter(), Nothing, orderBy, pageIndex, pageSize)
         
       End If
 
 
-      Return DirectCast(_recordList.ToArray(GetType(JobOpeningsRecord)), JobOpeningsRecord())
+      Return DirectCast(recordList.ToArray(GetType(JobOpeningsRecord)), JobOpeningsRecord())
     End Function
 
 Public Overridable Function GetRecordCount(ByVal join As BaseFilter, ByVal where As WhereClause) As Integer
       Dim recordCount As Integer
-      Dim _selectedColumns As ColumnList = New ColumnList()
+      Dim cols As ColumnList = New ColumnList()
 
       ' Retrieve the list of records.
-      If (_selectedColumns.Count = 0) Then
+      If (cols.Count = 0) Then
       
         recordCount = BaseJobOpeningsTable.GetRecordCount(join, where)
         
       Else
-        Dim _dt As JobOpeningsTable = New JobOpeningsTable()
-        _dt.SelectedColumns.Clear()
-        _dt.SelectedColumns.AddRange(_selectedColumns)
+        Dim tbl As JobOpeningsTable = New JobOpeningsTable()
+        tbl.SelectedColumns.Clear()
+        tbl.SelectedColumns.AddRange(cols)
         
-        recordCount = CInt(_dt.GetRecordListCount(join, where.GetFilter(), Nothing, Nothing))
+        recordCount = CInt(tbl.GetRecordListCount(join, where.GetFilter(), Nothing, Nothing))
         
       End If
 
