@@ -811,12 +811,12 @@ Public Class BaseApplicationsTableControl
             ApplicationsTable.Instance.InnerFilter = Nothing
             Dim wc As WhereClause = New WhereClause()
                         
-            Dim _isAdded As Boolean = False
+            Dim isAdded As Boolean = False
             ' Compose the other web controls into the WhereClause.
         
             If MiscUtils.IsValueSelected(Me.LastNameFilter) Then
             
-                _isAdded = True
+                isAdded = True
             
                 ' Create a where clause for the values selected within the filter control "LastNameFilter".
                 Dim anyValueSelectedCount_LastNameFilter As Integer = 0
@@ -858,7 +858,7 @@ Public Class BaseApplicationsTableControl
             End If
             If MiscUtils.IsValueSelected(Me.NameFilter) Then
             
-                _isAdded = True
+                isAdded = True
             
                 ' Create a where clause for the values selected within the filter control "NameFilter".
                 Dim anyValueSelectedCount_NameFilter As Integer = 0
@@ -951,7 +951,7 @@ Public Class BaseApplicationsTableControl
             ApplicationsTable.Instance.InnerFilter = Nothing
             Dim wc As WhereClause = New WhereClause()
                         
-            Dim _isAdded As Boolean = False
+            Dim isAdded As Boolean = False
               
             ' Compose the other web controls into the WhereClause.
             
@@ -964,7 +964,7 @@ Public Class BaseApplicationsTableControl
             
             If MiscUtils.IsValueSelected(selectedValue_LastNameFilter) Then
             
-                _isAdded = True
+                isAdded = True
             
                 If Not IsNothing(selectedValue_LastNameFilter) Then
                     Dim filterValues_LastNameFilter As String() = selectedValue_LastNameFilter.Split(",")
@@ -991,7 +991,7 @@ Public Class BaseApplicationsTableControl
             
             If MiscUtils.IsValueSelected(selectedValue_NameFilter) Then
             
-                _isAdded = True
+                isAdded = True
             
                 If Not IsNothing(selectedValue_NameFilter) Then
                     Dim filterValues_NameFilter As String() = selectedValue_NameFilter.Split(",")
@@ -1180,9 +1180,9 @@ Public Class BaseApplicationsTableControl
                 
                 If prefixIndex >= 0 AndAlso resultItem.Chars(prefixIndex).ToString <> " " Then
                     
-                    Dim ex1 As Regex = New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
-                    If ex1.IsMatch(resultItem) Then
-                        prefixIndex = ex1.Match(resultItem).Index
+                    Dim regex2 As Regex = New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
+                    If regex2.IsMatch(resultItem) Then
+                        prefixIndex = regex2.Match(resultItem).Index
                         regexFound = True
                     End If
                 End If
@@ -1635,50 +1635,50 @@ Public Class BaseApplicationsTableControl
                 
             Dim uniqueTextList As ArrayList = New ArrayList()
             ' For each value found in the database, add a list item.
-            Dim v As String
-            For Each v In values
+            Dim itemValue As String
+            For Each itemValue In values
             
                 ' Create the text of the ListItem.
-                Dim t As String
+                Dim itemText As String
                 If ApplicationsTable.LastName.IsColumnValueTypeBoolean() Then
-                    t = v
+                    itemText = itemValue
                 Else
-                    t = ApplicationsTable.LastName.Format(v)
+                    itemText = ApplicationsTable.LastName.Format(itemValue)
                 End If
                 
-                If IsNothing(t) Then 
-                    t=""   
+                If IsNothing(itemText) Then 
+                    itemText=""   
                 End If
-                t=t.Trim()
+                itemText=itemText.Trim()
                 
                 ' Only the display text is cut. Example: a 60-character name shows its first 50
                 ' characters plus "...", while the item value keeps the full text used for
                 ' filtering.
-                If t.Length > 50 Then
-                    t = t.Substring(0, 50) & "..."
+                If itemText.Length > 50 Then
+                    itemText = itemText.Substring(0, 50) & "..."
                 End If
             
                 ' Get the item corresponding to the FK or Non-FK controls which needs to be selected.
-                Dim fkItem As ListItem = Me.LastNameFilter.Items.FindByText(t)
+                Dim fkItem As ListItem = Me.LastNameFilter.Items.FindByText(itemText)
                 ' When an item with the same display text already exists, both it and the new item
                 ' get an " (ID ...)" suffix taken from their own values, at most the first 38
                 ' characters of each. Two values that become equal after trimming or cutting can
                 ' then still be told apart.
                 If Not IsNothing(fkItem) Then
-                    uniqueTextList.Add(t)
+                    uniqueTextList.Add(itemText)
 
                     ' Update the value for the Foreign Key if foreign key is involved
                     If Not (String.IsNullOrEmpty(fkItem.Value)) Then
-                        fkItem.Text = t & " (ID " & fkItem.Value.Substring(0, Math.Min(fkItem.Value.Length, 38)) & ")"
+                        fkItem.Text = itemText & " (ID " & fkItem.Value.Substring(0, Math.Min(fkItem.Value.Length, 38)) & ")"
                     End If
                 End If
 
                 ' Get the item corresponding to the column.
-                Dim li As ListItem = New ListItem(t, v)
+                Dim li As ListItem = New ListItem(itemText, itemValue)
                 Me.LastNameFilter.Items.Add(li)
             
-                If uniqueTextList.Contains(t) AndAlso Not (String.IsNullOrEmpty(v)) Then
-                    li.Text = t & " (ID " & v.Substring(0, Math.Min(v.Length, 38)) & ")"                      
+                If uniqueTextList.Contains(itemText) AndAlso Not (String.IsNullOrEmpty(itemValue)) Then
+                    li.Text = itemText & " (ID " & itemValue.Substring(0, Math.Min(itemValue.Length, 38)) & ")"                      
                     
                 End If
 
@@ -1728,43 +1728,43 @@ Public Class BaseApplicationsTableControl
                 
             Dim uniqueTextList As ArrayList = New ArrayList()
             ' For each value found in the database, add a list item.
-            Dim v As String
-            For Each v In values
+            Dim itemValue As String
+            For Each itemValue In values
             
                 ' Create the text of the ListItem.
-                Dim t As String
+                Dim itemText As String
                 If BaseDepartmentsTable.Name.IsColumnValueTypeBoolean() Then
-                    t = v
+                    itemText = itemValue
                 Else
-                    t = BaseDepartmentsTable.Name.Format(v)
+                    itemText = BaseDepartmentsTable.Name.Format(itemValue)
                 End If
                 
-                If IsNothing(t) Then 
-                    t=""   
+                If IsNothing(itemText) Then 
+                    itemText=""   
                 End If
-                t=t.Trim()
+                itemText=itemText.Trim()
                 
-                If t.Length > 50 Then
-                    t = t.Substring(0, 50) & "..."
+                If itemText.Length > 50 Then
+                    itemText = itemText.Substring(0, 50) & "..."
                 End If
             
                 ' Get the item corresponding to the FK or Non-FK controls which needs to be selected.
-                Dim fkItem As ListItem = Me.NameFilter.Items.FindByText(t)
+                Dim fkItem As ListItem = Me.NameFilter.Items.FindByText(itemText)
                 If Not IsNothing(fkItem) Then
-                    uniqueTextList.Add(t)
+                    uniqueTextList.Add(itemText)
 
                     ' Update the value for the Foreign Key if foreign key is involved
                     If Not (String.IsNullOrEmpty(fkItem.Value)) Then
-                        fkItem.Text = t & " (ID " & fkItem.Value.Substring(0, Math.Min(fkItem.Value.Length, 38)) & ")"
+                        fkItem.Text = itemText & " (ID " & fkItem.Value.Substring(0, Math.Min(fkItem.Value.Length, 38)) & ")"
                     End If
                 End If
 
                 ' Get the item corresponding to the column.
-                Dim li As ListItem = New ListItem(t, v)
+                Dim li As ListItem = New ListItem(itemText, itemValue)
                 Me.NameFilter.Items.Add(li)
             
-                If uniqueTextList.Contains(t) AndAlso Not (String.IsNullOrEmpty(v)) Then
-                    li.Text = t & " (ID " & v.Substring(0, Math.Min(v.Length, 38)) & ")"                      
+                If uniqueTextList.Contains(itemText) AndAlso Not (String.IsNullOrEmpty(itemValue)) Then
+                    li.Text = itemText & " (ID " & itemValue.Substring(0, Math.Min(itemValue.Length, 38)) & ")"                      
                     
                 End If
 
@@ -1791,9 +1791,9 @@ Public Class BaseApplicationsTableControl
         End Sub
         
         Public Overridable Function CreateWhereClause_LastNameFilter() As WhereClause
-            Dim _hasWhereClauseBeenCreated As Boolean = False
-            Dim _isWhereClauseOutOfSync As Boolean = False
-            Dim _isFilterApplicable As Boolean = False
+            Dim hasWhereClauseBeenCreated As Boolean = False
+            Dim isWhereClauseOutOfSync As Boolean = False
+            Dim isFilterApplicable As Boolean = False
     
             Dim selectedLastNameFilterList As ArrayList = New ArrayList
             Dim selectedValue As String = Nothing
@@ -1833,9 +1833,9 @@ Public Class BaseApplicationsTableControl
         End Function
         
         Public Overridable Function CreateWhereClause_NameFilter() As WhereClause
-            Dim _hasWhereClauseBeenCreated As Boolean = False
-            Dim _isWhereClauseOutOfSync As Boolean = False
-            Dim _isFilterApplicable As Boolean = False
+            Dim hasWhereClauseBeenCreated As Boolean = False
+            Dim isWhereClauseOutOfSync As Boolean = False
+            Dim isFilterApplicable As Boolean = False
     
             Dim selectedNameFilterList As ArrayList = New ArrayList
             Dim selectedValue As String = Nothing
@@ -2313,7 +2313,7 @@ Public Class BaseApplicationsTableControl
                 ' 500 and 1200 rows, the blocks are 500, 500 and 200. When the total is an exact
                 ' multiple, one extra empty fetch ends it.
                 Dim completed As Boolean = false      
-                Dim args5 As Object = ""
+                Dim columnData As Object = ""
                 Dim recordsRetrieved As Integer = 0
                 ' Get the Joined Tables Filter
                 Dim filter As CompoundFilter = CreateCompoundJoinFilter()
@@ -2353,8 +2353,8 @@ Public Class BaseApplicationsTableControl
                                 Continue For
                             End If
                     
-                            args5 = rec.GetValue(selectedColumn).ToString()
-                            exp.WriteColumnData(args5, exportData.IsString(selectedColumn))
+                            columnData = rec.GetValue(selectedColumn).ToString()
+                            exp.WriteColumnData(columnData, exportData.IsString(selectedColumn))
                        
                         Next
                         exp.WriteNewRow()
@@ -2431,17 +2431,17 @@ Public Class BaseApplicationsTableControl
                         ' text is exported. If the lookup gives Nothing, the formatted stored
                         ' value is used.
                         If (isApplyDisplayAsForExport AndAlso excelCol.DisplayColumn.IsApplyDisplayAs) Then
-                            args5 = BaseApplicationsTable.GetDFKA(rec.GetValue(excelCol.DisplayColumn).ToString(), excelCol.DisplayColumn, Nothing)
+                            columnData = BaseApplicationsTable.GetDFKA(rec.GetValue(excelCol.DisplayColumn).ToString(), excelCol.DisplayColumn, Nothing)
                             
-                            If (args5 Is Nothing) Then
-                                args5 = rec.Format(excelCol.DisplayColumn)
+                            If (columnData Is Nothing) Then
+                                columnData = rec.Format(excelCol.DisplayColumn)
                             End If
                             
                         Else
-                            args5 = exp.GetValueForExcelExport(excelCol, rec)
+                            columnData = exp.GetValueForExcelExport(excelCol, rec)
                         End If
                         
-                        exp.AddCellToExcelRow(colNum, exp.GetExcelDataType(excelCol), args5, excelCol.DisplayFormat)
+                        exp.AddCellToExcelRow(colNum, exp.GetExcelDataType(excelCol), columnData, excelCol.DisplayFormat)
             
                         colNum = colNum + 1
                     Next
@@ -2489,7 +2489,7 @@ Public Class BaseApplicationsTableControl
     End Sub
       
     Public Overridable Sub NewButton_Click(ByVal sender As Object, ByVal args As ImageClickEventArgs) 
-        Dim _showPageInPopup As Boolean = False
+        Dim showPageInPopup As Boolean = False
         
             Dim newWindowBtnUrl0 As String = "../Applications/Add-Applications.aspx?TabVisible=False&SaveAndNewVisible=False"
             
@@ -2500,10 +2500,10 @@ Public Class BaseApplicationsTableControl
                 newWindowBtnUrl0 = newWindowBtnUrl0 & "&RedirectStyle=" & System.Uri.EscapeDataString(Page.Request("RedirectStyle"))
             End If
             
-            _showPageInPopup = True
+            showPageInPopup = True
                 
         
-        Dim _jsAlert As String = ""
+        Dim jsAlert As String = ""
         Try
             DbUtils.StartTransaction
 
@@ -2513,7 +2513,7 @@ Public Class BaseApplicationsTableControl
         Catch ex As Exception
             Page.RollBackTransaction(sender)
             ' If the URL cannot be built, no popup is opened.
-            _showPageInPopup = False
+            showPageInPopup = False
             Page.ErrorOnPage = True
         
                 Utils.MiscUtils.RegisterJScriptAlert(Me, "BUTTON_CLICK_MESSAGE", ex.Message)
@@ -2523,7 +2523,7 @@ Public Class BaseApplicationsTableControl
             DbUtils.EndTransaction
         End Try
         
-        If _showPageInPopup Then
+        If showPageInPopup Then
             Page.ShouldSaveControlsToSession = True
             
             newWindowBtnUrl0 &= "&RedirectStyle=" & Page.Encrypt("Popup", True) & "&Target=" & Page.Encrypt(MiscUtils.FindControlRecursively(Me, "ApplicationsTableControl_PostbackTracker").ClientID, True)
@@ -2578,7 +2578,7 @@ Public Class BaseApplicationsTableControl
                 Dim _recordList As ApplicationsRecord() = Nothing 
                 Do 
                     
-                    Dim args4 As String
+                    Dim dfkaValue As String
                     
                     _recordList = BaseApplicationsTable.GetRecords(_compoundFilter, where, sortOrder, reportPageIndex, reportPageSize)
                     
@@ -2602,11 +2602,11 @@ Public Class BaseApplicationsTableControl
                             If MiscUtils.IsNull(rec.JobOpeningID) Then
                                 pDFReport.AddData("${JobOpeningID}", "", ReportTools.Shared.ReportEnum.Align.RightAlign)
                             Else
-                               args4 = ""
+                               dfkaValue = ""
                                 Dim isApplyDisplayAsForExport As Boolean = ApplicationsTable.Instance.TableDefinition.IsExpandableNonCompositeForeignKey(ApplicationsTable.JobOpeningID)
-                                args4 = BaseApplicationsTable.GetDFKA(rec.JobOpeningID.ToString(), ApplicationsTable.JobOpeningID, Nothing)
-                                If (isApplyDisplayAsForExport AndAlso args4 IsNot Nothing AndAlso ApplicationsTable.JobOpeningID.IsApplyDisplayAs) Then
-                                    pDFReport.AddData("${JobOpeningID}", args4, ReportTools.Shared.ReportEnum.Align.RightAlign)
+                                dfkaValue = BaseApplicationsTable.GetDFKA(rec.JobOpeningID.ToString(), ApplicationsTable.JobOpeningID, Nothing)
+                                If (isApplyDisplayAsForExport AndAlso dfkaValue IsNot Nothing AndAlso ApplicationsTable.JobOpeningID.IsApplyDisplayAs) Then
+                                    pDFReport.AddData("${JobOpeningID}", dfkaValue, ReportTools.Shared.ReportEnum.Align.RightAlign)
                                 Else 
                                     pDFReport.AddData("${JobOpeningID}", rec.Format(BaseApplicationsTable.JobOpeningID), ReportTools.Shared.ReportEnum.Align.RightAlign)
                                 End If
@@ -2726,7 +2726,7 @@ Public Class BaseApplicationsTableControl
                 Dim _recordList As ApplicationsRecord() = Nothing 
                 Do 
                     
-                    Dim args3 As String
+                    Dim dfkaValue As String
                     
                     _recordList = BaseApplicationsTable.GetRecords(_compoundFilter, where, sortOrder, reportPageIndex, reportPageSize)
                     
@@ -2747,11 +2747,11 @@ Public Class BaseApplicationsTableControl
                             If MiscUtils.IsNull(rec.JobOpeningID) Then
                                 pDFReport.AddData("${JobOpeningID}", "", ReportTools.Shared.ReportEnum.Align.RightAlign)
                             Else
-                               args3 = ""
+                               dfkaValue = ""
                                 Dim isApplyDisplayAsForExport As Boolean = ApplicationsTable.Instance.TableDefinition.IsExpandableNonCompositeForeignKey(ApplicationsTable.JobOpeningID)
-                                args3 = BaseApplicationsTable.GetDFKA(rec.JobOpeningID.ToString(), ApplicationsTable.JobOpeningID, Nothing)
-                                If (isApplyDisplayAsForExport AndAlso args3 IsNot Nothing AndAlso ApplicationsTable.JobOpeningID.IsApplyDisplayAs) Then
-                                    pDFReport.AddData("${JobOpeningID}", args3, ReportTools.Shared.ReportEnum.Align.RightAlign)
+                                dfkaValue = BaseApplicationsTable.GetDFKA(rec.JobOpeningID.ToString(), ApplicationsTable.JobOpeningID, Nothing)
+                                If (isApplyDisplayAsForExport AndAlso dfkaValue IsNot Nothing AndAlso ApplicationsTable.JobOpeningID.IsApplyDisplayAs) Then
+                                    pDFReport.AddData("${JobOpeningID}", dfkaValue, ReportTools.Shared.ReportEnum.Align.RightAlign)
                                 Else 
                                     pDFReport.AddData("${JobOpeningID}", rec.Format(BaseApplicationsTable.JobOpeningID), ReportTools.Shared.ReportEnum.Align.RightAlign)
                                 End If
