@@ -488,18 +488,18 @@ Namespace Controls.Group_By_Departments_Table
       End If
       e.DataSource = dataSourceForEvaluate
       e.CallingControl = Me
-      Dim v As Object = e.Evaluate(formula)
-      If v Is Nothing Then
+      Dim result As Object = e.Evaluate(formula)
+      If result Is Nothing Then
         Return ""
       End If
       If Not String.IsNullOrEmpty(format) Then
         ' A format is applied only when the formula does not call Format( itself, so output is
         ' never formatted twice. A formula that contains Format( is returned exactly as evaluated.
         If String.IsNullOrEmpty(formula) OrElse formula.IndexOf("Format(") < 0 Then
-          Return BaseFormulaUtilsGEN.Format(v, format)
+          Return BaseFormulaUtilsGEN.Format(result, format)
         End If
       End If
-      Return v.ToString()
+      Return result.ToString()
     End Function
 
     Public Overridable Function EvaluateFormula(ByVal formula As String, ByVal dataSourceForEvaluate As BaseClasses.Data.BaseRecord, ByVal format As String, ByVal variables As System.Collections.Generic.IDictionary(Of String, Object), ByVal includeDS As Boolean) As String
@@ -586,12 +586,12 @@ Namespace Controls.Group_By_Departments_Table
 
       ' Retrieve the record id from the parent record control
       Dim parentRow As DepartmentsTableControlRow = CType(MiscUtils.GetParentControlObject(Me, "DepartmentsTableControlRow"), DepartmentsTableControlRow)
-      Dim _ParentPrimaryKey As String = ""
+      Dim parentPkValue As String = ""
       If Not IsNothing(parentRow) AndAlso Not IsNothing(parentRow.GetRecord()) AndAlso parentRow.GetRecord.IsCreated Then
-        _ParentPrimaryKey = parentRow.GetRecord.ID0.ToString()
+        parentPkValue = parentRow.GetRecord.ID0.ToString()
       End If
 
-      Return _ParentPrimaryKey
+      Return parentPkValue
 
     End Function
 
@@ -680,9 +680,9 @@ Namespace Controls.Group_By_Departments_Table
       ' Save the data from UI controls to a database/storage.
 
       'Read values of the fields
-      Dim _AddDeptPos As New ListItemCollection
-      Dim _RemDeptPos As New ListItemCollection
-      GetValuesFromHiddenVariable(_AddDeptPos, _RemDeptPos)
+      Dim addDeptPos As New ListItemCollection
+      Dim remDeptPos As New ListItemCollection
+      GetValuesFromHiddenVariable(addDeptPos, remDeptPos)
 
       Dim _DataChanged As String
       ' The hidden fields are applied to JobOpenings only when this session flag is "True".
@@ -693,8 +693,8 @@ Namespace Controls.Group_By_Departments_Table
           Dim posId As String = ""
           deptId = Me.GetParentControlPrimaryKey()
           Try
-            If Not IsNothing(_AddDeptPos) Then
-              For Each item As ListItem In _AddDeptPos
+            If Not IsNothing(addDeptPos) Then
+              For Each item As ListItem In addDeptPos
                 Dim iTestCriteria() As String = item.ToString().Split(";"c)
                 posId = KeyValue.XmlToKey(iTestCriteria(0).ToString()).ColumnValueByName("ID")
 
@@ -718,8 +718,8 @@ Namespace Controls.Group_By_Departments_Table
                 End If
               Next
             End If
-            If Not IsNothing(_RemDeptPos) Then
-              For Each item As ListItem In _RemDeptPos
+            If Not IsNothing(remDeptPos) Then
+              For Each item As ListItem In remDeptPos
                 Dim iTestCriteria() As String = item.ToString().Split(";"c)
                 posId = KeyValue.XmlToKey(iTestCriteria(0).ToString()).ColumnValueByName("ID")
 
@@ -796,18 +796,18 @@ Namespace Controls.Group_By_Departments_Table
     ''' are always added together.
     ''' </summary>
     Public Overridable Function CreateCompoundJoinFilter() As BaseClasses.Data.CompoundFilter
-      Dim _CompoundJoinFilter As BaseClasses.Data.CompoundFilter = New BaseClasses.Data.CompoundFilter()
+      Dim jf As BaseClasses.Data.CompoundFilter = New BaseClasses.Data.CompoundFilter()
       If (Not IsNothing(Page)) Then
 
-        Dim _ParentPrimaryKey As String = Me.GetParentControlPrimaryKey()
+        Dim parentPkValue As String = Me.GetParentControlPrimaryKey()
 
         ' Modify this section, if you want to change the selection visibility behaviour.
-        If MiscUtils.IsValueSelected(Me.ShowSelectedFilter) AndAlso Not String.IsNullOrEmpty(_ParentPrimaryKey) Then
-          _CompoundJoinFilter.AddJoin(BasePositionsTable.ID0, Nothing, BaseJobOpeningsTable.JobPosition, Nothing)
+        If MiscUtils.IsValueSelected(Me.ShowSelectedFilter) AndAlso Not String.IsNullOrEmpty(parentPkValue) Then
+          jf.AddJoin(BasePositionsTable.ID0, Nothing, BaseJobOpeningsTable.JobPosition, Nothing)
         End If
       End If
 
-      Return _CompoundJoinFilter
+      Return jf
     End Function
 
     Public Overridable Function CreateOrderBy() As BaseClasses.Data.OrderBy
@@ -880,10 +880,10 @@ Namespace Controls.Group_By_Departments_Table
       If MiscUtils.IsValueSelected(Me.TitleFilter) Then
         hasFilterClause = True
 
-        Dim _count As Integer = 0
+        Dim count As Integer = 0
         For Each listItem As System.Web.UI.WebControls.ListItem In Me.TitleFilter.Items
           If listItem.Selected Then
-            _count += 1
+            count += 1
           End If
         Next
 
@@ -897,7 +897,7 @@ Namespace Controls.Group_By_Departments_Table
             ' are deselected so that only real titles filter. For example, {--ANY--, Clerk} gives
             ' Title = 'Clerk'.
             If item.Value = "--ANY--" OrElse item.Value = "--PLEASE_SELECT--" Then
-              If _count > 1 Then
+              If count > 1 Then
                 item.Selected = False
               End If
             End If
@@ -914,11 +914,11 @@ Namespace Controls.Group_By_Departments_Table
 
       ' Modify this section, if you want to change the selection visibility behaviour.
       If MiscUtils.IsValueSelected(Me.ShowSelectedFilter) Then
-        Dim _ParentPrimaryKey As String = Me.GetParentControlPrimaryKey()
-        If Not String.IsNullOrEmpty(_ParentPrimaryKey) Then
+        Dim parentPkValue As String = Me.GetParentControlPrimaryKey()
+        If Not String.IsNullOrEmpty(parentPkValue) Then
           ' Limits the results to positions with a job opening in this department. This relies on
           ' the join added by CreateCompoundJoinFilter.
-          wc.iAND(BaseJobOpeningsTable.DepartmentID, BaseFilter.ComparisonOperator.EqualsTo, _ParentPrimaryKey, False, False)
+          wc.iAND(BaseJobOpeningsTable.DepartmentID, BaseFilter.ComparisonOperator.EqualsTo, parentPkValue, False, False)
         End If
       End If
       Return wc
@@ -1459,16 +1459,16 @@ Namespace Controls.Group_By_Departments_Table
 
     Public Overridable Sub SetTitleFilter()
       Dim TitleSelectedList As ArrayList = New ArrayList()
-      Dim _selectedValue As String = Nothing
+      Dim selectedValue As String = Nothing
       If Me.InSession(Me.TitleFilter) Then
-        _selectedValue = Me.GetFromSession(Me.TitleFilter)
+        selectedValue = Me.GetFromSession(Me.TitleFilter)
       End If
 
       Dim items As String()
-      If _selectedValue IsNot Nothing Then
+      If selectedValue IsNot Nothing Then
         ' A session value ",Clerk" splits to "" and "Clerk", and both are passed on as selected
         ' values.
-        items = _selectedValue.Split(","c)
+        items = selectedValue.Split(","c)
         For Each s As String In items
           TitleSelectedList.Add(s)
         Next
@@ -1534,8 +1534,8 @@ Namespace Controls.Group_By_Departments_Table
       TitleFilter.Items.Clear()
 
       ' Create the order by expression
-      Dim _CurrentSortOrder_TitleFilter As OrderBy = New OrderBy(False, False)
-      _CurrentSortOrder_TitleFilter.Add(BasePositionsTable.Title0, OrderByItem.OrderDir.Asc)
+      Dim sortOrder As OrderBy = New OrderBy(False, False)
+      sortOrder.Add(BasePositionsTable.Title0, OrderByItem.OrderDir.Asc)
 
       ' Perform the query, retrieving only the columns that are needed.
 
@@ -1543,7 +1543,7 @@ Namespace Controls.Group_By_Departments_Table
       ' With no chosen titles RunQuery is False, and the list ends up holding only the "--ANY--"
       ' item.
       If wc.RunQuery Then
-        items = BasePositionsTable.GetValues(BasePositionsTable.Title0, wc, _CurrentSortOrder_TitleFilter, maxItems)
+        items = BasePositionsTable.GetValues(BasePositionsTable.Title0, wc, sortOrder, maxItems)
       End If
 
       ' Convert the data retrieved to a list of the correct data type.
@@ -1634,16 +1634,16 @@ Namespace Controls.Group_By_Departments_Table
       Dim HasNullFilter As Boolean = False
       Dim HasAnyOrPleaseSelectFilter As Boolean = False
       Dim TitleSelectedList As ArrayList = New ArrayList()
-      Dim _selectedValue As String = Nothing
+      Dim selectedValue As String = Nothing
 
       If Me.InSession(Me.TitleFilter) Then
-        _selectedValue = Me.GetFromSession(Me.TitleFilter)
+        selectedValue = Me.GetFromSession(Me.TitleFilter)
 
       End If
 
       Dim items As String()
-      If _selectedValue IsNot Nothing Then
-        items = _selectedValue.Split(","c)
+      If selectedValue IsNot Nothing Then
+        items = selectedValue.Split(","c)
         For Each s As String In items
           TitleSelectedList.Add(s)
         Next
@@ -1780,16 +1780,16 @@ Namespace Controls.Group_By_Departments_Table
         Me.CurrentSortOrder = New BaseClasses.Data.OrderBy(True, False)
       End If
 
-      Dim _Pagination1 As Control = Me.FindControl("Pagination1")
-      Dim _Summary As String = ""
-      If Not _Pagination1 Is Nothing Then
-        Dim pag1 As Control = CType(_Pagination1, Control).FindControl("_Summary")
+      Dim paginationCtl As Control = Me.FindControl("Pagination1")
+      Dim summary As String = ""
+      If Not paginationCtl Is Nothing Then
+        Dim pag1 As Control = CType(paginationCtl, Control).FindControl("_Summary")
         If pag1 IsNot Nothing Then
           If CType(pag1, TextBox).Text.Equals("Infinite Pagination") Then
-            _Summary = "Infinite Pagination"
+            summary = "Infinite Pagination"
           End If
           If CType(pag1, TextBox).Text.Equals("Infinite Pagination Mobile") Then
-            _Summary = "Infinite Pagination Mobile"
+            summary = "Infinite Pagination Mobile"
           End If
         End If
       End If
@@ -1797,8 +1797,8 @@ Namespace Controls.Group_By_Departments_Table
 
       ' With infinite pagination, the page index in view state is ignored. The mobile variant
       ' starts at page 0 unless the query string contains "InfiIframe".
-      If Not _Summary.Equals("Infinite Pagination") Then
-        If Me.Page.ClientQueryString.Contains("InfiIframe") = False AndAlso _Summary.Equals("Infinite Pagination Mobile") Then
+      If Not summary.Equals("Infinite Pagination") Then
+        If Me.Page.ClientQueryString.Contains("InfiIframe") = False AndAlso summary.Equals("Infinite Pagination Mobile") Then
           ViewState("Page_Index") = 0
         End If
         Dim orderViewStateStr As String = CType(ViewState("Page_Index"), String)
@@ -2202,26 +2202,26 @@ Namespace Controls.Group_By_Departments_Table
       ' This code uses the selected OrderSort in the DropDownList, whose value has the format
       ' "ColumnName [Asc | Desc]", to sort the DataGrid control.
 
-      Dim _currentOrderBy As String = Me.OrderSort1.SelectedValue.ToUpper()
+      Dim currentOrderBy As String = Me.OrderSort1.SelectedValue.ToUpper()
 
       ' Worked example: "Title Asc" becomes "TITLE ASC" and splits to "TITLE" and "ASC". The
       ' direction is removed, and "TITLE" is then mapped to the column's internal name.
-      Dim delims As String() = Split(_currentOrderBy, " ")
+      Dim delims As String() = Split(currentOrderBy, " ")
 
-      If _currentOrderBy <> "" Then
+      If currentOrderBy <> "" Then
 
-        _currentOrderBy = _currentOrderBy.Replace(delims(delims.Length - 1), "").TrimEnd()
+        currentOrderBy = currentOrderBy.Replace(delims(delims.Length - 1), "").TrimEnd()
 
         For Each column As BaseClasses.Data.BaseColumn In Business.BasePositionsTable.GetColumns()
-          If (column.Name).ToUpper = _currentOrderBy Then
-            _currentOrderBy = column.InternalName.ToString()
+          If (column.Name).ToUpper = currentOrderBy Then
+            currentOrderBy = column.InternalName.ToString()
           End If
         Next
       End If
-      sortItem = CurrentSortOrder.Find(Business.BasePositionsTable.GetColumnByName(_currentOrderBy))
+      sortItem = CurrentSortOrder.Find(Business.BasePositionsTable.GetColumnByName(currentOrderBy))
 
       If (sortItem Is Nothing) Or Not (Me.CurrentSortOrder.Items Is Nothing) Then
-        If Not Business.BasePositionsTable.GetColumnByName(_currentOrderBy) Is Nothing Then
+        If Not Business.BasePositionsTable.GetColumnByName(currentOrderBy) Is Nothing Then
           ' A known column replaces the whole sort, so only one column sorts at a time.
           Me.CurrentSortOrder.Reset()
         End If
@@ -2233,15 +2233,15 @@ Namespace Controls.Group_By_Departments_Table
 
         ' If selected option is null
 
-        If _currentOrderBy <> "--PLEASE_SELECT--" Then
-          If Not Business.BasePositionsTable.GetColumnByName(_currentOrderBy) Is Nothing Then
+        If currentOrderBy <> "--PLEASE_SELECT--" Then
+          If Not Business.BasePositionsTable.GetColumnByName(currentOrderBy) Is Nothing Then
 
             If delims(delims.Length - 1).Contains("ASC") Then
 
-              Me.CurrentSortOrder.Add(Business.BasePositionsTable.GetColumnByName(_currentOrderBy), OrderByItem.OrderDir.Asc)
+              Me.CurrentSortOrder.Add(Business.BasePositionsTable.GetColumnByName(currentOrderBy), OrderByItem.OrderDir.Asc)
 
             ElseIf delims(delims.Length - 1).Contains("DESC") Then
-              Me.CurrentSortOrder.Add(Business.BasePositionsTable.GetColumnByName(_currentOrderBy), OrderByItem.OrderDir.Desc)
+              Me.CurrentSortOrder.Add(Business.BasePositionsTable.GetColumnByName(currentOrderBy), OrderByItem.OrderDir.Desc)
 
             End If
           End If
