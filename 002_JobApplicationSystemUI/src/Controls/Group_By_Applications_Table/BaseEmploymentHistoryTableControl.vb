@@ -457,7 +457,7 @@ Public Class BaseEmploymentHistoryTableControl
         Dim isRecordIdInMyList As Boolean = False
         Dim bCompare As Boolean = False
         Dim search As KeyValue = New KeyValue()
-        Dim where1 As KeyValue = Nothing
+        Dim kv As KeyValue = Nothing
         Dim parentRowControl As ApplicationsTableControlRow = DirectCast(BaseClasses.Utils.MiscUtils.GetParentControlObject(Me, "ApplicationsTableControlRow"), ApplicationsTableControlRow)
         If Not IsNothing(parentRowControl) AndAlso Not IsNothing(parentRowControl.GetRecord()) AndAlso Not IsNothing(DirectCast(parentRowControl.GetRecord(), BaseApplicationsRecord).ID0) Then
         wc.iAND(EmploymentHistoryTable.ApplicantID, BaseFilter.ComparisonOperator.EqualsTo, DirectCast(parentRowControl.GetRecord(), BaseApplicationsRecord).ID0.ToString())
