@@ -274,9 +274,9 @@ Public Class BaseEducationTableControl
 
           e.Variables.Clear()
           If variables IsNot Nothing Then
-              Dim _enum As IEnumerator(Of KeyValuePair(Of String, Object)) = variables.GetEnumerator()
-              While _enum.MoveNext()
-                  e.Variables.Add(_enum.Current.Key, _enum.Current.Value)
+              Dim enumerator As IEnumerator(Of KeyValuePair(Of String, Object)) = variables.GetEnumerator()
+              While enumerator.MoveNext()
+                  e.Variables.Add(enumerator.Current.Key, enumerator.Current.Value)
               End While
           End If
 
