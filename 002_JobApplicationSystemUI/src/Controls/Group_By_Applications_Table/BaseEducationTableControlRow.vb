@@ -300,7 +300,7 @@ Public Class BaseEducationTableControlRow
           ' The evaluator may be passed in and reused, so its variables are cleared first and none
           ' from an earlier call carry over into this one.
           e.Variables.Clear()
-          Dim v As Object
+          Dim resultObj As Object
   
           If variables IsNot Nothing Then
               Dim variableEnumerator As System.Collections.Generic.IEnumerator(Of System.Collections.Generic.KeyValuePair(Of String, Object)) = variables.GetEnumerator()
@@ -321,21 +321,21 @@ Public Class BaseEducationTableControlRow
           End If
   
           e.CallingControl = Me
-          v = e.Evaluate(formula)
+          resultObj = e.Evaluate(formula)
           ' A formula that yields Nothing shows as an empty string, never as "Nothing".
-          If v Is Nothing Then
+          If resultObj Is Nothing Then
               Return ""
           Else
               If Not String.IsNullOrEmpty(format) Then
                   ' The format argument is skipped when the formula text contains "Format(", so a
                   ' value the formula already formatted is not formatted twice. The check is
                   ' case-sensitive: "format(" does not match. Example: formula "Format(X, \"c\")"
-                  ' with format "n2" returns v.ToString() unchanged.
+                  ' with format "n2" returns resultObj.ToString() unchanged.
                   If (String.IsNullOrEmpty(formula)) OrElse formula.IndexOf("Format(") < 0 Then
-                      Return JobApplicationSystem.Data.BaseFormulaUtilsGEN.Format(v, format)
+                      Return JobApplicationSystem.Data.BaseFormulaUtilsGEN.Format(resultObj, format)
                   End If
               End If
-              Return v.ToString()
+              Return resultObj.ToString()
           End If
     End Function
   
