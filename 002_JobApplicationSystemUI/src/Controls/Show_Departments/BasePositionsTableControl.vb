@@ -218,13 +218,13 @@ Public Class BasePositionsTableControl
         Public Overridable Sub LoadData()
       
             Try
-                Dim _join As CompoundFilter = Me.CreateCompoundJoinFilter()
+                Dim join As CompoundFilter = Me.CreateCompoundJoinFilter()
         
-                Dim _where As WhereClause = Me.CreateWhereClause()
+                Dim wc As WhereClause = Me.CreateWhereClause()
 
                 ' A where clause with RunQuery False cannot match anything. The query is skipped,
                 ' and the totals are set to 0 so that the pagination buttons disable themselves.
-                If _where IsNot Nothing AndAlso Not _where.RunQuery Then
+                If wc IsNot Nothing AndAlso Not wc.RunQuery Then
                     ' Initialize an empty array of records
           
                     Dim alist As New ArrayList(0)
@@ -245,7 +245,7 @@ Public Class BasePositionsTableControl
 
                 '  Compose the orderby 
         
-                Dim _orderBy As OrderBy = CreateOrderBy()
+                Dim sortOrder As OrderBy = CreateOrderBy()
     
                 ' Get the pagesize from the pagesize control.
       
@@ -316,7 +316,7 @@ Public Class BasePositionsTableControl
                     Me.DataSource = DirectCast(newRecordList.ToArray(GetType(PositionsRecord)), PositionsRecord())
         
                 Else
-                    Me.DataSource = Me.GetRecords(_join, _where, _orderBy, Me.PageIndex, Me.PageSize)
+                    Me.DataSource = Me.GetRecords(join, wc, sortOrder, Me.PageIndex, Me.PageSize)
         
                 End If
 
