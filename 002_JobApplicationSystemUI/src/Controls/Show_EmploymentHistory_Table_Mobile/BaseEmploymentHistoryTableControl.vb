@@ -580,10 +580,10 @@ Public Class BaseEmploymentHistoryTableControl
             ' 2. User selected search criteria.
             ' 3. User selected filter criteria.
 
-            Dim _Default1 As Boolean = False
+            Dim hasFilters As Boolean = False
 
             If MiscUtils.IsValueSelected(Me.ApplicantIDFilter) Then
-                _Default1 = True
+                hasFilters = True
                 wc.iAND(EmploymentHistoryTable.ApplicantID, BaseFilter.ComparisonOperator.EqualsTo, MiscUtils.GetSelectedValue(Me.ApplicantIDFilter, Me.GetFromSession(Me.ApplicantIDFilter)), False, False)
             
             End If
@@ -649,7 +649,7 @@ Public Class BaseEmploymentHistoryTableControl
           '	1. Static clause defined at design time.
           '	2. User selected search criteria.
           '	3. User selected filter criteria.
-          Dim _Default1 As Boolean = False
+          Dim hasFilters As Boolean = False
 
           ' The applicant filter is read from session rather than from the dropdown. It uses the
           ' ApplicantIDFilter_Ajax value and the AppRelativeVirtualPath stored by
@@ -658,7 +658,7 @@ Public Class BaseEmploymentHistoryTableControl
           Dim ApplicantIDFilterText As String = CType(HttpContext.Current.Session(HttpContext.Current.Session.SessionID & AppRelativeVirtualPath & "ApplicantIDFilter_Ajax"),String)
 
           If MiscUtils.IsValueSelected(ApplicantIDFilterText) Then
-          _Default1 = True
+          hasFilters = True
           wc.iAND(EmploymentHistoryTable.ApplicantID, BaseFilter.ComparisonOperator.EqualsTo, ApplicantIDFilterText, False, False)
           End If
 
