@@ -160,16 +160,16 @@ Namespace Controls.Show_Applications_Mobile
             If cols.Count.Equals(0) Then
                 Return EducationTable.GetRecords(join, where, sortOrder, Me.PageIndex, Me.PageSize)
             Else
-                Dim dc As EducationTable = New EducationTable()
-                dc.SelectedColumns.Clear()
-                dc.SelectedColumns.AddRange(cols)
+                Dim tbl As EducationTable = New EducationTable()
+                tbl.SelectedColumns.Clear()
+                tbl.SelectedColumns.AddRange(cols)
                 ' Normally, we expand foreign key columns in the SELECT statement (see the Order By fields).
                 ' But to conserve CPU cycles, we will not expand FK columns, because we don't 
                 ' need this extra data for this query   
                 sortOrder.ExpandForeignKeyColums = False
 
                 ' where must not be Nothing here, since GetFilter is called on it.
-                Dim recordList As ArrayList = dc.GetRecordList(join, where.GetFilter(), Nothing, sortOrder, recordPageIndex, recordPageSize)
+                Dim recordList As ArrayList = tbl.GetRecordList(join, where.GetFilter(), Nothing, sortOrder, recordPageIndex, recordPageSize)
                 Return DirectCast(recordList.ToArray(GetType(EducationRecord)), EducationRecord())
 
             End If
@@ -181,10 +181,10 @@ Namespace Controls.Show_Applications_Mobile
             If cols.Count.Equals(0) Then
                 Return EducationTable.GetRecordCount(join, where)
             Else
-                Dim dc As EducationTable = New EducationTable()
-                dc.SelectedColumns.Clear()
-                dc.SelectedColumns.AddRange(cols)
-                Return CInt(dc.GetRecordListCount(join, where.GetFilter(), Nothing, Nothing))
+                Dim tbl As EducationTable = New EducationTable()
+                tbl.SelectedColumns.Clear()
+                tbl.SelectedColumns.AddRange(cols)
+                Return CInt(tbl.GetRecordListCount(join, where.GetFilter(), Nothing, Nothing))
 
             End If
         End Function
@@ -821,13 +821,13 @@ Namespace Controls.Show_Applications_Mobile
             Dim paginationControlSummary As String = ""
 
             If Not paginationControl Is Nothing Then
-                Dim _summary As Control = paginationControl.FindControl("_Summary")
-                If Not _summary Is Nothing Then
-                    If DirectCast(_summary, TextBox).Text.Equals("Infinite Pagination") Then
+                Dim summaryCtrl As Control = paginationControl.FindControl("_Summary")
+                If Not summaryCtrl Is Nothing Then
+                    If DirectCast(summaryCtrl, TextBox).Text.Equals("Infinite Pagination") Then
                         paginationControlSummary = "Infinite Pagination"
                     End If
 
-                    If DirectCast(_summary, TextBox).Text.Equals("Infinite Pagination Mobile") Then
+                    If DirectCast(summaryCtrl, TextBox).Text.Equals("Infinite Pagination Mobile") Then
                         paginationControlSummary = "Infinite Pagination Mobile"
                     End If
                 End If
