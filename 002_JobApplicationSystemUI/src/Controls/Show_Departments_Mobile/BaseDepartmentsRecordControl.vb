@@ -228,19 +228,19 @@ Public class BaseDepartmentsRecordControl
     
     Dim wc As WhereClause = Me.CreateWhereClause()
     
-    Dim _Panel As Panel
+    Dim recordPanel As Panel
         
-    _Panel = MiscUtils.FindControlRecursively(Me, "DepartmentsRecordControlPanel")
-    If _Panel IsNot Nothing Then
-      _Panel.Visible = True
+    recordPanel = MiscUtils.FindControlRecursively(Me, "DepartmentsRecordControlPanel")
+    If recordPanel IsNot Nothing Then
+      recordPanel.Visible = True
     End If
     
     ' With no query to run, an empty record is bound and the panel is hidden. SaveData then
     ' returns early because the panel is not visible.
     If wc Is Nothing OrElse wc.RunQuery = False Then
       Me.DataSource = New DepartmentsRecord()
-      If _Panel IsNot Nothing Then
-        _Panel.Visible = False
+      If recordPanel IsNot Nothing Then
+        recordPanel.Visible = False
       End If
       'Initialize an empty record
       Return
@@ -252,8 +252,8 @@ Public class BaseDepartmentsRecordControl
     If recList.Length = 0 Then
       ' Setting this as no rec is selected and label would say "No records match your selection"
       wc.RunQuery = False
-      If _Panel IsNot Nothing Then
-        _Panel.Visible = False
+      If recordPanel IsNot Nothing Then
+        recordPanel.Visible = False
       End If
       Return
     End If
