@@ -1903,7 +1903,7 @@ Public Class BaseJobOpeningsTableControl
     
     ' Create where clause for DepartmentIDFilter of type ImageQuickSelector in Advanced filters list for JobOpenings table.
     Public Overridable Function CreateWhereClause_DepartmentIDFilter() As WhereClause
-        Dim iss As Boolean = False
+        Dim hasFilters As Boolean = False
         Dim fromFilter as Boolean = False
 
         
@@ -1944,7 +1944,7 @@ Public Class BaseJobOpeningsTableControl
     
     ' Create where clause for JobPositionFilter of type ImageQuickSelector in Advanced filters list for JobOpenings table.
     Public Overridable Function CreateWhereClause_JobPositionFilter() As WhereClause
-        Dim iss As Boolean = False
+        Dim hasFilters As Boolean = False
         Dim fromFilter as Boolean = False
         
         Dim selectedValuesList As New ArrayList
@@ -2604,7 +2604,7 @@ Public Class BaseJobOpeningsTableControl
                             printData.AddRowToExcelBook()
                             
                             ' current column number
-                            Dim _currentColumnNumber As Integer = 0
+                            Dim columnNumber As Integer = 0
                             
                             For Each exportedColumn As ExcelColumn In exportData.ColumnList
                                 If (exportData.IncludeInExport(exportedColumn) = False) Then
@@ -2626,10 +2626,10 @@ Public Class BaseJobOpeningsTableControl
                                     tempObj = printData.GetValueForExcelExport(exportedColumn, appRow)
                                 End If
                                 ' Adds the value in the particular row to the column.
-                                printData.AddCellToExcelRow(_currentColumnNumber, printData.GetExcelDataType(exportedColumn), tempObj, exportedColumn.DisplayFormat)
+                                printData.AddCellToExcelRow(columnNumber, printData.GetExcelDataType(exportedColumn), tempObj, exportedColumn.DisplayFormat)
                                 ' The cell index also advances only for included columns, which
                                 ' keeps cells under the matching headers.
-                                _currentColumnNumber += 1
+                                columnNumber += 1
                                 
                             Next
                              
