@@ -204,13 +204,13 @@ Public Class BaseApplicationsTableControl
 
         AddNewRecords()
         Catch ex As Exception
-            Dim exc As String = ex.Message
+            Dim msg As String = ex.Message
             If ex.InnerException IsNot Nothing Then
-                exc = exc & " InnerException: " & ex.InnerException.Message
+                msg = msg & " InnerException: " & ex.InnerException.Message
             End If
             ' Callers see a single exception whose message joins the outer and inner messages. Its
             ' inner exception is the original's inner exception, not the original itself.
-            Throw New Exception(exc, ex.InnerException)
+            Throw New Exception(msg, ex.InnerException)
         End Try
 
     End Sub
