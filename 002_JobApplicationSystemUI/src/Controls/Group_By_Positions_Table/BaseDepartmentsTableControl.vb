@@ -375,19 +375,19 @@ Public Class BaseDepartmentsTableControl
         Dim icount As Integer = 0
         For Each repItem As RepeaterItem In RepeaterControl.Items
 
-          Dim Panel1 As DepartmentsTableControlRow = DirectCast(repItem.FindControl("DepartmentsTableControlRow"), DepartmentsTableControlRow)
+          Dim recControl As DepartmentsTableControlRow = DirectCast(repItem.FindControl("DepartmentsTableControlRow"), DepartmentsTableControlRow)
 
           ' Relies on repeater items being in the same order as DataSource. UIData, when present,
           ' follows the same order.
-          Panel1.DataSource = DataSource(icount)
+          recControl.DataSource = DataSource(icount)
           If UIData.Count > icount Then
-            Panel1.PreviousUIData = UIData(icount)
+            recControl.PreviousUIData = UIData(icount)
           End If
-          Panel1.DataBind()
+          recControl.DataBind()
                     Dim recId As String
           ' recId and the parent key are compared as strings with the ID column value parsed from
           ' each pending item's keys.
-          recId = Panel1.GetRecord().ID0.ToString
+          recId = recControl.GetRecord().ID0.ToString
           Dim match As Boolean = False
 
           If Not IsNothing(AddVar) Then
@@ -399,7 +399,7 @@ Public Class BaseDepartmentsTableControl
               Dim splitId() As String = addItem1.Split(";")
               If recId = BaseClasses.Data.KeyValue.XmlToKey(splitId(0)).ColumnValueByName("ID") AndAlso _
                  controlPrimaryKey = BaseClasses.Data.KeyValue.XmlToKey(splitId(1)).ColumnValueByName("ID") Then
-                Panel1.SelectRow1.Checked = True
+                recControl.SelectRow1.Checked = True
                 match = True
               End If
             Next
@@ -413,7 +413,7 @@ Public Class BaseDepartmentsTableControl
               Dim splitId() As String = remItem1.Split(";")
               If recId = BaseClasses.Data.KeyValue.XmlToKey(splitId(0)).ColumnValueByName("ID") AndAlso _
                  controlPrimaryKey = BaseClasses.Data.KeyValue.XmlToKey(splitId(1)).ColumnValueByName("ID") Then
-                Panel1.SelectRow1.Checked = False
+                recControl.SelectRow1.Checked = False
                 match = True
               End If
             Next
@@ -427,14 +427,14 @@ Public Class BaseDepartmentsTableControl
             findWhere.iAND(JobApplicationSystem.Business.JobOpeningsTable.DepartmentID, BaseFilter.ComparisonOperator.EqualsTo, recId)
             Dim _count As Integer = JobApplicationSystem.Business.JobOpeningsTable.GetRecordCount(findFilterJoin, findWhere)
             If _count > 0 Then
-              Panel1.SelectRow1.Checked = True
+              recControl.SelectRow1.Checked = True
             Else  
-              Panel1.SelectRow1.Checked = False
+              recControl.SelectRow1.Checked = False
             End If
           End If  
 
           ' Rows marked for deferred deletion stay bound but hidden until the save deletes them.
-          Panel1.Visible = Not Me.InDeletedRecordIds(Panel1)
+          recControl.Visible = Not Me.InDeletedRecordIds(recControl)
           icount += 1
         Next
         
@@ -495,9 +495,9 @@ Public Class BaseDepartmentsTableControl
 	End If
 	e.Variables.Clear()
 	If (variables IsNot Nothing) Then
-		Dim v As KeyValuePair(Of String, Object)
-		For Each v In variables
-			e.Variables.Add(v.Key, v.Value)
+		Dim entry As KeyValuePair(Of String, Object)
+		For Each entry In variables
+			e.Variables.Add(entry.Key, entry.Value)
 		Next
 	End If
 	e.DataSource = dataSourceForEvaluate
