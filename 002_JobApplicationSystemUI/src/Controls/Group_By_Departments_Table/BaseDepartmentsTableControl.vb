@@ -913,14 +913,14 @@ Namespace Controls.Group_By_Departments_Table
                         strFormatted = StringUtils.GetSubstringWithWholeWords(resultItem, posStart - Minus_Len_prefixText, posStart - Minus_Len_prefixText + columnLength, StringUtils.Direction.Both)
                     End If
                 ElseIf (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring")) Then
-                    Dim r As Regex = New Regex("\s", RegexOptions.IgnoreCase)
+                    Dim spaceRegex As Regex = New Regex("\s", RegexOptions.IgnoreCase)
                     Dim match2 As Match
                     ' The snippet ends at the first whitespace after the match, or at the end of
                     ' the item, and shows up to columnLength characters before that point.
                     Dim endOfMatch As Integer = resultItem.IndexOf(prefixText, Math.Max(posStart, 0), StringComparison.CurrentCultureIgnoreCase)
                     If endOfMatch >= 0 Then endOfMatch = Math.Max(endOfMatch + Len(prefixText), posStart + 1) Else endOfMatch = posStart + 1
-                    If (r.IsMatch(resultItem, endOfMatch)) Then
-                        match2 = r.Match(resultItem, endOfMatch)
+                    If (spaceRegex.IsMatch(resultItem, endOfMatch)) Then
+                        match2 = spaceRegex.Match(resultItem, endOfMatch)
                         posStart = match2.Index
                     Else
                         posStart = resultItem.Length
