@@ -193,24 +193,24 @@ Public Class BaseApplicationsRecordControl
             
             ' Load the Data from the Database based on the Where Clause. 
             
-            Dim __wc As WhereClause = CreateWhereClause()
+            Dim wc As WhereClause = CreateWhereClause()
              Dim __setPanelVis As Panel =  DirectCast(MiscUtils.FindControlRecursively(Me, "ApplicationsRecordControlPanel"), Panel)
             If __setPanelVis IsNot Nothing Then
                 __setPanelVis.Visible = True
             End If
             ' A missing where clause, or one with RunQuery off, gives an empty new record and
             ' hides the panel.
-            If __wc Is Nothing OrElse Not __wc.RunQuery Then
+            If wc Is Nothing OrElse Not wc.RunQuery Then
                 DataSource = New ApplicationsRecord()
                 If __setPanelVis IsNot Nothing Then
                     __setPanelVis.Visible = False
                 End If
             Else
                 ' At most two rows are fetched, and only the first is used.
-                Dim recList As ApplicationsRecord() = ApplicationsTable.GetRecords(__wc, Nothing, 0, 2)
+                Dim recList As ApplicationsRecord() = ApplicationsTable.GetRecords(wc, Nothing, 0, 2)
                 If recList.Length = 0 Then
                     ' With no match, DataSource keeps whatever value it had before this call.
-                    __wc.RunQuery = False
+                    wc.RunQuery = False
                     If __setPanelVis IsNot Nothing Then
                         __setPanelVis.Visible = False
                     End If
@@ -425,15 +425,15 @@ Public Overridable Sub SetJobOpeningID()
             ' runs only when the value is non-blank and neither search finds it.
             If selectedValue IsNot Nothing AndAlso selectedValue.Trim <> "" AndAlso Not MiscUtils.SetSelectedValue(JobOpeningID, selectedValue) AndAlso Not MiscUtils.SetSelectedDisplayText(JobOpeningID, selectedValue) Then
              
-                Dim __filter As CompoundFilter = New CompoundFilter(CompoundFilter.CompoundingOperators.And_Operator, Nothing)
-                Dim __wc As WhereClause = New WhereClause()
-                __filter.AddFilter(New BaseClasses.Data.ColumnValueFilter(JobOpeningsTable.ID0, selectedValue, BaseFilter.ComparisonOperator.EqualsTo, False)) 
-                __wc.AddFilter(__filter, CompoundFilter.CompoundingOperators.And_Operator)
+                Dim filter As CompoundFilter = New CompoundFilter(CompoundFilter.CompoundingOperators.And_Operator, Nothing)
+                Dim wc As WhereClause = New WhereClause()
+                filter.AddFilter(New BaseClasses.Data.ColumnValueFilter(JobOpeningsTable.ID0, selectedValue, BaseFilter.ComparisonOperator.EqualsTo, False)) 
+                wc.AddFilter(filter, CompoundFilter.CompoundingOperators.And_Operator)
 
                 ' Lookup errors are swallowed. The list then keeps whatever it held, and the page
                 ' still renders.
                 Try
-                    Dim recordList() As JobOpeningsRecord = JobOpeningsTable.GetRecords( __wc, New OrderBy(False, False), 0, 1)
+                    Dim recordList() As JobOpeningsRecord = JobOpeningsTable.GetRecords( wc, New OrderBy(False, False), 0, 1)
                     Dim variables As IDictionary(Of String, Object) = New Dictionary(Of String, Object)
                     If recordList IsNot Nothing AndAlso recordList.Length = 1 Then
                         Dim curJobOpeningsRecord As JobOpeningsRecord = recordList(0)
