@@ -470,7 +470,7 @@ Public Class BaseEducationTableControl
             Dim wc As WhereClause = New WhereClause()
             ' CreateWhereClause Code for table filter component
 
-            Dim _customWC As KeyValue = New KeyValue()
+            Dim selectedRecordKeyValue As KeyValue = New KeyValue()
 
             Dim fkApplications As ApplicationsRecordControl = CType(BaseClasses.Utils.MiscUtils.FindControlRecursively(Page, "ApplicationsRecordControl"), ApplicationsRecordControl)
 
@@ -478,7 +478,7 @@ Public Class BaseEducationTableControl
 
                 ' Create Where Clause for In-Line filters with datasource
                 wc.iAND(JobApplicationSystem.Business.BaseEducationTable.ApplicationID, BaseFilter.ComparisonOperator.EqualsTo, fkApplications.GetRecord().ID0.ToString())
-                _customWC.AddElement(BaseEducationTable.ApplicationID.InternalName, fkApplications.GetRecord().ID0.ToString())
+                selectedRecordKeyValue.AddElement(BaseEducationTable.ApplicationID.InternalName, fkApplications.GetRecord().ID0.ToString())
 
             Else
                 ' enforce no results
@@ -488,7 +488,7 @@ Public Class BaseEducationTableControl
 
             ' The application key is kept in session for the search overload below, which rebuilds
             ' the same condition from it.
-            HttpContext.Current.Session("EducationTableControlWhereClause") = _customWC.ToXmlString()
+            HttpContext.Current.Session("EducationTableControlWhereClause") = selectedRecordKeyValue.ToXmlString()
 
             Return wc
         End Function
@@ -1011,10 +1011,10 @@ Public Class BaseEducationTableControl
             Else
                 Me.CurrentSortOrder = New OrderBy(True, False)
             End If
-            Dim p As Control = Me.FindControl("Pagination")
+            Dim paginationControl As Control = Me.FindControl("Pagination")
             Dim pagination_TemplatePath As String = ""
-            If Not p Is Nothing Then
-                Dim summary As Control = p.FindControl("_Summary")
+            If Not paginationControl Is Nothing Then
+                Dim summary As Control = paginationControl.FindControl("_Summary")
                 If Not summary Is Nothing Then
                     If CType(summary, TextBox).Text.Equals("Infinite Pagination") Then
                         pagination_TemplatePath = "Infinite Pagination"
