@@ -420,22 +420,22 @@ Public Class BaseEducationTableControlRow
         Me.LoadData()
         
         ' SECTION 1: Update the field values in the database record object
-        Dim temp_EducationTableControl As ApplicationsRecordControl = CType(Page.FindControlRecursively("ApplicationsRecordControl"), ApplicationsRecordControl)
+        Dim parentControl As ApplicationsRecordControl = CType(Page.FindControlRecursively("ApplicationsRecordControl"), ApplicationsRecordControl)
         ' The parent application is found by control ID anywhere on the page. If its record is not
         ' loaded yet it is loaded here. If it is still missing, a localized error is thrown and
         ' nothing is saved.
-        If Not IsNothing(temp_EducationTableControl) AndAlso _
-                IsNothing(temp_EducationTableControl.DataSource) Then
-            temp_EducationTableControl.LoadData()
+        If Not IsNothing(parentControl) AndAlso _
+                IsNothing(parentControl.DataSource) Then
+            parentControl.LoadData()
         End If
-        If IsNothing(temp_EducationTableControl) OrElse _
-             IsNothing(temp_EducationTableControl.DataSource) Then
+        If IsNothing(parentControl) OrElse _
+             IsNothing(parentControl.DataSource) Then
                 Throw New Exception(Page.GetResourceValue("Err:NoParentRecId", "JobApplicationSystem"))
         End If
     
         ' The parent's DataSource must be an ApplicationsRecord, or this cast throws. ID0 links
         ' the education entry to its application.
-        Me.DataSource.ApplicationID = (CType(temp_EducationTableControl.DataSource, JobApplicationSystem.Business.ApplicationsRecord)).ID0
+        Me.DataSource.ApplicationID = (CType(parentControl.DataSource, JobApplicationSystem.Business.ApplicationsRecord)).ID0
     
         ' Invoke events to set additional record fields
        Me.Validate()
