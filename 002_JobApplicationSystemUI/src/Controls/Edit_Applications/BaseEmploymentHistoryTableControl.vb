@@ -250,14 +250,14 @@ Public Class BaseEmploymentHistoryTableControl
                     Me.PageSize) 
             End If
             
-            Dim temp As EmploymentHistoryTable = New EmploymentHistoryTable()
-            temp.SelectedColumns.Clear()
-            temp.SelectedColumns.AddRange(selectList)
+            Dim tbl As EmploymentHistoryTable = New EmploymentHistoryTable()
+            tbl.SelectedColumns.Clear()
+            tbl.SelectedColumns.AddRange(selectList)
             
             ' Sorting uses only the table's own columns when an explicit column list is selected.
             orderBy.ExpandForeignKeyColums = false
 
-            Dim resultList As ArrayList = temp.GetRecordList(join, _
+            Dim resultList As ArrayList = tbl.GetRecordList(join, _
                 where.GetFilter(), Nothing, orderBy, pageIndex, pageSize)
             Return  CType(resultList.ToArray(GetType(EmploymentHistoryRecord)),EmploymentHistoryRecord())
         End Function
@@ -271,12 +271,12 @@ Public Class BaseEmploymentHistoryTableControl
             If selectList.Count = 0 Then
                 Return Business.EmploymentHistoryTable.GetRecordCount(join, where)
             End If
-            Dim temp As EmploymentHistoryTable = New EmploymentHistoryTable()
-            temp.SelectedColumns.Clear()
+            Dim tbl As EmploymentHistoryTable = New EmploymentHistoryTable()
+            tbl.SelectedColumns.Clear()
             
-            temp.SelectedColumns.AddRange(selectList)
+            tbl.SelectedColumns.AddRange(selectList)
 
-            Return CInt(temp.GetRecordListCount(join, _
+            Return CInt(tbl.GetRecordListCount(join, _
                 where.GetFilter(), Nothing, Nothing))
         End Function
 
@@ -559,7 +559,7 @@ Public Class BaseEmploymentHistoryTableControl
             Dim wc As WhereClause = New WhereClause()
             
             
-            Dim _parentRecordControl As ApplicationsRecordControl
+            Dim parentControl As ApplicationsRecordControl
             
             
             
@@ -568,18 +568,18 @@ Public Class BaseEmploymentHistoryTableControl
             
             
         
-            _parentRecordControl = CType(BaseClasses.Utils.MiscUtils.FindControlRecursively(Page, "ApplicationsRecordControl"), ApplicationsRecordControl)
+            parentControl = CType(BaseClasses.Utils.MiscUtils.FindControlRecursively(Page, "ApplicationsRecordControl"), ApplicationsRecordControl)
             ' Rows are listed only for a parent application that exists in the database and has an
             ' ID0. Otherwise RunQuery is False, and LoadData shows an empty table without
             ' querying.
-            If Not IsNothing(_parentRecordControl) AndAlso _
-			Not IsNothing(_parentRecordControl.GetRecord()) AndAlso _
-				_parentRecordControl.GetRecord().IsCreated AndAlso _
-					Not IsNothing(_parentRecordControl.GetRecord().ID0) Then
+            If Not IsNothing(parentControl) AndAlso _
+			Not IsNothing(parentControl.GetRecord()) AndAlso _
+				parentControl.GetRecord().IsCreated AndAlso _
+					Not IsNothing(parentControl.GetRecord().ID0) Then
         
             
-				wc.iAND(EmploymentHistoryTable.ApplicantID, BaseFilter.ComparisonOperator.EqualsTo, _parentRecordControl.GetRecord().ID0.ToString())
-				temp.AddElement(EmploymentHistoryTable.ApplicantID.InternalName, _parentRecordControl.GetRecord().ID0.ToString())
+				wc.iAND(EmploymentHistoryTable.ApplicantID, BaseFilter.ComparisonOperator.EqualsTo, parentControl.GetRecord().ID0.ToString())
+				temp.AddElement(EmploymentHistoryTable.ApplicantID.InternalName, parentControl.GetRecord().ID0.ToString())
             
             Else
                 
