@@ -320,7 +320,7 @@ Public Class BaseDepartmentsRecordControl
 		' Variables are cleared first, so values from an earlier evaluation on a shared evaluator
 		' never carry over into this one.
 		e.Variables.Clear()
-		Dim v As Object
+		Dim resultObj As Object
 		If (variables IsNot Nothing) Then
 			Dim it As IEnumerator(Of KeyValuePair(Of String, Object)) = variables.GetEnumerator()
 			Do While it.MoveNext()
@@ -338,9 +338,9 @@ Public Class BaseDepartmentsRecordControl
 		' set the calling control, this can be used to get the control name if
 		' there is an error, and sets the datasource appropriately.
 		e.CallingControl = Me
-		v = e.Evaluate(formula)
+		resultObj = e.Evaluate(formula)
 		' A formula that evaluates to nothing yields an empty string, never Nothing.
-		If (v Is Nothing) Then
+		If (resultObj Is Nothing) Then
 			Return ""
 		End If
 		If (Not String.IsNullOrEmpty(format)) Then
@@ -348,10 +348,10 @@ Public Class BaseDepartmentsRecordControl
 			' For example, "Format({0}.X, 'c')" with format "n2" returns the formula's own result
 			' unformatted by "n2".
 			If (String.IsNullOrEmpty(formula) OrElse formula.IndexOf("Format(") < 0) Then
-				Return JobApplicationSystem.Data.BaseFormulaUtilsGEN.Format(v, format)
+				Return JobApplicationSystem.Data.BaseFormulaUtilsGEN.Format(resultObj, format)
 			End If
 		End If
-		Return v.ToString()
+		Return resultObj.ToString()
 
 	End Function
 
