@@ -732,7 +732,7 @@ Public Class BasePositionsTableControl
       If Not String.IsNullOrEmpty(sessionBoolean) Then
         If sessionBoolean.Equals("True") Then
         Dim ParentPrimaryKey As String = ""
-        Dim y As String = ""
+        Dim current As String = ""
         ParentPrimaryKey = Me.GetParentControlPrimaryKey()
   
         Try
@@ -741,7 +741,7 @@ Public Class BasePositionsTableControl
           For Each li As ListItem In listItemCollection2
             Dim jsonSubString As String = li.ToString()
             Dim arr() As String = jsonSubString.Split(";"c)
-            y = KeyValue.XmlToKey(arr(0).ToString()).ColumnValueByName("ID")
+            current = KeyValue.XmlToKey(arr(0).ToString()).ColumnValueByName("ID")
 
             ' Entries whose department part differs from the current department are neither saved
             ' nor removed here, and they stay in the hidden fields.
@@ -752,12 +752,12 @@ Public Class BasePositionsTableControl
             wc.iAND(JobOpeningsTable.Instance.DepartmentIDColumn, BaseFilter.ComparisonOperator.EqualsTo, ParentPrimaryKey)
             
              'Add intersection table column with child table column by column with ColumnName in wc 
-            wc.iAND(JobOpeningsTable.Instance.JobPositionColumn, BaseFilter.ComparisonOperator.EqualsTo, y)
+            wc.iAND(JobOpeningsTable.Instance.JobPositionColumn, BaseFilter.ComparisonOperator.EqualsTo, current)
             ' A JobOpenings record is created only when none exists for this department and
             ' position, so a ticked position that is already open is not added twice.
             If JobOpeningsTable.GetRecordCount(join1,wc) = 0 Then
           Dim newRecord As JobOpeningsRecord = New JobOpeningsRecord()
-               newRecord.Parse(y, newRecord.TableAccess.TableDefinition.ColumnList.GetByAnyName("JobPosition"))
+               newRecord.Parse(current, newRecord.TableAccess.TableDefinition.ColumnList.GetByAnyName("JobPosition"))
                newRecord.Parse(ParentPrimaryKey, newRecord.TableAccess.TableDefinition.ColumnList.GetByAnyName("DepartmentID"))
                newRecord.Save()
                End If
@@ -773,13 +773,13 @@ Public Class BasePositionsTableControl
           For Each li As ListItem In listItemCollection1
             Dim jsonSubString As String = li.ToString()
             Dim arr() As String = jsonSubString.Split(";"c)
-            y = KeyValue.XmlToKey(arr(0).ToString()).ColumnValueByName("ID")
+            current = KeyValue.XmlToKey(arr(0).ToString()).ColumnValueByName("ID")
 
             If ParentPrimaryKey = KeyValue.XmlToKey(arr(1)).ColumnValueByName("ID") Then
               
               Dim d As New BaseClasses.Data.KeyValue()
               d.AddElement(JobOpeningsTable.Instance.DepartmentIDColumn.InternalName, ParentPrimaryKey)
-              d.AddElement(JobOpeningsTable.Instance.JobPositionColumn.InternalName, y)
+              d.AddElement(JobOpeningsTable.Instance.JobPositionColumn.InternalName, current)
             
             Dim wc As WhereClause = New WhereClause()
             Dim join1 As CompoundFilter = New CompoundFilter()
@@ -787,7 +787,7 @@ Public Class BasePositionsTableControl
             wc.iAND(JobOpeningsTable.Instance.DepartmentIDColumn, BaseFilter.ComparisonOperator.EqualsTo, ParentPrimaryKey)
             
              'Add intersection table column with child table column by column with ColumnName in wc 
-            wc.iAND(JobOpeningsTable.Instance.JobPositionColumn, BaseFilter.ComparisonOperator.EqualsTo, y)
+            wc.iAND(JobOpeningsTable.Instance.JobPositionColumn, BaseFilter.ComparisonOperator.EqualsTo, current)
             ' The record ID is looked up first because the delete key is built from DepartmentID,
             ' JobPosition and ID0 together. GetValues is limited to one value, so each entry
             ' removes at most one matching record.
