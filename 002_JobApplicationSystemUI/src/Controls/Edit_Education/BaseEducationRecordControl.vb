@@ -192,7 +192,7 @@ Public Class BaseEducationRecordControl
 
             End If
 
-            Dim _compoundAlreadySelected As Boolean = False
+            Dim shouldResetControl As Boolean = False
 
         ' End DataBind
 
@@ -745,7 +745,7 @@ Public Class BaseEducationRecordControl
         
             Dim wcis As Boolean = False
 
-        Dim _url As String = CType(HttpContext.Current.Session("AppRelativeVirtualPath"), String)
+        Dim appRelativeVirtualPath As String = CType(HttpContext.Current.Session("AppRelativeVirtualPath"), String)
         
             Return wc
 
