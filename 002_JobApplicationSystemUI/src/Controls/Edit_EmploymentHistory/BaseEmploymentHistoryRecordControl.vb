@@ -260,12 +260,12 @@ Public Class BaseEmploymentHistoryRecordControl
 				
 
 		' Set the URL for the popup window on the ApplicantID quick selector.
-        Dim _PageUrl As String = Me.ModifyRedirectUrl("../Applications/Applications-QuickSelector.aspx", "", True)
-        _PageUrl = Me.Page.ModifyRedirectUrl(_PageUrl,"", True)
+        Dim url As String = Me.ModifyRedirectUrl("../Applications/Applications-QuickSelector.aspx", "", True)
+        url = Me.Page.ModifyRedirectUrl(url,"", True)
 		' Every popup parameter except Target is encrypted. Target is the client ID so the popup
 		' writes its choice back into this selector. The formula shows each applicant as
 		' "LastName, FirstName".
-		_PageUrl = _PageUrl & "?Target=" & Me.ApplicantID.ClientID & _
+		url = url & "?Target=" & Me.ApplicantID.ClientID & _
 			"&Formula=" & Me.Page.Encrypt("= LastName + "", "" + FirstName", True) & _
 			"&IndexField=" & Me.Page.Encrypt("ID", True) & _
 			"&EmptyValue=" & Me.Page.Encrypt("--PLEASE_SELECT--", True) & _
@@ -274,7 +274,7 @@ Public Class BaseEmploymentHistoryRecordControl
 			"&RedirectStyle=" & Me.Page.Encrypt("Popup", True)
 		' Returning false stops the browser's default click. AutoPostBack is lowercased to give a
 		' JavaScript literal, for example "True" becomes "true".
-		Me.ApplicantID.Attributes("onClick") = "initializePopupPage(this, '" & _PageUrl & "', " & Convert.ToString(Me.ApplicantID.AutoPostBack).ToLower() &", event); return false;"
+		Me.ApplicantID.Attributes("onClick") = "initializePopupPage(this, '" & url & "', " & Convert.ToString(Me.ApplicantID.AutoPostBack).ToLower() &", event); return false;"
 	End Sub
 	
 	Public Overridable Sub SetDateLeft()
