@@ -190,7 +190,7 @@ Public Class BaseJobOpeningsRecordControl
         Me.DepartmentID.SetFieldMaxLength(50)
         
         Dim selectedValueAsMemento As IDictionary(Of String, Object) = New Dictionary(Of String, Object)()
-        Dim _f As FormulaEvaluator = New FormulaEvaluator(Nothing)
+        Dim evaluator As FormulaEvaluator = New FormulaEvaluator(Nothing)
 
 
         ' In case the value is not explicitly specified, try to figure out the value from
@@ -318,7 +318,7 @@ Public Class BaseJobOpeningsRecordControl
         Me.JobPosition.SetFieldMaxLength(50)
         
         Dim selectedValueAsMemento As IDictionary(Of String, Object) = New Dictionary(Of String, Object)()
-        Dim _f As FormulaEvaluator = New FormulaEvaluator(Nothing)
+        Dim evaluator As FormulaEvaluator = New FormulaEvaluator(Nothing)
 
 
         ' In case the value is not explicitly specified, try to figure out the value from
@@ -561,10 +561,10 @@ Public Class BaseJobOpeningsRecordControl
         Me.ResetData = True
 		
 		'Save data for all sub tables to their respective DBs
-        Dim recCtl1 As ApplicationsTableControl
-        recCtl1 = DirectCast(MiscUtils.FindControlRecursively(Page, "ApplicationsTableControl"), ApplicationsTableControl)
+        Dim applicationsTableCtrl As ApplicationsTableControl
+        applicationsTableCtrl = DirectCast(MiscUtils.FindControlRecursively(Page, "ApplicationsTableControl"), ApplicationsTableControl)
         ' The applications grid is saved after the opening itself, within the same request.
-        recCtl1.SaveData()
+        applicationsTableCtrl.SaveData()
     End Sub
 
     ''' <summary>
