@@ -852,7 +852,7 @@ Public Class BaseJobOpeningsRecordControl
         
         ' Load the data from the database.
         Dim itemValues() As JobApplicationSystem.Business.DepartmentsRecord = Nothing
-        Dim __evaluate As New FormulaEvaluator(Nothing)
+        Dim evaluator As New FormulaEvaluator(Nothing)
         
         If wc.RunQuery Then
             
@@ -1016,7 +1016,7 @@ Public Class BaseJobOpeningsRecordControl
         
         ' Load the data from the database.
         Dim itemValues() As JobApplicationSystem.Business.PositionsRecord = Nothing
-        Dim __evaluate As New FormulaEvaluator(Nothing)
+        Dim evaluator As New FormulaEvaluator(Nothing)
         
         If wc.RunQuery Then
             
