@@ -946,8 +946,8 @@ End If
             If listItemText IsNot Nothing Then
 	            Dim findText As String = prefixText
 	            If (DepartmentsTable.Name.IsFullTextSearchable) Then
-	                Dim n As New FullTextExpression
-	                findText = n.GetFirstNonExcludedTerm(findText)
+	                Dim fullTextExpression As New FullTextExpression
+	                findText = fullTextExpression.GetFirstNonExcludedTerm(findText)
 	            End If
 				' Upper-cases both strings with the current culture, the same comparison
 				' FormatSuggestions uses to find the text.
@@ -962,8 +962,8 @@ End If
             If listItemText IsNot Nothing Then
 	            Dim findText As String = prefixText
 	            If (DepartmentsTable.Image.IsFullTextSearchable) Then
-	                Dim n As New FullTextExpression
-	                findText = n.GetFirstNonExcludedTerm(findText)
+	                Dim fullTextExpression As New FullTextExpression
+	                findText = fullTextExpression.GetFirstNonExcludedTerm(findText)
 	            End If
 				If (Not String.IsNullOrEmpty(findText)) AndAlso (listItemText.ToUpper(System.Threading.Thread.CurrentThread.CurrentCulture).Contains(findText.ToUpper(System.Threading.Thread.CurrentThread.CurrentCulture))) Then
 					repeat = FormatSuggestions(findText, listItemText, 50, "InMiddleOfMatchedString", "WordsStartingWithSearchString", "[^a-zA-Z0-9]",list,DepartmentsTable.Image.IsFullTextSearchable)
@@ -1043,15 +1043,15 @@ End If
                 ' the first 50. A match near the end takes the last 50. Otherwise the window
                 ' starts 25 before the match: a match at 70 in a 120-character name gives
                 ' characters 45 to 95 before whole-word trimming.
-                Dim i As Integer = CInt(columnLength / 2)
+                Dim halfColumnLength As Integer = CInt(columnLength / 2)
                 If Len(resultItem) <= columnLength
                     suggestionContent = resultItem
-                ElseIf (startIndex + Len(prefixText)) >= ( Len(resultItem) - 1) OrElse (Len(resultItem) - startIndex) < i
+                ElseIf (startIndex + Len(prefixText)) >= ( Len(resultItem) - 1) OrElse (Len(resultItem) - startIndex) < halfColumnLength
                     suggestionContent = StringUtils.GetSubstringWithWholeWords(resultItem, (Len(resultItem) - 1 - columnLength), (Len(resultItem) - 1), StringUtils.Direction.Backward)
-                ElseIf startIndex <= i
+                ElseIf startIndex <= halfColumnLength
                     suggestionContent = StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, StringUtils.Direction.Forward)
                 Else
-                    suggestionContent = stringutils.GetSubstringWithWholeWords(resultItem, (startIndex - i), ((startIndex - i) + columnLength), StringUtils.Direction.Both)
+                    suggestionContent = stringutils.GetSubstringWithWholeWords(resultItem, (startIndex - halfColumnLength), ((startIndex - halfColumnLength) + columnLength), StringUtils.Direction.Both)
                 End If
             ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring")
                 Dim endMatchRegex As New System.Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
