@@ -287,10 +287,10 @@ Namespace Controls.Edit_Positions_Mobile
 
             e.CallingControl = Me
 
-            Dim i As Object = e.Evaluate(formula)
+            Dim result As Object = e.Evaluate(formula)
 
             ' A formula that evaluates to nothing yields an empty string, not Nothing.
-            If i Is Nothing Then
+            If result Is Nothing Then
                 Return ""
             End If
 
@@ -300,10 +300,10 @@ Namespace Controls.Edit_Positions_Mobile
             ' a format is still formatted.
             If (Not String.IsNullOrEmpty(format)) AndAlso
                 (String.IsNullOrEmpty(formula) OrElse formula.IndexOf("Format(") < 0) Then
-                Return JobApplicationSystem.Data.BaseFormulaUtilsGEN.Format(i, format)
+                Return JobApplicationSystem.Data.BaseFormulaUtilsGEN.Format(result, format)
             End If
 
-            Return i.ToString()
+            Return result.ToString()
 
         End Function
 
