@@ -38,19 +38,19 @@ Public Class BaseUserRoleTableControl
 
             ' Setup the filter and sort events.
             If Not Me.Page.IsPostBack Then
-                Dim ___ExpandedSortType As String = ""
+                Dim initialVal As String = ""
                 If Me.InSession(Me.OrderSort1) Then
-                    ___ExpandedSortType = Me.GetFromSession(Me.OrderSort1)
+                    initialVal = Me.GetFromSession(Me.OrderSort1)
                 End If
                 ' A leftover "Search for" prompt is not a sort value and is discarded.
-                If StringUtils.InvariantEquals(___ExpandedSortType, "Search for", True) Or StringUtils.InvariantEquals(___ExpandedSortType, BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True) Then
-                    ___ExpandedSortType = ""
+                If StringUtils.InvariantEquals(initialVal, "Search for", True) Or StringUtils.InvariantEquals(initialVal, BaseClasses.Resources.AppResources.GetResourceValue("Txt:SearchForEllipsis", Nothing), True) Then
+                    initialVal = ""
                 End If
-                If ___ExpandedSortType <> "" Then
+                If initialVal <> "" Then
                     ' A value saved in an earlier request is added as an item so it can be
                     ' selected at all.
-                    Me.OrderSort1.Items.Add(New ListItem(___ExpandedSortType, ___ExpandedSortType))
-                    Me.OrderSort1.SelectedValue = ___ExpandedSortType
+                    Me.OrderSort1.Items.Add(New ListItem(initialVal, initialVal))
+                    Me.OrderSort1.SelectedValue = initialVal
                 End If
             End If
 
@@ -493,7 +493,7 @@ Public Class BaseUserRoleTableControl
             Dim hasPrefilter As Boolean = false
             Dim hasUserFilter As Boolean = false
 
-            Dim select0 As KeyValue = New KeyValue()
+            Dim selectedRecordKeyValue As KeyValue = New KeyValue()
 
             ' Get a handle of the RoleRecordControl
             Dim parentRecCtrl As RoleRecordControl = DirectCast(BaseClasses.Utils.MiscUtils.FindControlRecursively(Me.Page, "RoleRecordControl"), RoleRecordControl)
@@ -507,7 +507,7 @@ Public Class BaseUserRoleTableControl
                 ' Get the RoleID value of the parent record for the Role_ID column.
                 wc.iAND(UserRoleTable.RoleID, BaseFilter.ComparisonOperator.EqualsTo, parentRecCtrl.GetRecord().RoleID.ToString())
 
-                select0.AddElement(UserRoleTable.RoleID.InternalName,parentRecCtrl.GetRecord().RoleID.ToString())
+                selectedRecordKeyValue.AddElement(UserRoleTable.RoleID.InternalName,parentRecCtrl.GetRecord().RoleID.ToString())
             Else
 
                 wc.RunQuery = False
@@ -516,7 +516,7 @@ Public Class BaseUserRoleTableControl
 
             ' The role key is kept in session for the search overload of CreateWhereClause, which
             ' rebuilds the RoleID condition from it.
-            HttpContext.Current.Session("UserRoleTableControlWhereClause") = select0.ToXmlString()
+            HttpContext.Current.Session("UserRoleTableControlWhereClause") = selectedRecordKeyValue.ToXmlString()
 
             Return wc
         End Function
