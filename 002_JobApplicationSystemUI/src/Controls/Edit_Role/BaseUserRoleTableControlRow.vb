@@ -202,9 +202,9 @@ Public Class BaseUserRoleTableControlRow
     ' value is encrypted separately. EmptyValue must stay equal to the "--PLEASE_SELECT--"
     ' sentinel used by the reset above, so a blank choice from the popup matches the list's
     ' placeholder.
-    Dim CustomClauseforUserId0 As String = ModifyRedirectUrl("../User/User-QuickSelector.aspx", "", True)
-    CustomClauseforUserId0 = Page.ModifyRedirectUrl(CustomClauseforUserId0, "", True)
-    CustomClauseforUserId0 = CustomClauseforUserId0 & "?Target=" & Me.UserId0.ClientID & _
+    Dim url As String = ModifyRedirectUrl("../User/User-QuickSelector.aspx", "", True)
+    url = Page.ModifyRedirectUrl(url, "", True)
+    url = url & "?Target=" & Me.UserId0.ClientID & _
         "&Formula=" & Page.Encrypt("= Lastname + "", "" + Firstname", True) & _
         "&IndexField=" & Page.Encrypt("UserID", True) & _
         "&EmptyValue=" & Page.Encrypt("--PLEASE_SELECT--", True) & _
@@ -214,7 +214,7 @@ Public Class BaseUserRoleTableControlRow
 
     ' Launch pop up windows with a specified Id to set the value
     Me.UserId0.Attributes("onClick") = _
-        "initializePopupPage(this, '" & CustomClauseforUserId0 & "', " & _
+        "initializePopupPage(this, '" & url & "', " & _
         Convert.ToString(UserId0.AutoPostBack).ToLower() & _
         ", event); return false;"
 
@@ -538,15 +538,15 @@ Public Class BaseUserRoleTableControlRow
       ' the parent table's deleted-record list and hidden, while a new row is only hidden.
       ' SetFormulaControls then recalculates the table's formulas without it.
       If Not Me.Page.IsPageRefresh Then
-        Dim rc As UserRoleTableControl = CType(Utils.MiscUtils.GetParentControlObject(Me, "UserRoleTableControl"), UserRoleTableControl)
-        If Not IsNothing(rc) Then
+        Dim parentControl As UserRoleTableControl = CType(Utils.MiscUtils.GetParentControlObject(Me, "UserRoleTableControl"), UserRoleTableControl)
+        If Not IsNothing(parentControl) Then
           If Not Me.IsNewRecord Then
             
-            rc.AddToDeletedRecordIds(CType(Me, UserRoleTableControlRow))
+            parentControl.AddToDeletedRecordIds(CType(Me, UserRoleTableControlRow))
             
           End If
           Me.Visible = False
-          rc.SetFormulaControls()
+          parentControl.SetFormulaControls()
       
           
         End If
