@@ -612,7 +612,7 @@ Partial Public Class BaseUserRoleTableControl
 
             ' Add the WHERE clause for the hidden foreign key columns
               
-        Dim _appRelativeVirtualPath As String = CType(HttpContext.Current.Session("AppRelativeVirtualPath"),String)
+        Dim appRelativeVirtualPath As String = CType(HttpContext.Current.Session("AppRelativeVirtualPath"),String)
         Dim key AS String = DirectCast(HttpContext.Current.Session("UserRoleTableControlWhereClause"), String)
         ' Without a stored key that parses as XML, the clause carries no UserId0 condition.
         If key IsNot Nothing AndAlso KeyValue.IsXmlKey(key) Then
