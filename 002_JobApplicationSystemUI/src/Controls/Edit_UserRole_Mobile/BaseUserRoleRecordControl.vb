@@ -166,8 +166,8 @@ Public Class BaseUserRoleRecordControl
                 End If
             End If
             
-            Dim _LoadDisplayDependencies As Boolean 
-            _LoadDisplayDependencies = False
+            Dim shouldResetControl As Boolean 
+            shouldResetControl = False
             
         End Sub
 

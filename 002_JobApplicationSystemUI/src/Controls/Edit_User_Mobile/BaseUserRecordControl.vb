@@ -161,7 +161,7 @@ Public class BaseUserRecordControl
                 End If
             End If
 
-            Dim __isSecurityEnabled As Boolean = False
+            Dim shouldResetControl As Boolean = False
 
 
         End Sub
