@@ -207,13 +207,13 @@ Public Class BaseUserRoleTableControl
             If selectList.Count = 0 Then
                 Return JobApplicationSystem.Business.UserRoleTable.GetRecords(join, where, orderBy, Me.PageIndex, Me.PageSize)
             End If
-            Dim tmp As JobApplicationSystem.Business.UserRoleTable = New JobApplicationSystem.Business.UserRoleTable()
-            tmp.SelectedColumns.Clear()
-            tmp.SelectedColumns.AddRange(selectList)
+            Dim tbl As JobApplicationSystem.Business.UserRoleTable = New JobApplicationSystem.Business.UserRoleTable()
+            tbl.SelectedColumns.Clear()
+            tbl.SelectedColumns.AddRange(selectList)
             ' With an explicit column list, sorting stays on the listed columns and is not
             ' expanded to foreign-key display columns.
             orderBy.ExpandForeignKeyColums = False 
-            Dim recordList As ArrayList = tmp.GetRecordList(join, where.GetFilter(), Nothing, orderBy, pageIndex, pageSize)
+            Dim recordList As ArrayList = tbl.GetRecordList(join, where.GetFilter(), Nothing, orderBy, pageIndex, pageSize)
             Return DirectCast(recordList.ToArray(GetType(JobApplicationSystem.Business.UserRoleRecord)), JobApplicationSystem.Business.UserRoleRecord())
         
         End Function
@@ -224,10 +224,10 @@ Public Class BaseUserRoleTableControl
             If selectList.Count = 0 Then
                 Return JobApplicationSystem.Business.UserRoleTable.GetRecordCount(join, where)
             End If
-            Dim tmp As JobApplicationSystem.Business.UserRoleTable = New JobApplicationSystem.Business.UserRoleTable()
-            tmp.SelectedColumns.Clear()
-            tmp.SelectedColumns.AddRange(selectList)
-            Return CInt(tmp.GetRecordListCount(join, where.GetFilter(), Nothing, Nothing))
+            Dim tbl As JobApplicationSystem.Business.UserRoleTable = New JobApplicationSystem.Business.UserRoleTable()
+            tbl.SelectedColumns.Clear()
+            tbl.SelectedColumns.AddRange(selectList)
+            Return CInt(tbl.GetRecordListCount(join, where.GetFilter(), Nothing, Nothing))
         
         End Function
         
@@ -542,8 +542,8 @@ Public Class BaseUserRoleTableControl
             Dim wc As WhereClause = new WhereClause()
             
 
-            Dim _AreAnyCriteriaFieldsSet As Boolean = False
-            Dim _AreAllCriteriaFieldsSet As Boolean = False
+            Dim areAnyCriteriaFieldsSet As Boolean = False
+            Dim areAllCriteriaFieldsSet As Boolean = False
             Dim uniqueID As KeyValue = new KeyValue()
             
             	  
@@ -583,8 +583,8 @@ Public Class BaseUserRoleTableControl
             Dim wc As WhereClause = New WhereClause()
 
           
-            Dim _AreAnyCriteriaFieldsSet As Boolean = False
-            Dim _AreAllCriteriaFieldsSet As Boolean = False
+            Dim areAnyCriteriaFieldsSet As Boolean = False
+            Dim areAllCriteriaFieldsSet As Boolean = False
             	  
             '  UserRecordControl is the Parent Control. 
 
@@ -1525,8 +1525,8 @@ Public Class BaseUserRoleTableControl
                     If itemList IsNot Nothing AndAlso itemList.Length > 0 AndAlso [where].RunQuery Then
 
                         
-                        Dim _dfkaValue As String = ""
-                        Dim _isExpandableFK As Boolean
+                        Dim dfkaValue As String = ""
+                        Dim isExpandableFK As Boolean
                 
 
                         ' Loop through all the records in the current batch and export the data to the PDF file
@@ -1539,16 +1539,16 @@ Public Class BaseUserRoleTableControl
                         reportToPDF.AddData("${RoleID}", "", ReportTools.Shared.ReportEnum.Align.LeftAlign)
                             Else
                                 
-                            _dfkaValue = ""
+                            dfkaValue = ""
                 
-                            _isExpandableFK = Business.UserRoleTable.Instance.TableDefinition.IsExpandableNonCompositeForeignKey(Business.UserRoleTable.RoleID)
-                            _dfkaValue = Business.UserRoleTable.GetDFKA(rec.RoleID.ToString(),Business.UserRoleTable.RoleID, Nothing)
+                            isExpandableFK = Business.UserRoleTable.Instance.TableDefinition.IsExpandableNonCompositeForeignKey(Business.UserRoleTable.RoleID)
+                            dfkaValue = Business.UserRoleTable.GetDFKA(rec.RoleID.ToString(),Business.UserRoleTable.RoleID, Nothing)
                             ' The display value is used only when RoleID is an expandable foreign
                             ' key, the lookup found a value, and Display As is turned on for the
                             ' column. Otherwise the formatted raw value is written.
-                            If _isExpandableFK AndAlso  _dfkaValue IsNot Nothing AndAlso Business.UserRoleTable.RoleID.IsApplyDisplayAs Then
+                            If isExpandableFK AndAlso  dfkaValue IsNot Nothing AndAlso Business.UserRoleTable.RoleID.IsApplyDisplayAs Then
                         
-                        reportToPDF.AddData("${RoleID}", _dfkaValue, ReportTools.Shared.ReportEnum.Align.LeftAlign)
+                        reportToPDF.AddData("${RoleID}", dfkaValue, ReportTools.Shared.ReportEnum.Align.LeftAlign)
                             
                             Else 
                         reportToPDF.AddData("${RoleID}", rec.Format(Business.UserRoleTable.RoleID), ReportTools.Shared.ReportEnum.Align.LeftAlign)
@@ -1649,8 +1649,8 @@ Public Class BaseUserRoleTableControl
                     If itemList IsNot Nothing AndAlso itemList.Length > 0 AndAlso [where].RunQuery Then
 
                         
-                        Dim _dfkaValue As String = ""
-                        Dim _isExpandableFK As Boolean
+                        Dim dfkaValue As String = ""
+                        Dim isExpandableFK As Boolean
                 
                         ' Loop through all the records in the current batch and export the data to the Word file
                         ' clearing the data for the next record.
@@ -1661,12 +1661,12 @@ Public Class BaseUserRoleTableControl
                                 reportToWord.AddData("${RoleID}", "", ReportTools.Shared.ReportEnum.Align.LeftAlign)
                             Else
                                 
-                                _dfkaValue = ""
+                                dfkaValue = ""
                 
-                                _isExpandableFK = Business.UserRoleTable.Instance.TableDefinition.IsExpandableNonCompositeForeignKey(Business.UserRoleTable.RoleID)
-                                _dfkaValue = Business.UserRoleTable.GetDFKA(rec.RoleID.ToString(),Business.UserRoleTable.RoleID, Nothing)
-                                If _isExpandableFK AndAlso _dfkaValue IsNot Nothing AndAlso Business.UserRoleTable.RoleID.IsApplyDisplayAs Then
-                                    reportToWord.AddData("${RoleID}", _dfkaValue, ReportTools.Shared.ReportEnum.Align.LeftAlign)
+                                isExpandableFK = Business.UserRoleTable.Instance.TableDefinition.IsExpandableNonCompositeForeignKey(Business.UserRoleTable.RoleID)
+                                dfkaValue = Business.UserRoleTable.GetDFKA(rec.RoleID.ToString(),Business.UserRoleTable.RoleID, Nothing)
+                                If isExpandableFK AndAlso dfkaValue IsNot Nothing AndAlso Business.UserRoleTable.RoleID.IsApplyDisplayAs Then
+                                    reportToWord.AddData("${RoleID}", dfkaValue, ReportTools.Shared.ReportEnum.Align.LeftAlign)
                                 Else
                                     reportToWord.AddData("${RoleID}", rec.Format(Business.UserRoleTable.RoleID), ReportTools.Shared.ReportEnum.Align.LeftAlign)
                                 End If

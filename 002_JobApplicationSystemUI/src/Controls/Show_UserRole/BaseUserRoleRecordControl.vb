@@ -105,33 +105,33 @@ Public Class BaseUserRoleRecordControl
 	
 		
 		Else
-			Dim _pnl As Panel
-			Dim _query As BaseClasses.Data.WhereClause = Me.CreateWhereClause()
+			Dim recordPanel As Panel
+			Dim wc As BaseClasses.Data.WhereClause = Me.CreateWhereClause()
 				
 			' The panel is shown first and hidden again only when there is nothing to display.
-			_pnl = CType(BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "UserRoleRecordControlPanel"), Panel)
-			If Not (_pnl Is Nothing) Then
-				_pnl.Visible = True
+			recordPanel = CType(BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "UserRoleRecordControlPanel"), Panel)
+			If Not (recordPanel Is Nothing) Then
+				recordPanel.Visible = True
 			End If
 			
 			' With no runnable query, an empty record is bound and the panel is hidden, so the
 			' controls show default values.
-			If _query Is Nothing OrElse Not _query.RunQuery Then
+			If wc Is Nothing OrElse Not wc.RunQuery Then
 				
 				Me.DataSource = New UserRoleRecord()
 				
-				If _pnl IsNot Nothing Then
-					_pnl.Visible = False
+				If recordPanel IsNot Nothing Then
+					recordPanel.Visible = False
 				End If
 				
 				Return
 			Else
 				' Get the matching records
-				Dim _selectedRecords As UserRoleRecord() = UserRoleTable.GetRecords(_query, Nothing, 0, 2)
+				Dim _selectedRecords As UserRoleRecord() = UserRoleTable.GetRecords(wc, Nothing, 0, 2)
 				If _selectedRecords.Length = 0 Then 
-					_query.RunQuery = False
-					If _pnl IsNot Nothing Then
-						_pnl.Visible = False
+					wc.RunQuery = False
+					If recordPanel IsNot Nothing Then
+						recordPanel.Visible = False
 					End If
 					
 					Return
@@ -417,23 +417,23 @@ Public Class BaseUserRoleRecordControl
 		' The shared table instance's inner filter is cleared first, so a filter left from an
 		' earlier query does not narrow this one.
 		UserRoleTable.Instance.InnerFilter = Nothing
-		Dim _UserRole As String
+		Dim recId As String
 		Dim wc As WhereClause = New WhereClause()
 
-        _UserRole = Me.Page.Decrypt(Me.Page.Request.QueryString("UserRole"))
-		If _UserRole Is Nothing OrElse _UserRole.Trim = "" Then
+        recId = Me.Page.Decrypt(Me.Page.Request.QueryString("UserRole"))
+		If recId Is Nothing OrElse recId.Trim = "" Then
 			' A missing or empty UserRole parameter is an error. This control never shows a blank
 			' record for a bare URL.
 			Throw New Exception(Page.GetResourceValue("Err:UrlParamMissing", "JobApplicationSystem").Replace("{URL}", "UserRole"))
 		End If
 
 		'save the current url query string for future 
-		HttpContext.Current.Session("QueryString in Show-UserRole") = _UserRole
+		HttpContext.Current.Session("QueryString in Show-UserRole") = recId
 
                 
         
-        If KeyValue.IsXmlKey(_UserRole) Then
-			Dim pkValue As KeyValue = KeyValue.XmlToKey(_UserRole)
+        If KeyValue.IsXmlKey(recId) Then
+			Dim pkValue As KeyValue = KeyValue.XmlToKey(recId)
 			
 			' UserId0 is the table's whole key (one role a user), so the filter on it matches one row.
 			wc.iAND(UserRoleTable.UserId0, BaseFilter.ComparisonOperator.EqualsTo, pkValue.GetColumnValueString(UserRoleTable.UserId0))
@@ -441,7 +441,7 @@ Public Class BaseUserRoleRecordControl
 		Else
             
 			' it is fk it not a PK
-			wc.iAND(UserRoleTable.UserId0, BaseFilter.ComparisonOperator.EqualsTo, _UserRole)
+			wc.iAND(UserRoleTable.UserId0, BaseFilter.ComparisonOperator.EqualsTo, recId)
 					
 		End If
            
