@@ -184,19 +184,19 @@ Public Class BasePositionsTableControl
         Me.GetPageSize()
 
         ' Get the total number of records to be displayed.
-        Dim _RecordCount As Integer = 0
+        Dim recordCount As Integer = 0
   
         If Me.DisplayLastPage Then
           If Me._TotalRecords < 0 Then
-            _RecordCount = Me.GetRecordCount(Me.CreateCompoundJoinFilter, CreateWhereClause)
+            recordCount = Me.GetRecordCount(Me.CreateCompoundJoinFilter, CreateWhereClause)
           Else
-            _RecordCount = Me._TotalRecords
+            recordCount = Me._TotalRecords
           End If
           ' This works out the last page from the record count. For example, 45 records at 20 per
           ' page gives Ceiling(2.25) = 3 pages, so PageIndex becomes 2. With 0 records it becomes
           ' -1, which the clamp below raises to 0.
-          Dim _PageCount As Integer = CInt(Math.Ceiling((_RecordCount / Me.PageSize)))
-          Me.PageIndex = _PageCount - 1
+          Dim pageCount As Integer = CInt(Math.Ceiling((recordCount / Me.PageSize)))
+          Me.PageIndex = pageCount - 1
 
         End If
   
@@ -216,18 +216,18 @@ Public Class BasePositionsTableControl
         If Me.AddNewRecord > 0 Then
           'First load the records from the database
         
-          Dim _AddRecords As New ArrayList
+          Dim recList As New ArrayList
           For Each rc As PositionsTableControlRow In GetRecordControls()
             If rc.IsNewRecord Then
               Continue For
             End If
             rc.DataSource = rc.GetRecord()
             rc.GetUIData()
-            _AddRecords.Add(rc.DataSource)
+            recList.Add(rc.DataSource)
             Me.UIData.Add(rc.PreservedUIData())
           Next
   
-          Me.DataSource = CType(_AddRecords.ToArray(GetType(Business.PositionsRecord)), PositionsRecord())
+          Me.DataSource = CType(recList.ToArray(GetType(Business.PositionsRecord)), PositionsRecord())
   
         Else
           Me.DataSource = GetRecords(joinFilter, wc, orderBy, Me.PageIndex, Me.PageSize)
@@ -330,15 +330,15 @@ Public Class BasePositionsTableControl
       BindPaginationControls()
 
       ' Bind the repeater with the list of records to expand the UI.
-      Dim _Repeater As System.Web.UI.WebControls.Repeater = CType(MiscUtils.FindControlRecursively(Me, "PositionsTableControlRepeater"), System.Web.UI.WebControls.Repeater)
+      Dim rep As System.Web.UI.WebControls.Repeater = CType(MiscUtils.FindControlRecursively(Me, "PositionsTableControlRepeater"), System.Web.UI.WebControls.Repeater)
 
       'Repeater for the infinite pagination. We are creating a parent PositionsTableControlRepeater1 repeater to hold the child "PositionsTableControlRepeater" repeaters.
-      Dim _RepeaterParent As System.Web.UI.WebControls.Repeater = Nothing
+      Dim repInfinite As System.Web.UI.WebControls.Repeater = Nothing
 
-      If _Repeater Is Nothing Then
+      If rep Is Nothing Then
         Return
       End If
-      If (Me.PageIndex = 0 OrElse Me.PageIndex >= _Repeater.Items.Count) Then
+      If (Me.PageIndex = 0 OrElse Me.PageIndex >= rep.Items.Count) Then
   
         ' Create a list with one placeholder item for each page of the infinite pagination.
         Dim datasourcelist As New List(Of Object)
@@ -351,22 +351,22 @@ Public Class BasePositionsTableControl
           index = (index + 1)
         End While
 
-        _Repeater.DataSource = datasourcelist
-        _Repeater.DataBind()
+        rep.DataSource = datasourcelist
+        rep.DataBind()
       End If
 
       ' Each page of records binds into the child repeater inside the outer item at PageIndex. The
       ' outer repeater is rebound only on page 0 or past its last item, so rows already shown for
       ' earlier pages stay in place as the list grows.
-      _RepeaterParent = CType(MiscUtils.FindControlRecursively(_Repeater.Items(Me.PageIndex), "PositionsTableControlRepeater1"), System.Web.UI.WebControls.Repeater)
+      repInfinite = CType(MiscUtils.FindControlRecursively(rep.Items(Me.PageIndex), "PositionsTableControlRepeater1"), System.Web.UI.WebControls.Repeater)
   
-      _RepeaterParent.DataSource = Me.DataSource
-      _RepeaterParent.DataBind()
+      repInfinite.DataSource = Me.DataSource
+      repInfinite.DataBind()
 
       Dim index0 As Integer = 0
 
       'Loop through the parent objects and bind them
-      For Each repItem As System.Web.UI.WebControls.RepeaterItem In _RepeaterParent.Items
+      For Each repItem As System.Web.UI.WebControls.RepeaterItem In repInfinite.Items
 
         ' Loop through all rows in the table, set its DataSource and call DataBind().
         Dim recCtl As PositionsTableControlRow = CType(repItem.FindControl("PositionsTableControlRow"), PositionsTableControlRow)
@@ -1019,16 +1019,16 @@ Public Class BasePositionsTableControl
             Continue For
           End If
     
-          Dim _newRecord As PositionsRecord = New PositionsRecord()
+          Dim rec As PositionsRecord = New PositionsRecord()
     
   
           If recCtl.Title.Text <> "" Then
-            _newRecord.Parse(recCtl.Title.Text, PositionsTable.Title0)
+            rec.Parse(recCtl.Title.Text, PositionsTable.Title0)
           End If
     
           newUIDataList.Add(recCtl.PreservedUIData())
           ' Add the existing record to the newRecordList.
-          newRecordList.Add(_newRecord)
+          newRecordList.Add(rec)
 
           
         Next

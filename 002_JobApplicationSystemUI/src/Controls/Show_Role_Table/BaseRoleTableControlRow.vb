@@ -110,7 +110,7 @@ Public Class BaseRoleTableControlRow
                 End If
             End If
 
-            Dim ___isMasterRecordEmpty As Boolean = False
+            Dim isMasterRecordEmpty As Boolean = False
 
         End Sub
         Public Overridable Sub SetRoleName()
@@ -247,7 +247,7 @@ Public Class BaseRoleTableControlRow
         
         Public Overridable Function CreateWhereClause() As BaseClasses.Data.WhereClause
                 
-            Dim ___isMasterRecordEmpty As Boolean = False
+            Dim hasFilters As Boolean = False
             Return Nothing
         End Function
 

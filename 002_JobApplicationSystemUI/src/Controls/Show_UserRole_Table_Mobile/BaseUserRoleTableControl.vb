@@ -365,11 +365,11 @@ Public Class BaseUserRoleTableControl
             ' Call the Set methods for each controls on the panel
 
                     Dim index As Integer
-                    Dim _Repeater as Repeater = CType(BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "UserRoleTableControlRepeater"), Repeater)
-                    If (_Repeater Is Nothing) Then Return
+                    Dim rep as Repeater = CType(BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "UserRoleTableControlRepeater"), Repeater)
+                    If (rep Is Nothing) Then Return
 
                     ' On the first page, bind one placeholder item per page of records
-                    If Me.PageIndex = 0 OrElse Me.PageIndex >= _Repeater.Items.Count Then
+                    If Me.PageIndex = 0 OrElse Me.PageIndex >= rep.Items.Count Then
                         Dim pageItems As New List(Of Object)()
                         ' This adds at least 101 placeholder items (0 To 100 is inclusive), one
                         ' per page slot for page-by-page loading, and one more for each page
@@ -377,19 +377,19 @@ Public Class BaseUserRoleTableControl
                         For pageItemIndex As Integer = 0 To Math.Max(100, Me.PageIndex)
                             pageItems.Add(New Object())
                         Next
-                        _Repeater.DataSource = pageItems
-                        _Repeater.DataBind()
+                        rep.DataSource = pageItems
+                        rep.DataBind()
                     End If
 
                     ' The outer repeater's placeholders are bound when PageIndex is 0, or past
                     ' the last item; each later page binds its records into the inner repeater
                     ' of item Items(PageIndex).
-                    Dim _Repeater1 As Repeater = CType(BaseClasses.Utils.MiscUtils.FindControlRecursively(_Repeater.Items(Me.PageIndex), "UserRoleTableControlRepeater1"), Repeater)
-                    _Repeater1.DataSource = Me.DataSource
-                    _Repeater1.DataBind()
+                    Dim repInfinite As Repeater = CType(BaseClasses.Utils.MiscUtils.FindControlRecursively(rep.Items(Me.PageIndex), "UserRoleTableControlRepeater1"), Repeater)
+                    repInfinite.DataSource = Me.DataSource
+                    repInfinite.DataBind()
 
                     index = 0
-                    For Each repItem As RepeaterItem In _Repeater1.Items
+                    For Each repItem As RepeaterItem In repInfinite.Items
 
                     ' Loop through all rows in the table, set its DataSource and call DataBind().
                     Dim recControl As UserRoleTableControlRow = CType(repItem.FindControl("UserRoleTableControlRow"), UserRoleTableControlRow)
@@ -887,8 +887,8 @@ Public Class BaseUserRoleTableControl
             ' controls. Hidden new rows, such as those removed by a deferred delete, are dropped.
             If Me.ResetData = False Then ' Postback
                ' Get the header row.
-                Dim _Repeater As Repeater = CType(BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "UserRoleTableControlRepeater"), Repeater)
-                If (_Repeater Is Nothing) Then Return
+                Dim rep As Repeater = CType(BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "UserRoleTableControlRepeater"), Repeater)
+                If (rep Is Nothing) Then Return
 
                 ' Loop though the rows in the template.
                 ' For each row, check if it is a new row.
@@ -1428,25 +1428,25 @@ Public Class BaseUserRoleTableControl
 
             ' Load Page Index from View State, unless it is disabled
             Dim _PagingControl As Control = CType(Me.FindControl("Pagination"), Control)
-            Dim _PagingController As String = ""
+            Dim paginationType As String = ""
             If _PagingControl IsNot Nothing
                 Dim _PagingControllerControl As Control = CType(_PagingControl.FindControl("_Summary"), Control)
                 If _PagingControllerControl IsNot Nothing
                     ' The Pagination control must contain "_Summary" as a TextBox; any other
                     ' control type makes this cast throw InvalidCastException.
                     If CType(_PagingControllerControl, TextBox).Text.Equals("Infinite Pagination") Then
-                        _PagingController = "Infinite Pagination"
+                        paginationType = "Infinite Pagination"
                     End If
                     If CType(_PagingControllerControl, TextBox).Text.Equals("Infinite Pagination Mobile") Then
-                        _PagingController = "Infinite Pagination Mobile"
+                        paginationType = "Infinite Pagination Mobile"
                     End If
                 End If
             End If
             ' With "Infinite Pagination", the page index is never read back from view state. With
             ' the mobile variant, outside a request whose query string contains "InfiIframe", it
             ' is forced back to 0, so a full page load starts again from the first page.
-            If  Not _PagingController.Equals("Infinite Pagination") Then
-                If  (Not CType(Me.Page, BaseApplicationPage).ClientQueryString.Contains("InfiIframe")) AndAlso _PagingController.Equals("Infinite Pagination Mobile") Then
+            If  Not paginationType.Equals("Infinite Pagination") Then
+                If  (Not CType(Me.Page, BaseApplicationPage).ClientQueryString.Contains("InfiIframe")) AndAlso paginationType.Equals("Infinite Pagination Mobile") Then
                     ViewState("Page_Index") = 0
                 End If
                 ' SaveViewState stores Page_Index and Page_Size as Integers. CType to String and
