@@ -753,12 +753,12 @@ Public Class BaseApplicationsTableControl
                 Dim newCtl As RepeaterItem
                 Dim newRecControl As ApplicationsTableControlRow
                 Dim newRec As ApplicationsRecord
-                Dim rc As System.Web.UI.WebControls.Repeater = CType(BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "ApplicationsTableControlRepeater"), System.Web.UI.WebControls.Repeater)
-                If rc Is Nothing Then
+                Dim rep As System.Web.UI.WebControls.Repeater = CType(BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "ApplicationsTableControlRepeater"), System.Web.UI.WebControls.Repeater)
+                If rep Is Nothing Then
                     Exit Sub
                 End If
 
-                For Each newCtl In rc.Items
+                For Each newCtl In rep.Items
 
                     newRecControl = CType(newCtl.FindControl("ApplicationsTableControlRow"), ApplicationsTableControlRow)
 

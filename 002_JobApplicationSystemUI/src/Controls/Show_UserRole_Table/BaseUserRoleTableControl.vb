@@ -288,9 +288,9 @@ Public Overridable Sub LoadData()
             
     If (Me.AddNewRecord > 0) Then
             Dim myList As New ArrayList
-            Dim rc As Integer
-            For rc = 0 To Me.GetRecordControls().Length - 1
-                Dim r As UserRoleTableControlRow = Me.GetRecordControls()(rc)
+            Dim index As Integer
+            For index = 0 To Me.GetRecordControls().Length - 1
+                Dim r As UserRoleTableControlRow = Me.GetRecordControls()(index)
                 If (Not r.IsNewRecord()) Then
                     r.DataSource = r.GetRecord()
                     r.GetUIData()
@@ -1048,13 +1048,13 @@ Public Overridable Sub LoadData()
     ' does not have a unique record id set, then create a record
     ' and add to the list.
     If Not Me.ResetData Then
-      Dim rc As System.Web.UI.WebControls.Repeater = CType(BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "UserRoleTableControlRepeater"), System.Web.UI.WebControls.Repeater)
-      If rc Is Nothing Then
+      Dim rep As System.Web.UI.WebControls.Repeater = CType(BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "UserRoleTableControlRepeater"), System.Web.UI.WebControls.Repeater)
+      If rep Is Nothing Then
         Return
       End If
       Dim repItem As System.Web.UI.WebControls.RepeaterItem
       
-      For Each repItem In rc.Items
+      For Each repItem In rep.Items
         Dim recControl As UserRoleTableControlRow = DirectCast(repItem.FindControl("UserRoleTableControlRow"), UserRoleTableControlRow)
 
         ' If it is not new, skip it.
