@@ -1281,7 +1281,7 @@ Public Class BaseApplicationsTableControl
 
             Dim bDone As Boolean = False
             Dim rec As Object = ""
-            Dim fc As Integer = 0
+            Dim recordsRetrieved As Integer = 0
             Dim join As CompoundFilter = CreateCompoundJoinFilter()
 
             TotalRecords = JobApplicationSystem.Business.ApplicationsTable.GetRecordCount(join, wc)
@@ -1304,7 +1304,7 @@ Public Class BaseApplicationsTableControl
                         Exit While
                     End If
 
-                    fc = rows.Count
+                    recordsRetrieved = rows.Count
 
                     Dim row As BaseRecord
                     For Each row In rows
@@ -1329,7 +1329,7 @@ Public Class BaseApplicationsTableControl
                     ' A page shorter than pageSize is the last one. For a page size of 5000,
                     ' 12,000 rows arrive as 5000, 5000 and 2000 and stop; exactly 10,000 rows need
                     ' one more fetch that returns 0 rows.
-                    If fc < expCSV.pageSize Then bDone = True
+                    If recordsRetrieved < expCSV.pageSize Then bDone = True
                 End While
                 expCSV.FinishExport(Page.Response)
 
@@ -1380,7 +1380,7 @@ Public Class BaseApplicationsTableControl
                     Exit While
                 End If
 
-                fc = rows1.Count
+                recordsRetrieved = rows1.Count
                 ' output each row 
                 Dim record1 As BaseRecord
 
@@ -1412,7 +1412,7 @@ Public Class BaseApplicationsTableControl
 
                 Next ' for each record
 
-                If fc < expExcel.pageSize Then bDone = True
+                If recordsRetrieved < expExcel.pageSize Then bDone = True
             End While ' !done
 
             expExcel.SaveExcelBook(Page.Response)

@@ -314,9 +314,9 @@ Public Class BaseApplicationsTableControlRow
             e.DataSource = dataSourceForEvaluate
         End If
         e.CallingControl = Me
-        Dim tmp As Object =  e.Evaluate(formula)
+        Dim result As Object =  e.Evaluate(formula)
         ' A formula that evaluates to Nothing shows as an empty string.
-        If tmp Is Nothing Then
+        If result Is Nothing Then
             Return ""
         End If
         If Not String.IsNullOrEmpty(format) Then
@@ -324,10 +324,10 @@ Public Class BaseApplicationsTableControlRow
             ' not formatted twice. For example, format "C" applies to "Salary" but not to
             ' "Format(Salary, 'C')".
             If String.IsNullOrEmpty(formula) OrElse formula.IndexOf("Format(") < 0 Then
-                Return BaseFormulaUtils.Format(tmp, format)
+                Return BaseFormulaUtils.Format(result, format)
             End If
         End If
-        Return tmp.ToString
+        Return result.ToString
     End Function
 
     Public Overridable Function EvaluateFormula(ByVal formula As String, ByVal dataSourceForEvaluate As BaseClasses.Data.BaseRecord, ByVal format As String, ByVal variables As IDictionary(Of String, Object), ByVal includeDS As Boolean) As String 

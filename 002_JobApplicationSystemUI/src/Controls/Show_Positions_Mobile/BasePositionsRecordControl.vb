@@ -224,12 +224,12 @@ Namespace Controls.Show_Positions_Mobile
                 e.DataSource = dataSourceForEvaluate
             End If
             e.CallingControl = Me
-            Dim bDF As Object = e.Evaluate(formula)
-            If bDF Is Nothing Then Return ""
+            Dim result As Object = e.Evaluate(formula)
+            If result Is Nothing Then Return ""
             If Not (String.IsNullOrEmpty(format)) AndAlso (String.IsNullOrEmpty(formula) OrElse formula.IndexOf("Format(") < 0) Then
-                Return BaseFormulaUtils.Format(bDF, format)
+                Return BaseFormulaUtils.Format(result, format)
             Else
-                Return bDF.ToString()
+                Return result.ToString()
             End If
         End Function
 

@@ -751,18 +751,18 @@ Public Class BaseRoleTableControl
 
                     writer.CreateExcelBook()
 
-                    Dim x As Integer = 0
-                    Dim y As Integer = 0
+                    Dim colWidth As Integer = 0
+                    Dim colIndex As Integer = 0
 
                     Dim exportData As DataForExport = New DataForExport(RoleTable.Instance, selectedWhereClause, sortOrder, Nothing, joinFilter)
                     exportData.ColumnList.Add(New ExcelColumn(BaseRoleTable.RoleName, "Default"))
-                    ' y counts only included columns, so header and data cells use the same contiguous
+                    ' colIndex counts only included columns, so header and data cells use the same contiguous
                     ' column positions.
                     For Each icol As ExcelColumn In exportData.ColumnList
-                        x = writer.GetExcelCellWidth(icol)
+                        colWidth = writer.GetExcelCellWidth(icol)
                         If exportData.IncludeInExport(icol) Then
-                            writer.AddColumnToExcelBook(y, icol.ToString(), writer.GetExcelDataType(icol), x, writer.GetDisplayFormat(icol))
-                            y += 1
+                            writer.AddColumnToExcelBook(colIndex, icol.ToString(), writer.GetExcelDataType(icol), colWidth, writer.GetDisplayFormat(icol))
+                            colIndex += 1
                         End If
                     Next
                     While Not done
@@ -773,15 +773,15 @@ Public Class BaseRoleTableControl
                         pageLength = records.Count
                         For Each rec As BaseRecord In records
                             writer.AddRowToExcelBook()
-                            y = 0
+                            colIndex = 0
                             For Each col2 As ExcelColumn In exportData.ColumnList
                                 If Not exportData.IncludeInExport(col2) Then
                                     Continue For
                                 End If
 
                                 data = writer.GetValueForExcelExport(col2, rec)
-                                writer.AddCellToExcelRow(y, writer.GetExcelDataType(col2), data, col2.DisplayFormat)
-                                y += 1
+                                writer.AddCellToExcelRow(colIndex, writer.GetExcelDataType(col2), data, col2.DisplayFormat)
+                                colIndex += 1
                             Next
                         Next
 

@@ -431,9 +431,9 @@ End Sub
         ' Setup formula variables
         e.Variables.Clear()
         If Not variables Is Nothing Then
-          Dim v As KeyValuePair(Of String, Object)
-          For Each v In variables
-            e.Variables.Add(v.Key, v.Value)
+          Dim entry As KeyValuePair(Of String, Object)
+          For Each entry In variables
+            e.Variables.Add(entry.Key, entry.Value)
           Next
         End If
 
@@ -1698,8 +1698,8 @@ End Function
       
         writer.CreateExcelBook()
 
-        Dim x As Integer = 0
-        Dim y As Integer = 0
+        Dim colWidth As Integer = 0
+        Dim colIndex As Integer = 0
 
       
             Dim exportData As DataForExport = New DataForExport(UserTable.Instance, selectedWhereClause, sortOrder, Nothing, joinFilter)
@@ -1708,13 +1708,13 @@ End Function
             exportData.ColumnList.Add(New ExcelColumn(BaseUserTable.Lastname, "Default"))
             exportData.ColumnList.Add(New ExcelColumn(BaseUserTable.Email, "Default"))
             exportData.ColumnList.Add(New ExcelColumn(BaseUserTable.Phone, "Default"))
-            ' y counts only included columns, so header and data cells use the same contiguous
+            ' colIndex counts only included columns, so header and data cells use the same contiguous
             ' column positions.
             For Each icol As ExcelColumn In exportData.ColumnList
-                x = writer.GetExcelCellWidth(icol)
+                colWidth = writer.GetExcelCellWidth(icol)
                 If exportData.IncludeInExport(icol) Then
-                    writer.AddColumnToExcelBook(y, icol.ToString(), writer.GetExcelDataType(icol), x, writer.GetDisplayFormat(icol))
-                    y += 1
+                    writer.AddColumnToExcelBook(colIndex, icol.ToString(), writer.GetExcelDataType(icol), colWidth, writer.GetDisplayFormat(icol))
+                    colIndex += 1
                 End If
             Next
             While Not done
@@ -1725,7 +1725,7 @@ End Function
             pageLength = records.Count
             For Each rec As BaseRecord In records
                 writer.AddRowToExcelBook()
-                y = 0
+                colIndex = 0
                 For Each col2 As ExcelColumn In exportData.ColumnList
                     If Not exportData.IncludeInExport(col2) Then
                         Continue For
@@ -1743,8 +1743,8 @@ End Function
                         data = writer.GetValueForExcelExport(col2, rec)         
                     End If
 
-                    writer.AddCellToExcelRow(y, writer.GetExcelDataType(col2), data, col2.DisplayFormat)
-                    y += 1
+                    writer.AddCellToExcelRow(colIndex, writer.GetExcelDataType(col2), data, col2.DisplayFormat)
+                    colIndex += 1
                 Next
             Next
 
