@@ -94,11 +94,11 @@ Public Class BaseRoleRecordControl
 
       ' Find the "Master" panel that contains all the controls on the page.  This
       ' panel is used as a container of data for the page.
-      Dim ctr As System.Web.UI.WebControls.Panel = CType(MiscUtils.FindControlRecursively(Me, "RoleRecordControlPanel"), System.Web.UI.WebControls.Panel)
+      Dim pnl As System.Web.UI.WebControls.Panel = CType(MiscUtils.FindControlRecursively(Me, "RoleRecordControlPanel"), System.Web.UI.WebControls.Panel)
 
-      If ctr IsNot Nothing Then
+      If pnl IsNot Nothing Then
         ' Make the container panel visible.
-        ctr.Visible = True
+        pnl.Visible = True
       End If
 
       ' A blank RoleRecord is used here so that DataBind still runs, while the panel stays hidden.
@@ -106,8 +106,8 @@ Public Class BaseRoleRecordControl
         ' No WHERE clause could be produced.
         Me.DataSource = New RoleRecord()
 
-        If ctr IsNot Nothing Then
-          ctr.Visible = false
+        If pnl IsNot Nothing Then
+          pnl.Visible = false
         End If
 
         ' This returns before the query is run.
@@ -122,8 +122,8 @@ Public Class BaseRoleRecordControl
         ' No records match the where clause.
         wc.RunQuery = false
 
-        If ctr IsNot Nothing Then
-          ctr.Visible = false
+        If pnl IsNot Nothing Then
+          pnl.Visible = false
         End If
         Return
       Else

@@ -127,8 +127,8 @@ Public Class BaseUserRoleRecordControl
 				Return
 			Else
 				' Get the matching records
-				Dim _selectedRecords As UserRoleRecord() = UserRoleTable.GetRecords(wc, Nothing, 0, 2)
-				If _selectedRecords.Length = 0 Then 
+				Dim recList As UserRoleRecord() = UserRoleTable.GetRecords(wc, Nothing, 0, 2)
+				If recList.Length = 0 Then 
 					wc.RunQuery = False
 					If recordPanel IsNot Nothing Then
 						recordPanel.Visible = False
@@ -137,7 +137,7 @@ Public Class BaseUserRoleRecordControl
 					Return
 				Else
 					' Load data
-					Me.DataSource = UserRoleTable.GetRecord(_selectedRecords(0).GetID.ToXmlString(), True)
+					Me.DataSource = UserRoleTable.GetRecord(recList(0).GetID.ToXmlString(), True)
 				End If
 			End If
 		End If
