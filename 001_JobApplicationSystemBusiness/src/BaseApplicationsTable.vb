@@ -825,13 +825,13 @@ Imports BaseClasses.Data
                Return result
            End If
            
-           Dim b As Boolean = False
-           b = ApplicationsTable.Instance.TableDefinition.PrimaryKey.IsCompositeKey           
+           Dim isCompositeKey As Boolean = False
+           isCompositeKey = ApplicationsTable.Instance.TableDefinition.PrimaryKey.IsCompositeKey           
            
            ' AndAlso matters here: for a non-composite key, key.GetType() is never called, so
            ' Nothing reaches the String branch instead of throwing. For a composite key, key must
            ' not be Nothing.
-           If b = True AndAlso key.GetType().IsArray() Then
+           If isCompositeKey = True AndAlso key.GetType().IsArray() Then
                result = New KeyValue()
                Dim s As String = ""
                

@@ -457,14 +457,14 @@ Public Class BaseDepartmentsTable
        End Function
 
        Public Shared Function [Export](ByVal where As WhereClause) As String
-           Dim _Filter As BaseFilter = Nothing
+           Dim filter As BaseFilter = Nothing
            ' Unlike the other WhereClause overloads, this one accepts Nothing and then exports
            ' every record.
            If Not where Is Nothing Then
-               _Filter = where.GetFilter
+               filter = where.GetFilter
            End If
 
-           Return DepartmentsTable.Instance.ExportRecordData(_Filter)
+           Return DepartmentsTable.Instance.ExportRecordData(filter)
        End Function
 
        ''' <summary>
@@ -529,17 +529,17 @@ Public Class BaseDepartmentsTable
        End Function
 
        Public Shared Function GetColumn(ByVal uniqueColumnName As String) As BaseColumn
-           Dim _Column As BaseColumn
+           Dim col As BaseColumn
            ' This looks the column up by its unique name; GetColumnByName below uses the internal
            ' name. The two are not interchangeable.
-           _Column = DepartmentsTable.Instance.TableDefinition.ColumnList.GetByUniqueName(uniqueColumnName)
-           Return _Column
+           col = DepartmentsTable.Instance.TableDefinition.ColumnList.GetByUniqueName(uniqueColumnName)
+           Return col
        End Function
 
        Public Shared Function GetColumnByName(ByVal name As String) As BaseColumn
-           Dim _Column As BaseColumn
-           _Column = DepartmentsTable.Instance.TableDefinition.ColumnList.GetByInternalName(name)
-           Return _Column
+           Dim col As BaseColumn
+           col = DepartmentsTable.Instance.TableDefinition.ColumnList.GetByInternalName(name)
+           Return col
        End Function
 
        Public Shared Function GetRecord(ByVal id As String, ByVal bMutable As Boolean) As DepartmentsRecord

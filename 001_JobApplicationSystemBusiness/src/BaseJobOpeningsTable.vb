@@ -736,13 +736,13 @@ Public Class BaseJobOpeningsTable
                     Dim n As Integer
                     Dim count As Integer = values.Length
                     Dim col As BaseColumn
-                    Dim keyValues As ColumnList = CType(JobOpeningsTable.Instance.TableDefinition.PrimaryKey, BaseKey).Columns
+                    Dim cols As ColumnList = CType(JobOpeningsTable.Instance.TableDefinition.PrimaryKey, BaseKey).Columns
                     Dim columnValue As String
 
                     n = 0
 
 
-                    For Each col In keyValues
+                    For Each col In cols
 
                         columnValue = CStr(values.GetValue(n))
 

@@ -562,8 +562,8 @@ Public Class BaseRoleTable
 	Public Shared Function GetColumn(ByVal uniqueColumnName As String) As BaseColumn
 		' This matches only the unique name. GetColumnByName matches the internal name and returns
 		' the first match.
-		Dim c as BaseColumn = RoleTable.Instance.TableDefinition.ColumnList.GetByUniqueName(uniqueColumnName)
-		Return c
+		Dim col as BaseColumn = RoleTable.Instance.TableDefinition.ColumnList.GetByUniqueName(uniqueColumnName)
+		Return col
 	End Function
 	
 	''' <summary>
@@ -571,8 +571,8 @@ Public Class BaseRoleTable
 	''' </summary>
 	''' <param name="name">The name of the column.</param>
 	Public Shared Function GetColumnByName(ByVal name As String) As BaseColumn	
-		Dim c As BaseColumn = RoleTable.Instance.TableDefinition.ColumnList.GetByInternalName(name)
-		Return c
+		Dim col As BaseColumn = RoleTable.Instance.TableDefinition.ColumnList.GetByInternalName(name)
+		Return col
 	End Function
 	
 #End Region
