@@ -331,23 +331,23 @@ Partial Public Class Edit_UserRole_Mobile
 
         If formula Is Nothing Then Return ""
 
-        Dim f As New FormulaEvaluator()
+        Dim evaluator As New FormulaEvaluator()
 
         If Not (variables Is Nothing) Then
             Dim enum1 As System.Collections.Generic.IEnumerator(Of System.Collections.Generic.KeyValuePair(Of String, Object)) = variables.GetEnumerator()
 
             While (enum1.MoveNext())
 
-                f.Variables.Add(enum1.Current.Key, enum1.Current.Value)
+                evaluator.Variables.Add(enum1.Current.Key, enum1.Current.Value)
             End While
 
 
         End If
 
-        f.CallingControl = Me
-        f.DataSource = dataSourceForEvaluate
+        evaluator.CallingControl = Me
+        evaluator.DataSource = dataSourceForEvaluate
 
-        Dim v As Object = f.Evaluate(formula)
+        Dim v As Object = evaluator.Evaluate(formula)
 
         If v Is Nothing Then Return ""
 

@@ -277,18 +277,18 @@ Public Class EmailFooter
     evaluator.CallingControl = Me
     evaluator.DataSource = dataSourceForEvaluate
 
-    Dim _val As Object = evaluator.Evaluate(formula)
-    If _val Is Nothing Then
+    Dim result As Object = evaluator.Evaluate(formula)
+    If result Is Nothing Then
       Return ""
     Else
       If Not String.IsNullOrEmpty(format) Then
         ' For formatting, use the formatting which is applied to the formula
         If String.IsNullOrEmpty(formula) OrElse _
            formula.IndexOf("Format(") < 0 Then
-          Return JobApplicationSystem.Data.BaseFormulaUtilsGEN.Format(_val, format)
+          Return JobApplicationSystem.Data.BaseFormulaUtilsGEN.Format(result, format)
         End If
       End If
-      Return _val.ToString
+      Return result.ToString
     End If
 
 

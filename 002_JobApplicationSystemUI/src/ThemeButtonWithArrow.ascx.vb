@@ -251,15 +251,15 @@ Public Class ThemeButtonWithArrow
             End If
             evaluator.CallingControl = Me
             evaluator.DataSource = dataSourceForEvaluate
-            Dim x As Object = evaluator.Evaluate(formula)
-            If (x Is Nothing) Then
+            Dim result As Object = evaluator.Evaluate(formula)
+            If (result Is Nothing) Then
                 Return ""
             End If
             If Not String.IsNullOrEmpty(format) AndAlso (String.IsNullOrEmpty(formula) OrElse formula.IndexOf("Format(") < 0) Then
                 'for formula with format() we will cancel formatting to avoid double formatting
-                Return BaseFormulaUtilsGEN.Format(x, format)
+                Return BaseFormulaUtilsGEN.Format(result, format)
             Else
-                Return x.ToString
+                Return result.ToString
             End If
         End Function
 
