@@ -247,8 +247,8 @@ End Sub
         End Sub
 
         Public Shared Function GetAutoCompletionList_SearchText_Base(ByVal prefixText As String, ByVal count As Integer) As String()
-        Dim rc As New  JobApplicationSystem.UI.Controls.Show_Applications_Table_Mobile.ApplicationsTableControl()
-        Return rc.GetAutoCompletionList_SearchText(prefixText, count)
+        Dim tableControl As New  JobApplicationSystem.UI.Controls.Show_Applications_Table_Mobile.ApplicationsTableControl()
+        Return tableControl.GetAutoCompletionList_SearchText(prefixText, count)
         End Function
       
 #Region "Helper Functions"

@@ -165,8 +165,8 @@ Public Class Show_JobOpenings_Table_Mobile
     'Retrieves data from database and calls DataBind for all the databound controls to be loaded with data from the database
     Protected Overridable Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
 		if FindControlRecursively("Infiniteframe") is nothing then 
-			Dim I As System.Web.UI.Control = Me.FindControlRecursively("InfiScript")
-			Page.Header.Controls.Remove(I)
+			Dim scriptControl As System.Web.UI.Control = Me.FindControlRecursively("InfiScript")
+			Page.Header.Controls.Remove(scriptControl)
 		End If	
 
         Authorize("")
