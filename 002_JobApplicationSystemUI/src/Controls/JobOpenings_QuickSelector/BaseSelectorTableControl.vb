@@ -686,23 +686,23 @@ Public Class BaseSelectorTableControl
 
         If (Utils.MiscUtils.IsValueSelected(searchText) And fromSearchControl = "Search") Then
 
-            Dim temp As String = searchText
+            Dim formattedSearchText As String = searchText
             If searchText.StartsWith("...") Then
-                temp = searchText.Substring(3, searchText.Length - 3)
+                formattedSearchText = searchText.Substring(3, searchText.Length - 3)
             End If
-            If temp.EndsWith("...") Then
-                temp = temp.Substring(0, temp.Length - 3)
-                Dim i As Integer = temp.Length - 1
-                While i > 0 AndAlso (Not Char.IsWhiteSpace(temp.Chars(i)))
+            If formattedSearchText.EndsWith("...") Then
+                formattedSearchText = formattedSearchText.Substring(0, formattedSearchText.Length - 3)
+                Dim i As Integer = formattedSearchText.Length - 1
+                While i > 0 AndAlso (Not Char.IsWhiteSpace(formattedSearchText.Chars(i)))
                     i = i - 1
                 End While
                 If i > 0 Then
-                    temp = temp.Substring(0, i)
+                    formattedSearchText = formattedSearchText.Substring(0, i)
                 End If
             End If
-            temp = temp.Trim()
+            formattedSearchText = formattedSearchText.Trim()
 
-            If (Utils.MiscUtils.IsValueSelected(temp)) Then
+            If (Utils.MiscUtils.IsValueSelected(formattedSearchText)) Then
 
 
                 ' Create a new WhereClause to append all the text box field to avoid record duplication
@@ -718,8 +718,8 @@ Public Class BaseSelectorTableControl
                     End If
 
                     For Each selectedColumn As BaseColumn In selectColumnList
-                        innerClause.iOR(selectedColumn, BaseFilter.ComparisonOperator.Starts_With, temp, True, False) ' for Begins with search
-                        innerClause.iOR(selectedColumn, BaseFilter.ComparisonOperator.Contains, AutoTypeAheadWordSeparators + temp, True, False)
+                        innerClause.iOR(selectedColumn, BaseFilter.ComparisonOperator.Starts_With, formattedSearchText, True, False) ' for Begins with search
+                        innerClause.iOR(selectedColumn, BaseFilter.ComparisonOperator.Contains, AutoTypeAheadWordSeparators + formattedSearchText, True, False)
                     Next
 
                 Else
@@ -730,7 +730,7 @@ Public Class BaseSelectorTableControl
                     End If
 
                     For Each selectedColumn As BaseColumn In selectColumnList
-                        innerClause.iOR(selectedColumn, BaseFilter.ComparisonOperator.Contains, temp, True, False) 'for Contains search
+                        innerClause.iOR(selectedColumn, BaseFilter.ComparisonOperator.Contains, formattedSearchText, True, False) 'for Contains search
                     Next
                 End If
 
@@ -1116,19 +1116,19 @@ Public Class BaseSelectorTableControl
             Me.CurrentSortOrder = New BaseClasses.Data.OrderBy(True, False)
         End If
 
-        Dim temp_Page_Index As String
+        Dim pageIndexStr As String
         Dim infinite_Pagination As New Control
         infinite_Pagination = FindControl("Pagination")
-        Dim _Summary As Control
+        Dim summaryControl As Control
         Dim paginationControlName As String = ""
 
         If Not (infinite_Pagination Is Nothing) Then
-            _Summary = infinite_Pagination.FindControl("_Summary")
-            If Not (_Summary Is Nothing) Then
-                If CType(_Summary, System.Web.UI.WebControls.TextBox).Text.Equals("Infinite Pagination") Then
+            summaryControl = infinite_Pagination.FindControl("_Summary")
+            If Not (summaryControl Is Nothing) Then
+                If CType(summaryControl, System.Web.UI.WebControls.TextBox).Text.Equals("Infinite Pagination") Then
                     paginationControlName = "Infinite Pagination"
                 End If
-                If CType(_Summary, System.Web.UI.WebControls.TextBox).Text.Equals("Infinite Pagination Mobile") Then
+                If CType(summaryControl, System.Web.UI.WebControls.TextBox).Text.Equals("Infinite Pagination Mobile") Then
                     paginationControlName = "Infinite Pagination Mobile"
                 End If
             End If
@@ -1141,15 +1141,15 @@ Public Class BaseSelectorTableControl
             If Not Page.ClientQueryString.Contains("InfiIframe") AndAlso paginationControlName.Equals("Infinite Pagination Mobile") Then
                 ViewState("Page_Index") = 0
             End If
-            temp_Page_Index = CType(ViewState("Page_Index"), String)
-            If Not temp_Page_Index Is Nothing Then
-                PageIndex = CInt(temp_Page_Index)
+            pageIndexStr = CType(ViewState("Page_Index"), String)
+            If Not pageIndexStr Is Nothing Then
+                PageIndex = CInt(pageIndexStr)
             End If
         End If
 
-        Dim temp_Page_Size As String = CType(ViewState("Page_Size"), String)
-        If (Not temp_Page_Size Is Nothing) Then
-            Me.PageSize = CInt(temp_Page_Size)
+        Dim pageSizeStr As String = CType(ViewState("Page_Size"), String)
+        If (Not pageSizeStr Is Nothing) Then
+            Me.PageSize = CInt(pageSizeStr)
         End If
 
 
@@ -1606,32 +1606,32 @@ Public Class BaseSelectorTableControl
         If Me._QuickSelectorDisplayText Is Nothing Then
             Me._QuickSelectorDisplayText = New Dictionary(Of Integer, String)
 
-            Dim stmp As String = ""
+            Dim displayText As String = ""
             Dim duplicateIndexDisplayText As New List(Of String)
             Dim duplicateIndexDisplayTextDic As New Dictionary(Of Integer, String)
-            Dim ds As BaseClasses.Data.BaseRecord
+            Dim rec As BaseClasses.Data.BaseRecord
             Dim column As BaseClasses.Data.BaseColumn
             For i As Integer = 0 To Me.DataSource.Length - 1
-                ds = Me.DataSource(i)
-                stmp = ""
+                rec = Me.DataSource(i)
+                displayText = ""
 
                 ' if formula paremeter exist and applied, get the formula
                 If Me.Page.Request("Formula") <> "" Then
-                    stmp = JobApplicationSystem.Data.BaseFormulaUtilsGEN.EvaluateFormula(Me.Page.GetDecryptedURLParameter("Formula"), ds)
+                    displayText = JobApplicationSystem.Data.BaseFormulaUtilsGEN.EvaluateFormula(Me.Page.GetDecryptedURLParameter("Formula"), rec)
 
                 ElseIf Me.Page.Request("DFKA") <> "" Then
-                    column = ds.TableAccess.TableDefinition.ColumnList.GetByAnyName(Me.Page.GetDecryptedURLParameter("DFKA"))
-                    stmp = ds.GetValue(column).ToString
+                    column = rec.TableAccess.TableDefinition.ColumnList.GetByAnyName(Me.Page.GetDecryptedURLParameter("DFKA"))
+                    displayText = rec.GetValue(column).ToString
                 End If
 
                 ' if no formula paremeter exist or no applied, check "indexfield" parameter
-                If stmp = "" AndAlso Me.Page.Request("IndexField") <> "" Then
-                    Dim indexfieldColumn As BaseClasses.Data.BaseColumn = ds.TableAccess.TableDefinition.ColumnList.GetByAnyName(Me.Page.GetDecryptedURLParameter("IndexField"))
-                    stmp = ds.GetValue(indexfieldColumn).ToString
+                If displayText = "" AndAlso Me.Page.Request("IndexField") <> "" Then
+                    Dim indexfieldColumn As BaseClasses.Data.BaseColumn = rec.TableAccess.TableDefinition.ColumnList.GetByAnyName(Me.Page.GetDecryptedURLParameter("IndexField"))
+                    displayText = rec.GetValue(indexfieldColumn).ToString
                 End If
 
                 ' add display text 
-                Me._QuickSelectorDisplayText.Add(i, stmp)
+                Me._QuickSelectorDisplayText.Add(i, displayText)
 
                 ' duplicate record index
                 If Me.Page.Request("IndexField") <> "" Then
@@ -1640,10 +1640,10 @@ Public Class BaseSelectorTableControl
                     ' become "Developer (12)" and "Developer (15)". The first row is rewritten
                     ' too, because the loop covers every earlier entry with the same text. A row
                     ' whose index value is empty keeps its plain text.
-                    If duplicateIndexDisplayText.Contains(stmp) Then
+                    If duplicateIndexDisplayText.Contains(displayText) Then
                         For Each kvp As KeyValuePair(Of Integer, String) In Me._QuickSelectorDisplayText
-                            If kvp.Value = stmp Then
-                                Dim indexfieldColumn As BaseClasses.Data.BaseColumn = ds.TableAccess.TableDefinition.ColumnList.GetByAnyName(Me.Page.GetDecryptedURLParameter("IndexField"))
+                            If kvp.Value = displayText Then
+                                Dim indexfieldColumn As BaseClasses.Data.BaseColumn = rec.TableAccess.TableDefinition.ColumnList.GetByAnyName(Me.Page.GetDecryptedURLParameter("IndexField"))
                                 Dim indexFieldValue As String = CType(Me.DataSource(kvp.Key), BaseClasses.Data.PrimaryKeyRecord).GetValue(indexfieldColumn).ToString
                                 If indexFieldValue <> "" Then
                                     If duplicateIndexDisplayTextDic.ContainsKey(kvp.Key) Then
@@ -1655,7 +1655,7 @@ Public Class BaseSelectorTableControl
                             End If
                         Next
                     Else
-                        duplicateIndexDisplayText.Add(stmp)
+                        duplicateIndexDisplayText.Add(displayText)
                     End If
                 End If
             Next

@@ -87,7 +87,7 @@ Public Class BaseSelectorTableControlRow
         Me.RecordUniqueId = Me.DataSource.GetID.ToXmlString()
       End If
     End If
-    Dim tmpInRec As Boolean = False
+    Dim selected As Boolean = False
     
     ' This runs after the display text is set and on every bind, so the click handler always
     ' reflects the current record and query parameters.
@@ -263,7 +263,7 @@ Public Class BaseSelectorTableControlRow
   
   Public Overridable Function CreateWhereClause() As BaseClasses.Data.WhereClause
     
-    Dim tmpInRec As Boolean = False
+    Dim hasFilters As Boolean = False
 
     Return Nothing
   End Function
