@@ -740,8 +740,8 @@ Public Class BaseSelectorTableControl
         Dim r2 As Regex
         Dim i As Integer
         Dim matchedText As String
-        Dim j As Integer
-        Dim m As Integer
+        Dim prefixTextIndex As Integer
+        Dim newLineIndex As Integer
     
       
         If BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And (Not foundPrefixIndex = 0) Then
@@ -822,22 +822,22 @@ Public Class BaseSelectorTableControl
             End If
             ' The trimmed snippet must still contain the prefix. If it does not, the item is
             ' skipped.
-            j = text.IndexOf(prefixText, StringComparison.CurrentCultureIgnoreCase)
+            prefixTextIndex = text.IndexOf(prefixText, StringComparison.CurrentCultureIgnoreCase)
 
-            If j < 0 Then
+            If prefixTextIndex < 0 Then
                 'skip this record result, since for some reason the search text was not found.
                 Return False
             End If
 
             Dim r4 As Regex = New Regex("(" & vbCrLf & "|" & vbLf & ")", RegexOptions.IgnoreCase)
 
-            m = -1
+            newLineIndex = -1
             ' Cuts the snippet at the first line break at or after the match.
-            If (r4.IsMatch(text, j)) Then
-                m = r4.Match(text, j).Index
+            If (r4.IsMatch(text, prefixTextIndex)) Then
+                newLineIndex = r4.Match(text, prefixTextIndex).Index
             End If
-            If m > -1 Then
-                text = text.Substring(0, m)
+            If newLineIndex > -1 Then
+                text = text.Substring(0, newLineIndex)
                
             End If
             ' RightToLeft searches back from the match, so this finds the last line break before
@@ -845,11 +845,11 @@ Public Class BaseSelectorTableControl
             Dim r5 As Regex = New Regex("(" & vbCrLf & "|" & vbLf & ")", RegexOptions.IgnoreCase Or RegexOptions.RightToLeft)
 
             i = -1
-            If (r5.IsMatch(text, j)) Then
-                i = r5.Match(text, j).Index
+            If (r5.IsMatch(text, prefixTextIndex)) Then
+                i = r5.Match(text, prefixTextIndex).Index
             End If
             If (i > -1) Then
-                text = text.Substring(i + r5.Match(text, j).Length)
+                text = text.Substring(i + r5.Match(text, prefixTextIndex).Length)
             End If
 
             ' Empty and repeated snippets are not added. True is returned only when a new one was

@@ -220,17 +220,17 @@ Public Class BaseSelectorTableControl
             If Me.Page.Request("IndexField") <> "" Then
                 indexColumn = DepartmentsTable.Instance.TableDefinition.ColumnList.GetByAnyName(Me.Page.GetDecryptedURLParameter("IndexField"))
             End If
-            For Each ds As DepartmentsRecord In Me.DataSource
-                Dim stmp As String = ""
+            For Each rec As DepartmentsRecord In Me.DataSource
+                Dim displayText As String = ""
                 If Me.Page.Request("Formula") <> "" Then
-                    stmp = BaseFormulaUtilsGEN.EvaluateFormula(Me.Page.GetDecryptedURLParameter("Formula"), ds)
+                    displayText = BaseFormulaUtilsGEN.EvaluateFormula(Me.Page.GetDecryptedURLParameter("Formula"), rec)
                 ElseIf Me.Page.Request("DFKA") <> "" Then
-                    stmp = ds.GetValue(ds.TableAccess.TableDefinition.ColumnList.GetByAnyName(Me.Page.GetDecryptedURLParameter("DFKA"))).ToString()
+                    displayText = rec.GetValue(rec.TableAccess.TableDefinition.ColumnList.GetByAnyName(Me.Page.GetDecryptedURLParameter("DFKA"))).ToString()
                 End If
-                If stmp = "" AndAlso indexColumn IsNot Nothing Then
-                    stmp = ds.GetValue(indexColumn).ToString()
+                If displayText = "" AndAlso indexColumn IsNot Nothing Then
+                    displayText = rec.GetValue(indexColumn).ToString()
                 End If
-                Me._QuickSelectorDisplayText.Add(stmp)
+                Me._QuickSelectorDisplayText.Add(displayText)
             Next
             If indexColumn IsNot Nothing Then
                 Dim texts As String() = Me._QuickSelectorDisplayText.ToArray()

@@ -1125,14 +1125,14 @@ Public Class BaseSelectorTableControl
             Dim paginationControl As System.Web.UI.Control = FindControl("Pagination") 
             Dim paginationSetting As String = ""
 		    if(paginationControl IsNot Nothing)
-		       Dim _summaryControl As System.Web.UI.Control = paginationControl.FindControl("_Summary") 
-                if(_summaryControl IsNot Nothing)
+		       Dim summaryControl As System.Web.UI.Control = paginationControl.FindControl("_Summary") 
+                if(summaryControl IsNot Nothing)
                     ' The summary text box holds the pagination mode. Only these two exact values
                     ' change how view state is restored.
-                    if(CType(_summaryControl,System.Web.UI.WebControls.TextBox).Text.Equals("Infinite Pagination"))
+                    if(CType(summaryControl,System.Web.UI.WebControls.TextBox).Text.Equals("Infinite Pagination"))
                         paginationSetting= "Infinite Pagination"
                     End If
-                    if(CType(_summaryControl,System.Web.UI.WebControls.TextBox).Text.Equals("Infinite Pagination Mobile"))
+                    if(CType(summaryControl,System.Web.UI.WebControls.TextBox).Text.Equals("Infinite Pagination Mobile"))
                         paginationSetting = "Infinite Pagination Mobile"
                     End If
                 End If
@@ -1318,22 +1318,22 @@ Public Class BaseSelectorTableControl
 				' same way. Split on a comma; the leading "&" is trimmed before joining.
 				Const paramNames As String = "Target,IndexField,Formula,DFKA"
 				Dim params() As String = paramNames.Split(Chr(44))
-				Dim p As String = ""
+				Dim paramValues As String = ""
 				
                 If params.Length > 0 Then
 					Dim paramItem As String
 					For Each paramItem In params
 						If Page.Request(paramItem) <> "" Then
-							p = p & "&" & paramItem & "=" & Page.Request(paramItem)
+							paramValues = paramValues & "&" & paramItem & "=" & Page.Request(paramItem)
 						End If
 					Next paramItem
-					p = p.TrimStart(Chr(38))
+					paramValues = paramValues.TrimStart(Chr(38))
 					' Append to the existing query string if there is one, otherwise start one.
 					If url.Contains("?") Then
 						
-						url = url + "&" + p
+						url = url + "&" + paramValues
 					Else
-						url = url + "?" + p
+						url = url + "?" + paramValues
 					End If
 				End If
 			Catch ex As Exception
