@@ -239,8 +239,8 @@ Public Class BaseEducationRecordControl
             ' closed. It is also lowercased; for example "M/d/yyyy" becomes "m/d/yyyy".
             Me.AttendedFrom.Attributes.Add("onkeyup", "DateFormat(this, '', event, '" & System.Globalization.CultureInfo.CurrentCulture.DateTimeFormat.ShortDatePattern.Replace("'", "").ToLower & "')")
             If (Not Me.DataSource Is Nothing) AndAlso Me.DataSource.AttendedFromSpecified Then
-                Dim tempValue As String = Me.DataSource.Format(BaseEducationTable.AttendedFrom)
-                Me.AttendedFrom.Text = tempValue
+                Dim formattedValue As String = Me.DataSource.Format(BaseEducationTable.AttendedFrom)
+                Me.AttendedFrom.Text = formattedValue
             Else
                 ' With no stored value, the field shows the column default, formatted the same way
                 ' as stored values.
@@ -255,8 +255,8 @@ Public Class BaseEducationRecordControl
             ' same pattern handling.
             Me.AttendedTo.Attributes.Add("onkeyup", "DateFormat(this, '', event, '" & System.Globalization.CultureInfo.CurrentCulture.DateTimeFormat.ShortDatePattern.Replace("'", "").ToLower & "')")
             If (Not Me.DataSource Is Nothing) AndAlso Me.DataSource.AttendedToSpecified Then
-                Dim tempValue As String = Me.DataSource.Format(BaseEducationTable.AttendedTo)
-                Me.AttendedTo.Text = tempValue
+                Dim formattedValue As String = Me.DataSource.Format(BaseEducationTable.AttendedTo)
+                Me.AttendedTo.Text = formattedValue
             Else
                 Me.AttendedTo.Text = BaseEducationTable.AttendedTo.Format(BaseEducationTable.AttendedTo.DefaultValue)
             End If
@@ -266,8 +266,8 @@ Public Class BaseEducationRecordControl
 
         Public Overridable Sub SetCreditHoursCompleted()
             If (Not Me.DataSource Is Nothing) AndAlso Me.DataSource.CreditHoursCompletedSpecified Then
-                Dim tempValue As String = Me.DataSource.Format(BaseEducationTable.CreditHoursCompleted)
-                Me.CreditHoursCompleted.Text = tempValue
+                Dim formattedValue As String = Me.DataSource.Format(BaseEducationTable.CreditHoursCompleted)
+                Me.CreditHoursCompleted.Text = formattedValue
             Else
                 Me.CreditHoursCompleted.Text = BaseEducationTable.CreditHoursCompleted.Format(BaseEducationTable.CreditHoursCompleted.DefaultValue)
             End If
@@ -277,8 +277,8 @@ Public Class BaseEducationRecordControl
 
         Public Overridable Sub SetGraduate()
             If (Not Me.DataSource Is Nothing) AndAlso Me.DataSource.GraduateSpecified Then
-                Dim tempValue As String = Me.DataSource.Format(BaseEducationTable.Graduate)
-                Me.Graduate.Text = tempValue
+                Dim formattedValue As String = Me.DataSource.Format(BaseEducationTable.Graduate)
+                Me.Graduate.Text = formattedValue
             Else
                 Me.Graduate.Text = BaseEducationTable.Graduate.Format(BaseEducationTable.Graduate.DefaultValue)
             End If
@@ -288,8 +288,8 @@ Public Class BaseEducationRecordControl
 
         Public Overridable Sub SetMajor()
             If (Not Me.DataSource Is Nothing) AndAlso Me.DataSource.MajorSpecified Then
-                Dim tempValue As String = Me.DataSource.Format(BaseEducationTable.Major)
-                Me.Major.Text = tempValue
+                Dim formattedValue As String = Me.DataSource.Format(BaseEducationTable.Major)
+                Me.Major.Text = formattedValue
             Else
                 Me.Major.Text = BaseEducationTable.Major.Format(BaseEducationTable.Major.DefaultValue)
             End If
@@ -299,8 +299,8 @@ Public Class BaseEducationRecordControl
 
         Public Overridable Sub SetMinor()
             If (Not Me.DataSource Is Nothing) AndAlso Me.DataSource.MinorSpecified Then
-                Dim tempValue As String = Me.DataSource.Format(BaseEducationTable.Minor)
-                Me.Minor.Text = tempValue
+                Dim formattedValue As String = Me.DataSource.Format(BaseEducationTable.Minor)
+                Me.Minor.Text = formattedValue
             Else
                 Me.Minor.Text = BaseEducationTable.Minor.Format(BaseEducationTable.Minor.DefaultValue)
             End If
@@ -310,8 +310,8 @@ Public Class BaseEducationRecordControl
 
         Public Overridable Sub SetSchoolLocation()
             If (Not Me.DataSource Is Nothing) AndAlso Me.DataSource.SchoolLocationSpecified Then
-                Dim tempValue As String = Me.DataSource.Format(BaseEducationTable.SchoolLocation)
-                Me.SchoolLocation.Text = tempValue
+                Dim formattedValue As String = Me.DataSource.Format(BaseEducationTable.SchoolLocation)
+                Me.SchoolLocation.Text = formattedValue
             Else
                 Me.SchoolLocation.Text = BaseEducationTable.SchoolLocation.Format(BaseEducationTable.SchoolLocation.DefaultValue)
             End If
@@ -321,8 +321,8 @@ Public Class BaseEducationRecordControl
 
         Public Overridable Sub SetSchoolName()
             If (Not Me.DataSource Is Nothing) AndAlso Me.DataSource.SchoolNameSpecified Then
-                Dim tempValue As String = Me.DataSource.Format(BaseEducationTable.SchoolName)
-                Me.SchoolName.Text = tempValue
+                Dim formattedValue As String = Me.DataSource.Format(BaseEducationTable.SchoolName)
+                Me.SchoolName.Text = formattedValue
             Else
                 Me.SchoolName.Text = BaseEducationTable.SchoolName.Format(BaseEducationTable.SchoolName.DefaultValue)
             End If
@@ -382,11 +382,11 @@ Public Class BaseEducationRecordControl
                 e = New FormulaEvaluator()
             End If
             e.Variables.Clear()
-            Dim v As IEnumerator(Of KeyValuePair(Of String, Object))
+            Dim enumerator As IEnumerator(Of KeyValuePair(Of String, Object))
             If (Not variables Is Nothing) Then
-                v = variables.GetEnumerator()
-                While (v.MoveNext)
-                    e.Variables.Add(v.Current.Key, v.Current.Value)
+                enumerator = variables.GetEnumerator()
+                While (enumerator.MoveNext)
+                    e.Variables.Add(enumerator.Current.Key, enumerator.Current.Value)
                 End While
             End If
             ' With no record passed, the formula is evaluated against this control's current

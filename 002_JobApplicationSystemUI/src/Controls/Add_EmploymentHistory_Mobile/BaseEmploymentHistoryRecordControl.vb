@@ -346,9 +346,9 @@ Public Class BaseEmploymentHistoryRecordControl
             
             ' Set all variables used in expression
             If (Not variables Is Nothing) Then    
-                Dim x As IEnumerator(Of KeyValuePair(Of String, Object)) = variables.GetEnumerator()
-                While (x.MoveNext())
-                    e.Variables.Add(x.Current.Key, x.Current.Value)
+                Dim enumerator As IEnumerator(Of KeyValuePair(Of String, Object)) = variables.GetEnumerator()
+                While (enumerator.MoveNext())
+                    e.Variables.Add(enumerator.Current.Key, enumerator.Current.Value)
                 End While
             End If   
             

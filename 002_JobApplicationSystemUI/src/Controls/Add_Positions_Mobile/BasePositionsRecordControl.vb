@@ -233,10 +233,10 @@ Public Class BasePositionsRecordControl
             e.DataSource = dataSourceForEvaluate
         End If
         e.CallingControl = Me
-        Dim v As Object = e.Evaluate(formula)
+        Dim result As Object = e.Evaluate(formula)
 
         ' Format the results and return
-        If v Is Nothing Then
+        If result Is Nothing Then
             ' A formula that evaluates to Nothing is shown as an empty string rather than raising
             ' an error.
             Return ""
@@ -246,10 +246,10 @@ Public Class BasePositionsRecordControl
             ' itself. This keeps a value from being formatted twice. For example, "Format(x, ...)"
             ' is returned as evaluated.
             If String.IsNullOrEmpty(formula) OrElse formula.IndexOf("Format(") < 0 Then
-                Return JobApplicationSystem.Data.BaseFormulaUtilsGEN.Format(v, format)
+                Return JobApplicationSystem.Data.BaseFormulaUtilsGEN.Format(result, format)
             End If
         End If
-        Return v.ToString
+        Return result.ToString
     End Function
 
     Public Overridable Function EvaluateFormula(ByVal formula As String, ByVal dataSourceForEvaluate As BaseClasses.Data.BaseRecord, ByVal format As String, ByVal variables As System.Collections.Generic.IDictionary(Of String, Object), ByVal includeDS As Boolean) As String
