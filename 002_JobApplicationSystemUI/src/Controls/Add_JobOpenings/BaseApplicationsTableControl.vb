@@ -265,16 +265,16 @@ Public Class BaseApplicationsTableControl
     
         ''' The Get Records call accessor method.
         Public Overridable Function GetRecords(ByVal join As BaseFilter, ByVal [where] As WhereClause, ByVal orderBy As OrderBy, ByVal pageIndex As Integer, ByVal pageSize As Integer) As ApplicationsRecord()
-            Dim rl As New ColumnList()
+            Dim cols As New ColumnList()
             ' There are no join columns, use the generated call
-            If rl.Count = 0 Then
+            If cols.Count = 0 Then
                 Return BaseApplicationsTable.GetRecords(join, [where], orderBy, Me.PageIndex, Me.PageSize)
             End If
     
             ' We have lookup columns, so we need to create a new table and define the joins there.
             Dim dummy As New ApplicationsTable()
             dummy.SelectedColumns.Clear()
-            dummy.SelectedColumns.AddRange(rl)
+            dummy.SelectedColumns.AddRange(cols)
             ' Now get the filters out of the 'where' that is passed in (this where will have only the filters.)
             ' and move them to the 'join' filter so that we only get run one join.
             
@@ -290,16 +290,16 @@ Public Class BaseApplicationsTableControl
     
         ''' The Get Record Count call accessor method.
         Public Overridable Function GetRecordCount(ByVal join As BaseFilter, ByVal [where] As WhereClause) As Integer
-            Dim rl As New ColumnList()
+            Dim cols As New ColumnList()
             ' There are no join columns, use the generated call
-            If rl.Count = 0 Then
+            If cols.Count = 0 Then
                 Return BaseApplicationsTable.GetRecordCount(join, [where])
             End If
     
             ' We have lookup columns, so we need to create a new table and define the joins there.
             Dim dummy As New ApplicationsTable()
             dummy.SelectedColumns.Clear()
-            dummy.SelectedColumns.AddRange(rl)
+            dummy.SelectedColumns.AddRange(cols)
         
             ' Now get the filters out of the 'where' that is passed in (this where will have only the filters.)
             ' and move them to the 'join' filter so that we only get run one join.

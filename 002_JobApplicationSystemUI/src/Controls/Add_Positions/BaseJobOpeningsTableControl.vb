@@ -1110,10 +1110,10 @@ Public Class BaseJobOpeningsTableControl
 
         Public Overridable Sub SetFilters1Button()   
    
-            Dim temp As IThemeButtonWithArrow = CType(BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "Filters1Button"), IThemeButtonWithArrow)
+            Dim themeButtonControl As IThemeButtonWithArrow = CType(BaseClasses.Utils.MiscUtils.FindControlRecursively(Me, "Filters1Button"), IThemeButtonWithArrow)
 
             ' The relative path resolves against the current page's location.
-            temp.ArrowImage.ImageUrl = "../Images/ButtonExpandArrow.png"
+            themeButtonControl.ArrowImage.ImageUrl = "../Images/ButtonExpandArrow.png"
       
         End Sub
 #End Region

@@ -399,16 +399,16 @@ Public Class BaseRoleRecordControl
         If (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring")) And (indexMatchedString <> 0) Then 'founded string not begin with searched string
             ' The word separators are joined to the prefix as a regex pattern, so they must be
             ' valid regex syntax and cannot be plain literal text.
-            Dim TheMatch As Regex = New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
+            Dim regex1 As Regex = New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
     
-            If TheMatch.IsMatch(resultItem) Then    'find 1. val
-                indexMatchedString = TheMatch.Match(resultItem).Index
+            If regex1.IsMatch(resultItem) Then    'find 1. val
+                indexMatchedString = regex1.Match(resultItem).Index
                 wordStartsWithPrefix = True
             End If
                 
             
             If indexMatchedString >= 0 AndAlso (resultItem.Chars(indexMatchedString).ToString() <> " ") Then
-                Dim Match1 As Regex = New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
+                Dim regex2 As Regex = New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                                                 ' \S*      any nonwhitespace character: [^ \f\n\r\t\v]
                                                 '\S        matches any non-whitespace character
                                                 ' [^ \f\n\r\t\v]
@@ -418,8 +418,8 @@ Public Class BaseRoleRecordControl
                                                 ' \f	form feed (FF), same as \u000C
                                                 ' \r	carriage return (CR), same as \u000D
     
-                If Match1.IsMatch(resultItem) Then  ' find 2. val
-                    indexMatchedString = Match1.Match(resultItem).Index
+                If regex2.IsMatch(resultItem) Then  ' find 2. val
+                    indexMatchedString = regex2.Match(resultItem).Index
                     wordStartsWithPrefix = True
                 End If
             End If

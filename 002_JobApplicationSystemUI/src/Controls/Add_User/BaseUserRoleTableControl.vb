@@ -238,13 +238,13 @@ Public Class BaseUserRoleTableControl
             End If
 
             ' Return the rows with the specified columns
-            Dim _Table As New UserRoleTable()
+            Dim t As New UserRoleTable()
 
-            _Table.SelectedColumns.Clear()
-            _Table.SelectedColumns.AddRange(selectedColumns)
+            t.SelectedColumns.Clear()
+            t.SelectedColumns.AddRange(selectedColumns)
             orderBy.ExpandForeignKeyColums = False
 
-            Dim recordList As ArrayList = _Table.GetRecordList(join, where.GetFilter(), Nothing, orderBy, pageIndex, pageSize)
+            Dim recordList As ArrayList = t.GetRecordList(join, where.GetFilter(), Nothing, orderBy, pageIndex, pageSize)
 
             Return CType(recordList.ToArray(GetType(UserRoleRecord)), UserRoleRecord())
         End Function
@@ -270,13 +270,13 @@ Public Class BaseUserRoleTableControl
             End If
 
             ' Return the rows with the specified columns
-            Dim _Table As New UserRoleTable
+            Dim t As New UserRoleTable
 
-            _Table.SelectedColumns.Clear()
-            _Table.SelectedColumns.AddRange(selectedColumns)
+            t.SelectedColumns.Clear()
+            t.SelectedColumns.AddRange(selectedColumns)
 
             ' The count takes no sort order, since ordering does not change the number of rows.
-            Return CInt(_Table.GetRecordListCount(join, where.GetFilter(), Nothing, Nothing))
+            Return CInt(t.GetRecordListCount(join, where.GetFilter(), Nothing, Nothing))
         End Function
 
 #End Region
