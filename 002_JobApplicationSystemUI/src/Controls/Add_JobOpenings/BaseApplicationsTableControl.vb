@@ -272,9 +272,9 @@ Public Class BaseApplicationsTableControl
             End If
     
             ' We have lookup columns, so we need to create a new table and define the joins there.
-            Dim dummy As New ApplicationsTable()
-            dummy.SelectedColumns.Clear()
-            dummy.SelectedColumns.AddRange(cols)
+            Dim t As New ApplicationsTable()
+            t.SelectedColumns.Clear()
+            t.SelectedColumns.AddRange(cols)
             ' Now get the filters out of the 'where' that is passed in (this where will have only the filters.)
             ' and move them to the 'join' filter so that we only get run one join.
             
@@ -284,7 +284,7 @@ Public Class BaseApplicationsTableControl
             orderBy.ExpandForeignKeyColums = False
 
             
-            Dim recordList As ArrayList = dummy.GetRecordList(join, [where].GetFilter(), Nothing, orderBy, pageIndex, pageSize)
+            Dim recordList As ArrayList = t.GetRecordList(join, [where].GetFilter(), Nothing, orderBy, pageIndex, pageSize)
             Return DirectCast(recordList.ToArray(GetType(ApplicationsRecord)), ApplicationsRecord())
         End Function
     
@@ -297,14 +297,14 @@ Public Class BaseApplicationsTableControl
             End If
     
             ' We have lookup columns, so we need to create a new table and define the joins there.
-            Dim dummy As New ApplicationsTable()
-            dummy.SelectedColumns.Clear()
-            dummy.SelectedColumns.AddRange(cols)
+            Dim t As New ApplicationsTable()
+            t.SelectedColumns.Clear()
+            t.SelectedColumns.AddRange(cols)
         
             ' Now get the filters out of the 'where' that is passed in (this where will have only the filters.)
             ' and move them to the 'join' filter so that we only get run one join.
         
-            Return CInt(dummy.GetRecordListCount(join, [where].GetFilter(), Nothing, Nothing))
+            Return CInt(t.GetRecordListCount(join, [where].GetFilter(), Nothing, Nothing))
         End Function
     
         Public Overrides Sub DataBind()
