@@ -193,7 +193,7 @@ Public Class BaseSelectorTableControlRow
     Else
       e.DataSource = dataSourceForEvaluate
     End If
-    e.CallingControl = CType(Me, Control)
+    e.CallingControl = Me
     Dim result As Object = e.Evaluate(formula)
 
     If result Is Nothing Then Return ""

@@ -669,7 +669,7 @@ Public Overridable Function CreateWhereClause() As WhereClause
                     ' Start at the end and adjust for the whole word.
                     formattedResultItem = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, Len(resultItem) - 1 - columnLength, Len(resultItem) - 1, Utils.StringUtils.Direction.Backward)
                 ElseIf index <= center Then
-                    formattedResultItem = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, 0 + columnLength, Utils.StringUtils.Direction.Forward)
+                    formattedResultItem = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, 0, columnLength, Utils.StringUtils.Direction.Forward)
                 Else
                     formattedResultItem = Utils.StringUtils.GetSubstringWithWholeWords(resultItem, index - center, index - center + columnLength, Utils.StringUtils.Direction.Both)
                 End If
