@@ -1,5 +1,5 @@
 #!/bin/bash
-# Builds the site, lays it out under 002_JobApplicationSystemUI/src (assemblies in its bin/),
+# Builds the site, lays it out under JobApplicationSystemUI/src (assemblies in its bin/),
 # creates the SQLite database when it is absent, and serves it with fastcgi-mono-server4 behind
 # nginx on 127.0.0.1:$PORT (default 8080) until stopped (Ctrl-C or SIGTERM).
 set -e
@@ -7,13 +7,13 @@ cd "$(dirname "$0")"
 ROOT=$PWD
 PORT=${PORT:-8080}
 FCGI_PORT=${FCGI_PORT:-$((PORT + 1000))}
-SITE=$ROOT/002_JobApplicationSystemUI/src
+SITE=$ROOT/JobApplicationSystemUI/src
 RUN=$ROOT/.run/$PORT
 # The PDF reports take their font from fonts-dejavu-core.
 dpkg -s fonts-dejavu-core >/dev/null 2>&1 || { apt-get update -qq && DEBIAN_FRONTEND=noninteractive apt-get install -y -qq fonts-dejavu-core >/dev/null; }
-[ "$SKIP_BUILD" = 1 ] || dotnet build 002_JobApplicationSystemUI/src/JobApplicationSystemUI.vbproj -nologo -v q >/dev/null
+[ "$SKIP_BUILD" = 1 ] || dotnet build JobApplicationSystemUI/src/JobApplicationSystemUI.vbproj -nologo -v q >/dev/null
 mkdir -p "$SITE/bin" "$RUN/tmp"
-cp 002_JobApplicationSystemUI/src/bin/Debug/net48/*.dll "$SITE/bin/"
+cp JobApplicationSystemUI/src/bin/Debug/net48/*.dll "$SITE/bin/"
 # DATA_DIR (optional) names another App_Data folder, e.g. a scratch one for the tests: the site is then
 # served from $RUN/site, a view of the site root made of links, whose App_Data is that folder (and
 # whose bin/ is a copy, so that a later build does not restart this instance).

@@ -4,7 +4,7 @@ Imports JobApplicationSystem.Business
 Imports Xunit
 
 ''' <summary>
-''' The business rules the pages rest on, through 001's table and record classes on a scratch copy
+''' The business rules the pages rest on, through JobApplicationSystemBusiness's table and record classes on a scratch copy
 ''' of the sample database (admin/admin is Ada Admin, role 1; three applications Smith, Jones, Brown).
 ''' </summary>
 Public Class BusinessTests

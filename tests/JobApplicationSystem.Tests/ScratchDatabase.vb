@@ -14,10 +14,10 @@ Public NotInheritable Class ScratchDatabase
         SyncLock Lock
             If _folder IsNot Nothing Then Return
             Dim appData As String = AppDomain.CurrentDomain.BaseDirectory
-            Do Until Directory.Exists(Path.Combine(appData, "002_JobApplicationSystemUI"))
+            Do Until Directory.Exists(Path.Combine(appData, "JobApplicationSystemUI"))
                 appData = Path.GetDirectoryName(appData.TrimEnd(Path.DirectorySeparatorChar))
             Loop
-            appData = Path.Combine(appData, "002_JobApplicationSystemUI", "src", "App_Data")
+            appData = Path.Combine(appData, "JobApplicationSystemUI", "src", "App_Data")
             Dim folder As String = Path.Combine(Path.GetTempPath(), "JobApplicationSystem.Tests." & Guid.NewGuid().ToString("N"))
             Directory.CreateDirectory(folder)
             Using conn As New SqliteConnection("Data Source=" & Path.Combine(folder, "JobApplication.db") & ";Version=3")

@@ -460,7 +460,7 @@ Public Class SiteSession
         info.EnvironmentVariables("PORT") = port.ToString()
         info.EnvironmentVariables("FCGI_PORT") = FreePort().ToString()
         info.EnvironmentVariables("DATA_DIR") = _data
-        Dim built As String = Path.Combine(root, "002_JobApplicationSystemUI", "src", "bin", "Debug", "net48", "JobApplicationSystemUI.dll")
+        Dim built As String = Path.Combine(root, "JobApplicationSystemUI", "src", "bin", "Debug", "net48", "JobApplicationSystemUI.dll")
         If File.Exists(built) Then info.EnvironmentVariables("SKIP_BUILD") = "1"
 
         Dim output As New StringBuilder()

@@ -1,4 +1,4 @@
--- The site's database (SQLite): one table per definition in 003_JobApplicationSystem/src/Business,
+-- The site's database (SQLite): one table per definition in JobApplicationSystem/src/Business,
 -- table and column names as the definitions give them. The start script runs this file, then
 -- sample.sql, when App_Data/JobApplication.db is absent.
 CREATE TABLE [Role] (
