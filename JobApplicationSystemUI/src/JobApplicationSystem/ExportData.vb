@@ -230,7 +230,7 @@ Public Class ExportDataToCSV
     Inherits ExportToCSVBaseClass
 
     Private data As DataForExport = Nothing ' used if tbl, wc etc are provided
-    Public pageSize As Integer = 5000
+    Public pageSize As Integer = defaultPageSize
     Protected Overrides ReadOnly Property Title() As String
         Get
             Return data.Title

@@ -9,7 +9,7 @@ Namespace Global.JobApplicationSystem
         Inherits ExportToExcelBaseClass
 
         Private data As DataForExport = Nothing
-        Public pageSize As Integer = 5000
+        Public pageSize As Integer = defaultPageSize
 
         Protected Overrides ReadOnly Property Title() As String
             Get
