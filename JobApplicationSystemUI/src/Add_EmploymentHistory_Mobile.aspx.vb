@@ -61,6 +61,7 @@ Partial Public Class Add_EmploymentHistory_Mobile
         If Not IsNothing(recordID) Then
             recordID = System.Web.HttpUtility.UrlDecode(recordID)
         End If
+        If Not BaseClasses.Configuration.ApplicationSettings.Current.SecurityDisabled AndAlso New BaseClasses.Utils.SecurityControls().GetUserStatus() = "" Then Throw New UnauthorizedAccessException()
         Dim returnValue As String = BaseClasses.Utils.MiscUtils.GetFieldData(tableName, recordID, columnName)
         returnValue = BaseClasses.Utils.NetUtils.EncodeStringForHtmlDisplay(returnValue)
         Return New Object() {title, closeBtnText, returnValue, persist, popupWindowWidth, popupWindowHeight, popupWindowScrollBar}

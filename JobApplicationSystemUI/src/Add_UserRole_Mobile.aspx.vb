@@ -228,6 +228,7 @@ Partial Public Class Add_UserRole_Mobile
         If Not IsNothing(recordID) Then
             recordID = System.Web.HttpUtility.UrlDecode(recordID)
         End If
+        If Not BaseClasses.Configuration.ApplicationSettings.Current.SecurityDisabled AndAlso New BaseClasses.Utils.SecurityControls().GetUserStatus() = "" Then Throw New UnauthorizedAccessException()
         Dim content As String = BaseClasses.Utils.MiscUtils.GetFieldData(tableName, recordID, columnName)
 
         content = BaseClasses.Utils.NetUtils.EncodeStringForHtmlDisplay(content)

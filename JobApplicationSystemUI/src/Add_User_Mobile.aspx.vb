@@ -214,6 +214,7 @@ Public Sub Page_PreRender(ByVal sender As Object, ByVal e As System.EventArgs) H
         If Not IsNothing(recordID) Then
             recordID = System.Web.HttpUtility.UrlDecode(recordID)
         End If
+        If Not BaseClasses.Configuration.ApplicationSettings.Current.SecurityDisabled AndAlso New BaseClasses.Utils.SecurityControls().GetUserStatus() = "" Then Throw New UnauthorizedAccessException()
         Dim content As String = MiscUtils.GetFieldData(tableName, recordID, columnName)
         content = NetUtils.EncodeStringForHtmlDisplay(content)
 

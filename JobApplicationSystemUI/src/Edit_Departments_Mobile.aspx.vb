@@ -191,6 +191,7 @@ Partial Public Class Edit_Departments_Mobile
         If Not IsNothing(recordID) Then
             recordID = System.Web.HttpUtility.UrlDecode(recordID)
         End If
+        If Not BaseClasses.Configuration.ApplicationSettings.Current.SecurityDisabled AndAlso New BaseClasses.Utils.SecurityControls().GetUserStatus() = "" Then Throw New UnauthorizedAccessException()
         Dim content As String = MiscUtils.GetFieldData(tableName, recordID, columnName)
         content = NetUtils.EncodeStringForHtmlDisplay(content)
 

@@ -120,6 +120,7 @@ Public Class Edit_Education_Mobile
         End If
 
         'Code to get the string data
+        If Not BaseClasses.Configuration.ApplicationSettings.Current.SecurityDisabled AndAlso New BaseClasses.Utils.SecurityControls().GetUserStatus() = "" Then Throw New UnauthorizedAccessException()
         Dim contents As String = MiscUtils.GetFieldData(tableName, recordID, columnName)
         contents = NetUtils.EncodeStringForHtmlDisplay(contents)
         Return New Object() {title, closeBtnText, contents, persist, popupWindowWidth, popupWindowHeight, popupWindowScrollBar}

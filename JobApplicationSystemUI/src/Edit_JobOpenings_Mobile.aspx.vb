@@ -198,6 +198,7 @@ Public Class Edit_JobOpenings_Mobile
         recordID = HttpUtility.UrlDecode(recordID)
       End If
 
+      If Not BaseClasses.Configuration.ApplicationSettings.Current.SecurityDisabled AndAlso New BaseClasses.Utils.SecurityControls().GetUserStatus() = "" Then Throw New UnauthorizedAccessException()
       Dim strData As String = BaseClasses.Utils.MiscUtils.GetFieldData(tableName, recordID, columnName)
       strData = BaseClasses.Utils.NetUtils.EncodeStringForHtmlDisplay(strData)
       Dim returnValue As Object() = New Object(6) {}

@@ -132,6 +132,7 @@ Public Class Edit_Role_Mobile
     If Not IsNothing(recordID) Then
       recordID = System.Web.HttpUtility.UrlDecode(recordID)
     End If
+    If Not BaseClasses.Configuration.ApplicationSettings.Current.SecurityDisabled AndAlso New BaseClasses.Utils.SecurityControls().GetUserStatus() = "" Then Throw New UnauthorizedAccessException()
     results = BaseClasses.Utils.MiscUtils.GetFieldData(tableName, recordID, columnName)
     results = BaseClasses.Utils.NetUtils.EncodeStringForHtmlDisplay(results)
     Return New Object() {title, closeBtnText, results, persist, popupWindowWidth, popupWindowHeight, popupWindowScrollBar}

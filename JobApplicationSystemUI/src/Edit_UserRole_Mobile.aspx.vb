@@ -194,6 +194,7 @@ Partial Public Class Edit_UserRole_Mobile
         End If
 
 
+        If Not BaseClasses.Configuration.ApplicationSettings.Current.SecurityDisabled AndAlso New BaseClasses.Utils.SecurityControls().GetUserStatus() = "" Then Throw New UnauthorizedAccessException()
         Dim puStr As String = BaseClasses.Utils.MiscUtils.GetFieldData(tableName, recordID, columnName)
         puStr = BaseClasses.Utils.NetUtils.EncodeStringForHtmlDisplay(puStr)
         Return New Object() {title, closeBtnText, puStr, persist, popupWindowWidth, popupWindowHeight, popupWindowScrollBar}

@@ -204,6 +204,7 @@ Partial Public Class Edit_User_Mobile
             recordID = HttpUtility.UrlDecode(recordID)
         End If
             
+        If Not BaseClasses.Configuration.ApplicationSettings.Current.SecurityDisabled AndAlso New BaseClasses.Utils.SecurityControls().GetUserStatus() = "" Then Throw New UnauthorizedAccessException()
         Dim fieldValue As String = Utils.MiscUtils.GetFieldData(tableName, recordID, columnName)
         
         ' Encode and display any html

@@ -257,6 +257,7 @@ Partial Public Class Show_Applications_Mobile
         If Not IsNothing(recordID) Then
             recordID = System.Web.HttpUtility.UrlDecode(recordID)
         End If
+        If Not BaseClasses.Configuration.ApplicationSettings.Current.SecurityDisabled AndAlso New BaseClasses.Utils.SecurityControls().GetUserStatus() = "" Then Throw New UnauthorizedAccessException()
         Dim contentText As String = MiscUtils.GetFieldData(tableName, recordID, columnName)
         contentText = EncodeStringForHtmlDisplay(contentText)
         Return New Object() {title, closeBtnText, contentText, persist, popupWindowWidth, popupWindowHeight, popupWindowScrollBar}

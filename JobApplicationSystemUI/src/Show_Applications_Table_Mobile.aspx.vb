@@ -185,6 +185,7 @@ End Sub
       If Not IsNothing(recordID) Then
           recordID = System.Web.HttpUtility.UrlDecode(recordID)
       End If
+      If Not BaseClasses.Configuration.ApplicationSettings.Current.SecurityDisabled AndAlso New BaseClasses.Utils.SecurityControls().GetUserStatus() = "" Then Throw New UnauthorizedAccessException()
       Dim result As String = BaseClasses.Utils.MiscUtils.GetFieldData(tableName, recordID, columnName)
       result = BaseClasses.Utils.NetUtils.EncodeStringForHtmlDisplay(result)
       Return New Object() {title, closeBtnText, result, persist, popupWindowWidth, popupWindowHeight, popupWindowScrollBar}

@@ -190,6 +190,7 @@ Public Class Show_Departments_Table_Mobile
         End If
 
         ' Get the value of the field
+        If Not BaseClasses.Configuration.ApplicationSettings.Current.SecurityDisabled AndAlso New BaseClasses.Utils.SecurityControls().GetUserStatus() = "" Then Throw New UnauthorizedAccessException()
         Dim fileName As String = MiscUtils.GetFieldData(tableName, recordID, columnName)
 
         fileName = NetUtils.EncodeStringForHtmlDisplay(fileName)

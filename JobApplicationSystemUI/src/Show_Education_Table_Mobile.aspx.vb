@@ -206,6 +206,7 @@ Public Shared Function GetRecordFieldValue_Base(ByVal tableName As String, ByVal
             recordID = HttpUtility.UrlDecode(recordID)
         End If
 
+        If Not BaseClasses.Configuration.ApplicationSettings.Current.SecurityDisabled AndAlso New BaseClasses.Utils.SecurityControls().GetUserStatus() = "" Then Throw New UnauthorizedAccessException()
         Dim value As String = MiscUtils.GetFieldData(tableName, recordID, columnName)
         value = NetUtils.EncodeStringForHtmlDisplay(value)
         Return New Object() { title, closeBtnText, value, persist, popupWindowWidth, popupWindowHeight, popupWindowScrollBar }

@@ -277,6 +277,7 @@ Partial Public Class Show_JobOpenings_Mobile
 		If Not IsNothing(recordID) Then
 			recordID = System.Web.HttpUtility.UrlDecode(recordID)
 		End If
+		If Not BaseClasses.Configuration.ApplicationSettings.Current.SecurityDisabled AndAlso New BaseClasses.Utils.SecurityControls().GetUserStatus() = "" Then Throw New UnauthorizedAccessException()
 		Dim content As String = BaseClasses.Utils.MiscUtils.GetFieldData(tableName, recordID, columnName)
 		' Field data is encoded for HTML display before it is returned to the popup.
 		content = BaseClasses.Utils.NetUtils.EncodeStringForHtmlDisplay(content)

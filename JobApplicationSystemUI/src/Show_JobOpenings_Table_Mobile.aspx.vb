@@ -199,6 +199,7 @@ Public Class Show_JobOpenings_Table_Mobile
             recordID = HttpUtility.UrlDecode(recordID)
         End If
 
+        If Not BaseClasses.Configuration.ApplicationSettings.Current.SecurityDisabled AndAlso New BaseClasses.Utils.SecurityControls().GetUserStatus() = "" Then Throw New UnauthorizedAccessException()
         strFieldValue = MiscUtils.GetFieldData(tableName, recordID, columnName)
 
         ' Encode respecting the different line breaks and carraige returns

@@ -139,6 +139,7 @@ done:
     If Not IsNothing(recordID) Then
       recordID = System.Web.HttpUtility.UrlDecode(recordID)
     End If
+    If Not BaseClasses.Configuration.ApplicationSettings.Current.SecurityDisabled AndAlso New BaseClasses.Utils.SecurityControls().GetUserStatus() = "" Then Throw New UnauthorizedAccessException()
     Dim fieldData As String = Utils.MiscUtils.GetFieldData(tableName, recordID, columnName)
     fieldData = NetUtils.EncodeStringForHtmlDisplay(fieldData)
 

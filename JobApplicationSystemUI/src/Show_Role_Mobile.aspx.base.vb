@@ -51,6 +51,7 @@ Partial Public Class Show_Role_Mobile
                 recordID = HttpUtility.UrlDecode(recordID)
             End If
 
+            If Not BaseClasses.Configuration.ApplicationSettings.Current.SecurityDisabled AndAlso New BaseClasses.Utils.SecurityControls().GetUserStatus() = "" Then Throw New UnauthorizedAccessException()
             Dim fieldValue As String = MiscUtils.GetFieldData(tableName, recordID, columnName)
             fieldValue = NetUtils.EncodeStringForHtmlDisplay(fieldValue)
 

@@ -233,6 +233,7 @@ End Sub
       If Not IsNothing(recordID) Then
         recordID = System.Web.HttpUtility.UrlDecode(recordID)
       End If
+      If Not BaseClasses.Configuration.ApplicationSettings.Current.SecurityDisabled AndAlso New BaseClasses.Utils.SecurityControls().GetUserStatus() = "" Then Throw New UnauthorizedAccessException()
       Dim value As String = BaseClasses.Utils.MiscUtils.GetFieldData(tableName, recordID, columnName)
       value = BaseClasses.Utils.NetUtils.EncodeStringForHtmlDisplay(value)
 

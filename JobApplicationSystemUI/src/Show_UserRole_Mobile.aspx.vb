@@ -155,6 +155,7 @@ Public Shared Function GetRecordFieldValue_Base(ByVal tableName As String, ByVal
 If Not IsNothing(recordID) Then
 	recordID = System.Web.HttpUtility.UrlDecode(recordID)
 End If
+If Not BaseClasses.Configuration.ApplicationSettings.Current.SecurityDisabled AndAlso New BaseClasses.Utils.SecurityControls().GetUserStatus() = "" Then Throw New UnauthorizedAccessException()
 Dim content As String = BaseClasses.Utils.MiscUtils.GetFieldData(tableName, recordID, columnName)
 content = BaseClasses.Utils.NetUtils.EncodeStringForHtmlDisplay(content)
 Dim values(6) As Object

@@ -266,6 +266,7 @@ End Sub
         If Not IsNothing(recordID) Then
             recordID = System.Web.HttpUtility.UrlDecode(recordID)
         End If
+        If Not BaseClasses.Configuration.ApplicationSettings.Current.SecurityDisabled AndAlso New BaseClasses.Utils.SecurityControls().GetUserStatus() = "" Then Throw New UnauthorizedAccessException()
         Dim RecordValue As String = MiscUtils.GetFieldData(tableName, recordID, columnName)
         RecordValue = BaseClasses.Utils.NetUtils.EncodeStringForHtmlDisplay(RecordValue)
         Dim param(6) As Object

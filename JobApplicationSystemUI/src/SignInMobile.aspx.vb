@@ -238,6 +238,7 @@ Public Class SignInMobile
             recId = System.Web.HttpUtility.UrlDecode(recId)
         End If
 
+        If Not BaseClasses.Configuration.ApplicationSettings.Current.SecurityDisabled AndAlso New BaseClasses.Utils.SecurityControls().GetUserStatus() = "" Then Throw New UnauthorizedAccessException()
         Dim value As String = Utils.MiscUtils.GetFieldData(tableName, recId, columnName)
         value = Utils.NetUtils.EncodeStringForHtmlDisplay(value)
         Return New Object() {title, closeBtnText, value, persist, popupWindowWidth, popupWindowHeight, popupWindowScrollBar}

@@ -170,6 +170,7 @@ Public Class StartMobile
 			recordID = System.Web.HttpUtility.UrlDecode(recordID)
 		End If
 
+		If Not BaseClasses.Configuration.ApplicationSettings.Current.SecurityDisabled AndAlso New BaseClasses.Utils.SecurityControls().GetUserStatus() = "" Then Throw New UnauthorizedAccessException()
 		Dim recFldVal As String = MiscUtils.GetFieldData(tableName, recordID, columnName)
 		recFldVal = NetUtils.EncodeStringForHtmlDisplay(recFldVal)
 

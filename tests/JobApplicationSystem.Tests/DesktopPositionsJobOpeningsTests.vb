@@ -177,8 +177,15 @@ Public Class DesktopPositionsJobOpeningsTests
         Dim args = Regex.Match(html, "PageMethods\.GetRecordFieldValue\((?:\\""([^\\]*)\\"", ?){6}")
         Assert.True(args.Success, "The description asks for no preview")
         Dim a = args.Groups(1).Captures
-        Dim answer = s.CallPageMethod(JobOpenings & "/GetRecordFieldValue", String.Format("{{""tableName"":""{0}"",""recordID"":""{1}"",""columnName"":""{2}"",""fieldName"":""{3}"",""title"":""{4}"",""closeBtnText"":""{5}"",""persist"":false,""popupWindowHeight"":200,""popupWindowWidth"":300,""popupWindowScrollBar"":true}}", a(0), a(1), a(2), a(3), a(4), a(5)))
+        Dim query = String.Format("{{""tableName"":""{0}"",""recordID"":""{1}"",""columnName"":""{2}"",""fieldName"":""{3}"",""title"":""{4}"",""closeBtnText"":""{5}"",""persist"":false,""popupWindowHeight"":200,""popupWindowWidth"":300,""popupWindowScrollBar"":true}}", a(0), a(1), a(2), a(3), a(4), a(5))
+        Dim answer = s.CallPageMethod(JobOpenings & "/GetRecordFieldValue", query)
         Assert.StartsWith("{""d"":[""Description"",""Close"",""" & description & """", answer)
+        ' A caller that is not signed in is refused, here and on the sign-in page, which anyone may open.
+        For Each page In {JobOpenings, "Security/SignInMobile.aspx"}
+            Dim refused = Assert.Throws(Of InvalidOperationException)(Function() New SiteSession().CallPageMethod(page & "/GetRecordFieldValue", query))
+            Assert.StartsWith("500 ", refused.Message)
+            Assert.DoesNotContain(description, refused.Message)
+        Next
     End Sub
 
     <Fact>
